@@ -1,0 +1,56 @@
+Partial Class EditNodeForm
+    Inherits FUTURE.EditRunEntityForm
+
+    Friend WithEvents otherNetworkCheck As CheckBox
+    Friend WithEvents BasicDataGroupBox As GroupBox
+    Friend WithEvents pf1_uptime As TextBox
+    Friend WithEvents pf1_activecheck As CheckBox
+    Friend WithEvents pf1_name As TextBox
+    Friend WithEvents ParentNodeComboBox As ComboBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents pf1_network As Label
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Label3 As Label
+    Friend WithEvents TabControl1 As TabControl
+    Friend WithEvents SettingsTab As TabPage
+    Friend WithEvents RemarksTab As TabPage
+    Friend WithEvents RemarksTextBox As TextBox
+    Friend WithEvents SplitTabPage As TabPage
+    Friend WithEvents ConversionTabPage As TabPage
+    Friend WithEvents CarryThroughGroupBox As GroupBox
+    Friend WithEvents FractionNotesLabel As Label
+    Friend WithEvents OilCarryThroughTextBox As TextBox
+    Friend WithEvents GasCarryThroughTextBox As TextBox
+    Friend WithEvents OilFractionLabel As Label
+    Friend WithEvents WaterFractionLabel As Label
+    Friend WithEvents WaterCarryThroughTextBox As TextBox
+    Friend WithEvents GasFractionLabel As Label
+    Friend WithEvents FixedFractionsRadioButton As RadioButton
+    Friend WithEvents VariableFractionsRadioButton As RadioButton
+    Friend WithEvents gridConversionFactors As FUTURE.EvvezoDataGridView
+    Friend WithEvents lablMassBalancePrmpt As Label
+    Friend WithEvents lblMassBalanceField As Label
+    Friend WithEvents KeyNodeCheckBox As CheckBox
+    Friend WithEvents ConversionCheckBox As CheckBox
+    Friend WithEvents SingleVariableFractionRadioButton As RadioButton
+    Friend WithEvents Label6 As Label
+    Friend WithEvents StepParentLabel As Label
+    Friend WithEvents UdfCarryThroughTextBox As TextBox
+    Friend WithEvents UdfFractionLabel As Label
+    Friend WithEvents StepParentComboBox As ComboBox
+    Friend WithEvents Label29 As Label
+    Friend WithEvents UptimeGroupBox As GroupBox
+    Friend WithEvents IndependentUptimeRadioButton As RadioButton
+    Friend WithEvents DependentUptimeRadioButton As RadioButton
+    Friend WithEvents ConstraintsTabPage As TabPage
+    Friend WithEvents ConstraintsGroupBox As GroupBox
+    Friend WithEvents Label19 As Label
+    Friend WithEvents H2SLabel As Label
+    Friend WithEvents H2SFractionTextBox As TextBox
+    Friend WithEvents CO2FractionTextBox As TextBox
+    Friend WithEvents CO2Label As Label
+    Friend WithEvents ConstraintsFromActivitiesGroupBox As GroupBox
+    Friend WithEvents ShowPlannedChangesButton As Button
+    Friend WithEvents ShowCurbsButton As Button
+    Friend WithEvents CalendarOrOperatingDaysGroupBox As GroupBox
+End Class

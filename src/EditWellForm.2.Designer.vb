@@ -1,0 +1,50 @@
+Partial Class EditWellForm
+    Inherits EditRunEntityForm
+
+    Public WithEvents declineFGLRframe As GroupBox
+    Public WithEvents _SSTab1_GasTabPage As TabPage
+    Public WithEvents ChartsTabPage As TabPage
+    Friend WithEvents tableRunNameBox As TextBox
+    Friend WithEvents tableBrowse As Button
+    Public WithEvents SSTab1 As TabControl
+    Public WithEvents Label43 As Label
+    Public WithEvents gasBreakStartUnitsLabel As Label
+    Friend WithEvents viewChartButton As Button
+    Public WithEvents gasRateDeclineFrame As GroupBox
+    Public WithEvents urOrDeclineGasRateTextBox As TextBox
+    Public WithEvents optionGasExponentialRate As RadioButton
+    Public WithEvents optionGasHyperbolicRate As RadioButton
+    Public WithEvents optionGasHarmonicRate As RadioButton
+    Public WithEvents optionGasCcurveRate As RadioButton
+    Public WithEvents Frame9 As GroupBox
+    Public WithEvents NoCutOffsOption_GasRate As RadioButton
+    Public WithEvents CutOffOption_GasRate As RadioButton
+    Public WithEvents cumGasAtRateStartTextBox As TextBox
+    Public WithEvents plateauEnd_GasRateTextBox As TextBox
+    Public WithEvents a_GasRateTextBox As TextBox
+    Public WithEvents b_GasRateTextBox As TextBox
+    Public WithEvents gasUrOrDeclineLabel As Label
+    Public WithEvents GasReservesRateLabel As Label
+    Public WithEvents cumGasAtRateStartLabel As Label
+    Public WithEvents plateauEnd_GasRateLabel As Label
+    Public WithEvents Label45 As Label
+    Public WithEvents Label44 As Label
+    Public WithEvents gasBreakStartTextBox As TextBox
+    Public WithEvents optionGorTrend As RadioButton
+    Friend WithEvents AddReservoirButton As Button
+    Friend WithEvents ProjectsComboBox As ComboBox
+    Friend WithEvents ProjectLabel As Label
+    Friend WithEvents _SSTab1_TabPage5 As TabPage
+    Friend WithEvents RemarksTextBox As TextBox
+    Friend WithEvents ConstantPIOption As RadioButton
+    Friend WithEvents OilRateStartOptionBox As GroupBox
+    Public WithEvents OilRateAtDeclineStartTextBox As TextBox
+    Friend WithEvents OilRateStartHonorLastWellTest As RadioButton
+    Friend WithEvents OilRateStartHonorLastHistorical As RadioButton
+    Friend WithEvents OilRateStartUserSpecified As RadioButton
+    Friend WithEvents WcStartOptionBox As GroupBox
+    Friend WithEvents WcStartHonorLastWellTest As RadioButton
+    Friend WithEvents WcStartHonorLastHistorical As RadioButton
+    Friend WithEvents WcStartUserSpecified As RadioButton
+    Public WithEvents WcAtStartTextBox As TextBox
+End Class

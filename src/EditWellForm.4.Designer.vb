@@ -1,0 +1,57 @@
+Partial Class EditWellForm
+    Inherits EditRunEntityForm
+
+    Public WithEvents GasLiftTargetTGLRLabel As System.Windows.Forms.Label
+    Public WithEvents maxOilRateLabel As System.Windows.Forms.Label
+    Public WithEvents maxWaterRateLabel As System.Windows.Forms.Label
+    Public WithEvents maxLiquidRateLabel As System.Windows.Forms.Label
+    Public WithEvents maxTotalGasLabel As System.Windows.Forms.Label
+    Public WithEvents maxLiftGasLabel As System.Windows.Forms.Label
+    Public WithEvents wf1_units5 As System.Windows.Forms.Label
+    Public WithEvents wf1_units4 As System.Windows.Forms.Label
+    Public WithEvents wf1_units3 As System.Windows.Forms.Label
+    Public WithEvents wf1_units2 As System.Windows.Forms.Label
+    Public WithEvents wf1_units1 As System.Windows.Forms.Label
+    Friend WithEvents TGLRrequirementGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents TGLRonlyBelowMaxRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents TGLRalwaysRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents DateColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Xvals As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents MainFluidRate As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents LiquidRate As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents GOR As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents WC As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents AdjustableTableBehaviorButton As System.Windows.Forms.Button
+    Friend WithEvents ProjectGroupInfoLabel As System.Windows.Forms.Label
+    Friend WithEvents ProjectGroupOverridingComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents PressureConstraintGroupBox As System.Windows.Forms.GroupBox
+    Public WithEvents wf1_pi As System.Windows.Forms.TextBox
+    Public WithEvents PIunitsLabel As System.Windows.Forms.Label
+    Public WithEvents PI_label As System.Windows.Forms.Label
+    Friend WithEvents ControllablePressureDropCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents DrillingGroupBox As System.Windows.Forms.GroupBox
+    Public WithEvents OnstreamDateLabel As System.Windows.Forms.Label
+    Public WithEvents CostTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents OnstreamDatePicker As System.Windows.Forms.DateTimePicker
+    Public WithEvents CostLabel As System.Windows.Forms.Label
+    Friend WithEvents CashFlowComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents currencyComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents IncrementGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents IncrementToReservoirRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents IncrementToNodeDirectWellsRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents IncrementToNodeAllWellsRadioButton As System.Windows.Forms.RadioButton
+    Public WithEvents TableJoinStandardRadioButton As System.Windows.Forms.RadioButton
+    Public WithEvents BhpLimitTextBox As System.Windows.Forms.TextBox
+    Public WithEvents BhpLimitLabel As System.Windows.Forms.Label
+    Public WithEvents BhpLimitUnitsLabel As System.Windows.Forms.Label
+    Public WithEvents InitialOptionsGroupBox As System.Windows.Forms.GroupBox
+    Public WithEvents EnterOnPlateauRadioButton As System.Windows.Forms.RadioButton
+    Public WithEvents EnterPredictionStartRadioButton As System.Windows.Forms.RadioButton
+    Public WithEvents InitialOptionsGroupBox_Gas As System.Windows.Forms.GroupBox
+    Public WithEvents EnterOnPlateauRadioButton_Gas As System.Windows.Forms.RadioButton
+    Public WithEvents EnterPredictionStartRadioButton_Gas As System.Windows.Forms.RadioButton
+    Friend WithEvents TableLookupGroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents TableLookupByGasOption As System.Windows.Forms.RadioButton
+End Class

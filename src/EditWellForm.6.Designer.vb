@@ -1,0 +1,49 @@
+Partial Class EditWellForm
+    Inherits EditRunEntityForm
+
+    Public WithEvents Gpp_F_TextBox As System.Windows.Forms.TextBox
+    Public WithEvents Gpp_A_TextBox As System.Windows.Forms.TextBox
+    Public WithEvents Gpp_F_UnitsLabel As System.Windows.Forms.Label
+    Public WithEvents Gpp_A_UnitLabel As System.Windows.Forms.Label
+    Public WithEvents Gpp_F_Label As System.Windows.Forms.Label
+    Public WithEvents Gpp_A_Label As System.Windows.Forms.Label
+    Friend WithEvents CgrWgrStartOptionWellTestRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents CgrWgrStartOptionHistoricalsRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents CgrWgrStartUserSpecifiedRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents CgrWgrAtEndGroupBox As System.Windows.Forms.GroupBox
+    Public WithEvents WgrAtEndTextBox As System.Windows.Forms.TextBox
+    Public WithEvents CgrAtEndTextBox As System.Windows.Forms.TextBox
+    Public WithEvents WgrAtEndLabel As System.Windows.Forms.Label
+    Public WithEvents CgrAtEndLabel As System.Windows.Forms.Label
+    Friend WithEvents tubingNameBrowseButton As System.Windows.Forms.Button
+    Public WithEvents tubingNameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents FprDataCheckBox As System.Windows.Forms.CheckBox
+    Public WithEvents gorAtStartTextBox As System.Windows.Forms.TextBox
+    Public WithEvents gorAtStartLabel As System.Windows.Forms.Label
+    Public WithEvents rateDeclineWithLiquidTrendRadioButton As System.Windows.Forms.RadioButton
+    Public WithEvents DeclineRateOrUrGroupBox As System.Windows.Forms.GroupBox
+    Public WithEvents EnterDeclineRateRadioButton As System.Windows.Forms.RadioButton
+    Public WithEvents EnterUrRadioButton As System.Windows.Forms.RadioButton
+    Public WithEvents DeclineFitComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents CalculateInflowParametersButton As System.Windows.Forms.Button
+    Friend WithEvents PrimaryControlGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents PrimaryControlByPressuresRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents PrimaryControlByRatesRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents AutoScaleOnWellChangeCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents ActivityGroupBox As System.Windows.Forms.GroupBox
+    Public WithEvents ActivityGroupLinkComboBox As System.Windows.Forms.ComboBox
+    Public WithEvents ActivityGroupComboBox As System.Windows.Forms.ComboBox
+    Public WithEvents ActivityGroupLagTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents LagLabel As System.Windows.Forms.Label
+    Public WithEvents PressureDatumShiftUnitsLabel As System.Windows.Forms.Label
+    Public WithEvents PressureDatumShiftTextBox As System.Windows.Forms.TextBox
+    Public WithEvents PressureDatumShiftLabel As System.Windows.Forms.Label
+    Public WithEvents PointInTableLabel As System.Windows.Forms.Label
+    Friend WithEvents PressuresTabPage As System.Windows.Forms.TabPage
+    Friend WithEvents LinearInflowGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents THPGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents LocalReservoirGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents PResFromTHPOption As System.Windows.Forms.RadioButton
+    Friend WithEvents PResFromBHPOption As System.Windows.Forms.RadioButton
+    Friend WithEvents PResFromReservoirOption As System.Windows.Forms.RadioButton
+End Class

@@ -1,0 +1,33 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+Partial Class InteractiveRateTimeChartForm
+    Inherits InteractiveChartForm
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <Global.System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    'Do not modify the following code block by using the code editor.
+    <Global.System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        SuspendLayout()
+        ' 
+        ' InteractiveRateTimeChartForm
+        ' 
+        ClientSize = New Size(519, 385)
+        Name = "InteractiveRateTimeChartForm"
+        ResumeLayout(False)
+        PerformLayout()
+    End Sub
+
+End Class

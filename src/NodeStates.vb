@@ -1,0 +1,14 @@
+''' <summary>
+''' Whole-number values; Enabled at 10 is the highest, ShutInForCurrentTimestep at 9 the next.
+''' </summary>
+Public Enum NodeStates
+    Disabled = 0.0#         ' User option to disable the node
+    AncestorDisabled = 1.0# ' One of the ancestors has been disabled by the user
+    Abandoned = 2.0#        ' One of the descendant has a state>3 
+    AbandonedInImpactCalculation = 3.0# ' One of the descendant has a state>3 
+    ''' <summary>
+    ''' The pump and compressor linearisations exit early on this state.
+    ''' </summary>
+    ShutInForCurrentTimestep = 9.0# ' one of the ancestors has a non-positive reference rate
+    Enabled = 10.0#
+End Enum
