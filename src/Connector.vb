@@ -70,7 +70,7 @@ Public Class Connector : Inherits EntityInModelWithForecastProfile
         Dim ProductionNetwork As Network
         Dim InjectionNetwork As Network
         For Each Network As Network In ParentModel.Networks
-            If Network.NetworkType = FUTURE.Network.NetworkTypeList.ftGasProduction Then
+            If Network.NetworkType = FUTURE.Network.NetworkTypeList.ftProduction Then
                 ProductionNetwork = Network
             Else
                 InjectionNetwork = Network
@@ -82,7 +82,7 @@ Public Class Connector : Inherits EntityInModelWithForecastProfile
             SourceNode = ProductionNetwork.HeadNode
             EndNode = InjectionNetwork.HeadNode
             If preferredNode IsNot Nothing Then
-                If preferredNode.ParentNetwork.NetworkType = Network.NetworkTypeList.ftGasProduction Then
+                If preferredNode.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                     SourceNode = preferredNode
                 Else
                     EndNode = preferredNode
@@ -117,7 +117,7 @@ Public Class Connector : Inherits EntityInModelWithForecastProfile
 
                 'assign the new
                 If Node IsNot Nothing Then
-                    If Node.ParentNetwork.NetworkType <> Network.NetworkTypeList.ftGasProduction Then
+                    If Node.ParentNetwork.NetworkType <> Network.NetworkTypeList.ftProduction Then
                         Throw New ApplicationException(Node.Name & " - a Source Node must be in a Production Network. ")
                     End If
                     Node.Connectors.Add(Me)
@@ -162,7 +162,7 @@ Public Class Connector : Inherits EntityInModelWithForecastProfile
 
                 'assign the new
                 If Node IsNot Nothing Then
-                    If Node.ParentNetwork.NetworkType = Network.NetworkTypeList.ftGasProduction Then
+                    If Node.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                         Throw New ApplicationException(Node.Name & " - an End Node must be in an injection Network. ")
                     End If
                     Node.Connectors.Add(Me)

@@ -15,7 +15,7 @@ Public Class DeclineModel_Gas
     ''' Starts as UserSpecified, so the trends are anchored to no record until this option is
     ''' changed.
     ''' </summary>
-    Private m_CgrWgrStartOption As FUTUREApplication.ParameterSpecification = ParameterSpecification.UserSpecified
+    Private m_CgrWgrStartOption As ParameterSpecification = ParameterSpecification.UserSpecified
 
     ''' <summary>
     ''' Fits CGR first, then WGR, against cumulative gas. Returns False with no change if there is

@@ -250,7 +250,7 @@ Partial Friend Class EditNodeForm
 
 		' Production networks link out to injection. Any other network type is labelled as
 		' receiving links from production.
-		If node.ParentNetwork.NetworkType = NetworkType.ntProduction Then
+		If node.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
 			LinkDescriptionLabel.Text = "Links to injection:"
 		Else
 			LinkDescriptionLabel.Text = "Links from production:"

@@ -177,7 +177,7 @@ Partial Friend Class EditNodeForm
                 End If
 
                 ' Fraction mode choices are offered only inside a conversion network.
-                If GUINode.ParentNetwork.NetworkType = Network.NetworkTypes.ConversionNetwork Then
+                If GUINode.ParentNetwork.NetworkType = Network.NetworkTypeList.ConversionNetwork Then
 
                     SingleVariableFractionRadioButton.Enabled = True
                     FixedFractionsRadioButton.Enabled = True

@@ -8,10 +8,10 @@ Partial Friend Class EditNodeForm
 
 #Region "INITIALISATION"
 
-    Public WithEvents fuelOilTextBox, fuelGasTextBox As System.Windows.Forms.TextBox
+    Public WithEvents fuelOilTextBox As System.Windows.Forms.TextBox
 
-    Friend WithEvents GeneratesPowerCheckBox, ReversibleStepParentFlowCheckBox, ReversibleParentFlowCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents UptimeFromSplitRadioButton, UptimeMinimumRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents GeneratesPowerCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents UptimeFromSplitRadioButton As System.Windows.Forms.RadioButton
 
 #End Region
 
@@ -68,7 +68,7 @@ Partial Friend Class EditNodeForm
 
                     ' On supply networks connectors leave this node, otherwise they end at it.
                     ' Locking that column stops users unlinking a connector from this node.
-                    If GUINode.ParentNetwork.NetworkType = PipeNetworkType.Supply Then
+                    If GUINode.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                         .DGVEditTable.Columns("SourceNodeName").ReadOnly = True
                     Else
                         .DGVEditTable.Columns("EndNodeName").ReadOnly = True
@@ -87,7 +87,7 @@ Partial Friend Class EditNodeForm
     Private Sub SetConnectorToThisNode(newEntity As EntityInModel)
         ' Only Connector entities are accepted; anything else throws InvalidCastException.
         Dim newConnector = CType(newEntity, Connector)
-        If GUINode.ParentNetwork.NetworkType = PipeNetworkType.Supply Then
+        If GUINode.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
             newConnector.SourceNode = GUINode
         Else
             newConnector.EndNode = GUINode

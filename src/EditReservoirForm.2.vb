@@ -39,6 +39,8 @@ Partial Friend Class EditReservoirForm
 
 		'STORAGE OF POINTERS TO CONTROLS THAT ARE LATER PICKED UP VIA POLYMORHISM IN SUBROUTINES IN THE BASE CLASS
 		m_RemarksTextBox_EditRunEntityFormPointerToDerivedFormObject = RemarksTextBox
+		' The name is taken when the box is left (not on each keystroke), as in the other edit forms.
+		AddHandler res_name.Validating, AddressOf EntityName_Validating
 
 
 		' CustomFormat only takes effect when Format is Custom, so this line must come first.
@@ -165,8 +167,52 @@ Partial Friend Class EditReservoirForm
 
 	End Sub
 
-	Private Sub CO2_Text_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CO2_Text.TextChanged
+	Private Sub CO2_Text_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CO2_Text.TextChanged,
+		N2_Text.TextChanged, H2S_Text.TextChanged, _GasC_Text_0.TextChanged, _GasC_Text_1.TextChanged, _GasC_Text_2.TextChanged,
+		_GasC_Text_3.TextChanged, _GasC_Text_4.TextChanged, _GasC_Text_5.TextChanged, _GasC_Text_6.TextChanged
 		CalculateOtherGasMoleFraction()
+	End Sub
+
+	Private Sub ProductionModelOption_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+		Handles NoneOptionButton.CheckedChanged, DeclineOptionButton.CheckedChanged, TableOptionButton.CheckedChanged
+		Try
+			' Only the chosen model's group is editable, also while the form is being filled.
+			DeclineModelGroupBox.Enabled = DeclineOptionButton.Checked
+			TableModelGroupBox.Enabled = TableOptionButton.Checked
+			If m_initialising Or m_ReadingFormDataFromEntity Then Exit Sub
+			' CheckedChanged also fires on the button being unchecked; only the checked one writes.
+			If Not CType(sender, RadioButton).Checked Then Exit Sub
+			If sender Is DeclineOptionButton Then
+				DataReservoir.ProductionModel.ProductionModelType = ProductionModel.ProductionModelTypes.Decline
+			ElseIf sender Is TableOptionButton Then
+				DataReservoir.ProductionModel.ProductionModelType = ProductionModel.ProductionModelTypes.Table
+			Else
+				DataReservoir.ProductionModel.ProductionModelType = ProductionModel.ProductionModelTypes.None
+			End If
+			MyModelEntity.RaiseUserActionCompletionEvents(Me)
+		Catch ex As Exception
+			ErrorsFromGUI(True, ex, "", Nothing)
+			MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
+		End Try
+	End Sub
+
+	Private Sub IndexVariableOption_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+		Handles DateIndexVariableOption.CheckedChanged, gasIndexVariableOption.CheckedChanged, oilIndexVariableOption.CheckedChanged
+		Try
+			If m_initialising Or m_ReadingFormDataFromEntity Then Exit Sub
+			If Not CType(sender, RadioButton).Checked Then Exit Sub
+			If sender Is DateIndexVariableOption Then
+				DataReservoir.ProductionModel.TableFromProfile.SetIndexVariable(Module1.TableIndexVariables.ftOADate)
+			ElseIf sender Is gasIndexVariableOption Then
+				DataReservoir.ProductionModel.TableFromProfile.SetIndexVariable(Module1.TableIndexVariables.ftProdGas)
+			Else
+				DataReservoir.ProductionModel.TableFromProfile.SetIndexVariable(Module1.TableIndexVariables.ftOil)
+			End If
+			MyModelEntity.RaiseUserActionCompletionEvents(Me)
+		Catch ex As Exception
+			ErrorsFromGUI(True, ex, "", Nothing)
+			MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
+		End Try
 	End Sub
 
 	Private Sub CorrelationButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CorrelationButton.Click
@@ -184,7 +230,7 @@ Partial Friend Class EditReservoirForm
 			H2S = ftCDbl(H2S_Text.Text)
 			' The loop below reads Corr(1) to Corr(7), so the returned array must have at least
 			' eight elements.
-			Corr = FutureApp.GasCompositionFunction(Gravity, CO2, N2, H2S, GasCompositionCorrelation.ft2004MeltarixOML123)
+			Corr = FutureApp.GasCompositionFunction(Gravity, CO2, N2, H2S, GasCompositionCorrelation.ft2004AddaxOML123)
 
 			For G As Short = 1 To 7
 				GasC_Text(G - 1).Text() = CStr(Corr(G))

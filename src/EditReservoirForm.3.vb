@@ -231,7 +231,7 @@ Partial Class EditReservoirForm
             With DataReservoir.ProductionModel
                 ' The date is stored only for a table model that is not adjustable and uses
                 ' specified join points. Completion events are raised in every case.
-                If .ProductionModelType = ProductionModels.Table Then
+                If .ProductionModelType = ProductionModel.ProductionModelTypes.Table Then
                     If .TableIsAdjustable = False Then
                         With .TableFromProfile
                             If .JoinOption = TableFromDbProfile.TableJoinOptions.SpecifyPoints Then
@@ -279,7 +279,7 @@ Partial Class EditReservoirForm
             If m_initialising Or m_ReadingFormDataFromEntity Then Exit Sub
             ' The entity name is only written for a table production model. Under other model
             ' types a combo change leaves it as it was.
-            If DataReservoir.ProductionModel.ProductionModelType <> ProductionModels.Table Then Exit Sub
+            If DataReservoir.ProductionModel.ProductionModelType <> ProductionModel.ProductionModelTypes.Table Then Exit Sub
             DataReservoir.ProductionModel.TableFromProfile.EntityName = resEntityNameCombo.Text
             MyModelEntity.RaiseUserActionCompletionEvents(Me)
 

@@ -122,7 +122,6 @@ Partial Class EditWellForm
     Private radioButtonsForUserSpecifiedOrAuto As New List(Of RadioButton)
 
     'List for printing
-    Public mainChart As InteractiveChartForm
     ''' <summary>
     ''' Must run after InitializeComponent, because it adds the designer-created controls. The lists
     ''' are only ever appended to, so calling this a second time would duplicate every entry.

@@ -77,7 +77,7 @@ Partial Class EditWellForm
     Private Sub UpdateLabelsForNetworkType()
         ' Any network type other than ftPrimary is labelled as injection, with maximum rather than
         ' minimum pressure limits.
-        If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftPrimary Then
+        If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
             PI_label.Text = "Productivity index"
             BhpLimitLabel.Text = "Minimum BHP"
             ThpLimitLabel.Text = "Minimum THP"

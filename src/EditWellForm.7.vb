@@ -419,9 +419,9 @@ Partial Friend Class EditWellForm
             With DataWellSegment.ProductionModel.OilWaterDeclineModel
                 ' All three choices write to the same Parameter entry. Only the
                 ' ParameterSpecification value differs between them.
-                If gorAtStartUserSpecifiedOption.Checked Then .Parameter(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = FUTUREApplication.ParameterSpecification.UserSpecified
-                If gorAtStartLastHistoricalOption.Checked Then .Parameter(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = FUTUREApplication.ParameterSpecification.HonorLastPriorHistorical
-                If gorAtStartLastWellTestOption.Checked Then .Parameter(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = FUTUREApplication.ParameterSpecification.HonorLastPriorWellTest
+                If gorAtStartUserSpecifiedOption.Checked Then .Parameter(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.UserSpecified
+                If gorAtStartLastHistoricalOption.Checked Then .Parameter(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.HonorLastPriorHistorical
+                If gorAtStartLastWellTestOption.Checked Then .Parameter(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.HonorLastPriorWellTest
             End With
             MyModelEntity.RaiseUserActionCompletionEvents(Me)
         Catch ex As Exception
@@ -533,7 +533,7 @@ Partial Friend Class EditWellForm
                 End If
                 ' Only a user-specified prediction start keeps the typed start rate. Any other
                 ' option replaces D and the cumulative with the point that option honours.
-                If .PredictionStartOption = FUTUREApplication.ParameterSpecification.UserSpecified Then
+                If .PredictionStartOption = ParameterSpecification.UserSpecified Then
                     undiscountedUR = date1
                 Else
                     D = .dQ_dXatPointThatPredictionStartHonours()
@@ -579,7 +579,7 @@ Partial Friend Class EditWellForm
                 ' With a user-specified start, the plateau setting decides the fit. Either the
                 ' plateau slope is set directly and UR set to the cutoff, or slope and technical
                 ' UR are fitted through the prediction-start point and the UR.
-                If .PredictionStartOption = FUTUREApplication.ParameterSpecification.UserSpecified Then
+                If .PredictionStartOption = ParameterSpecification.UserSpecified Then
                     If MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then
                         .Specified_dQ_dX = D
                         .SetURwithCutOff(UR, LiquidRateCurrentCutoff)

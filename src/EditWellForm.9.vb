@@ -36,7 +36,7 @@ Partial Friend Class EditWellForm
                     ' On a gas production network the entry is a produced-gas cumulative and
                     ' injection is cleared. On any other network it is an injection cumulative and
                     ' production is cleared, so at most one of the two is nonzero afterwards.
-                    If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftGasProduction Then
+                    If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                         GUIWellSegment.CumProdGasAtPredStart = ftCDbl(ConvertFromGuiStringToFieldUnits(gasCumAtStartTextBox.Text, PhysicalQuantityList.ftGas))
                         GUIWellSegment.CumGasInjAtPredStart = 0
                     Else
@@ -53,7 +53,7 @@ Partial Friend Class EditWellForm
                 If IsNumeric(waterCumAtStartTextBox.Text) Then
                     ' Water follows the same network split: produced water on gas production
                     ' networks, injected water otherwise. Both branches scale by 10^6.
-                    If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftGasProduction Then
+                    If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                         GUIWellSegment.CumWaterAtPredStart = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
                     Else
                         GUIWellSegment.CumulativeWaterInj() = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
@@ -61,7 +61,7 @@ Partial Friend Class EditWellForm
                 Else
                     ' Non-numeric text zeroes only the water cumulative that matches the network
                     ' type; the other one is left unchanged.
-                    If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftGasProduction Then
+                    If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                         GUIWellSegment.CumWaterAtPredStart = 0 ' so that it's greater than past cum at start.
                     Else
                         GUIWellSegment.CumulativeWaterInj() = 0
@@ -71,13 +71,13 @@ Partial Friend Class EditWellForm
             End If
 
             ' Completion events are raised only after the entered value has been stored.
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
             ' Completion events are still raised after an error, through the variant that does its
             ' own exception handling.
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -149,11 +149,11 @@ Partial Friend Class EditWellForm
 
             End With
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
 
     End Sub
@@ -174,11 +174,11 @@ Partial Friend Class EditWellForm
             If DataWellSegment.ProductionModel.ProductionModelType <> ProductionModel.ProductionModelTypes.TableBased Or DataWellSegment.ProductionModel.TableIsAdjustable Then Exit Sub
             DataWellSegment.ProductionModel.TableFromProfile.EntityName = tableEntityNameCombo.Text
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -192,11 +192,11 @@ Partial Friend Class EditWellForm
                 End If
             End With
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -205,11 +205,11 @@ Partial Friend Class EditWellForm
             ' Passes Double.NaN as the third argument where the multiplier boxes pass 1.
             DataWellSegment.ShareOfReservoirProductionUserSpecified() = TextToNumericVar(Me.wf1_weight.Text, 1, Double.NaN)
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -221,11 +221,11 @@ Partial Friend Class EditWellForm
                 Then Exit Sub
             DataWellSegment.ProductionModel.TableFromProfile.HonourShutInPeriods = honourTableShutInPeriodsCheckBox.Checked
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -237,11 +237,11 @@ Partial Friend Class EditWellForm
                Then Exit Sub
             DataWellSegment.TopChoke.ControllablePressureDrop = ControllablePressureDropCheckBox.Checked
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
 
     End Sub
@@ -260,11 +260,11 @@ Partial Friend Class EditWellForm
                 .Project = .ParentModel.ProjectFoundFromName(Me.ProjectsComboBox.Text, False)
             End With
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -286,11 +286,11 @@ Partial Friend Class EditWellForm
             End With
 
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -299,11 +299,11 @@ Partial Friend Class EditWellForm
 
             DataWellSegment.CreatePipelineFromLongName(tubingNameTextBox.Text)
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
 
     End Sub
@@ -314,11 +314,11 @@ Partial Friend Class EditWellForm
             DataWellSegment.TopChoke.AbandonmentWaterCut() = TextToNumericVar(
                 Me.wf1_watercut.Text, 1, Double.NaN)
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -328,11 +328,11 @@ Partial Friend Class EditWellForm
             DataWellSegment.TopChoke.AbandonmentPGOR() =
                  ConvertFromGuiStringToFieldUnits(wf1_gor.Text, PhysicalQuantityList.ftGOR, 1, 1)
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -341,11 +341,11 @@ Partial Friend Class EditWellForm
             DataWellSegment.TGLRConstraint() _
                    = ConvertFromGuiStringToFieldUnits(Me.GasLiftTargetTGLRbox.Text, PhysicalQuantityList.ftGOR, 1, 1)
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -361,11 +361,11 @@ Partial Friend Class EditWellForm
                 DataWellSegment.ValueMultiplier() = TextToNumericVar(Me.ValueMultiplierTextBox.Text, 1, 1)
             End If
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -383,11 +383,11 @@ Partial Friend Class EditWellForm
                     Not GUIWellSegment.HistoricalProductionExistsAtRunStart Then .TerminationDate = OnstreamDatePicker.Value
             End With 'WellProperties
 
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -411,15 +411,15 @@ Partial Friend Class EditWellForm
                         DataWellSegment.ProductionModel.TableFromProfile.JoinOption = TableFromDbProfile.TableJoinOptions.SpecifyPoints
                     End If
 
-                    RaiseUserActionCompletionEvents()
+                    MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
                 End With 'DataWellSegment.ProductionModel.TableFromProfile
 
             End If
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
 
@@ -445,11 +445,11 @@ Partial Friend Class EditWellForm
             Else
                 DataWellSegment.ProductionModel.TableFromProfile.JoinHistoricalCumulative = newValue
             End If
-            RaiseUserActionCompletionEvents()
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
-            RaiseUserActionCompletionEvents_WithExceptionHandling()
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
+            MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
 
     End Sub
@@ -513,7 +513,7 @@ Partial Friend Class EditWellForm
         Try
             mainChart.Embedded = False
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
         End Try
     End Sub
 
@@ -535,7 +535,7 @@ Partial Friend Class EditWellForm
             Next
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
         End Try
     End Sub
 
@@ -543,7 +543,7 @@ Partial Friend Class EditWellForm
         Try
             mainChart.ShowChartEditorModal() 'Chart only
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
         End Try
     End Sub
 
@@ -564,7 +564,7 @@ Partial Friend Class EditWellForm
             Next
 
         Catch ex As Exception
-            ErrorsFromGUI(ModelCheck:=True, ex:=ex)
+            ErrorsFromGUI(ShowMessageBoxWithError:=True, ex:=ex)
         End Try
     End Sub
 

@@ -438,13 +438,13 @@ Partial Public MustInherit Class EntityInModel
     Public Sub Copy()
         fMainForm.EntitiesInClipboard.Clear()
         AddToClipboard()
-        fMainForm.CutCopyStatus = CutCopyStates.ftCopy
+        fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftCopy
     End Sub
 
     Public Sub Cut()
         fMainForm.EntitiesInClipboard.Clear()
         AddToClipboard()
-        fMainForm.CutCopyStatus = CutCopyStates.ftCut
+        fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftCut
     End Sub
 
     Public Sub AddToClipboard()
@@ -485,11 +485,11 @@ Partial Public MustInherit Class EntityInModel
         End If
     End Function
 
-    Public Overridable Sub PasteToEntity(ByVal DestinationEntity As EntityInModel, ByVal CutOrCopy As CutCopyStates, ByVal Parent_Edit As UserEdit, Optional ByVal IncludeSubEntities As Boolean = True)
+    Public Overridable Sub PasteToEntity(ByVal DestinationEntity As EntityInModel, ByVal CutOrCopy As DatabaseItem.CutCopyStates, ByVal Parent_Edit As UserEdit, Optional ByVal IncludeSubEntities As Boolean = True)
         Throw New NotImplementedException("Pasting of " & Name & " failed, because the current version of FUTURES does not yet have the functionality for a " & Me.GetType.Name & " to be pasted to a " & DestinationEntity.GetType.Name & ". ")
     End Sub
 
-    Public Overridable Sub PasteToModel(ByVal DestinationModel As Model, ByVal CutOrCopy As CutCopyStates, ByVal Parent_Edit As UserEdit, Optional ByVal IncludeSubEntities As Boolean = True)
+    Public Overridable Sub PasteToModel(ByVal DestinationModel As Model, ByVal CutOrCopy As DatabaseItem.CutCopyStates, ByVal Parent_Edit As UserEdit, Optional ByVal IncludeSubEntities As Boolean = True)
         Throw New NotImplementedException("Pasting of " & Name & " failed, because the current version of FUTURES does not yet have the functionality for a " & Me.GetType.Name & " to be pasted to a Model.")
     End Sub
 

@@ -314,7 +314,7 @@ Partial Public Class EntityMapGUI
     Public Sub GUIUpdateSelectedItemsFillColor()
         Dim xPrimaryEntity As IEntityWithPrimaryDiagram = TryCast(GetSelectedEntitiesInModel(False).FirstOrDefault(), IEntityWithPrimaryDiagram)
 
-        Using fColorDialog As New Evvezote.EvvezoExtendedColorDialog
+        Using fColorDialog As New EvvezoExtendedColorDialog
             If xPrimaryEntity IsNot Nothing Then
                 fColorDialog.SelectedColor = xPrimaryEntity.PictogramProps.GetEffectiveFillColor
             End If

@@ -686,19 +686,6 @@ Partial Public Class EvvezoBrowser
     Public BackPath As New Stack(10)
     Public ForwardPath As New Stack(10)
     Private m_IsNodeFound As Boolean = False
-    Public Enum TypesToOpen
-        ShowNone
-        ShowModels
-        ShowFolder
-        ShowSpectres
-        ShowCountries
-        ShowLeases
-        ShowFields
-        ShowPlatforms
-        ShowWells
-        ShowReservoirs
-        All
-    End Enum
 
     Private m_TypeToOpen As TypesToOpen = TypesToOpen.All
 

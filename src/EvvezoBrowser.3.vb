@@ -5,8 +5,6 @@ Partial Public Class EvvezoBrowser
 
     'Default sorting
 
-    Private Delegate Sub SubWithNoParams()
-
     Public Enum TypesToOpen
         All = 0
         Models = 1

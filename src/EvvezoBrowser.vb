@@ -47,6 +47,11 @@ Partial Public Class EvvezoBrowser ' A UserControl
     ''' control's event handlers to the new instance.
     ''' </summary>
     Private WithEvents m_Database As FUTUREDatabase
+    Private m_DatabaseAddress As String
+    Private m_BrowserRole As ftBrowserRoles
+    Private m_IndexOfListViewColumnForInitialSorting As Integer
+    ' What the tree shows; this version's browser shows folders only.
+    Private DisplayType As DisplayTypes = DisplayTypes.ftFolder
 
 
     Public Property IndexOfListViewColumnForInitialSorting() As Integer

@@ -62,7 +62,7 @@ Public Class EvvezoFilteredSelectionEntities
     Private Sub UpdateEntityTypesSelection(entityTypes As ICollection(Of String))
         ' Duplicates are collapsed and the result is sorted, e.g. Well, Field, Well gives
         ' Field, Well. Blank types from unmatched entities become a single empty entry.
-        Dim entityTypesList As List(Of String) = entityTypes.Distinct.Order.ToList
+        Dim entityTypesList As List(Of String) = entityTypes.Distinct.OrderBy(Function(t) t).ToList
         typeFilterSfComboBox.BeginUpdate()
         typeFilterSfComboBox.DataSource = entityTypesList
         m_NumAvailableEntityTypes = entityTypesList.Count
@@ -214,7 +214,7 @@ Public Class EvvezoFilteredSelectionEntities
                 ' unknown until the reference lookups fill it in. Ordinal comparison keeps
                 ' names that differ only in case as separate entries.
                 For Each name In namesList
-                    sqNames.TryAdd(name, "")
+                    If Not sqNames.ContainsKey(name) Then sqNames.Add(name, "")
                 Next
 
             End If

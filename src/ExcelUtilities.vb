@@ -66,7 +66,7 @@ Module ExcelUtilities
                     ' 30-character name with i = 2 becomes 28 characters plus "_2", 30 in all,
                     ' under Excel's 31-character limit for sheet names.
                     If sheetName.Length > 28 Then
-                        newSheetName = String.Concat(sheetName.AsSpan(0, 28), "_", CStr(i))
+                        newSheetName = sheetName.Substring(0, 28) & "_" & CStr(i)
                     Else
                         newSheetName = sheetName & "_" & CStr(i)
                     End If

@@ -939,12 +939,12 @@ Public Class FUTUREApplication
                               Optional ByRef N2_MoleFrac As Double = 0.0, _
                               Optional ByRef H2S_ppm As Double = 0.0, _
                               Optional ByRef Correlation As GasCompositionCorrelation = _
-                                         GasCompositionCorrelation.ft2004MeltarixOML123 _
+                                         GasCompositionCorrelation.ft2004AddaxOML123 _
                                        ) As Double()
 
         ' Every correlation value, including ones not listed, currently gives the same result.
         Select Case Correlation
-            Case GasCompositionCorrelation.ft2004MeltarixOML123
+            Case GasCompositionCorrelation.ft2004AddaxOML123
                 Return GasComp_2004MeltarixOML123(SpecGravity, CO2_MoleFrac, N2_MoleFrac, H2S_ppm)
             Case Else
                 Return GasComp_2004MeltarixOML123(SpecGravity, CO2_MoleFrac, N2_MoleFrac, H2S_ppm)
@@ -1462,13 +1462,14 @@ Public Class FUTUREApplication
 
 #End Region
 
+End Class
+
 #Region "MDI Window List"
 
     Public Enum ParameterSpecification As Integer
         <Description("User specified")> UserSpecified = 0
         <Description("Honor last prior historical")> HonorLastPriorHistorical = 1
         <Description("Honor last prior well-test")> HonorLastPriorWellTest = 2
+        <Description("Fitted to historic data")> FittedToHistoricData = 3
     End Enum
 #End Region
-
-End Class

@@ -54,6 +54,7 @@ Public Enum RunStartUpItems
     WellApprovalManager
     Reservoirs
     Networks
+    None
 End Enum
 ''' <summary>
 ''' An entity IMPORTED from FUTURE can be an isolated model of a reservoir, PIPE-SIM or FORECAST-OMW model

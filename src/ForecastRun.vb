@@ -2370,7 +2370,7 @@ Public Class ForecastRun
                 Next
 
                 For Each Network As Network In Networks
-                    If Network.NetworkType = Network.NetworkTypes.Production Then
+                    If Network.NetworkType = Network.NetworkTypeList.ftProduction Then
                         For Each Well As Well In Network.ProducibleBaseNodes
                             ' Infill acceleration is allocated once per well, in the first step in
                             ' which it is producible.
@@ -2669,7 +2669,7 @@ Public Class ForecastRun
 
                 'Now check for in-flow opportunities shutting in
                 For Each Network As Network In Networks
-                    If Network.NetworkType = Network.NetworkTypes.Production Then
+                    If Network.NetworkType = Network.NetworkTypeList.ftProduction Then
                         For Each Node As Node In Network.ProducibleNonbaseNodes
                             Node.CheckForAbandonment() 'Node is shut in is is flowing out of an abandoned node. 
                         Next

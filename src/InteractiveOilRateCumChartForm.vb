@@ -238,7 +238,7 @@ Friend Class InteractiveOilRateCumChartForm
 
         ' Every network type other than oil producer is drawn as an injection chart, with water or
         ' gas chosen from NetworkType.
-        If NetworkType <> Network.NetworkTypeList.ftOilProducer Then
+        If NetworkType <> Network.NetworkTypeList.ftProduction Then
             SetUpCurvesAndAxes_Injection()
             Exit Sub
         End If
@@ -509,7 +509,7 @@ Friend Class InteractiveOilRateCumChartForm
                     ' are recreated from the table on each update.
                     AdjLine.AdjustablePointsEnabled = .TableIsAdjustable
                     If Not .Table.NoDataAvailable Then
-                        If NetworkType = Network.NetworkTypeList.ftOilProducer Then
+                        If NetworkType = Network.NetworkTypeList.ftProduction Then
                             If .Table.IndexVariable = TableIndexVariables.ftOil Then
                                 AdjLine.Xminimum = .ModelCumOilLowerBound
                             Else
@@ -527,7 +527,7 @@ Friend Class InteractiveOilRateCumChartForm
                     If .TableIsAdjustable Then
                         With .AdjTable
                             Dim Sub2use As AdjustablePoint.SubroutineToSetFunctionXandY
-                            If NetworkType = Network.NetworkTypeList.ftOilProducer Then
+                            If NetworkType = Network.NetworkTypeList.ftProduction Then
                                 Sub2use = AddressOf .MoveOilPointsOnRateCumChart
                             Else
                                 Sub2use = AddressOf .MoveInjectionPointsOnRateCumChart

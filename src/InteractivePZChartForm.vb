@@ -233,7 +233,7 @@ Friend Class InteractivePZChartForm
         SetUpPredictionStartAndEndPointSeries(True)
         ' Forecast lines are drawn only for a single-well network. Other network types show
         ' measured points alone.
-        If NetworkType = ModelNetwork.NetworkTypes.single_well Then
+        If NetworkType = Network.NetworkTypeList.single_well Then
             'solo an cell well
             Dim ThisDataProductionSource As IProductionSource
             For Each ModelEntity_ In MyModelEntity.GetEditableScenarioEntities
@@ -318,7 +318,7 @@ Friend Class InteractivePZChartForm
     ''' </summary>
     Public Overrides Sub UpdateCurveSetUp_DerivedClassSpecific()
 
-        If NetworkType = ModelNetwork.NetworkTypes.single_well Then
+        If NetworkType = Network.NetworkTypeList.single_well Then
 
             'solo gas well
             For Each TL1 In GasRateAdjustableLines

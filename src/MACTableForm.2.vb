@@ -35,12 +35,24 @@ Partial Friend Class MACTableForm
     Private m_M_RemarksClm As DataGridViewColumn
     Private m_M_ImplementationDate() As DataGridViewColumn
     Private m_M_TerminationDate() As DataGridViewColumn
+    Private m_N_RemarksClm As DataGridViewColumn
+    Private m_HistGasRateClm As DataGridViewColumn
+    Private m_OilRemainingClms() As DataGridViewColumn
+    Private m_GasRemainingClms() As DataGridViewColumn
+    Private m_StartingOilRateClms() As DataGridViewColumn
+    Private m_StartingGasRateClms() As DataGridViewColumn
+    Private m_StartDateClms() As DataGridViewColumn
+    Private m_AutofitClms() As DataGridViewColumn
+    Private WellsDGVInfo, NodesDGVInfo, ModificationsDGVInfo As DGVInfo
+    ' Set by edits; the refresh runs when the user action completes.
+    Private m_RefreshRequired, m_FullRefreshRequired As Boolean
+    Private Const KChooseFromListOption As String = "Choose from list..."
 
     ''' <summary>
     ''' While this is True, RefreshTableRows and RefreshRowDetails return without touching the
     ''' grids.
     ''' </summary>
-    Private Property SuspendRefresh As Boolean
+    Private m_SuspendRefresh As Boolean
 
     Friend Sub RefreshTableRows(DGVToRefresh As EvvezoDataGridView)
 

@@ -25,7 +25,7 @@ Partial Friend Class MACTableForm
 
             ' Wells on networks that are not oil producing show injected water and gas in the same
             ' columns, hence the "Oil/InjWater" and "Gas/InjGas" headers.
-            Dim ShowOilIsCorrect As Boolean = (WellProps.ParentNetwork.NetworkType = NetworkTypes.OilProducing)
+            Dim ShowOilIsCorrect As Boolean = (WellProps.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction)
             ' Never assigned here, so it starts at 0 and picks the first entry of the history
             ' profile.
             Dim ZeroVal As Integer

@@ -427,7 +427,7 @@ Partial Friend Class MACTableForm
         If namesNotFound > 0 Then
             Dim MsgDetail As New System.Text.StringBuilder
             Dim MsgAbstract As String
-            Dim orderedNamesNotFound As List(Of String) = Selection.Names.Except(FoundNames).Order.ToList
+            Dim orderedNamesNotFound As List(Of String) = Selection.Names.Except(FoundNames).OrderBy(Function(n) n).ToList
             If namesNotFound = 1 Then
                 MsgAbstract = FoundNames.Count.ToString & " names successfully found, but one name was not found."
                 MsgDetail.AppendLine("The following item was not found:")

@@ -536,12 +536,12 @@ Partial Public Class Model
     Friend Function GetNetworksWithProductionFirst() As List(Of Network)
         Dim networksWithProdFirst As New List(Of Network)
         For Each netw As Network In Networks
-            If netw.NetworkType = NetworkType.Production Then
+            If netw.NetworkType = Network.NetworkTypeList.ftProduction Then
                 networksWithProdFirst.Add(netw)
             End If
         Next
         For Each netw As Network In Networks
-            If netw.NetworkType <> NetworkType.Production Then
+            If netw.NetworkType <> Network.NetworkTypeList.ftProduction Then
                 networksWithProdFirst.Add(netw)
             End If
         Next
@@ -619,7 +619,7 @@ Partial Public Class Model
             entityList.AddRange(InterTankFlows)
             entityList.AddRange(Connectors)
             For Each spreadsheetOutp As SpreadsheetOutput In SpreadsheetOutputs
-                If spreadsheetOutp.OutputType = SpreadsheetOutputType.Profile Then
+                If spreadsheetOutp.OutputType = SpreadsheetOutput.OutputTypes.ProfileRatesPerCalendarDay Then
                     entityList.Add(spreadsheetOutp)
                 End If
             Next

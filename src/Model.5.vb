@@ -395,7 +395,7 @@ Partial Public Class Model
         Dim ErrorCounter As Integer
         For Each Net In Networks
             ' Sales allocation categories are set up only on networks that are not secondary.
-            If Net.NetworkType = Network.NetworkTypes.Secondary Then Continue For
+            If Net.NetworkType = Network.NetworkTypeList.Secondary Then Continue For
             For Each N In Net.Nodes
                 Try
                     N.SetUpCategoryForSalesAllocationFromNameIfNecessary()

@@ -16,14 +16,14 @@ Partial Public Class Model
         If Me.MeAsForecastRun Is Nothing Then
             Dim DBRunScen As DatabaseRun
             Dim Scen As Scenario
-            For Each DBRunScen In Me.myDBRun(False).GetSubRuns
+            For Each DBRunScen In Me.DatabaseRunOpenedFrom(False).GetSubRuns
                 ' The folder test limits the scan to sibling runs. VB And evaluates both
                 ' conditions.
-                If DBRunScen.RunType = DatabaseRun.RunTypes.Scenario And (DBRunScen.ParentFolderID = Me.myDBRun(False).ParentFolderID) Then
+                If DBRunScen.RunType = DatabaseRun.RunTypes.Scenario And (DBRunScen.ParentFolderID = Me.DatabaseRunOpenedFrom(False).ParentFolderID) Then
                     Dim ExisitingScen As Scenario = Me.ScenarioFoundFromName(DBRunScen.ScenarioName)
                     If ExisitingScen Is Nothing Then
                         ' Status bar text is updated only when the GUI is in use.
-                        If Me.UseGUIs Then fMainForm.UpdateStatusBarText("Loading '" & Me.myDBRun(False).Name & "' (Scenario properties '" & DBRunScen.ScenarioName & "')...")
+                        If Me.UseGUIs Then fMainForm.UpdateStatusBarText("Loading '" & Me.DatabaseRunOpenedFrom(False).Name & "' (Scenario properties '" & DBRunScen.ScenarioName & "')...")
                         Scen = New Scenario(Me)
                         count += Scen.OpenAndReadDbRun(DBRunScen)
                     Else
@@ -63,8 +63,8 @@ Partial Public Class Model
     Protected Overridable Sub CreateForecastsFromDBrun()
 
         ' Doubling single quotes keeps an ID that contains an apostrophe inside the SQL literal.
-        Dim sel As String = "SELECT * FROM Cases WHERE  Run = '" & Replace(Me.myDBRun(False).ID, "'", "''") & "' ORDER by IndexNumber"
-        Dim RS As FutureRecordSet = Me.myDBRun(False).Database.OpenReadOnlyRecordSet(sel)
+        Dim sel As String = "SELECT * FROM Cases WHERE  Run = '" & Replace(Me.DatabaseRunOpenedFrom(False).ID, "'", "''") & "' ORDER by IndexNumber"
+        Dim RS As FutureRecordSet = Me.DatabaseRunOpenedFrom(False).Database.OpenReadOnlyRecordSet(sel)
         If Not RS.EOF Then 'Me could have been done and if so the DB will hold 'Project Scenario'.
             RS.MoveFirst()
             'First Create ForecastDefinitions without their Base forecasts
@@ -91,8 +91,8 @@ Partial Public Class Model
         RS.Close()
 
         ' Difference forecasts are read after all forecast definitions, in IndexOf order.
-        sel = "SELECT * FROM DifferenceForecasts WHERE  Run = '" & Replace(Me.myDBRun(False).ID, "'", "''") & "' ORDER by IndexOf"
-        RS = Me.myDBRun(False).Database.OpenReadOnlyRecordSet(sel)
+        sel = "SELECT * FROM DifferenceForecasts WHERE  Run = '" & Replace(Me.DatabaseRunOpenedFrom(False).ID, "'", "''") & "' ORDER by IndexOf"
+        RS = Me.DatabaseRunOpenedFrom(False).Database.OpenReadOnlyRecordSet(sel)
         If Not RS.EOF Then
             RS.MoveFirst()
             Do Until RS.EOF

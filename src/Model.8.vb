@@ -351,10 +351,10 @@ Partial Public Class Model
 
     End Function
 
-    <NonSerialized> Private m_CalculationThreads As List(Of Thread)
+    Private m_CalculationThreads As List(Of Thread)
 
-    <NonSerialized> Private m_ForecastDefsAwaitingCalculation As ConcurrentQueue(Of ForecastDefinition)
-    <NonSerialized> Private m_ForecastsAwaitingRollup As ConcurrentQueue(Of ForecastRun)
+    Private m_ForecastDefsAwaitingCalculation As ConcurrentQueue(Of ForecastDefinition)
+    Private m_ForecastsAwaitingRollup As ConcurrentQueue(Of ForecastRun)
 
     Friend Sub AddForecastToQueueForRollUp(ForecastRunToAdd As ForecastRun)
         m_ForecastsAwaitingRollup.Enqueue(ForecastRunToAdd)

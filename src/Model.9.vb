@@ -256,17 +256,17 @@ Partial Public Class Model
                         text = "Model calculations ended. Errors were encountered.  " & TimeText
                         ReferToLogFile = True
                         button = MsgBoxStyle.Critical Or MsgBoxStyle.YesNo
-                        LogEntryType = FutureUtilities.LogEntry.EntryTypes.Calculation_Error
+                        LogEntryType = LogEntry.EntryTypes.Calculation_Error
                     ElseIf ProblemsEncounteredDuringCalculation Then
                         text = "Model calculations completed, but encountered problems (e.g. network solution problems that needed nodes to be shut-in, or problems with the allocation of incremental sales)." & TimeText
                         ReferToLogFile = True
                         button = MsgBoxStyle.Question Or MsgBoxStyle.Critical Or MsgBoxStyle.YesNo
-                        LogEntryType = FutureUtilities.LogEntry.EntryTypes.Calculation_Problem
+                        LogEntryType = LogEntry.EntryTypes.Calculation_Problem
                     ElseIf MinorProblemsEncounteredDuringCalculations Then
                         text = "Model calculations completed, with some minor calculation problems. " & TimeText
                         ReferToLogFile = True
                         button = MsgBoxStyle.Information Or MsgBoxStyle.YesNo
-                        LogEntryType = FutureUtilities.LogEntry.EntryTypes.Calculation_Warning
+                        LogEntryType = LogEntry.EntryTypes.Calculation_Warning
                     Else
                         text = "Model calculations completed. " & TimeText
                         button = MsgBoxStyle.Information
@@ -388,7 +388,7 @@ Partial Public Class Model
             Throw New ApplicationException("FUTURES is trying to save a run, '" & Name & "', that has already been deleted. Please contact Evvezo - tel +44 20 7946 0000 or email support@vendor.example. ")
         End If
 
-        If FutureApp.LicenceLevelHeld = FutureLicenceLevels.None Then
+        If FutureApp.LicenceLevelHeld = FUTUREApplication.LicenceLevels.None Then
             Throw New ApplicationException("Invalid license. Save operation has been cancelled. Please contact Evvezo - tel +44 20 7946 0000 or email support@vendor.example. ")
         End If
 

@@ -43,6 +43,15 @@ Partial Public Class Model
     Friend GiveWarningAboutWellCaseMismatch As Boolean
 #End Region
 
+    ''' <summary>
+    ''' True until the model starts closing or is deleted.
+    ''' </summary>
+    Friend ReadOnly Property IsOpen As Boolean
+        Get
+            Return Not (IsClosing OrElse IsDeleted)
+        End Get
+    End Property
+
     'In this file we collect together declarations of three kinds.
     '1. Declarations of variables which hold lists of objects of a certain type.
     'Note that we split the items in list of items of the same type into two classes: Objects of type and Objects of a type.

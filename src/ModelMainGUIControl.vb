@@ -673,7 +673,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
         Dim entitiesToBeCut As List(Of EntityInModel) = GetSelectedEntities
 
         If entitiesToBeCut Is Nothing OrElse entitiesToBeCut.Count = 0 Then
-            fMainForm.CutCopyStatus = CutCopyStates.ftNothing
+            fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftNothing
             Exit Sub
         End If
 
@@ -685,7 +685,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
             mEntity.AddToClipboard()
         Next
 
-        fMainForm.CutCopyStatus = CutCopyStates.ftCut
+        fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftCut
         ' Cut places only a session marker on the Windows clipboard. Paste checks this marker to
         ' confirm the entities come from this application session.
         My.Computer.Clipboard.SetData(FutureApp.FUTUREDataFormat.Name, New SerializableSessionID)
@@ -712,7 +712,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
         Dim EntitiesToBeCopied As List(Of EntityInModel) = GetSelectedEntities
 
         If EntitiesToBeCopied Is Nothing OrElse EntitiesToBeCopied.Count = 0 Then
-            fMainForm.CutCopyStatus = CutCopyStates.ftNothing
+            fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftNothing
             Exit Sub
         End If
 
@@ -720,7 +720,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
             mEntity.AddToClipboard()
         Next
 
-        fMainForm.CutCopyStatus = CutCopyStates.ftCopy
+        fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftCopy
 
         CopySelectionAsTextToWindowsClipboard()
     End Sub
@@ -797,7 +797,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
     Friend Overrides Sub PasteUnaccompanied()
         ' Only copied items can be pasted without sub-entities. A cut must go through the full
         ' paste.
-        If fMainForm.CutCopyStatus = CutCopyStates.ftCopy Then
+        If fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftCopy Then
             Paste_INTERNAL(False)
 
         Else    'cut items cannot be pasted unaccompanied, i.e. only copied items can be pasted at same parent
@@ -1026,8 +1026,8 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
 
         ' A cut can only be pasted once. The status is reset afterwards, so a later Paste Without
         ' Sub-entities is refused.
-        If fMainForm.CutCopyStatus = CutCopyStates.ftCut Then
-            fMainForm.CutCopyStatus = CutCopyStates.ftNothing
+        If fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftCut Then
+            fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftNothing
 
             ' if cut from another model, then aggregate results (to avoid duplicates)
             If sourceModel IsNot ModelRepresented Then sourceModel.RaiseUserActionCompletedEvent(Me)
@@ -1257,7 +1257,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
     ''' <param name="IsHistoricalNeeded"></param>
     Private Sub DisplayChartOfSelectedItems(entitiesToPlot As List(Of EntityInModel), IsHistoricalNeeded As Boolean)
 
-        Dim dbRun As DatabaseRun = ModelRepresented.GetLastRun
+        Dim dbRun As DatabaseRun = ModelRepresented.DatabaseRunOpenedFrom
         Dim mfutureProfileChart As frmFutureProfileChart
 
         Dim FoundProfileToPlot As Boolean = False
@@ -1353,7 +1353,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
             Dim cursorBackup As Cursor = Cursors.WaitCursor
             Utilities.SetMicePointers(cursorBackup)
 
-            Dim dbRun As DatabaseRun = ModelRepresented.GetLastRun
+            Dim dbRun As DatabaseRun = ModelRepresented.DatabaseRunOpenedFrom
             Dim entitiesToPlot As List(Of EntityInModel) = GetSelectedEntities
             Dim mFPRchart As frmFutureFPRChart = Nothing
 

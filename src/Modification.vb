@@ -22,7 +22,7 @@ Public MustInherit Class Modification
 
 #Region " Copy, Cut and Paste"
     'The ParentModel.CUTENTITY events take place in the Base class
-    Public Overrides Sub PasteToModel(DestinationModel As Model, CutOrCopy As CutCopyStates, Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
+    Public Overrides Sub PasteToModel(DestinationModel As Model, CutOrCopy As DatabaseItem.CutCopyStates, Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
         ' Matching is by name only. The destination model must hold a profiled entity with the
         ' same name as the current target, or the paste throws.
         Dim NewDestinationEntity As EntityInModelWithForecastProfile = DestinationModel.EntityWithProfileFoundFromName(EntityForModification.Name)
@@ -33,7 +33,7 @@ Public MustInherit Class Modification
         End If
     End Sub
 
-    Public Overrides Sub PasteToEntity(Destination As EntityInModel, CutOrCopy As CutCopyStates, Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
+    Public Overrides Sub PasteToEntity(Destination As EntityInModel, CutOrCopy As DatabaseItem.CutCopyStates, Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
         Dim OriginalName As String = Name
         Dim NewEntity As Modification
         ' A Curb may go on any entity with a forecast profile. Every other modification needs a
@@ -44,14 +44,14 @@ Public MustInherit Class Modification
             If TypeOf Destination Is Node = False Then Throw New ApplicationException("Unable to paste " & Me.Name & " to " & Destination.Name & " since it is not a Node or Well. ")
         End If
         'Do not allow 'cuts' if anything is submitted
-        If CutOrCopy = CutCopyStates.ftCut Then
+        If CutOrCopy = DatabaseItem.CutCopyStates.ftCut Then
             ' A cut becomes a copy, after asking the user, if this or a dependent or lower entity
             ' is submitted or approved. Declining ends the paste with nothing changed.
             Dim otherModificationSameOrDependentScenario = ApprovedMeOrDependentOrLowerEntity()
             If otherModificationSameOrDependentScenario IsNot Nothing Then
                 If EvvezoMessageBox.Show("You cannot 'Cut' because a Modification is submitted or approved. Do you want to proceed with a 'Copy' instead?",
                                      "Cut Operation Cannot Proceed", MessageBoxButtons.YesNo) = DialogResult.Yes Then
-                    CutOrCopy = CutCopyStates.ftCopy
+                    CutOrCopy = DatabaseItem.CutCopyStates.ftCopy
                 Else
                     'They chose not to proceed with a copy
                     Exit Sub
@@ -60,7 +60,7 @@ Public MustInherit Class Modification
         End If 'cutorcopy
         ' A cut within the same model only retargets this modification. No new entity is made and
         ' nothing is deleted.
-        If CutOrCopy = CutCopyStates.ftCut And ParentModel Is Destination.ParentModel Then
+        If CutOrCopy = DatabaseItem.CutCopyStates.ftCut And ParentModel Is Destination.ParentModel Then
             EntityForModification = CType(Destination, EntityInModelWithForecastProfile)
         Else
             'Does a PlannedChange / curb with this name already exist?
@@ -94,7 +94,7 @@ Public MustInherit Class Modification
             CopySettingsTo(NewEntity)
             ' The source is deleted last, after the new or reused entity has its target and
             ' settings, so a cross-model cut is a copy followed by a delete.
-            If CutOrCopy = CutCopyStates.ftCut Then Me.Delete(Nothing)
+            If CutOrCopy = DatabaseItem.CutCopyStates.ftCut Then Me.Delete(Nothing)
         End If 'cut and paste
 
     End Sub

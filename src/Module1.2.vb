@@ -31,6 +31,7 @@ Partial Friend Module Module1
     ''' <summary>
     ''' FutureApp must be set before these are called, because the format strings come from it.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToFUTUREStoredDateFormat(myDate As Date) As String
         Return myDate.ToString(FutureApp.StoredDateFormat)
     End Function

@@ -48,6 +48,59 @@ Partial Module Module1
         ftGpp_F = 18 'Used in the Gas PVT quick edit
         ftPressurePerLiquidRate = 19
         ftPressurePerGasRate = 20
+        ' Other names the callers use for the same quantities: each stands for the member whose ConvertUnit factor it needs.
+        OrdinaryNumber = ftOther
+        Dimensionless = ftOther
+        ftPower = ftOther
+        Pressure = ftPressure
+        LiquidRate = ftLiquidRate
+        VolumeFlowRateLiquid_OilEquiv = ftLiquidRate
+        RatePQ = ftLiquidRate
+        LiquidVolume = ftLiquidRate
+        fuel_l__kWm_0_2 = ftLiquidRate
+        CumulativeVolumeOil = ftLiquidCumulative
+        ftOilCumulative = ftLiquidCumulative
+        ftOil = ftLiquidCumulative
+        ftWater = ftLiquidCumulative
+        ftLiquid = ftLiquidCumulative
+        Volume = ftLiquidCumulative
+        ftVolume = ftLiquidCumulative
+        GasRate = ftGasRate
+        VolumeFlowRateGas_ReservoirConditions = ftGasRate
+        GasMolarRate = ftGasRate
+        GasVolume = ftGasRate
+        Power = ftGasRate
+        CumulativeVolumeGas = ftGasCumulative
+        GasMolarVolume = ftGasCumulative
+        ftGas = ftGasCumulative
+        GasOilRatio = ftGOR
+        GasToLiquidRatio = ftGOR
+        GorPQ = ftGOR
+        ftGas_OilRatio = ftGOR
+        GasLiquidMolarRatio = ftGOR
+        ftPI = ftLiquidProdIndex
+        ftGasPI = ftGasProdIndex
+        ftLength_and_Thickness = ftLength
+        Density = ftOilDensity
+        ChangeOfDensityPerVolumeCumulative_SI = ftDelOilDensityDelOil
+        CgrWgrPQ = ftCGR
+        LiquidToGasRatio = ftCGR
+        ftFgvf = ftCGR
+        ValOfLiqVol = ftInverseLiquid
+        PowerPerOilrateOrEquivalent = ftInverseLiquid
+        ftUnitPower = ftInverseLiquid
+        ftCostPerVolume = ftInverseLiquid
+        InverseVolumetricRate = ftInverseLiquid
+        ValOfGasVol = ftInverseGas
+        PowerPerGasRate_ReservoirConditions = ftInverseGas
+        ftUnitPowerGas = ftInverseGas
+        ftCostPer3Volume = ftInverseGas
+        GPP_PQ = ftGpp_A
+        QuaternionPQ = ftGpp_F
+        PressurePerLiquidRate = ftPressurePerLiquidRate
+        Stiffness_Inverse_Rate = ftPressurePerLiquidRate
+        PressurePerGasRate = ftPressurePerGasRate
+        Stiffness_Inverse_Pressure = ftPressurePerGasRate
     End Enum
     Public Enum DatabaseType As Integer
         ftMicrosoftJet = 0
@@ -57,6 +110,7 @@ Partial Module Module1
         ftSqlServerCompact = 4
         ftVistaDb = 5
         ftSQLite = 6
+        ftSIA4 = 7
     End Enum
     Public Enum GasCompositionCorrelation As Integer
         ft2004AddaxOML123 = 1
@@ -222,6 +276,7 @@ Partial Module Module1
 
     End Function
     ' Note: Taken from recycling for OVS = 4 or 5 rounding
+    <System.Runtime.CompilerServices.Extension>
     Public Function Round_Value(ByRef Y As Double) As Double
         ' Check to see whether Value already contains standard rounding.  If not, increase / decrease precision to 4 sig fig
         ' Can be used, even if value is in metric or field, as after unit conversion

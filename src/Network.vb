@@ -209,6 +209,11 @@ Public Class Network
         ftProduction = 0
         ftWaterInjection = -1
         ftGasInjection = -2
+        ' Kinds the callers test for that no network of this version is made as (so those tests stay False)
+        MultiInflow = -3
+        ConversionNetwork = -4
+        Secondary = -5
+        single_well = -6
     End Enum
     Sub New()
         MyBase.New()

@@ -427,7 +427,7 @@ Partial Public Class Node
                 End If
             Next
             Dim ManifoldSideBHP, InflowSideBHP As Double
-            If ParentNetwork.NetworkType = NetworkTypes.MultiInflow Then
+            If ParentNetwork.NetworkType = Network.NetworkTypeList.MultiInflow Then
                 InflowSideBHP = MaxBHP
                 ' The search range reaches 20% of the gap past the manifold pressure. MultiInflow
                 ' with MaxBHP 3000 and manifold 2000 searches from 3000 down to 1800. Otherwise,
@@ -447,7 +447,7 @@ Partial Public Class Node
             ' The sign flips the comparison below. In a MultiInflow network the boundary starts at
             ' MaxBHP and falls to the lowest reservoir pressure among flowing wells. Otherwise it
             ' starts at MinBHP and rises to the highest.
-            If ParentNode.ParentNetwork.NetworkType = NetworkTypes.MultiInflow Then
+            If ParentNode.ParentNetwork.NetworkType = Network.NetworkTypeList.MultiInflow Then
                 InflowSideBoundary = MaxBHP
                 FlowVsBHPSign = 1
             Else

@@ -688,7 +688,7 @@ Partial Public Class Node
     ''' <summary>
     ''' Shadows re-exposes the base name so that it can implement IEntityWithGUI.Name.
     ''' </summary>
-    Public Shadows ReadOnly Property Name() As String Implements IEntityWithGUI.Name
+    Private ReadOnly Property IEntityWithGUI_Name() As String Implements IEntityWithGUI.Name
         Get
             Return MyBase.Name
         End Get

@@ -152,10 +152,47 @@ Partial Public Class Node
     ''' <summary>
     ''' Immediate parent in Network Hierarchy ; returns Nothing if no parent i.e. Head Node or no Head Node defined
     ''' </summary>
-    Public ReadOnly Property ParentNode() As Node
+    Public Property ParentNode() As Node
         Get
             Return Me.m_Parent
         End Get
+        Set(ByVal Value As Node)
+            ' The same checks as StepParentNode: no loop, and a head node takes no parent.
+            If Value IsNot Nothing AndAlso (Value Is Me OrElse (Me.AllLowerNodes IsNot Nothing AndAlso Me.AllLowerNodes.Contains(Value))) Then
+                Throw New InvalidParentNodeException(Value.Name & " is a descendant of " & Me.Name & " and so cannot be the latter's parent")
+            ElseIf Value IsNot Nothing AndAlso Me.m_ParentNetwork IsNot Nothing AndAlso Me.m_ParentNetwork.HeadNode Is Me Then
+                Throw New InvalidParentNodeException("FUTURES - " & Me.Name & " Set Node.ParentNode - This node is the head node and so cannot be given a parent.")
+            End If
+
+            If Value IsNot Me.m_Parent Then
+                If Me.m_Parent IsNot Nothing Then
+                    Me.m_Parent.ChildNodes.Remove(Me)
+                    Me.m_Parent.RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
+                    Me.m_Parent.ResetNodesCollectionsBecauseDescendentChanged()
+                    Me.m_Parent.NotifyPropertyChanged("ChildNodes")
+                End If
+
+                Me.m_Parent = Value
+
+                If Me.m_Parent IsNot Nothing Then
+                    ' The node and its subtree join the parent's network.
+                    m_SetParentNetwork(Me.m_Parent.ParentNetwork)
+                    Me.m_Parent.ChildNodes.Add(Me)
+                    Me.m_Parent.RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
+                    Me.m_Parent.ResetNodesCollectionsBecauseDescendentChanged()
+                    Me.m_Parent.NotifyPropertyChanged("ChildNodes")
+                    For Each lProperties As NodeProperties In Me.ScenarioEntities
+                        lProperties.UpdateStatusWithChangeInParentStatus()
+                    Next
+                End If
+                Me.ResetUpperNodesCollectionsBecauseAncestorChanged()
+                Me.NotifyPropertyChanged("ParentNode")
+
+                For Each lProperties As NodeProperties In Me.ScenarioEntities
+                    lProperties.UpdateUptimeFactorsForMeAndLowerNodes()
+                Next
+            End If
+        End Set
     End Property
     Public Sub SwopParentAndStepParent()
 
@@ -433,7 +470,7 @@ Partial Public Class Node
     ''' If you are pasting to a different model, then you need to look for the 'matching' parent node first and then paste it under that Node e.g. if the pipe was pasted
     ''' Note that descendent entities will not be pasted, since this cannot be known and if you want to paste subtrees you should only paste the head node of the subtree
     ''' </summary>
-    Public Overrides Sub PasteToModel(ByVal DestinationModel As Model, ByVal CutOrCopy As CutCopyStates, ByVal Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
+    Public Overrides Sub PasteToModel(ByVal DestinationModel As Model, ByVal CutOrCopy As DatabaseItem.CutCopyStates, ByVal Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
 
         Dim lDestinationNode As Node
         ' A head node pastes onto the destination's active head node. Any other node needs a
@@ -450,7 +487,7 @@ Partial Public Class Node
         End If
     End Sub
 
-    Public Overrides Sub PasteToEntity(Destination As EntityInModel, CutOrCopy As CutCopyStates, Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
+    Public Overrides Sub PasteToEntity(Destination As EntityInModel, CutOrCopy As DatabaseItem.CutCopyStates, Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
         Paste_INTERNAL(Destination, Nothing, CutOrCopy, Parent_Edit, IncludeSubEntities)
     End Sub
 

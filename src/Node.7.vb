@@ -31,7 +31,7 @@ Partial Public Class Node
                 Me.ResultsProfile.InjectionGas(TimeIndex - 1) = Me.RatesCD.InjectionGas
                 Me.ResultsProfile.InjectionWater(TimeIndex - 1) = Me.RatesCD.InjectionWater
 
-                If Me.ParentNetwork.NetworkType = Network.NetworkTypes.ProducerNetwork Then
+                If Me.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                     Me.ResultsProfile.Oil(TimeIndex - 1) = Me.RatesCD.Oil
                     Me.ResultsProfile.Condensate(TimeIndex - 1) = Me.RatesCD.Condensate
                     Me.ResultsProfile.TotalGas(TimeIndex - 1) = Me.RatesCD.TotalGas
@@ -58,7 +58,7 @@ Partial Public Class Node
                 Me.ResultsProfile.Voidage.Cumulative(TimeIndex) += Me.RatesCD.Voidage * DaysIn
                 Me.ResultsProfile.Replacement.Cumulative(TimeIndex) += Me.RatesCD.Replacement * DaysIn
 
-                If Me.ParentNetwork.NetworkType = Network.NetworkTypes.ProducerNetwork Then
+                If Me.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
 
                     Me.CumulativeOil(TimeIndex) += Me.RatesCD.Oil * DaysIn
                     Me.ResultsProfile.Condensate.Cumulative(TimeIndex) += Me.RatesCD.Condensate * DaysIn
@@ -96,7 +96,7 @@ Partial Public Class Node
             ' For base or multi-completion producers, a drop of under 1 pressure unit from
             ' manifold to outlet is reported as the pressure beyond the choke instead.
             If (Me.NodeTypeIsBase Or Me.ForecastProperties.IsMultiCompletionWell) AndAlso
-                Me.ParentNetwork.NetworkType = Network.NetworkTypes.ProducerNetwork AndAlso
+                Me.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction AndAlso
                 Me.ManifoldPressure - OutPressure < 1 Then
                 OutPressure = Me.OutletPressureBeyondChoke
             End If
@@ -124,7 +124,7 @@ Partial Public Class Node
                         Me.ResultsProfile.ActiveWells(TimeIndex - 1) = Count
                         If Me.RatesCD.IsAllZero(0.000001) = False Then
                             Me.ResultsProfile.FlowingWells(TimeIndex - 1) = Count
-                            If Me.ParentNetwork.NetworkType = Network.NetworkTypes.ProducerNetwork Then
+                            If Me.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                                 Me.ResultsProfile.ProducingWells(TimeIndex - 1) = Count
                             Else
                                 Me.ResultsProfile.InjectingWells(TimeIndex - 1) = Count
@@ -149,7 +149,7 @@ Partial Public Class Node
                                 ' it is counted as shut in while still active.
                                 If n.RatesCD.IsAllZero(0.000001) = False Then
                                     Me.ResultsProfile.FlowingWells(TimeIndex - 1) += Count
-                                    If Me.ParentNetwork.NetworkType = Network.NetworkTypes.ProducerNetwork Then
+                                    If Me.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                                         Me.ResultsProfile.ProducingWells(TimeIndex - 1) += Count
                                     Else
                                         Me.ResultsProfile.InjectingWells(TimeIndex - 1) += Count
@@ -303,7 +303,7 @@ Partial Public Class Node
                 End If
             End If
 
-            If Me.ParentNetwork.NetworkType = Network.NetworkTypes.ProducerNetwork Then
+            If Me.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
 
                 'Route the Fluid ultimately to the Step Parent
                 Me.RatesCD.SolutionGas = 0
@@ -361,7 +361,7 @@ Partial Public Class Node
 
 
     Friend Overridable Sub CheckIfConstraintsHit()
-        If Me.ParentNetwork.NetworkType = Network.NetworkTypes.ProducerNetwork Then
+        If Me.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
             'Producer Node
             CheckCalculatedVsConstraintRate(Me.RatesCD.Oil, Me.MaxOilRateInCalculations, "Oil", "stb/day")
             CheckCalculatedVsConstraintRate(Me.RatesCD.TotalGas, Me.MaxTotalGasRateInCalculations, "Total Gas", "kscf/day")

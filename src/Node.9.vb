@@ -32,7 +32,7 @@ Partial Public Class Node
 
             ' Oil, gas, water, composition and lift gas are read only for production networks. In
             ' other network types these fields are not updated here.
-            If ParentNetwork.NetworkType = FUTURE.Network.NetworkTypes.Production Then
+            If ParentNetwork.NetworkType = FUTURE.Network.NetworkTypeList.ftProduction Then
                 RatesCD.Oil = RateExpressions.Oil.CurrentValue
 
                 RatesCD.TotalGas = RateExpressions.TotalGas.CurrentValue

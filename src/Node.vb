@@ -44,8 +44,6 @@ Partial Public Class Node
 #Region "Constants and rates"
 
 
-    Public Const MINIMUM_DBHP_DTHP As Double = 1 / 5
-
 
     Friend LiftGasFromParentRateCD As Double
 

@@ -315,7 +315,7 @@ Friend Class NodePictogram
         ' Gas networks put the arrow at the head of the link, pointing at the destination.
         ' Other networks put it at the base, so the flow reads the other way. The connector
         ' labels in UpdateConnectorLabels use the same convention.
-        If NodeRepresented.ParentNetwork.NetworkType = Network.NetworkTypeList.ftGAS Then
+        If NodeRepresented.ParentNetwork.NetworkType = Network.NetworkTypeList.ftGasInjection Then
             If linkToModify.HeadShape IsNot ArrowHeads.Triangle Then linkToModify.HeadShape = ArrowHeads.Triangle
             If Not linkToModify.BaseShape Is Nothing Then linkToModify.BaseShape = Nothing
             ' A mid-link arrow is only drawn when the link reaches a real node, never on a
@@ -370,7 +370,7 @@ Friend Class NodePictogram
         Dim toFromString As String
         Dim fromToString As String
         With Me.NodeRepresented
-            If .ParentNetwork.NetworkType = Network.NetworkTypeList.ftGAS Then
+            If .ParentNetwork.NetworkType = Network.NetworkTypeList.ftGasInjection Then
                 ' The prepositions swap with the arrow direction. In gas, the source marker
                 ' reads "to <parent>" and the target marker reads "from <node>".
                 fromToString = "to " : toFromString = "from "

@@ -1034,7 +1034,7 @@ Public Class NodeProperties : Inherits ActivityProperties
         UptimeFactor = Utilities.RemoveDBNulls(rs.Fields("Uptime").Value, Double.NaN)
         IsIndependentUptime = Utilities.RemoveDBNullsFromBoolean(rs.Fields("IsIndependentUptime").Value, False)
         ' Unknown text throws from Enum.Parse. Only null falls back to FromSplit.
-        TwoParentUptimeOption = System.Enum.Parse(Of TwoParentUptimeOptions)(Utilities.RemoveDBNullsFromString(rs.Fields("TwoParentUptimeOption").Value, TwoParentUptimeOptions.FromSplit.ToString))
+        TwoParentUptimeOption = CType(System.Enum.Parse(GetType(TwoParentUptimeOptions), Utilities.RemoveDBNullsFromString(rs.Fields("TwoParentUptimeOption").Value, TwoParentUptimeOptions.FromSplit.ToString)), TwoParentUptimeOptions)
 
         OilConstraint = Utilities.RemoveDBNulls(rs.Fields("MaxOilRate").Value, Double.NaN)
         WaterConstraint = Utilities.RemoveDBNulls(rs.Fields("MaxWaterRate").Value, Double.NaN)

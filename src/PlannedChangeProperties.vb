@@ -601,7 +601,7 @@ Public Class PlannedChangeProperties
         End With
     End Sub
 
-    Friend Overrides Sub ReadPropertiesFromRecordSet(ByVal RS As FILE_IO_FUNCTIONS.FutureRecordSet, ByVal RunID As String,
+    Friend Overrides Sub ReadPropertiesFromRecordSet(ByVal RS As FutureRecordSet, ByVal RunID As String,
                     DatabaseToRead As FUTUREDatabase)
         ' Only planned events take their date from the record. A null date falls back to the fixed
         ' default given in the call.
@@ -646,7 +646,7 @@ Public Class PlannedChangeProperties
         ' null means unchanged. On other networks the total gas and water constraints are copied,
         ' so those two must be read before this point.
         If ParentModel.IsReadingFromDatabaseWithOlderFormat(570) Then
-            If PlannedChange.EntityForModification.AsNode.ParentNetwork.NetworkType = NetworkTypes.Production Then
+            If PlannedChange.EntityForModification.AsNode.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                 injectionGasDefault = VALUEFORUNCHANGED
                 injectionWaterDefault = VALUEFORUNCHANGED
             Else

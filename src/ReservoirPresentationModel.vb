@@ -1043,16 +1043,16 @@ Public Class ReservoirPresentationModel
             ' A NaN or negative argument falls back to the stored component. A setter that passes
             ' one component is therefore checked against the other nine stored values, and a
             ' negative entry is dropped without an error.
-            If Double.IsNaN(C1) OrElse Double.IsNegative(C1) Then C1 = .C1
-            If Double.IsNaN(C2) OrElse Double.IsNegative(C2) Then C2 = .C2
-            If Double.IsNaN(C3) OrElse Double.IsNegative(C3) Then C3 = .C3
-            If Double.IsNaN(C4) OrElse Double.IsNegative(C4) Then C4 = .C4
-            If Double.IsNaN(C5) OrElse Double.IsNegative(C5) Then C5 = .C5
-            If Double.IsNaN(C6) OrElse Double.IsNegative(C6) Then C6 = .C6
-            If Double.IsNaN(C7) OrElse Double.IsNegative(C7) Then C7 = .C7
-            If Double.IsNaN(CO2) OrElse Double.IsNegative(CO2) Then CO2 = .CO2
-            If Double.IsNaN(N2) OrElse Double.IsNegative(N2) Then N2 = .N2
-            If Double.IsNaN(H2S) OrElse Double.IsNegative(H2S) Then H2S = .H2S
+            If Double.IsNaN(C1) OrElse C1.IsNegative() Then C1 = .C1
+            If Double.IsNaN(C2) OrElse C2.IsNegative() Then C2 = .C2
+            If Double.IsNaN(C3) OrElse C3.IsNegative() Then C3 = .C3
+            If Double.IsNaN(C4) OrElse C4.IsNegative() Then C4 = .C4
+            If Double.IsNaN(C5) OrElse C5.IsNegative() Then C5 = .C5
+            If Double.IsNaN(C6) OrElse C6.IsNegative() Then C6 = .C6
+            If Double.IsNaN(C7) OrElse C7.IsNegative() Then C7 = .C7
+            If Double.IsNaN(CO2) OrElse CO2.IsNegative() Then CO2 = .CO2
+            If Double.IsNaN(N2) OrElse N2.IsNegative() Then N2 = .N2
+            If Double.IsNaN(H2S) OrElse H2S.IsNegative() Then H2S = .H2S
     
             ' The total is checked before any field is written, so a rejected entry leaves the
             ' whole composition as it was instead of half-updated.

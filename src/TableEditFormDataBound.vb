@@ -205,6 +205,13 @@ Public Class TableEditFormDataBound
         Call AddColumn("ID", "Id", ColumnTypes.Text, idGroup, "", False)
     End Sub
 
+    ''' <summary>
+    ''' Runs after the columns are made. Derived tables override this to fill their columns' items.
+    ''' </summary>
+    Protected Overridable Sub InitializeColumns()
+
+    End Sub
+
     Enum ColumnTypes
         ComboBox
         Text

@@ -1963,7 +1963,7 @@ Partial Public Class TableEditWellSegmentForm
 
         Dim xWell As Well
         For Each xWell In EntitiesCollection
-            Dim ProfileDummy As DailyProfile = xWell.HistoricalProductionProfile
+            Dim ProfileDummy As DatabaseProductionProfile = xWell.HistoricalProductionProfile
         Next xWell
 
 

@@ -25,7 +25,7 @@ Friend Module Utilities
     Friend Const PleaseContactEvvezoMessage As String = "Please contact Evvezo - tel +44 20 7946 0000 or email support@forecast-vendor.example. "
     Friend Const INVALIDPARAMETER As String = "#NA"
 
-    Friend RndGenerator As New Random
+    Friend RndGenerator As New System.Random
 
     Private m_OpenRunDialog As OpenRunExplorer
 
@@ -2112,7 +2112,7 @@ Friend Module Utilities
 
         ' Whole months use AddMonths, which clamps day 31 to a shorter month's end. Fractions go
         ' through the proportional month form instead, so they are not day-exact.
-        If Double.IsInteger(MonthsToAdd) Then
+        If MonthsToAdd.IsInteger() Then
             Return StartDate.AddMonths(MonthsToAdd)
         End If
 
@@ -2137,7 +2137,7 @@ Friend Module Utilities
     ''' </summary>
     Public Function AddYearWithFraction(StartDate As Date, YearsToAdd As Double) As Date
 
-        If Double.IsInteger(YearsToAdd) Then
+        If YearsToAdd.IsInteger() Then
             Return StartDate.AddYears(YearsToAdd)
         Else
             Return AddMonthsWithFraction(StartDate, YearsToAdd * 12)

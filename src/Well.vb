@@ -4046,7 +4046,7 @@ Partial Public Class Well
     ''' it finds a parent node by name, or else the head node of a network of the same type, and
     ''' copies settings into a new or same-named well.
     ''' </summary>
-    Public Overrides Sub PasteToEntity(Destination As EntityInModel, CutOrCopy As CutCopyStates, Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
+    Public Overrides Sub PasteToEntity(Destination As EntityInModel, CutOrCopy As DatabaseItem.CutCopyStates, Parent_Edit As UserEdit, Optional IncludeSubEntities As Boolean = True)
         If Destination.GetType Is GetType(Node) Then
             MyBase.PasteToEntity(Destination, CutOrCopy, Parent_Edit, IncludeSubEntities)
 
@@ -4054,7 +4054,7 @@ Partial Public Class Well
             Dim DestinationReservoir As Reservoir = CType(Destination, Reservoir)
             If DestinationReservoir.ParentModel Is ParentModel Then
                 ' Potentially moving the well to another reservoir but same run
-                If CutOrCopy = CutCopyStates.ftCut Then
+                If CutOrCopy = DatabaseItem.CutCopyStates.ftCut Then
                     Dim EditObj As New UserEdit(Me, Parent_Edit)
                     ParentReservoir = DestinationReservoir
                 Else
@@ -4093,7 +4093,7 @@ Partial Public Class Well
                 Dim NewWellEdit As New UserEdit(NewWellSegment, Parent_Edit)
                 NewWellEdit.NewlyCreatedEntityFlag = True
                 ' The source is deleted only after its settings have been copied.
-                If CutOrCopy = CutCopyStates.ftCut Then
+                If CutOrCopy = DatabaseItem.CutCopyStates.ftCut Then
                     Delete(Nothing)
                 End If
             End If
@@ -4141,7 +4141,7 @@ Partial Public Class Well
 
                 NewWellSegment.ParentReservoir = NewReservoir
 
-                If CutOrCopy = CutCopyStates.ftCut Then Delete(Nothing)
+                If CutOrCopy = DatabaseItem.CutCopyStates.ftCut Then Delete(Nothing)
             End If
         ElseIf Destination.GetType Is GetType(Project) Then
             Dim DestinationProject As Project = CType(Destination, Project)
@@ -4149,7 +4149,7 @@ Partial Public Class Well
 
 
                 ' Probably moving to a different project but same model
-                If CutOrCopy = CutCopyStates.ftCut Then
+                If CutOrCopy = DatabaseItem.CutCopyStates.ftCut Then
                     Dim EditObj As New UserEdit(Me, Parent_Edit)
                     Project = DestinationProject
                 Else
@@ -4195,7 +4195,7 @@ Partial Public Class Well
                 CopySettingsAndRelatedEntitiesTo(NewWellSegment)
 
                 NewWellSegment.Project = DestinationProject
-                If CutOrCopy = CutCopyStates.ftCut Then Delete(Nothing)
+                If CutOrCopy = DatabaseItem.CutCopyStates.ftCut Then Delete(Nothing)
             End If
         Else
             Throw New ApplicationException("Unable to paste " & Name & " to " & Destination.Name & " since it is neither a node nor a reservoir. Please contact Evvezo.")

@@ -261,11 +261,6 @@ Partial Public Class frmMainV2
 #End Region
 
 #Region "Auto-save"
-    Public Enum RunStartUpItems
-        WellApprovalManager
-        Networks
-        Reservoirs
-    End Enum
     ''' <summary>
     ''' The setting is stored as the enum member name. Renaming a member makes earlier saved values
     ''' fall back to WellApprovalManager, which is also the result for empty or unknown text.
@@ -277,6 +272,8 @@ Partial Public Class frmMainV2
                     Return RunStartUpItems.Reservoirs
                 Case "Networks"
                     Return RunStartUpItems.Networks
+                Case "None"
+                    Return RunStartUpItems.None
                 Case Else
                     Return RunStartUpItems.WellApprovalManager
             End Select
@@ -286,13 +283,6 @@ Partial Public Class frmMainV2
             MyFutureUserSettings.RunStartUpItem = value.ToString
         End Set
     End Property
-
-    Public Enum StartUpPreferences
-        MostRecentDatabase
-        EmptyMainForm
-        MostRecentRun
-        NewRun
-    End Enum
 
     ''' <summary>
     ''' Unknown or empty stored text gives NewRun. Enum names must keep matching the Case strings

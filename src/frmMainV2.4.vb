@@ -244,7 +244,7 @@ Partial Public Class frmMainV2
                 Next
                 'OK, before we delete a special sales category, we need to check that it's not being used by a node to define the NSP models
                 For Each nw As Network In activeModel.Networks
-                    If nw.NetworkType = eNetworkType.NSP Then
+                    If nw.NetworkType = Network.NetworkTypeList.ftProduction Then
                         For Each nd As Node In nw.Nodes
                             ' Only sales points are checked, so other nodes never need
                             ' CategoryForSalesAllocation.

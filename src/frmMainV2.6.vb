@@ -20,14 +20,14 @@ Partial Public Class frmMainV2
             If m_Initialising Then Exit Sub
             Dim ReportTypeToCreate As ReportViewer.ReportTypes
             Dim Fluid As ReportViewer.DisplayFluids
-            Dim xDatabaseRun As MultiFileAccess.DatabaseRun = Nothing
+            Dim xDatabaseRun As DatabaseRun = Nothing
             ' An open model is used directly. Otherwise the user picks a database file and then a
             ' run in it, and cancelling either step, or getting no database or run back, ends with
             ' no report.
             If FutureApp.ActiveModel IsNot Nothing AndAlso FutureApp.ActiveModel(False) IsNot Nothing Then
                 xDatabaseRun = FutureApp.ActiveModel(False)
             Else
-                Dim xDb As MultiFileAccess.FUTUREDatabase = Nothing
+                Dim xDb As FUTUREDatabase = Nothing
                 Using OFD As New FutureOpenFileDialog
                     OFD.OFD.Title = "Specify database"
                     If OFD.OFD.ShowDialog(fMainForm) = DialogResult.OK AndAlso Not String.IsNullOrWhiteSpace(OFD.OFD.FileName) Then
@@ -42,7 +42,7 @@ Partial Public Class frmMainV2
 
                 ' A blank or whitespace result means no run was chosen, and the report is
                 ' abandoned below.
-                Dim xrun As String = FileUtilities.ShowOpenDBItemDialog(xDb, MultiFileAccess.FUTUREDatabase.RecentFolderTypes.OpenRun, EvvezoBrowser.TypesToOpen.Models)
+                Dim xrun As String = FileUtilities.ShowOpenDBItemDialog(xDb, FUTUREDatabase.RecentFolderTypes.OpenRun, EvvezoBrowser.TypesToOpen.Models)
 
                 If Not String.IsNullOrWhiteSpace(xrun) Then
                     xDatabaseRun = xDb.DatabaseRunFromLongName(xrun)

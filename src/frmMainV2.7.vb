@@ -428,11 +428,11 @@ Partial Public Class frmMainV2
         End Set
     End Property
 
-    Public Property CutCopyStatus As CutCopyStates
+    Public Property CutCopyStatus As DatabaseItem.CutCopyStates
         Get
             Return m_CutCopyStatus
         End Get
-        Set(value As CutCopyStates)
+        Set(value As DatabaseItem.CutCopyStates)
             m_CutCopyStatus = value
             ' Setting the status to zero clears EntitiesInClipboard, so that list must exist
             ' before any zero is assigned.

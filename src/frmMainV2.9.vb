@@ -7,8 +7,6 @@ Partial Public Class frmMainV2
     Inherits Syncfusion.Windows.Forms.Tools.RibbonForm
 
 #Region "GUIC List and Dock Page Control"
-    Public Delegate Sub ModelChangedEventHandler(e As FutureEventArgs)
-
     Private Delegate Sub SubWithDoubleAndStringParam(DoubleParam As Double, StringParam As String)
 
     Private Delegate Sub SubWithStringParam(StringParam As String)

@@ -509,7 +509,7 @@ Partial Public Class frmMainV2
   ''' To be used for cases with mixed entity type selection
   ''' </summary>
   ''' <remarks></remarks>
-  Private m_CutCopyStatus As CutCopyStates
+  Private m_CutCopyStatus As DatabaseItem.CutCopyStates
 
   ''' <summary>
   ''' This list is Nothing until one is created. Calling Add before that throws

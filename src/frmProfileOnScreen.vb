@@ -307,12 +307,12 @@ Public Class frmProfileOnScreen
     ''' </summary>
     Friend Sub GetInitialSettingsFromModel(ModelToUse As Model)
 
-        If ModelToUse.Server IsNot Nothing And ModelToUse.Database IsNot Nothing Then
+        If ModelToUse.DatabaseRunOpenedFrom IsNot Nothing And ModelToUse.Database IsNot Nothing Then
             DatabaseBrowseControl.Text = ModelToUse.Database.Address
-            ModelBrowseControl.Text = ModelToUse.Server.LongName
+            ModelBrowseControl.Text = ModelToUse.DatabaseRunOpenedFrom.LongName
 
             DB2BrowseControl.Text = ModelToUse.Database.Address
-            Dim RunModel As DatabaseRun = ModelToUse.Server.GetFirstNonBackupDBRun()
+            Dim RunModel As DatabaseRun = ModelToUse.DatabaseRunOpenedFrom.GetFirstNonBackupDBRun()
             If RunModel IsNot Nothing Then
                 Model2BrowseControl.Text = RunModel.LongName
             End If

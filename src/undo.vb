@@ -59,6 +59,11 @@ Friend Class undo
         SelectOtherItemsInList()
     End Sub
 
+    Private Sub List1_KeyUp(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles List1.KeyUp
+        ' Keyboard selection follows the same rule as the mouse.
+        SelectOtherItemsInList()
+    End Sub
+
     Private Sub SelectOtherItemsInList()
         ' Make sure we have something selected - start at the bottom!
         Dim maxIndex As Short = List1.Items.Count - 1

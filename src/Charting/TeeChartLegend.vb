@@ -49,7 +49,7 @@ Namespace Charting
         ''' Each inner array of Bitmaps contains representative images according to the legend column/row.</param>
         ''' <param name="rowColors">The outer array is to be populated by the LegendSeries instances (that define the legend).
         ''' Each inner array of Bitmaps contains representative colors according to the legend column/row.</param>
-        Public Sub Initialize(chart As EvvezoTeeChart, rowLabels As IList(Of String), columnLabels As IList(Of String), rowColors As IList(Of Color), columnImages As IList(Of Image))
+        Public Overloads Sub Initialize(chart As EvvezoTeeChart, rowLabels As IList(Of String), columnLabels As IList(Of String), rowColors As IList(Of Color), columnImages As IList(Of Image))
 
             ' Only the first call attaches the legend to a chart. Later calls just repopulate it,
             ' so the chart argument is then ignored and the existing handler and margins are kept.

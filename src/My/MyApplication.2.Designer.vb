@@ -13,12 +13,13 @@ Namespace My
             Me.EnableVisualStyles = true
             Me.SaveMySettingsOnExit = true
             Me.ShutDownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
-            Me.HighDpiMode = Global.System.Windows.Forms.HighDpiMode.DpiUnawareGdiScaled
+            Me.HighDpiMode = HighDpiMode.DpiUnawareGdiScaled
         End Sub
         
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>  _
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = My.Forms.frmMainV2
+            ApplyDefaultFont(Me.MainForm)
         End Sub
     End Class
 End Namespace

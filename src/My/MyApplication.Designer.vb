@@ -7,7 +7,7 @@ Imports FUTURE_BE.FNO
 Namespace My
 Partial Class MyApplication
 
-    Private Sub MyApplication_ApplyApplicationDefaults(sender As Object, e As Microsoft.VisualBasic.ApplicationServices.ApplyApplicationDefaultsEventArgs) Handles Me.ApplyApplicationDefaults
+    Private Sub MyApplication_ApplyApplicationDefaults(sender As Object, e As ApplyApplicationDefaultsEventArgs) Handles Me.ApplyApplicationDefaults
 
         e.Font = System.Drawing.SystemFonts.MessageBoxFont
         e.HighDpiMode = HighDpiMode.DpiUnawareGdiScaled

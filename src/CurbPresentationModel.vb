@@ -1,0 +1,7 @@
+Public Class CurbPresentationModel
+    Inherits ModificationPresentationModel
+
+    Public Sub New()
+    End Sub
+
+End Class

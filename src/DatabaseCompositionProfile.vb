@@ -1,0 +1,3 @@
+Public Class DatabaseCompositionProfile
+
+End Class

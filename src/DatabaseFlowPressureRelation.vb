@@ -1,0 +1,3 @@
+Public Class DatabaseFlowPressureRelation
+
+End Class

@@ -1,0 +1,558 @@
+''' <summary>
+''' Base of every model entity that carries a forecast profile (nodes, wells, reservoirs, fields,
+''' categories, projects, connectors, modifications ...): its calendar-day rates and their solver
+''' expressions, its results and reporting profiles, its historical profile, the cumulatives at
+''' prediction start and its category memberships.
+''' </summary>
+Public MustInherit Class EntityInModelWithForecastProfile
+    Inherits EntityInModel
+
+    ''' <summary>
+    ''' Fluid indices, matching the FluidSet indices; the last ones have no fluid-set slot.
+    ''' </summary>
+    Public Enum ORate
+        Oil = 0
+        TotGas = 1
+        Lift = 2
+        ProdGas = 3
+        Water = 4
+        Injection_Gas = 5
+        Injection_Water = 6
+        Condensate = 7
+        SolGas = 8
+        UDF = 9
+        Liquid = 10
+        PowerSupplied = 11
+        PowerUsed = 12
+        PowerGenerated = 13
+        GHG = 14
+        LiftUsed = 15
+        Voidage = 16
+        Replacement = 17
+        HeatLossed = 18
+        HotFluid = 19
+        CooledFluid = 20
+        FlowingTemperature = 21
+        LiftGasInjectionTemperature = 22
+    End Enum
+
+    ' Rates per calendar day in the current calculation step.
+    Friend RatesCD As New DoubleFluidSet
+    Friend RateExpressions As RateExpressionsSet
+    Friend RateCompositionExpressions As CompositionExpressionsSet
+    Friend CO2CD, H2SCD, OtherCD, N2CDRate, GasMassCDRate, OilMassCDRate, SumOfGasComponentsCD As Double
+    ' Index 1 to 7 hold C1 to C7.
+    Friend CiCDRate(7) As Double
+
+    Protected m_ResultsProfile As DatabaseProductionProfile
+    Protected m_ReportingProfile As DatabaseProductionProfile
+    Protected m_HistoricalProductionProfile As DatabaseProductionProfile
+    Private m_WeightedNodes As WeightedSet(Of Node)
+    Private m_DateOfFirstHistoricals As Date = Date.MinValue
+    Private m_Categories As New Dictionary(Of Categorisation, Category)
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    Public Sub New(ByVal Parent_Model As Model, ByVal EntityName As String)
+        MyBase.New(Parent_Model, EntityName)
+    End Sub
+
+#Region " Kind of entity "
+    ''' <summary>
+    ''' True when the profiles are the sum of the member wells' profiles, so none is stored.
+    ''' </summary>
+    Friend Overridable ReadOnly Property UsesSumOfWellsForProfiles As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    Friend Overridable ReadOnly Property IsWellBased As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    Protected Overridable ReadOnly Property IsAssignableToReportingGroup As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
+    Friend Overridable ReadOnly Property ActiveWellCount As Double
+        Get
+            Dim Count As Double = 0
+            For Each NodeAndWeight As KeyValuePair(Of Node, DoubleFluidSet) In WeightedNodes.InternalDictionary
+                If TypeOf NodeAndWeight.Key Is Well Then Count += NodeAndWeight.Key.ActiveWellCount
+            Next
+            Return Count
+        End Get
+    End Property
+#End Region
+
+#Region " Weighted nodes "
+    ''' <summary>
+    ''' The nodes (mostly wells) whose flow makes up this entity, each with its share per fluid.
+    ''' Built on first use and kept until RequireRefreshOfHistoricalProfileAndWeightedNodesList.
+    ''' </summary>
+    Friend ReadOnly Property WeightedNodes As WeightedSet(Of Node)
+        Get
+            If m_WeightedNodes Is Nothing Then m_WeightedNodes = GetWeightedNodes()
+            Return m_WeightedNodes
+        End Get
+    End Property
+
+    Protected Overridable Function GetWeightedNodes() As WeightedSet(Of Node)
+        Return New WeightedSet(Of Node)
+    End Function
+
+    Friend Overridable ReadOnly Property WeightedNodesForHistoricals As WeightedSet(Of Node)
+        Get
+            Return WeightedNodes
+        End Get
+    End Property
+
+    Friend Overridable Sub RequireRefreshOfHistoricalProfileAndWeightedNodesList(ByVal AlsoRefreshDependentProfiles As Boolean)
+        m_HistoricalProductionProfile = Nothing
+        m_DateOfFirstHistoricals = Date.MinValue
+        If m_WeightedNodes IsNot Nothing Then
+            m_WeightedNodes.Delete()
+            m_WeightedNodes = Nothing
+        End If
+        If AlsoRefreshDependentProfiles Then RequireRefreshOfDependentHistoricalProfilesAndWeightedNodesLists()
+    End Sub
+
+    ''' <summary>
+    ''' The categories holding this entity sum it, so they are refreshed too.
+    ''' </summary>
+    Protected Overridable Sub RequireRefreshOfDependentHistoricalProfilesAndWeightedNodesLists()
+        For Each MyCategory As Category In m_Categories.Values
+            MyCategory.RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
+        Next
+    End Sub
+
+    Friend Overridable Sub RequireRefreshOfHistoricalDataUsedForCorrelations()
+        RequireRefreshOfHistoricalProfileAndWeightedNodesList(False)
+    End Sub
+
+    ''' <summary>
+    ''' Field names match the WellsFlowingToNodeOrGroup columns read by DatabaseRun.WellMembership.
+    ''' </summary>
+    Friend Shared Function GetSqlInsertionForWellMembership(ByVal ForDatabase As FUTUREDatabase) As SqlInsertion
+        Dim Insertion As New SqlInsertion(ForDatabase) With {.TableName = "WellsFlowingToNodeOrGroup"}
+        Insertion.AddField("Run", Nothing, FutureDataType.ftString)
+        Insertion.AddField("NodeOrGroup", Nothing, FutureDataType.ftString)
+        Insertion.AddField("Well", Nothing, FutureDataType.ftString)
+        Insertion.AddField("ShareOfProduction", Nothing, FutureDataType.ftdouble)
+        Insertion.AddField("ShareOfOil", Nothing, FutureDataType.ftdouble)
+        Insertion.AddField("ShareOfGas", Nothing, FutureDataType.ftdouble)
+        Insertion.AddField("ShareOfWater", Nothing, FutureDataType.ftdouble)
+        Insertion.AddField("ShareOfTotalGas", Nothing, FutureDataType.ftdouble)
+        Insertion.AddField("ShareOfLiftGas", Nothing, FutureDataType.ftdouble)
+        Return Insertion
+    End Function
+
+    ''' <summary>
+    ''' Writes the entity's row(s) and one WellsFlowingToNodeOrGroup row per member well.
+    ''' </summary>
+    Friend Overrides Sub WritePropertiesToDatabase(ByVal Database As FUTUREDatabase, RunID As String)
+        MyBase.WritePropertiesToDatabase(Database, RunID)
+        If Database.SqlInsertionForWellMembership Is Nothing Then Exit Sub
+        With Database.SqlInsertionForWellMembership
+            .ChangeValue("Run", RunID)
+            .ChangeValue("NodeOrGroup", Name)
+            For Each NodeAndWeight As KeyValuePair(Of Node, DoubleFluidSet) In WeightedNodes.InternalDictionary
+                If TypeOf NodeAndWeight.Key Is Well Then
+                    Dim Share As DoubleFluidSet = NodeAndWeight.Value
+                    .ChangeValue("Well", NodeAndWeight.Key.Name)
+                    .ChangeValue("ShareOfProduction", (Share.Oil + Share.ProducedGas + Share.Water) / 3)
+                    .ChangeValue("ShareOfOil", Share.Oil)
+                    .ChangeValue("ShareOfGas", Share.ProducedGas)
+                    .ChangeValue("ShareOfWater", Share.Water)
+                    .ChangeValue("ShareOfTotalGas", Share.TotalGas)
+                    .ChangeValue("ShareOfLiftGas", Share.LiftGas)
+                    .SubmitCurrentValuesToGroup()
+                End If
+            Next
+        End With
+    End Sub
+#End Region
+
+#Region " Categories, curbs and reporting groups "
+    Public Function GetCategory(ByVal ForCategorisation As Categorisation) As Category
+        Dim Result As Category = Nothing
+        If ForCategorisation IsNot Nothing Then m_Categories.TryGetValue(ForCategorisation, Result)
+        Return Result
+    End Function
+
+    ''' <summary>
+    ''' Replaces any category this entity had in the same categorisation.
+    ''' </summary>
+    Public Sub SetCategory(ByVal NewCategory As Category)
+        If NewCategory Is Nothing Then Exit Sub
+        Dim Categorisation As Categorisation = NewCategory.ParentCategorisation
+        If GetCategory(Categorisation) Is NewCategory Then Exit Sub
+        SetCategoryToNothing(Categorisation)
+        m_Categories(Categorisation) = NewCategory
+        NewCategory.EntitiesWithMyValue.Add(Me)
+        NewCategory.RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
+        NotifyPropertyChanged("Category")
+    End Sub
+
+    Public Sub SetCategoryToNothing(ByVal ForCategorisation As Categorisation)
+        Dim OldCategory As Category = GetCategory(ForCategorisation)
+        If OldCategory Is Nothing Then Exit Sub
+        m_Categories.Remove(ForCategorisation)
+        OldCategory.EntitiesWithMyValue.Remove(Me)
+        OldCategory.RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
+        NotifyPropertyChanged("Category")
+    End Sub
+
+    Friend Function GetCurbsActingOnMe() As List(Of Curb)
+        Dim Curbs As New List(Of Curb)
+        For Each ACurb As Curb In ParentModel.Curbs
+            If ACurb.EntityForModification Is Me Then Curbs.Add(ACurb)
+        Next
+        Return Curbs
+    End Function
+
+    Friend Function GetReportingGroupsContainingMeInDefinition() As List(Of ReportingGroup)
+        Dim Groups As New List(Of ReportingGroup)
+        For Each Group As ReportingGroup In ParentModel.ReportingGroups
+            If Group.Contains(Me) Then Groups.Add(Group)
+        Next
+        Return Groups
+    End Function
+
+    ''' <summary>
+    ''' The entity's properties in the given scenario.
+    ''' </summary>
+    Friend ReadOnly Property Entities(ByVal InScenario As Scenario) As EntityInScenario
+        Get
+            Return EntityInSpecifiedScenario(InScenario)
+        End Get
+    End Property
+
+    Protected Overrides Sub Delete_EntitySpecific()
+        For Each Categorisation As Categorisation In m_Categories.Keys.ToList
+            SetCategoryToNothing(Categorisation)
+        Next
+        For Each Group As ReportingGroup In GetReportingGroupsContainingMeInDefinition()
+            Group.RemoveEntity(Me)
+        Next
+        DeleteUnneededProfiles()
+    End Sub
+#End Region
+
+#Region " Profiles "
+    ''' <summary>
+    ''' Created on first use in a forecast run, with one slot per calculation step.
+    ''' </summary>
+    Public ReadOnly Property ResultsProfile As DatabaseProductionProfile
+        Get
+            If m_ResultsProfile Is Nothing Then
+                m_ResultsProfile = New DatabaseProductionProfile
+                m_ResultsProfile.Entity = Me
+                m_ResultsProfile.SetParentRunName(ParentModel.Name)
+                If ParentModel.MeAsForecastRun IsNot Nothing Then
+                    m_ResultsProfile.ReDimArrays(ParentModel.MeAsForecastRun.NumberOfCalculationSteps, False)
+                    m_ResultsProfile.DatesTakenFromParentForecastRunTimeStepArray = True
+                End If
+            End If
+            Return m_ResultsProfile
+        End Get
+    End Property
+
+    Public Overridable ReadOnly Property ResultsProfileForReporting As DatabaseProductionProfile
+        Get
+            Return ResultsProfile
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' For entities summing their wells it is built from them; otherwise it is the results profile
+    ''' chosen for reporting.
+    ''' </summary>
+    Public ReadOnly Property ReportingProfile As DatabaseProductionProfile
+        Get
+            If m_ReportingProfile Is Nothing Then UpdateReportingProfile()
+            Return m_ReportingProfile
+        End Get
+    End Property
+
+    Friend Overridable Sub UpdateReportingProfile()
+        If UsesSumOfWellsForProfiles Then
+            m_ReportingProfile = GetReportingProfileFromSumOfWells()
+        Else
+            m_ReportingProfile = ResultsProfileForReporting
+        End If
+    End Sub
+
+    Friend Function GetReportingProfileFromSumOfWells() As DatabaseProductionProfile
+        Dim SumProfile As New DatabaseProductionProfile
+        SumProfile.Entity = Me
+        SumProfile.SetParentRunName(ParentModel.Name)
+        If ParentModel.MeAsForecastRun IsNot Nothing Then
+            SumProfile.ReDimArrays(ParentModel.MeAsForecastRun.NumberOfCalculationSteps, False)
+            SumProfile.DatesTakenFromParentForecastRunTimeStepArray = True
+        End If
+        For Each NodeAndWeight As KeyValuePair(Of Node, DoubleFluidSet) In WeightedNodes.InternalDictionary
+            ' The oil share stands for the member's share of its whole profile.
+            SumProfile.AddAnotherProfileToMe(NodeAndWeight.Key.ResultsProfileForReporting, NodeAndWeight.Value.Oil)
+        Next
+        Return SumProfile
+    End Function
+
+    ''' <summary>
+    ''' Cuts the reporting profile back to the steps calculated so far.
+    ''' </summary>
+    Friend Sub TrimReportingProfile()
+        If m_ReportingProfile Is Nothing OrElse ParentModel.MeAsForecastRun Is Nothing Then Exit Sub
+        Dim LastStep As Integer = ParentModel.MeAsForecastRun.LastCompletedTimeStepIndex
+        If LastStep < m_ReportingProfile.UpperBound Then m_ReportingProfile.ReDimArrays(LastStep, True)
+    End Sub
+
+    ''' <summary>
+    ''' Drops the results profile unless it is the one kept for reporting.
+    ''' </summary>
+    Friend Overridable Sub DeleteUnneededProfiles()
+        If m_ResultsProfile IsNot Nothing AndAlso m_ResultsProfile IsNot m_ReportingProfile Then
+            m_ResultsProfile.Delete()
+            m_ResultsProfile = Nothing
+        End If
+    End Sub
+
+    Friend Overridable Sub WriteResultsToDatabase_Uncompressed()
+        ReportingProfile.WriteToDatabaseRunWithTimeStepMerging(ParentModel.DatabaseRunOpenedFrom, 0)
+    End Sub
+
+    Friend Overridable Sub WriteResultsToDatabase_Compressed()
+        ReportingProfile.WriteToDatabaseRunWithTimeStepMerging(ParentModel.DatabaseRunOpenedFrom, 1)
+    End Sub
+
+    Public ReadOnly Property HistoricalProductionProfile As DatabaseProductionProfile
+        Get
+            If m_HistoricalProductionProfile Is Nothing Then ReadHistoricalProductionProfile()
+            Return m_HistoricalProductionProfile
+        End Get
+    End Property
+
+    Protected Overridable Sub ReadHistoricalProductionProfile()
+        m_HistoricalProductionProfile = FutureApp.GetDatabaseProfile(ParentModel.HistoricalSpectre, Name, False)
+        If m_HistoricalProductionProfile.NoDataFound Then SetDateOfFirstHistoricals(Date.MaxValue)
+    End Sub
+
+    Public ReadOnly Property DateOfFirstHistoricals As Date
+        Get
+            If m_DateOfFirstHistoricals = Date.MinValue Then
+                Dim Historicals As DatabaseProductionProfile = HistoricalProductionProfile
+                If m_DateOfFirstHistoricals = Date.MinValue Then
+                    If Historicals Is Nothing OrElse Historicals.NoDataFound Then
+                        m_DateOfFirstHistoricals = Date.MaxValue
+                    Else
+                        m_DateOfFirstHistoricals = Historicals.DateOfFirstProductionOrInjectionData
+                    End If
+                End If
+            End If
+            Return m_DateOfFirstHistoricals
+        End Get
+    End Property
+
+    Protected Sub SetDateOfFirstHistoricals(ByVal FirstDate As Date)
+        m_DateOfFirstHistoricals = FirstDate
+    End Sub
+#End Region
+
+#Region " Cumulatives at prediction start "
+    ''' <summary>
+    ''' Takes the historical cumulatives at the last history date not after the model start into
+    ''' slot 0 of the results profile. Without history they stay as they are.
+    ''' </summary>
+    Public Overridable Sub ReadCumsAtPredStartFromHist()
+        Dim Historicals As DatabaseProductionProfile = HistoricalProductionProfile
+        If Historicals Is Nothing OrElse Historicals.NoDataFound Then Exit Sub
+        Dim Index As Integer = -1
+        For i As Integer = 0 To Historicals.UpperBound
+            If Historicals.Dates(i) <= ParentModel.StartDate Then Index = i Else Exit For
+        Next
+        If Index < 0 Then Exit Sub
+        With ResultsProfile
+            .Oil.Cumulative(0) = Historicals.Oil.Cumulative(Index)
+            .Condensate.Cumulative(0) = Historicals.Condensate.Cumulative(Index)
+            .TotalGas.Cumulative(0) = Historicals.TotalGas.Cumulative(Index)
+            .ProdGas.Cumulative(0) = Historicals.ProdGas.Cumulative(Index)
+            .SolutionGas.Cumulative(0) = Historicals.SolutionGas.Cumulative(Index)
+            .Water.Cumulative(0) = Historicals.Water.Cumulative(Index)
+            .Liquid.Cumulative(0) = Historicals.Liquid.Cumulative(Index)
+            .LiftGas.Cumulative(0) = Historicals.LiftGas.Cumulative(Index)
+            .InjectionGas.Cumulative(0) = Historicals.InjectionGas.Cumulative(Index)
+            .InjectionWater.Cumulative(0) = Historicals.InjectionWater.Cumulative(Index)
+            .CumulativeOperatingDays(0) = Historicals.CumulativeOperatingDays(Index)
+        End With
+    End Sub
+
+    Protected Sub CopyCumulativesAtStartTo(ByVal Destination As EntityInModelWithForecastProfile)
+        With Destination.ResultsProfile
+            .Oil.Cumulative(0) = ResultsProfile.Oil.Cumulative(0)
+            .Condensate.Cumulative(0) = ResultsProfile.Condensate.Cumulative(0)
+            .TotalGas.Cumulative(0) = ResultsProfile.TotalGas.Cumulative(0)
+            .ProdGas.Cumulative(0) = ResultsProfile.ProdGas.Cumulative(0)
+            .SolutionGas.Cumulative(0) = ResultsProfile.SolutionGas.Cumulative(0)
+            .Water.Cumulative(0) = ResultsProfile.Water.Cumulative(0)
+            .Liquid.Cumulative(0) = ResultsProfile.Liquid.Cumulative(0)
+            .LiftGas.Cumulative(0) = ResultsProfile.LiftGas.Cumulative(0)
+            .InjectionGas.Cumulative(0) = ResultsProfile.InjectionGas.Cumulative(0)
+            .InjectionWater.Cumulative(0) = ResultsProfile.InjectionWater.Cumulative(0)
+        End With
+    End Sub
+
+    Public Function CumOilAtPredStart() As Double
+        Return ResultsProfile.Oil.Cumulative(0)
+    End Function
+    Public Function CumWaterAtPredStart() As Double
+        Return ResultsProfile.Water.Cumulative(0)
+    End Function
+    Public Function CumLiquidAtPredStart() As Double
+        Return ResultsProfile.Oil.Cumulative(0) + ResultsProfile.Water.Cumulative(0)
+    End Function
+    Public Function CumTotalGasAtPredStart() As Double
+        Return ResultsProfile.TotalGas.Cumulative(0)
+    End Function
+    Public Function CumProdGasAtPredStart() As Double
+        Return ResultsProfile.ProdGas.Cumulative(0)
+    End Function
+    Public Function CumLiftGasAtPredStart() As Double
+        Return ResultsProfile.LiftGas.Cumulative(0)
+    End Function
+    Public Function CumWaterInjAtPredStart() As Double
+        Return ResultsProfile.InjectionWater.Cumulative(0)
+    End Function
+    Public Function CumGasInjAtPredStart() As Double
+        Return ResultsProfile.InjectionGas.Cumulative(0)
+    End Function
+    Public Function CumOpDaysAtPredStart() As Double
+        Return ResultsProfile.CumulativeOperatingDays(0)
+    End Function
+#End Region
+
+#Region " Calculation steps "
+    ''' <summary>
+    ''' Start of a forecast: fresh rates and results, and the cumulatives at prediction start.
+    ''' </summary>
+    Friend Overridable Sub Initialise()
+        RatesCD = New DoubleFluidSet
+        m_ReportingProfile = Nothing
+        m_ResultsProfile = Nothing
+        ReadCumsAtPredStartFromHist()
+    End Sub
+
+    Friend Overridable Sub SetUpRateExpressions()
+        RateExpressions = New RateExpressionsSet
+        RateCompositionExpressions = New CompositionExpressionsSet
+    End Sub
+
+    Friend Overridable Sub SetAllRateTermsToNothing()
+        If RateExpressions IsNot Nothing Then RateExpressions.Delete()
+        RateExpressions = Nothing
+        RateCompositionExpressions = Nothing
+    End Sub
+
+    Public Overridable Sub ReadSolutionValuesFromVariablesAndExpressions()
+        If RateExpressions Is Nothing Then Exit Sub
+        RatesCD.Oil = RateExpressions.Oil.CurrentValue
+        RatesCD.TotalGas = RateExpressions.TotalGas.CurrentValue
+        RatesCD.ProducedGas = RateExpressions.ProdGas.CurrentValue
+        RatesCD.Water = RateExpressions.Water.CurrentValue
+        RatesCD.Liquid = RatesCD.Oil + RatesCD.Water
+        RatesCD.LiftGas = RateExpressions.LiftGas.CurrentValue
+        RatesCD.InjectionGas = RateExpressions.InjectionGas.CurrentValue
+        RatesCD.InjectionWater = RateExpressions.InjectionWater.CurrentValue
+    End Sub
+
+    ''' <summary>
+    ''' Takes the rates of the step starting at IndexOfStartOfInterval from a stored profile, in
+    ''' place of solving for them.
+    ''' </summary>
+    Friend Overridable Sub ReadSolutionValuesFromDatabaseProfile(ByVal DbProfile As DatabaseProductionProfile, ByVal IndexOfStartOfInterval As Integer)
+        RatesCD = New DoubleFluidSet
+        If DbProfile Is Nothing OrElse DbProfile.NoDataFound Then Exit Sub
+        With DbProfile
+            RatesCD.Oil = .Oil(IndexOfStartOfInterval)
+            RatesCD.Condensate = .Condensate(IndexOfStartOfInterval)
+            RatesCD.TotalGas = .TotalGas(IndexOfStartOfInterval)
+            RatesCD.ProducedGas = .ProdGas(IndexOfStartOfInterval)
+            RatesCD.SolutionGas = .SolutionGas(IndexOfStartOfInterval)
+            RatesCD.Water = .Water(IndexOfStartOfInterval)
+            RatesCD.Liquid = RatesCD.Oil + RatesCD.Water
+            RatesCD.LiftGas = .LiftGas(IndexOfStartOfInterval)
+            RatesCD.InjectionGas = .InjectionGas(IndexOfStartOfInterval)
+            RatesCD.InjectionWater = .InjectionWater(IndexOfStartOfInterval)
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Carries the cumulatives of the previous step forward to the step just completed, then adds
+    ''' the entity's own flow over it.
+    ''' </summary>
+    Friend Sub UpdateCumulatives()
+        Dim TimeIndex As Integer = ParentModel.MeAsForecastRun.CurrentTimeStepIndex
+        If TimeIndex < 1 Then Exit Sub
+        If Not ParentModel.MeAsForecastRun.Forecast.IsVariantForecast Then
+            With ResultsProfile
+                .Oil.Cumulative(TimeIndex) = .Oil.Cumulative(TimeIndex - 1)
+                .Condensate.Cumulative(TimeIndex) = .Condensate.Cumulative(TimeIndex - 1)
+                .TotalGas.Cumulative(TimeIndex) = .TotalGas.Cumulative(TimeIndex - 1)
+                .ProdGas.Cumulative(TimeIndex) = .ProdGas.Cumulative(TimeIndex - 1)
+                .SolutionGas.Cumulative(TimeIndex) = .SolutionGas.Cumulative(TimeIndex - 1)
+                .Water.Cumulative(TimeIndex) = .Water.Cumulative(TimeIndex - 1)
+                .Liquid.Cumulative(TimeIndex) = .Liquid.Cumulative(TimeIndex - 1)
+                .LiftGas.Cumulative(TimeIndex) = .LiftGas.Cumulative(TimeIndex - 1)
+                .LiftGasUsed.Cumulative(TimeIndex) = .LiftGasUsed.Cumulative(TimeIndex - 1)
+                .InjectionGas.Cumulative(TimeIndex) = .InjectionGas.Cumulative(TimeIndex - 1)
+                .InjectionWater.Cumulative(TimeIndex) = .InjectionWater.Cumulative(TimeIndex - 1)
+                .UserDefinedFluid.Cumulative(TimeIndex) = .UserDefinedFluid.Cumulative(TimeIndex - 1)
+                .PowerSupplied.Cumulative(TimeIndex) = .PowerSupplied.Cumulative(TimeIndex - 1)
+                .PowerUsed.Cumulative(TimeIndex) = .PowerUsed.Cumulative(TimeIndex - 1)
+                .PowerGenerated.Cumulative(TimeIndex) = .PowerGenerated.Cumulative(TimeIndex - 1)
+                .GHG.Cumulative(TimeIndex) = .GHG.Cumulative(TimeIndex - 1)
+                .Voidage.Cumulative(TimeIndex) = .Voidage.Cumulative(TimeIndex - 1)
+                .Replacement.Cumulative(TimeIndex) = .Replacement.Cumulative(TimeIndex - 1)
+                .CumulativeOperatingDays(TimeIndex) = .CumulativeOperatingDays(TimeIndex - 1)
+            End With
+        End If
+        UpdateCumulatives_EntitySpecificPortion(TimeIndex)
+    End Sub
+
+    Protected Overridable Sub UpdateCumulatives_EntitySpecificPortion(ByVal TimeIndex As Integer)
+    End Sub
+
+    Friend Overridable Sub UpdateOilAndGasComposition()
+    End Sub
+
+    Friend Overridable Sub UpdateRelevantNodeUptimesAndWellPotentialsDuringImpactCalculations()
+        For Each NodeAndWeight As KeyValuePair(Of Node, DoubleFluidSet) In WeightedNodes.InternalDictionary
+            NodeAndWeight.Key.UpdateRelevantNodeUptimesAndWellPotentialsDuringImpactCalculations()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Shuts in the member nodes when this entity is found to cause an infeasible step.
+    ''' </summary>
+    Friend Overridable Sub ShutInAsCauseOfNoFeasibleSolution()
+        For Each NodeAndWeight As KeyValuePair(Of Node, DoubleFluidSet) In WeightedNodes.InternalDictionary
+            NodeAndWeight.Key.ShutInAsCauseOfNoFeasibleSolution()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Returns True when wells had to be shut in to respect the count. The base entity has no wells
+    ''' of its own to limit.
+    ''' </summary>
+    Friend Overridable Function ApplyMaxWellCount(ByVal MaximumWellCount As Double) As Boolean
+        Return False
+    End Function
+#End Region
+
+End Class

@@ -1,0 +1,2 @@
+Public Class ForecastOfIncrementalSales
+End Class

@@ -1,0 +1,7 @@
+Public Class InterTankFlowPresentationModel
+    Inherits ScenarioEntityPresentationModel
+
+    Public Sub New()
+    End Sub
+
+End Class

@@ -1,0 +1,2 @@
+Public Class ProfileIncrement
+End Class

@@ -1,0 +1,2 @@
+Public Class QuickView
+End Class

@@ -1,0 +1,2 @@
+Public Class SearchForLowestCauseOfNoFeasibleSolution
+End Class
