@@ -53,7 +53,7 @@ Public Class CreateEntitiesFromExcel
             If Not My.Computer.FileSystem.FileExists(TextWorkbook.Text) Then Throw New ApplicationException("Please specify an existing Excel workbook.")
             If String.IsNullOrWhiteSpace(DataBox.Text) Then Throw New ApplicationException("Please specify the Excel range holding the list.")
             Utilities.SetToWaitCursor()
-            Dim table As DataTable = ExcelUtilities.GetDataTableFromXLSIORange(TextWorkbook.Text, DataBox.Text, Syncfusion.XlsIO.ExcelExportDataTableOptions.ComputedFormulaValues)
+            Dim table As DataTable = ExcelUtilities.GetDataTableFromXLSIORange(TextWorkbook.Text, DataBox.Text, Syncfusion.XlsIO.ExcelExportDataTableOptions.ComputedFormulaValues Or Syncfusion.XlsIO.ExcelExportDataTableOptions.DefaultStyleColumnTypes)
             Dim dataArray(table.Rows.Count - 1, table.Columns.Count - 1) As Object
             For r As Integer = 0 To table.Rows.Count - 1
                 For c As Integer = 0 To table.Columns.Count - 1
@@ -66,7 +66,7 @@ Public Class CreateEntitiesFromExcel
                 FutureApp.ActiveModel.ChangesMadeButNotSaved = True
                 FutureApp.ActiveModel.RaiseUserActionCompletedEvent(Me)
             End If
-            EvvezoTaskDialog.EvvezoMsgBox(created.Count & " entities created.", MsgBoxStyle.Information, "Evvezo FUTURES")
+            EvvezoTaskDialog.EvvezoMsgBox(created.Count & " entities created or updated.", MsgBoxStyle.Information, "Evvezo FUTURES")
             DialogResult = DialogResult.OK
             Close()
         Catch ex As Exception

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Production profile of one entity in a database run: dates, and for each fluid (in FluidSet
 ''' order) cumulatives, rates per calendar day and rate capacities, with operating days, well
-''' counts and pressures. Rates at index i are for the interval ending at date i. Read from and
+''' counts and pressures. Rates and uptime at index i are for the period from date i to date i + 1. Read from and
 ''' written to the ProfileArrays table, one record per entity with one array per column.
 ''' </summary>
 Public Class DatabaseProductionProfile
@@ -23,7 +23,7 @@ Public Class DatabaseProductionProfile
     Public ParentRun As DatabaseRun
     Public RatesCalculatedFromCumulatives As Boolean = True
     Public DatesTakenFromParentForecastRunTimeStepArray As Boolean
-    Public Composition As DatabaseCompositionProfile
+    Private m_Composition As DatabaseCompositionProfile
     Public EntitiesNotFound As New List(Of String)
     Private m_NoDataFound As Boolean = True
     Private m_IsDeleted As Boolean
@@ -132,7 +132,7 @@ Public Class DatabaseProductionProfile
         OutPressure = Resize(OutPressure, NewUpperBound, Preserve)
         For Each A As RateAndCumulativeArray In m_Arrays
             A.Cumulative = Resize(A.Cumulative, NewUpperBound, Preserve)
-            A.RatePerCalendarDayArray = Resize(A.RatePerCalendarDayArray, NewUpperBound, Preserve)
+            A.Array = Resize(A.Array, NewUpperBound, Preserve)
             A.RateCapacity = Resize(A.RateCapacity, NewUpperBound, Preserve, Double.NaN)
         Next
         If NewUpperBound >= 0 Then m_NoDataFound = False
@@ -248,6 +248,19 @@ Public Class DatabaseProductionProfile
     End Property
 #End Region
 
+    ''' <summary>
+    ''' Composition at each date, made when first asked for.
+    ''' </summary>
+    Public Property Composition As DatabaseCompositionProfile
+        Get
+            If m_Composition Is Nothing Then m_Composition = New DatabaseCompositionProfile(Me)
+            Return m_Composition
+        End Get
+        Set(value As DatabaseCompositionProfile)
+            m_Composition = value
+        End Set
+    End Property
+
 #Region "Status and identity"
     Public ReadOnly Property NoDataFound As Boolean
         Get
@@ -302,8 +315,8 @@ Public Class DatabaseProductionProfile
         Next
     End Sub
     ''' <summary>
-    ''' True if oil, gas, water or injection cumulatives rise in the interval ending at Index (for
-    ''' the first date, if any of them is not zero).
+    ''' True if oil, gas, water or injection cumulatives rise up to date Index (for the first date,
+    ''' if any of them is not zero).
     ''' </summary>
     Public Function CumulativesShowActivityInPeriod(ByVal Index As Integer) As Boolean
         For Each i As Integer In {FluidSet(Of Double).OIL_INDEX, FluidSet(Of Double).PRODUCEDGAS_INDEX, FluidSet(Of Double).WATER_INDEX, FluidSet(Of Double).INJECTIONGAS_INDEX, FluidSet(Of Double).INJECTIONWATER_INDEX}
@@ -324,13 +337,13 @@ Public Class DatabaseProductionProfile
         m_IsDeleted = True
         ReDimArrays(-1, False)
         m_NoDataFound = True
-        If Composition IsNot Nothing Then Composition = Nothing
+        m_Composition = Nothing
     End Sub
 #End Region
 
 #Region "Derived values"
     ''' <summary>
-    ''' Fraction of calendar time operating in the interval ending at each date (1 for the first).
+    ''' Fraction of calendar time operating in the period starting at each date.
     ''' </summary>
     Public Function GetArray_UptimeFraction() As Double()
         Dim Result(UpperBound) As Double
@@ -340,13 +353,14 @@ Public Class DatabaseProductionProfile
         Return Result
     End Function
     Friend Function UptimeFractionAt(ByVal i As Integer) As Double
-        If Not RatesCalculatedFromCumulatives OrElse i = 0 Then
-            If UptimeFraction(i) > 0 Then Return UptimeFraction(i)
+        If Not RatesCalculatedFromCumulatives OrElse i >= UpperBound Then
+            If UptimeFraction(i) > 0 OrElse Not RatesCalculatedFromCumulatives Then Return UptimeFraction(i)
             If i = 0 Then Return 1
+            i -= 1
         End If
-        Dim Days As Double = (m_Dates(i) - m_Dates(i - 1)).TotalDays
+        Dim Days As Double = (m_Dates(i + 1) - m_Dates(i)).TotalDays
         If Days <= 0 Then Return 0
-        Return Math.Max(0, Math.Min(1, (CumulativeOperatingDays(i) - CumulativeOperatingDays(i - 1)) / Days))
+        Return Math.Max(0, Math.Min(1, (CumulativeOperatingDays(i + 1) - CumulativeOperatingDays(i)) / Days))
     End Function
     ''' <summary>
     ''' Operating days over calendar days between the two dates, from the cumulative operating days
@@ -486,7 +500,7 @@ Public Class DatabaseProductionProfile
         For f As Integer = 0 To m_Arrays.Length - 1
             For i As Integer = 0 To n
                 m_Arrays(f).Cumulative(i) += Factor * Other.m_Arrays(f).Cumulative(i)
-                m_Arrays(f).RatePerCalendarDayArray(i) += Factor * Other.m_Arrays(f).RatePerCalendarDay(i)
+                m_Arrays(f).Array(i) += Factor * Other.m_Arrays(f).RatePerCalendarDay(i)
                 m_Arrays(f).RateCapacity(i) += Factor * Other.m_Arrays(f).RateCapacity(i)
             Next
         Next
@@ -535,6 +549,37 @@ Public Class DatabaseProductionProfile
         Return Result
     End Function
     ''' <summary>
+    ''' Copies the arrays from SourceStartIndex on into Target from TargetStartIndex on, times
+    ''' Multiplier, added to Target's values if AddToTarget.
+    ''' </summary>
+    Public Sub CopyArraysTo(ByVal Target As DatabaseProductionProfile, ByVal SourceStartIndex As Integer, ByVal TargetStartIndex As Integer, ByVal Multiplier As Double, ByVal AddToTarget As Boolean)
+        Dim Count As Integer = Math.Min(UpperBound - SourceStartIndex, Target.UpperBound - TargetStartIndex) + 1
+        Dim Keep As Double = If(AddToTarget, 1.0#, 0.0#)
+        For k As Integer = 0 To Count - 1
+            Dim i As Integer = SourceStartIndex + k, j As Integer = TargetStartIndex + k
+            If Target.m_Dates(j) = Date.MinValue Then Target.m_Dates(j) = m_Dates(i)
+            For f As Integer = 0 To m_Arrays.Length - 1
+                Target.m_Arrays(f).Cumulative(j) = Keep * Target.m_Arrays(f).Cumulative(j) + Multiplier * m_Arrays(f).Cumulative(i)
+                Target.m_Arrays(f).Array(j) = Keep * Target.m_Arrays(f).Array(j) + Multiplier * m_Arrays(f).RatePerCalendarDay(i)
+                Target.m_Arrays(f).RateCapacity(j) = Keep * Target.m_Arrays(f).RateCapacity(j) + Multiplier * m_Arrays(f).RateCapacity(i)
+            Next
+            Target.CumulativeOperatingDays(j) = CumulativeOperatingDays(i)
+            Target.UptimeFraction(j) = UptimeFractionAt(i)
+            Target.ActiveWells(j) = Keep * Target.ActiveWells(j) + Multiplier * ActiveWells(i)
+            Target.AbandonedWells(j) = Keep * Target.AbandonedWells(j) + Multiplier * AbandonedWells(i)
+            Target.FlowingWells(j) = Keep * Target.FlowingWells(j) + Multiplier * FlowingWells(i)
+            Target.ProducingWells(j) = Keep * Target.ProducingWells(j) + Multiplier * ProducingWells(i)
+            Target.InjectingWells(j) = Keep * Target.InjectingWells(j) + Multiplier * InjectingWells(i)
+            Target.ShutInWells(j) = Keep * Target.ShutInWells(j) + Multiplier * ShutInWells(i)
+            Target.LocalReservoirPressure(j) = LocalReservoirPressure(i)
+            Target.ReservoirOrInPressure(j) = ReservoirOrInPressure(i)
+            Target.OutPressure(j) = OutPressure(i)
+        Next
+        Target.EntityName = EntityName
+        Target.EntityType = EntityType
+        Target.m_NoDataFound = Target.UpperBound < 0
+    End Sub
+    ''' <summary>
     ''' Makes this profile a single point: the last date of FromProfile before GivenDate (or at it
     ''' when IncludeGivenDate), with its cumulatives and rates.
     ''' </summary>
@@ -550,10 +595,10 @@ Public Class DatabaseProductionProfile
         ReDimArrays(0, False)
         m_Dates(0) = FromProfile.m_Dates(j)
         CumulativeOperatingDays(0) = FromProfile.CumulativeOperatingDays(j)
-        UptimeFraction(0) = FromProfile.UptimeFractionAt(j)
+        UptimeFraction(0) = FromProfile.UptimeFractionAt(Math.Max(0, j - 1))
         For f As Integer = 0 To m_Arrays.Length - 1
             m_Arrays(f).Cumulative(0) = FromProfile.m_Arrays(f).Cumulative(j)
-            m_Arrays(f).RatePerCalendarDayArray(0) = FromProfile.m_Arrays(f).RatePerCalendarDay(j)
+            m_Arrays(f).Array(0) = FromProfile.m_Arrays(f).RatePerCalendarDay(Math.Max(0, j - 1))
             m_Arrays(f).RateCapacity(0) = FromProfile.m_Arrays(f).RateCapacity(j)
         Next
         LocalReservoirPressure(0) = FromProfile.LocalReservoirPressure(j)
@@ -582,7 +627,7 @@ Public Class DatabaseProductionProfile
             Result.UptimeFraction(k) = UptimeFraction(i)
             For f As Integer = 0 To m_Arrays.Length - 1
                 Result.m_Arrays(f).Cumulative(k) = m_Arrays(f).Cumulative(i)
-                Result.m_Arrays(f).RatePerCalendarDayArray(k) = m_Arrays(f).RatePerCalendarDayArray(i)
+                Result.m_Arrays(f).Array(k) = m_Arrays(f).Array(i)
                 Result.m_Arrays(f).RateCapacity(k) = m_Arrays(f).RateCapacity(i)
             Next
             Result.ActiveWells(k) = ActiveWells(i) : Result.AbandonedWells(k) = AbandonedWells(i)
@@ -663,7 +708,7 @@ Public Class DatabaseProductionProfile
             Dim Values() As Double = ReadArray(RS, Name, Compressed, ub)
             If Values IsNot Nothing Then m_Arrays(f).Cumulative = Values
             Values = ReadArray(RS, Name & "PerCalendarDay", Compressed, ub)
-            If Values IsNot Nothing Then m_Arrays(f).RatePerCalendarDayArray = Values
+            If Values IsNot Nothing Then m_Arrays(f).Array = Values
             Values = ReadArray(RS, Name & "Capacity", Compressed, ub)
             If Values IsNot Nothing Then m_Arrays(f).RateCapacity = Values
         Next
@@ -678,6 +723,10 @@ Public Class DatabaseProductionProfile
         LocalReservoirPressure = If(ReadArray(RS, "LocalReservoirPressure", Compressed, ub), LocalReservoirPressure)
         ReservoirOrInPressure = If(ReadArray(RS, "ReservoirOrInPressure", Compressed, ub), ReservoirOrInPressure)
         OutPressure = If(ReadArray(RS, "OutPressure", Compressed, ub), OutPressure)
+        For c As Integer = 0 To CompositionSet(Of Double()).UpperBound
+            Dim Values() As Double = ReadArray(RS, DatabaseCompositionProfile.ColumnNames(c), Compressed, ub)
+            If Values IsNot Nothing Then Composition.CompositionArrays(c) = Values
+        Next
         m_NoDataFound = ub < 0
         UpdateDatesOfFirstAndLastData()
     End Sub
@@ -703,7 +752,7 @@ Public Class DatabaseProductionProfile
                     If w <> 1 Then
                         For i As Integer = 0 To Math.Min(UpperBound, Member.UpperBound)
                             m_Arrays(f).Cumulative(i) += (w - 1) * Member.m_Arrays(f).Cumulative(i)
-                            m_Arrays(f).RatePerCalendarDayArray(i) += (w - 1) * Member.m_Arrays(f).RatePerCalendarDay(i)
+                            m_Arrays(f).Array(i) += (w - 1) * Member.m_Arrays(f).RatePerCalendarDay(i)
                         Next
                     End If
                 Next
@@ -720,7 +769,7 @@ Public Class DatabaseProductionProfile
         With SqlInsert
             .ChangeValue("Run", RunId)
             .ChangeValue("Name", EntityName)
-            .ChangeValue("EntityId", If(Entity IsNot Nothing AndAlso TypeOf Entity Is Entity, CType(Entity, Entity).ID, Nothing))
+            .ChangeValue("EntityId", If(TypeOf Entity Is EntityInModel, CType(Entity, EntityInModel).Id, Nothing))
             .ChangeValue("DateOfFirstData", If(m_DateOfFirstData = Date.MinValue, Nothing, CObj(m_DateOfFirstData)))
             .ChangeValue("DateOfLastData", If(m_DateOfLastData = Date.MinValue, Nothing, CObj(m_DateOfLastData)))
             .ChangeValue("UsesCompressedArrays", True)
@@ -747,7 +796,13 @@ Public Class DatabaseProductionProfile
             .ChangeValue("LocalReservoirPressure", ConvertDoubleArrayToByteArray(LocalReservoirPressure, True))
             .ChangeValue("ReservoirOrInPressure", ConvertDoubleArrayToByteArray(ReservoirOrInPressure, True))
             .ChangeValue("OutPressure", ConvertDoubleArrayToByteArray(OutPressure, True))
-            .ChangeValue("NoCompositionData", Composition Is Nothing OrElse Composition.NoDataFound)
+            Dim NoComposition As Boolean = m_Composition Is Nothing OrElse m_Composition.NoDataFound
+            .ChangeValue("NoCompositionData", NoComposition)
+            If TypeOf SqlInsert Is SqlInsertStringForProfileAndCompositionArray Then
+                For c As Integer = 0 To CompositionSet(Of Double()).UpperBound
+                    .ChangeValue(DatabaseCompositionProfile.ColumnNames(c), If(NoComposition, Nothing, ConvertDoubleArrayToByteArray(m_Composition.CompositionArrays(c), True)))
+                Next
+            End If
             .SubmitCurrentValuesToGroup()
         End With
     End Sub
@@ -765,7 +820,14 @@ Public Class DatabaseProductionProfile
         Result.ReDimArrays(Keep.Count - 1, False)
         Keep.CopyTo(Result.m_Dates)
         CopyArraysToProfileWithSubSetOfDates(Result)
-        Result.Composition = Composition
+        If m_Composition IsNot Nothing AndAlso Not m_Composition.NoDataFound Then
+            For c As Integer = 0 To CompositionSet(Of Double()).UpperBound
+                For i As Integer = 0 To Result.UpperBound
+                    Dim j As Integer = IndexAtOrBefore(Result.m_Dates(i))
+                    If j >= 0 Then Result.Composition.CompositionArrays(c)(i) = m_Composition.CompositionArrays(c)(j)
+                Next
+            Next
+        End If
         Return Result
     End Function
     ''' <summary>
@@ -827,20 +889,23 @@ Public Class DatabaseProductionProfile
         m_WellInformation.Clear()
         m_CategoryLookup.Clear()
         If ModelForWellInfo Is Nothing Then Exit Sub
-        Dim TheWell As Object = Nothing
-        Try
-            TheWell = ModelForWellInfo.GetEntityFromName(EntityName)
-        Catch ex As Exception
-            TheWell = Nothing
-        End Try
-        If TheWell Is Nothing OrElse Not TypeOf TheWell Is Well Then Exit Sub
-        Dim W As Well = CType(TheWell, Well)
+        Dim TheModel As Model = TryCast(ModelForWellInfo, Model)
+        If TheModel Is Nothing Then Exit Sub
+        Dim W As Object = TheModel.EntityFoundFromName(EntityName)
+        If W Is Nothing OrElse Not TypeOf W Is Well Then Exit Sub
+        ' Looked up late-bound: a link the well does not have leaves that item empty.
         TryStore("FieldName", Function() W.ParentReservoir.ParentField.Name)
         TryStore("ReservoirName", Function() W.ParentReservoir.Name)
         TryStore("NodeName", Function() W.ParentNode.Name)
-        TryStore("ProjectName", Function() W.ParentProject.Name)
-        TryStore("ProjectGroupName", Function() W.ParentProject.ParentProjectGroup.Name)
+        TryStore("ProjectName", Function() W.Project.Name)
+        TryStore("ProjectGroupName", Function() W.Project.ParentProjectGroup.Name)
         TryStore("StartDate", Function() W.StartDate)
+        For Each TheCategorisation As Categorisation In TheModel.Categorisations
+            Dim CategorisationName As String = TheCategorisation.Name
+            TryStore("Category:" & CategorisationName, Function() W.GetCategory(TheCategorisation).Name)
+            Dim CategoryName As Object = WellInformation("Category:" & CategorisationName)
+            If CategoryName IsNot Nothing Then m_CategoryLookup(CategorisationName) = CStr(CategoryName)
+        Next
     End Sub
     Private Sub TryStore(ByVal Key As String, ByVal Getter As Func(Of Object))
         Try
@@ -902,7 +967,7 @@ Public Class DatabaseProductionProfile
         Public ReadOnly FluidIndex As Integer
         Public Cumulative() As Double
         Public RateCapacity() As Double
-        Friend RatePerCalendarDayArray() As Double
+        Public Array() As Double
 
         Friend Sub New(ByVal Parent As DatabaseProductionProfile, ByVal FluidIndex As Integer)
             ParentProfile = Parent
@@ -925,7 +990,7 @@ Public Class DatabaseProductionProfile
         End Property
 
         ''' <summary>
-        ''' Rate per calendar day for the interval ending at Index: from the cumulatives when the
+        ''' Rate per calendar day for the period starting at Index: from the cumulatives when the
         ''' profile's rates are calculated from them, otherwise as stored.
         ''' </summary>
         Default Public Property Item(ByVal Index As Integer) As Double
@@ -933,19 +998,66 @@ Public Class DatabaseProductionProfile
                 Return RatePerCalendarDay(Index)
             End Get
             Set(value As Double)
-                RatePerCalendarDayArray(Index) = value
+                Array(Index) = value
             End Set
         End Property
         Public ReadOnly Property RatePerCalendarDay(ByVal Index As Integer) As Double
             Get
-                If ParentProfile.RatesCalculatedFromCumulatives AndAlso Index > 0 Then
-                    Dim Days As Double = (ParentProfile.m_Dates(Index) - ParentProfile.m_Dates(Index - 1)).TotalDays
+                If ParentProfile.RatesCalculatedFromCumulatives AndAlso Index < ParentProfile.UpperBound Then
+                    Dim Days As Double = (ParentProfile.m_Dates(Index + 1) - ParentProfile.m_Dates(Index)).TotalDays
                     If Days <= 0 Then Return 0
-                    Return (Cumulative(Index) - Cumulative(Index - 1)) / Days
+                    Return (Cumulative(Index + 1) - Cumulative(Index)) / Days
                 End If
-                Return RatePerCalendarDayArray(Index)
+                Return Array(Index)
             End Get
         End Property
+        Public ReadOnly Property Rate(ByVal Index As Integer) As Double
+            Get
+                Return RatePerCalendarDay(Index)
+            End Get
+        End Property
+        Public ReadOnly Property Cumulative_Metric(ByVal Index As Integer) As Double
+            Get
+                Return Cumulative(Index) * MetricFactor
+            End Get
+        End Property
+        ''' <summary>
+        ''' Rates per calendar day (less the base rate at the period start, if a base is given) of
+        ''' the periods that overlap the two dates.
+        ''' </summary>
+        Private Function RatesInDateRange(ByVal FromDate As Date, ByVal ToDate As Date, ByVal BaseRates As xyFunction) As List(Of Double)
+            Dim Result As New List(Of Double)
+            For i As Integer = 0 To ParentProfile.UpperBound
+                Dim PeriodEnd As Date = If(i < ParentProfile.UpperBound, ParentProfile.m_Dates(i + 1), ParentProfile.m_Dates(i))
+                If PeriodEnd >= FromDate AndAlso ParentProfile.m_Dates(i) <= ToDate Then
+                    Dim r As Double = RatePerCalendarDay(i)
+                    If BaseRates IsNot Nothing Then r -= BaseRates.f(ParentProfile.m_Dates(i).ToOADate, True, True, 0)
+                    Result.Add(r)
+                End If
+            Next
+            Return Result
+        End Function
+        Public Function MaxCalDayRateInDateRange(ByVal FromDate As Date, ByVal ToDate As Date) As Double
+            Dim Rates As List(Of Double) = RatesInDateRange(FromDate, ToDate, Nothing)
+            If Rates.Count = 0 Then Return 0
+            Return Rates.Max
+        End Function
+        Public Function MinCalDayRateInDateRange(ByVal FromDate As Date, ByVal ToDate As Date) As Double
+            Dim Rates As List(Of Double) = RatesInDateRange(FromDate, ToDate, Nothing)
+            If Rates.Count = 0 Then Return 0
+            Return Rates.Min
+        End Function
+        Public Function MaxDifferenceInCalDayRateInDateRange(ByVal BaseRates As xyFunction, ByVal FromDate As Date, ByVal ToDate As Date) As Double
+            Dim Rates As List(Of Double) = RatesInDateRange(FromDate, ToDate, BaseRates)
+            If Rates.Count = 0 Then Return 0
+            Return Rates.Max
+        End Function
+        Public Function MinDifferenceInCalDayRateInDateRange(ByVal BaseRates As xyFunction, ByVal FromDate As Date, ByVal ToDate As Date) As Double
+            Dim Rates As List(Of Double) = RatesInDateRange(FromDate, ToDate, BaseRates)
+            If Rates.Count = 0 Then Return 0
+            Return Rates.Min
+        End Function
+
         Public ReadOnly Property RatePerProductionDay(ByVal Index As Integer) As Double
             Get
                 Dim Uptime As Double = ParentProfile.UptimeFractionAt(Index)

@@ -144,7 +144,7 @@ Partial Friend Class EditWellForm
         DataWellSegment.ProductionModel.AdjTable.SetUpFromArraysIndX(IndepPoints, Oil, Water, GORs, Gas)
 
     End Sub
-    Private Sub dgvAdjTable_CellsPasted(sender As Object, e As CellsPastedEventArgs) Handles dgvAdjTable.CellsPasted
+    Private Sub dgvAdjTable_CellsPasted(sender As Object, e As Controls.CellsPastedEventArgs) Handles dgvAdjTable.CellsPasted
         Try
             ' Check that at least one cell was pasted
             If e.CellsAttempted.Count = 0 Then Exit Sub

@@ -134,8 +134,57 @@ Public MustInherit Class EntityInModelWithForecastProfile
     End Sub
 
     Friend Overridable Sub RequireRefreshOfHistoricalDataUsedForCorrelations()
+        m_HistoricalAutofitEURs = Nothing
+        m_HistoricalLiquidRatesPerWell = Nothing
         RequireRefreshOfHistoricalProfileAndWeightedNodesList(False)
     End Sub
+
+    Private m_HistoricalAutofitEURs As Double()
+    Private m_HistoricalLiquidRatesPerWell As Double()
+
+    ''' <summary>
+    ''' For each date of the historical profile, the oil EUR from an exponential decline fitted to
+    ''' that step and the one before: cumulative plus rate over the decline rate. NaN where the
+    ''' rate does not decline.
+    ''' </summary>
+    Friend ReadOnly Property HistoricalAutofitEURs As Double()
+        Get
+            If m_HistoricalAutofitEURs Is Nothing Then
+                With HistoricalProductionProfile
+                    Dim Values(.UpperBound) As Double
+                    For i As Integer = 0 To .UpperBound
+                        Values(i) = Double.NaN
+                        If i > 0 AndAlso .Oil(i) > 0 AndAlso .Oil(i - 1) > .Oil(i) Then
+                            Dim DeclinePerDay As Double = Math.Log(.Oil(i - 1) / .Oil(i)) / Math.Max(1.0, (.Dates(i) - .Dates(i - 1)).TotalDays)
+                            Values(i) = .Oil.Cumulative(i) + .Oil(i) / DeclinePerDay
+                        End If
+                    Next
+                    m_HistoricalAutofitEURs = Values
+                End With
+            End If
+            Return m_HistoricalAutofitEURs
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' For each date of the historical profile, the liquid rate divided by the number of member
+    ''' wells.
+    ''' </summary>
+    Friend ReadOnly Property HistoricalLiquidRatesPerWell As Double()
+        Get
+            If m_HistoricalLiquidRatesPerWell Is Nothing Then
+                Dim WellCount As Integer = Math.Max(1, WeightedNodes.InternalDictionary.Keys.OfType(Of Well).Count)
+                With HistoricalProductionProfile
+                    Dim Values(.UpperBound) As Double
+                    For i As Integer = 0 To .UpperBound
+                        Values(i) = (.Oil(i) + .Water(i)) / WellCount
+                    Next
+                    m_HistoricalLiquidRatesPerWell = Values
+                End With
+            End If
+            Return m_HistoricalLiquidRatesPerWell
+        End Get
+    End Property
 
     ''' <summary>
     ''' Field names match the WellsFlowingToNodeOrGroup columns read by DatabaseRun.WellMembership.

@@ -23,7 +23,9 @@ Public Class FutureGUIDock
     Public Event LastDockableControlClosed(sender As Object, e As FutureEventArgs)
 
     Public Sub New()
-        m_TabControl = New TabControl With {.Dock = DockStyle.Fill}
+        ' The tabs are hidden while the dock is empty, so a panel put in the dock behind them
+        ' (such as the main form's start buttons) shows instead.
+        m_TabControl = New TabControl With {.Dock = DockStyle.Fill, .Visible = False}
         Me.Controls.Add(m_TabControl)
         DockingManager1 = New Syncfusion.Windows.Forms.Tools.DockingManager With {.HostControl = Me}
 
@@ -50,6 +52,8 @@ Public Class FutureGUIDock
             Dim page As New TabPage(controlToDock.Text) With {.Tag = controlToDock}
             m_TabControl.TabPages.Add(page)
             m_DockedControls.Add(controlToDock)
+            m_TabControl.Visible = True
+            m_TabControl.BringToFront()
             DockingManager1.DockControl(controlToDock, page, Syncfusion.Windows.Forms.Tools.DockingStyle.Fill, 0)
         End If
         ActiveDockedControl = controlToDock
@@ -67,7 +71,10 @@ Public Class FutureGUIDock
             page.Dispose()
         End If
         RaiseEvent ActiveCaptionChanged(Me, New FutureEventArgs(ActiveDockedControl))
-        If m_DockedControls.Count = 0 Then RaiseEvent LastDockableControlClosed(Me, New FutureEventArgs(controlToRemove))
+        If m_DockedControls.Count = 0 Then
+            m_TabControl.Visible = False
+            RaiseEvent LastDockableControlClosed(Me, New FutureEventArgs(controlToRemove))
+        End If
     End Sub
 
     ''' <summary>

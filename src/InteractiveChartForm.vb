@@ -242,6 +242,7 @@ Friend Class InteractiveChartForm
                 Dock = DockStyle.None
                 FormBorderStyle = FormBorderStyle.Sizable
                 TopLevel = True
+                If m_HostControlWhenEmbedded IsNot Nothing Then Owner = m_HostControlWhenEmbedded.FindForm()
             End If
             ApplyDisplayMode()
             Show()

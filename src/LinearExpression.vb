@@ -50,6 +50,17 @@ Public Class LinearExpression
     Public Sub Constant_Set(ByVal Value As Double)
         m_Constant = NeumaierDouble.FromDouble(Value)
     End Sub
+    Public Sub AddToConstant(ByVal Value As Double)
+        m_Constant += Value
+    End Sub
+    ''' <summary>
+    ''' True when the expression has no terms and a zero constant.
+    ''' </summary>
+    Public ReadOnly Property IsZero As Boolean
+        Get
+            Return m_VariableCoefficients.Count = 0 AndAlso m_Constant.Value = 0.0#
+        End Get
+    End Property
     Friend Property Constant_NeumaierDouble As NeumaierDouble
         Get
             Return m_Constant

@@ -183,7 +183,7 @@ Public Class ReportingGroup
         If StoredId <> "" Then Id = StoredId
         Wells.Clear()
         Nodes.Clear()
-        Dim Members As DataTable = DatabaseToRead.OpenDataTable("SELECT Entity, ShareOfProduction FROM ReportingGroup WHERE Run = '" & Replace(RunID, "'", "''") & "' AND GroupLabel = '" & Replace(Name, "'", "''") & "'", Nothing)
+        Dim Members As DataTable = Scenario.RowsOfRun(DatabaseToRead, "ReportingGroup", RunID, "GroupLabel", Name)
         For Each Row As DataRow In Members.Rows
             Dim MemberName As String = RemoveDBNullsFromString(Row("Entity"), "")
             If MemberName = "" Then Continue For

@@ -194,14 +194,40 @@ Public Class Scenario
 #End Region
 
 #Region " Database "
+
+    ''' <summary>
+    ''' The rows of a table for one run, and for one name when NameField is given; the values
+    ''' go in as command parameters.
+    ''' </summary>
+    Friend Shared Function RowsOfRun(ByVal Database As FUTUREDatabase, ByVal TableName As String, ByVal RunID As String, Optional ByVal NameField As String = Nothing, Optional ByVal NameValue As String = Nothing) As DataTable
+        Database.PauseUntilBackgroundTransactionsExecuted("")
+        Dim Table As New DataTable
+        Using Command As IDbCommand = Database.CreateIDbCommand()
+            Command.CommandText = "SELECT * FROM " & TableName & " WHERE Run = " & Database.FormattedParameterName("Run")
+            Dim RunParameter As IDbDataParameter = Database.CreateIDbDataParameter(FutureDataType.ftString)
+            RunParameter.ParameterName = Database.FormattedParameterName("Run")
+            RunParameter.Value = RunID
+            Command.Parameters.Add(RunParameter)
+            If NameField IsNot Nothing Then
+                Command.CommandText &= " AND " & NameField & " = " & Database.FormattedParameterName("Name")
+                Dim NameParameter As IDbDataParameter = Database.CreateIDbDataParameter(FutureDataType.ftString)
+                NameParameter.ParameterName = Database.FormattedParameterName("Name")
+                NameParameter.Value = NameValue
+                Command.Parameters.Add(NameParameter)
+            End If
+            Using Reader As IDataReader = Command.ExecuteReader()
+                Table.Load(Reader, LoadOption.OverwriteChanges)
+            End Using
+        End Using
+        Return Table
+    End Function
     ''' <summary>
     ''' Reads the scenario's Runs row and the properties of every entity in it. Returns the number
     ''' of entities whose properties could not be read.
     ''' </summary>
     Public Function OpenAndReadDbRun(ByVal DbRun As DatabaseRun) As Integer
         Dim ErrorCount As Integer = 0
-        Dim RunIDForSql As String = Replace(DbRun.ID, "'", "''")
-        Dim RS As FutureRecordSet = DbRun.Database.OpenReadOnlyRecordSet("SELECT * FROM Runs WHERE Run = '" & RunIDForSql & "'")
+        Dim RS As New FutureRecordSet(RowsOfRun(DbRun.Database, "Runs", DbRun.ID))
         If Not RS.EOF Then ReadPropertiesFromRecordSet(RS)
         RS.Close()
         If DbRun.RunType = DatabaseRun.RunTypes.Scenario Then
@@ -212,7 +238,7 @@ Public Class Scenario
         m_DatabaseRunOpenedFrom = DbRun
 
         Delta = DbRun
-        DataTableOfAllAdjustableTables = DbRun.Database.OpenDataTable("SELECT * FROM AdjustableTables WHERE Run = '" & RunIDForSql & "'", Nothing)
+        DataTableOfAllAdjustableTables = RowsOfRun(DbRun.Database, "AdjustableTables", DbRun.ID)
 
         ' One query per table; each row goes to the entity of that name.
         Dim EntitiesByTable As New Dictionary(Of String, Dictionary(Of String, EntityInScenario))
@@ -227,7 +253,7 @@ Public Class Scenario
         For Each TableAndEntities In EntitiesByTable
             Dim Parts() As String = TableAndEntities.Key.Split("|"c)
             Try
-                RS = DbRun.Database.OpenReadOnlyRecordSet("SELECT * FROM " & Parts(0) & " WHERE Run = '" & RunIDForSql & "'")
+                RS = New FutureRecordSet(RowsOfRun(DbRun.Database, Parts(0), DbRun.ID))
                 Do While Not RS.EOF
                     Dim EntityName As String = RemoveDBNullsFromString(RS.Fields(Parts(1)).Value, "")
                     Dim ScenarioEntity As EntityInScenario = Nothing

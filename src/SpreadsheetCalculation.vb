@@ -171,7 +171,7 @@ Public Class SpreadsheetCalculation
     ''' The cells at Address ("Sheet!A1:B2", or "A1:B2" on the first sheet). With MovedToCurrentStep
     ''' and successive rows or columns, they are moved on by CurrentReadWriteStep along the dates.
     ''' </summary>
-    Default Public ReadOnly Property Range(Address As String, MovedToCurrentStep As Boolean) As SpreadsheetGear.IRange
+    Default Public Shadows ReadOnly Property Range(Address As String, MovedToCurrentStep As Boolean) As SpreadsheetGear.IRange
         Get
             Dim sheet As SpreadsheetGear.IWorksheet
             Dim cells As String = Address.Trim

@@ -196,7 +196,7 @@ Partial Public Class frmMainV2
         CreateTabsAndDocksMap()
 
         ' Relies on the map built just above. Every mapped dock hides the dotted caption lines.
-        For Each dock In m_TabsAndDocksMap.Values
+        For Each dock As FutureGUIDock In m_TabsAndDocksMap.Values
             dock.DockingManager1.ThemeStyle.ShowCaptionDottedLines = False
         Next
 

@@ -175,7 +175,7 @@ Namespace Charting
                 For c = 1 To columnLabels.Count
                     Dim cell As New LegendCell()
                     cell.Visible = m_LegendSettings.IsVisible(r, c)
-                    AddHandler cell.Box.CheckedChanged, AddressOf Cell_CheckedChanged
+                    AddHandler cell.Box.Click, AddressOf Cell_Click
                     m_Cells(r, c) = cell
                     m_Grid.Controls.Add(cell.Box, c, r)
                 Next
@@ -199,10 +199,10 @@ Namespace Charting
             Dim header As New Label With {.Text = text, .ForeColor = color, .AutoSize = False, .TextAlign = ContentAlignment.MiddleLeft,
                                           .Size = New Size(textSize.Width + 6, LineHeight)}
             If image IsNot Nothing Then
-                header.Image = image
-                header.ImageAlign = ContentAlignment.MiddleLeft
+                ' The image is drawn left of the text, which the padding moves aside.
                 header.Padding = New Padding(image.Width + 4, 0, 0, 0)
                 header.Width += image.Width + 4
+                AddHandler header.Paint, Sub(sender, e) e.Graphics.DrawImage(image, 2, (header.Height - image.Height) \ 2, image.Width, image.Height)
             End If
             AddHandler header.MouseLeave, Sub() SetHighlight(0, 0)
             Return header
@@ -225,7 +225,8 @@ Namespace Charting
             CellsChanged()
         End Sub
 
-        Private Sub Cell_CheckedChanged(sender As Object, e As EventArgs)
+        ''' <summary>Only the user's clicks count; cells set from code leave the chart alone.</summary>
+        Private Sub Cell_Click(sender As Object, e As EventArgs)
             If Not m_Updating Then CellsChanged()
         End Sub
 

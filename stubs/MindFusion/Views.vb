@@ -690,8 +690,17 @@ Namespace MindFusion.Diagramming.WinForms
 
         Private Sub UpdatePadding()
             Padding = New Padding(If(m_VScale, ScaleSize, 0), If(m_HScale, ScaleSize, 0), 0, 0)
+            PerformLayout()
             Invalidate()
         End Sub
+
+        ''' <summary>The hosted view fills the area inside the scales.</summary>
+        Public Overrides ReadOnly Property DisplayRectangle As Rectangle
+            Get
+                Dim r As Rectangle = ClientRectangle
+                Return New Rectangle(r.X + Padding.Left, r.Y + Padding.Top, Math.Max(0, r.Width - Padding.Left), Math.Max(0, r.Height - Padding.Top))
+            End Get
+        End Property
 
         ''' <summary>Setting a view moves it inside the ruler; clearing it puts the view back where it was.</summary>
         Public Property DiagramView As DiagramView

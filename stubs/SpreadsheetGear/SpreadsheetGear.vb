@@ -61,7 +61,6 @@ Namespace SpreadsheetGear
     End Class
 
     Public Class IWorkbooks
-        Implements IEnumerable(Of IWorkbook)
         Private ReadOnly m_Set As IWorkbookSet
         Friend ReadOnly List As New List(Of IWorkbook)
         Friend Sub New(owner As IWorkbookSet)
@@ -75,7 +74,10 @@ Namespace SpreadsheetGear
         End Function
         Public Function Open(fileName As String) As IWorkbook
             Dim full As String = Path.GetFullPath(fileName)
+            Dim bytes() As Byte = File.ReadAllBytes(full)
             Dim format As FileFormat = FormatFromName(full)
+            ' Zip content is an Open XML workbook whatever the extension (e.g. a temporary copy).
+            If bytes.Length > 1 AndAlso bytes(0) = &H50 AndAlso bytes(1) = &H4B AndAlso format <> FileFormat.OpenXMLWorkbookMacroEnabled Then format = FileFormat.OpenXMLWorkbook
             Dim book As IWorkbook
             Select Case format
                 Case FileFormat.Excel8
@@ -84,21 +86,11 @@ Namespace SpreadsheetGear
                     book = New IWorkbook(m_Set, New ExcelPackage(), full, format)
                     book.Worksheets.Add().ReadText(full, format)
                 Case Else
-                    book = New IWorkbook(m_Set, New ExcelPackage(New MemoryStream(File.ReadAllBytes(full))), full, format)
+                    book = New IWorkbook(m_Set, New ExcelPackage(New MemoryStream(bytes)), full, format)
             End Select
             List.Add(book)
             Return book
         End Function
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(index As Integer) As IWorkbook
-            Get
-                Return List(index)
-            End Get
-        End Property
         Friend Shared Function FormatFromName(fileName As String) As FileFormat
             Select Case Path.GetExtension(fileName).ToLowerInvariant
                 Case ".xlsx" : Return FileFormat.OpenXMLWorkbook
@@ -107,12 +99,6 @@ Namespace SpreadsheetGear
                 Case ".txt" : Return FileFormat.UnicodeText
                 Case Else : Return FileFormat.Excel8
             End Select
-        End Function
-        Public Function GetEnumerator() As IEnumerator(Of IWorkbook) Implements IEnumerable(Of IWorkbook).GetEnumerator
-            Return List.GetEnumerator()
-        End Function
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
         End Function
     End Class
 
@@ -158,11 +144,8 @@ Namespace SpreadsheetGear
         Public Function NumberToDateTime(serialDate As Double) As DateTime
             Return DateTime.FromOADate(serialDate)
         End Function
-        Public Function DateTimeToNumber(dateTime As DateTime) As Double
-            Return dateTime.ToOADate
-        End Function
         ''' <summary>Recalculates every formula of the workbook (EPPlus Calculate).</summary>
-        Public Sub Calculate()
+        Friend Sub Calculate()
             Package.Workbook.Calculate()
             Dirty = False
         End Sub
@@ -178,6 +161,8 @@ Namespace SpreadsheetGear
                     If Dirty Then Calculate()
                     ActiveWorksheet.WriteText(full, format)
                 Case Else
+                    ' Formulas are saved with their recalculated results.
+                    If Dirty Then Calculate()
                     For Each sheet As IWorksheet In Worksheets
                         sheet.Shapes.DrawCharts()
                     Next
@@ -258,11 +243,6 @@ Namespace SpreadsheetGear
                 If value <> Ws.Name Then Ws.Name = value
             End Set
         End Property
-        Public ReadOnly Property Index As Integer
-            Get
-                Return Workbook.Worksheets.List.IndexOf(DirectCast(Me, IWorksheet))
-            End Get
-        End Property
     End Class
 
     Public Class IWorksheet
@@ -281,13 +261,6 @@ Namespace SpreadsheetGear
         Public ReadOnly Property Range As IRange
             Get
                 Return Cells
-            End Get
-        End Property
-        ''' <summary>The block from A1 to the last cell holding anything.</summary>
-        Public ReadOnly Property UsedRange As IRange
-            Get
-                If Ws.Dimension Is Nothing Then Return Cells(0, 0)
-                Return New IRange(Me, 0, 0, Ws.Dimension.End.Row - 1, Ws.Dimension.End.Column - 1)
             End Get
         End Property
 
@@ -361,16 +334,6 @@ Namespace SpreadsheetGear
                 Return m_Sheet
             End Get
         End Property
-        Public ReadOnly Property Row As Integer
-            Get
-                Return m_Row1
-            End Get
-        End Property
-        Public ReadOnly Property Column As Integer
-            Get
-                Return m_Col1
-            End Get
-        End Property
         Public ReadOnly Property RowCount As Integer
             Get
                 Return m_Row2 - m_Row1 + 1
@@ -379,17 +342,6 @@ Namespace SpreadsheetGear
         Public ReadOnly Property ColumnCount As Integer
             Get
                 Return m_Col2 - m_Col1 + 1
-            End Get
-        End Property
-        Public ReadOnly Property CellCount As Integer
-            Get
-                Return RowCount * ColumnCount
-            End Get
-        End Property
-        ''' <summary>Absolute A1 address, e.g. $A$2:$C$10.</summary>
-        Public ReadOnly Property Address As String
-            Get
-                Return Cells.FullAddressAbsolute.Substring(Cells.FullAddressAbsolute.LastIndexOf("!"c) + 1)
             End Get
         End Property
         ''' <summary>Address with the sheet name, as charts refer to their data.</summary>
@@ -484,18 +436,6 @@ Namespace SpreadsheetGear
                     Me.Value = value
                 End If
             End Set
-        End Property
-        Public ReadOnly Property HasFormula As Boolean
-            Get
-                Return Not String.IsNullOrEmpty(m_Sheet.Ws.Cells(m_Row1 + 1, m_Col1 + 1).Formula)
-            End Get
-        End Property
-        ''' <summary>The value of the top left cell as shown with its number format.</summary>
-        Public ReadOnly Property Text As String
-            Get
-                If Book.Dirty Then Book.Calculate()
-                Return m_Sheet.Ws.Cells(m_Row1 + 1, m_Col1 + 1).Text
-            End Get
         End Property
         Public ReadOnly Property ValueType As ValueType
             Get

@@ -73,6 +73,7 @@ Namespace Syncfusion.Windows.Forms
     ''' <summary>The backstage page: a button column with a back button, separators and one button per tab; the selected tab fills the rest.</summary>
     Public Class BackStage
         Inherits Control
+        Implements ISupportInitialize
 
         Private ReadOnly m_Column As New FlowLayoutPanel With {.Dock = DockStyle.Left, .Width = 150, .FlowDirection = FlowDirection.TopDown,
                                                                 .WrapContents = False, .BackColor = SystemColors.ControlDark}
@@ -91,6 +92,14 @@ Namespace Syncfusion.Windows.Forms
         End Sub
 
         Public Event SelectedIndexChanged As EventHandler
+
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+            SuspendLayout()
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+            ResumeLayout()
+        End Sub
 
         Public Property SelectedTab As BackStageTab
             Get
@@ -152,7 +161,7 @@ Namespace Syncfusion.Windows.Forms
     End Class
 
     ''' <summary>Skins: SetVisualStyle gives the theme name to every control below that has a ThemeName property, and runs
-    ''' the Public Shared Sub Apply(Control) of a type with the theme's name in a loaded skin assembly, if there is one.</summary>
+    ''' the Public Shared Sub Apply(Control) of the type named as the theme (full name) in a loaded skin assembly, if there is one.</summary>
     Public NotInheritable Class SkinManager
 
         Private Sub New()
@@ -169,15 +178,14 @@ Namespace Syncfusion.Windows.Forms
         Public Shared Sub SetVisualStyle(ctrl As Control, themeName As String)
             If ctrl Is Nothing Then Return
             SetThemeName(ctrl, themeName)
+            If String.IsNullOrEmpty(themeName) Then Return
             For Each skinAssembly In s_Assemblies
-                For Each skinType In skinAssembly.GetTypes()
-                    If Not String.Equals(skinType.Name, themeName, StringComparison.OrdinalIgnoreCase) Then Continue For
-                    Dim apply = skinType.GetMethod("Apply", BindingFlags.Public Or BindingFlags.Static, Nothing, New Type() {GetType(Control)}, Nothing)
-                    If apply IsNot Nothing Then
-                        apply.Invoke(Nothing, New Object() {ctrl})
-                        Return
-                    End If
-                Next
+                Dim skinType = skinAssembly.GetType(themeName, False, True)
+                Dim apply = skinType?.GetMethod("Apply", BindingFlags.Public Or BindingFlags.Static, Nothing, New Type() {GetType(Control)}, Nothing)
+                If apply IsNot Nothing Then
+                    apply.Invoke(Nothing, New Object() {ctrl})
+                    Return
+                End If
             Next
         End Sub
 

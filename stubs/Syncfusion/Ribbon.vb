@@ -26,6 +26,7 @@ Namespace Syncfusion.Windows.Forms.Tools
     ''' <summary>The ribbon: menu button and quick access toolbar, the tab row (Header), and the selected tab's panel.</summary>
     Public Class RibbonControlAdv
         Inherits Control
+        Implements System.ComponentModel.ISupportInitialize
 
         Private ReadOnly m_TopStrip As New ToolStrip With {.Dock = DockStyle.Top, .GripStyle = ToolStripGripStyle.Hidden}
         Private ReadOnly m_MenuButton As New ToolStripButton("File")
@@ -47,6 +48,14 @@ Namespace Syncfusion.Windows.Forms.Tools
             Controls.Add(m_TopStrip)
             ThemeStyle = New RibbonThemeStyle(Me)
             UpdateTopStrip()
+        End Sub
+
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+            SuspendLayout()
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+            ResumeLayout()
         End Sub
 
         Public ReadOnly Property Header As RibbonHeader
@@ -102,8 +111,9 @@ Namespace Syncfusion.Windows.Forms.Tools
 
         ''' <summary>The menu button shows only when enabled, wider than a sliver and tied to a backstage; the strip also shows when the quick access toolbar holds items.</summary>
         Private Sub UpdateTopStrip()
-            m_MenuButton.Visible = m_MenuButtonEnabled AndAlso m_MenuButtonWidth > 1 AndAlso m_BackStageView IsNot Nothing
-            m_TopStrip.Visible = m_MenuButton.Visible OrElse m_QuickItems.Count > 0
+            Dim showMenuButton = m_MenuButtonEnabled AndAlso m_MenuButtonWidth > 1 AndAlso m_BackStageView IsNot Nothing
+            m_MenuButton.Visible = showMenuButton
+            m_TopStrip.Visible = showMenuButton OrElse m_QuickItems.Count > 0
         End Sub
 
         Friend Sub AttachBackStage(view As Syncfusion.Windows.Forms.BackStageView)
@@ -138,7 +148,7 @@ Namespace Syncfusion.Windows.Forms.Tools
         Public Sub AddToQuickAccess(item As ToolStripItem)
             If item Is Nothing OrElse String.IsNullOrEmpty(item.Name) Then Return
             If m_QuickItems.Any(Function(q) q.Name = item.Name) Then Return
-            Dim quick As New ToolStripButton(item.Text, item.Image, Sub() item.PerformClick()) With {
+            Dim quick As New ToolStripButton(item.Text, item.Image, Sub(s, e) ClickRibbonItem(item, DirectCast(s, ToolStripItem))) With {
                 .Name = item.Name, .ToolTipText = item.Text,
                 .DisplayStyle = If(item.Image Is Nothing, ToolStripItemDisplayStyle.Text, ToolStripItemDisplayStyle.Image)}
             AddHandler quick.MouseUp, Sub(s, e)
@@ -150,6 +160,28 @@ Namespace Syncfusion.Windows.Forms.Tools
             m_QuickItems.Add(quick)
             m_TopStrip.Items.Add(quick)
             UpdateTopStrip()
+        End Sub
+
+        ''' <summary>Does what clicking the ribbon item does: a split button's button part is clicked, a drop-down button's items are offered under the quick button.</summary>
+        Private Shared Sub ClickRibbonItem(item As ToolStripItem, quick As ToolStripItem)
+            Dim splitButton = TryCast(item, ToolStripSplitButton)
+            Dim dropDownItem = TryCast(item, ToolStripDropDownItem)
+            If splitButton IsNot Nothing Then
+                splitButton.PerformButtonClick()
+            ElseIf dropDownItem IsNot Nothing AndAlso dropDownItem.HasDropDownItems Then
+                Dim menu As New ContextMenuStrip
+                For Each subItem As ToolStripItem In dropDownItem.DropDownItems
+                    Dim original = subItem
+                    If TypeOf original Is ToolStripSeparator Then
+                        menu.Items.Add(New ToolStripSeparator)
+                    Else
+                        menu.Items.Add(original.Text, original.Image, Sub() original.PerformClick()).Enabled = original.Enabled
+                    End If
+                Next
+                menu.Show(quick.Owner, New Point(quick.Bounds.Left, quick.Bounds.Bottom))
+            Else
+                item.PerformClick()
+            End If
         End Sub
 
         Private Sub RemoveFromQuickAccess(quick As ToolStripItem)

@@ -232,7 +232,7 @@ Namespace Syncfusion.WinForms.ListView
                                          End If
                                          EndUpdate()
                                          RaiseEvent DropDownClosed(Me, New DropDownClosedEventArgs)
-                                         popup.Dispose()
+                                         BeginInvoke(New Action(AddressOf popup.Dispose))
                                      End Sub
             Select Case DropDownPosition
                 Case Syncfusion.WinForms.Core.Enums.PopupRelativeAlignment.TopLeft, Syncfusion.WinForms.Core.Enums.PopupRelativeAlignment.TopRight

@@ -382,10 +382,12 @@ Namespace Steema.TeeChart.Styles
         Public Property Stairs As Boolean
 
         Public Sub New()
+            LinePen.Color = Color
         End Sub
 
         Public Sub New(c As Chart)
             MyBase.New(c)
+            LinePen.Color = Color
         End Sub
 
         Public Overrides Property Color As Color
@@ -409,10 +411,12 @@ Namespace Steema.TeeChart.Styles
         Public ReadOnly Property Pointer As New SeriesPointer()
 
         Public Sub New()
+            Pointer.Brush.Color = Color
         End Sub
 
         Public Sub New(c As Chart)
             MyBase.New(c)
+            Pointer.Brush.Color = Color
         End Sub
 
         Public Overrides Property Color As Color
@@ -455,11 +459,13 @@ Namespace Steema.TeeChart.Styles
 
         Public Sub New()
             Pointer.Visible = False
+            LinePen.Color = Color
         End Sub
 
         Public Sub New(c As Chart)
             MyBase.New(c)
             Pointer.Visible = False
+            LinePen.Color = Color
         End Sub
 
         Public Overrides Property Color As Color

@@ -136,6 +136,8 @@ Namespace Syncfusion.XlsIO
             If Path.GetExtension(full).ToLowerInvariant = ".xls" Then
                 Throw New NotSupportedException("'" & full & "': saving in the .xls (Excel 97-2003) format is not supported; use .xlsx.")
             End If
+            ' Formulas are saved with their recalculated results.
+            Package.Workbook.Calculate()
             File.WriteAllBytes(full, Package.GetAsByteArray())
             ' GetAsByteArray closes the package: go on working on a fresh copy of what was written.
             Dim reopened As New ExcelPackage(New MemoryStream(File.ReadAllBytes(full)))
@@ -216,11 +218,6 @@ Namespace Syncfusion.XlsIO
                 Return New IRange(Me, row, column, row, column)
             End Get
         End Property
-        Public ReadOnly Property Range(row As Integer, column As Integer, lastRow As Integer, lastColumn As Integer) As IRange
-            Get
-                Return New IRange(Me, row, column, lastRow, lastColumn)
-            End Get
-        End Property
         ''' <summary>The block from A1 to the last cell holding anything.</summary>
         Public ReadOnly Property UsedRange As IRange
             Get
@@ -251,13 +248,15 @@ Namespace Syncfusion.XlsIO
 
         ''' <summary>
         ''' Copies the range into a new DataTable, one row a sheet row. With ColumnNames the first row
-        ''' names the columns (blank or repeated names get ColumnN). A column whose cells are all
-        ''' numbers becomes Double, all logical Boolean, all dates DateTime (unless PreserveOleDate),
-        ''' otherwise String.
+        ''' names the columns (blank or repeated names get ColumnN). With DefaultStyleColumnTypes a
+        ''' column whose cells are all numbers becomes Double, all logical Boolean, all dates DateTime
+        ''' (unless PreserveOleDate), otherwise String; without it every column is String, numbers
+        ''' written in full and dates as shown (or as serial numbers with PreserveOleDate).
         ''' </summary>
         Public Function ExportDataTable(range As IRange, options As ExcelExportDataTableOptions) As DataTable
             If (options And ExcelExportDataTableOptions.ComputedFormulaValues) <> 0 Then Workbook.Package.Workbook.Calculate()
             Dim preserveDates As Boolean = (options And ExcelExportDataTableOptions.PreserveOleDate) <> 0
+            Dim typed As Boolean = (options And ExcelExportDataTableOptions.DefaultStyleColumnTypes) <> 0
             Dim firstDataRow As Integer = range.Row
             Dim table As New DataTable(Name)
             Dim names As New List(Of String)
@@ -277,10 +276,17 @@ Namespace Syncfusion.XlsIO
                     If TypeOf v Is String AndAlso CStr(v) = "" Then v = Nothing
                     If TypeOf v Is DateTime Then v = CDate(v).ToOADate
                     If v IsNot Nothing AndAlso Not TypeOf v Is String AndAlso Not TypeOf v Is Boolean AndAlso IsNumeric(v) Then
-                        v = CDbl(v)
-                        If Not preserveDates AndAlso cell.Style.Numberformat.Format IsNot Nothing AndAlso IsDateFormat(cell.Style.Numberformat.Format) Then v = DateTime.FromOADate(CDbl(v))
+                        Dim isDate As Boolean = cell.Style.Numberformat.Format IsNot Nothing AndAlso IsDateFormat(cell.Style.Numberformat.Format)
+                        If Not typed Then
+                            ' Text columns: numbers in full, or dates as shown unless kept serial.
+                            v = If(isDate AndAlso Not preserveDates, cell.Text, CDbl(v).ToString("R", Globalization.CultureInfo.CurrentCulture))
+                        ElseIf isDate AndAlso Not preserveDates Then
+                            v = DateTime.FromOADate(CDbl(v))
+                        Else
+                            v = CDbl(v)
+                        End If
                     End If
-                    If TypeOf v Is ExcelErrorValue Then v = v.ToString
+                    If TypeOf v Is ExcelErrorValue OrElse (Not typed AndAlso TypeOf v Is Boolean) Then v = cell.Text
                     values(r - firstDataRow, c) = v
                     If v IsNot Nothing Then type = If(type Is Nothing OrElse type Is v.GetType, v.GetType, GetType(String))
                 Next
@@ -325,11 +331,6 @@ Namespace Syncfusion.XlsIO
         Public ReadOnly Property Column As Integer
         Public ReadOnly Property LastRow As Integer
         Public ReadOnly Property LastColumn As Integer
-        Public ReadOnly Property AddressLocal As String
-            Get
-                Return Cells.Address
-            End Get
-        End Property
         Private ReadOnly Property Cells As ExcelRange
             Get
                 Return m_Sheet.Ws.Cells(Row, Column, LastRow, LastColumn)
@@ -361,12 +362,13 @@ Namespace Syncfusion.XlsIO
                 Fill(value)
             End Set
         End Property
-        Public Property Value2 As Object
+        ''' <summary>Formula of the first cell, with its leading "="; setting it fills the range.</summary>
+        Public Property Formula As String
             Get
-                Return m_Sheet.Ws.Cells(Row, Column).Value
+                Return "=" & m_Sheet.Ws.Cells(Row, Column).Formula
             End Get
-            Set(value As Object)
-                Fill(value)
+            Set(value As String)
+                Cells.Formula = value.TrimStart("="c)
             End Set
         End Property
         Public Property NumberFormat As String

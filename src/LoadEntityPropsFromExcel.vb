@@ -1,0 +1,98 @@
+''' <summary>
+''' Dialog over LoadEntityPropsFromExcelPresentationModel: the user picks a workbook and range,
+''' sees the data, assigns each column to a property of the chosen entity type, chooses the
+''' scenarios, and imports. Column assignments can be kept in XML templates.
+''' </summary>
+Public Class LoadEntityPropsFromExcel
+
+    Private ReadOnly m_PM As LoadEntityPropsFromExcelPresentationModel
+
+    Public Sub New()
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        m_PM = New LoadEntityPropsFromExcelPresentationModel(FutureApp.ActiveModel)
+        m_PM.messageBoxCaption = Text
+
+        ExcelFileTextBox.DataBindings.Add("Text", m_PM, "SourceExcelFilePath", False, DataSourceUpdateMode.OnValidation)
+        ExcelRangeTextBox.DataBindings.Add("Text", m_PM, "SourceExcelRange", False, DataSourceUpdateMode.OnValidation)
+        HeadersCheckBox.DataBindings.Add("Checked", m_PM, "SourceHasDataHeaders", False, DataSourceUpdateMode.OnPropertyChanged)
+        MetricCheckBox.DataBindings.Add("Checked", m_PM, "IsMetric", False, DataSourceUpdateMode.OnPropertyChanged)
+
+        EntityTypeComboBox.DisplayMember = "Name"
+        EntityTypeComboBox.DataSource = m_PM.EntityTypes
+        EntityTypeComboBox.DataBindings.Add("SelectedIndex", m_PM, "SelectedEntityTypeIndex", False, DataSourceUpdateMode.OnPropertyChanged)
+
+        SingleScenarioRadioButton.DataBindings.Add("Checked", m_PM, "IsAppliedToSingleScenario", False, DataSourceUpdateMode.OnPropertyChanged)
+        AllScenariosRadioButton.DataBindings.Add("Checked", m_PM, "IsAppliedToAllScenarios", False, DataSourceUpdateMode.OnPropertyChanged)
+        ScenariosInDataRadioButton.DataBindings.Add("Checked", m_PM, "IsAppliedToScenariosInData", False, DataSourceUpdateMode.OnPropertyChanged)
+        ScenarioComboBox.DisplayMember = "ScenarioName"
+        ScenarioComboBox.DataSource = m_PM.ScenariosList
+        ScenarioComboBox.DataBindings.Add("SelectedIndex", m_PM, "SelectedScenarioIndex", False, DataSourceUpdateMode.OnPropertyChanged)
+        ScenarioComboBox.DataBindings.Add("Enabled", m_PM, "IsAppliedToSingleScenario", False, DataSourceUpdateMode.Never)
+
+        PreviewDataGridView.DataSource = m_PM.DataPreviewBindingSource
+
+        MappingsDataGridView.AutoGenerateColumns = False
+        PropertyColumn.DataSource = m_PM.EntityPropertiesList
+        PropertyColumn.DisplayMember = "DisplayText"
+        PropertyColumn.ValueType = GetType(EntityPropertyInformation)
+        MappingsDataGridView.DataSource = m_PM.ColumnMappingsList
+    End Sub
+
+    Private Sub BrowseFileButton_Click(sender As Object, e As EventArgs) Handles BrowseFileButton.Click
+        m_PM.BrowseForExcelFile()
+    End Sub
+
+    Private Sub SelectRangeButton_Click(sender As Object, e As EventArgs) Handles SelectRangeButton.Click
+        m_PM.BrowseForExcelRange()
+    End Sub
+
+    Private Sub MappingsDataGridView_CurrentCellDirtyStateChanged(sender As Object, e As EventArgs) Handles MappingsDataGridView.CurrentCellDirtyStateChanged
+        ' A property picked in the combo is committed at once, not when the cell is left.
+        If MappingsDataGridView.IsCurrentCellDirty Then MappingsDataGridView.CommitEdit(DataGridViewDataErrorContexts.Commit)
+    End Sub
+
+    Private Sub MappingsDataGridView_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles MappingsDataGridView.DataError
+        ' Raised while the property list is being rebuilt; the cell shows the new list on the next refresh.
+        e.ThrowException = False
+    End Sub
+
+    Private Sub SaveTemplateButton_Click(sender As Object, e As EventArgs) Handles SaveTemplateButton.Click
+        Try
+            Using sfd As New SaveFileDialog With {.Title = "Save column assignments", .Filter = "XML files (*.xml)|*.xml"}
+                If sfd.ShowDialog(Me) = DialogResult.OK Then m_PM.WritePropertiesToXML(sfd.FileName)
+            End Using
+        Catch ex As Exception
+            Utilities.ErrorsFromGUI(True, ex, "", Nothing)
+        End Try
+    End Sub
+
+    Private Sub LoadTemplateButton_Click(sender As Object, e As EventArgs) Handles LoadTemplateButton.Click
+        Try
+            Using ofd As New OpenFileDialog With {.Title = "Load column assignments", .Filter = "XML files (*.xml)|*.xml"}
+                If ofd.ShowDialog(Me) = DialogResult.OK Then m_PM.ReadPropertiesFromXML(ofd.FileName)
+            End Using
+        Catch ex As Exception
+            Utilities.ErrorsFromGUI(True, ex, "", Nothing)
+        End Try
+    End Sub
+
+    Private Sub OKButton_Click(sender As Object, e As EventArgs) Handles OKButton.Click
+        ' Each step reports its own errors and undoes what it created, returning False.
+        Validate()
+        If m_PM.PrepareTableAndScenarioEntities() AndAlso m_PM.MainProcess() AndAlso m_PM.PostProcess() Then
+            DialogResult = DialogResult.OK
+            Close()
+        End If
+    End Sub
+
+    Private Sub CancelButton_Click(sender As Object, e As EventArgs) Handles CancelButton_Renamed.Click
+        DialogResult = DialogResult.Cancel
+        Close()
+    End Sub
+
+    Private Sub LoadEntityPropsFromExcel_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        m_PM.Dispose()
+    End Sub
+End Class
