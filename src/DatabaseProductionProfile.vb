@@ -1166,7 +1166,7 @@ Public Class DatabaseProductionProfile
         ''' The ratio at each date times Multiplier (and the metric factor), or ValueWhenUndefined
         ''' where the denominator rate is zero.
         ''' </summary>
-        Public Function GetArray(ByVal IsMetric As Boolean, ByVal Multiplier As Double, ByVal ValueWhenUndefined As Double) As Double()
+        Public Function GetArray(Optional ByVal IsMetric As Boolean = False, Optional ByVal Multiplier As Double = 1, Optional ByVal ValueWhenUndefined As Double = Double.NaN) As Double()
             Dim ub As Integer = ParentProfile.UpperBound
             Dim Result(ub) As Double
             Dim Factor As Double = Multiplier * If(IsMetric, m_MetricFactor, 1.0#)

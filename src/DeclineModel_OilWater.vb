@@ -1,5 +1,9 @@
 ''' <summary>
-''' Oil and water decline: an oil rate decline and a cut decline combined as LiquidCalculationType says.
+''' Oil and water from two declines against cumulative oil: an oil rate decline (RateModel) and an
+''' oil cut decline (CutModel). How they combine is set by LiquidCalculationType: oil rate and cut
+''' from their own declines, or one of them with a liquid rate linear in cumulative oil from the
+''' plateau end (LiquidRate_Initial) to TechnicalUR (LiquidRate_Terminal). The gas-oil ratio
+''' follows a trend of the same kind (Gor_Initial to Gor_Terminal).
 ''' </summary>
 Public Class DeclineModel_OilWater
 
@@ -11,5 +15,345 @@ Public Class DeclineModel_OilWater
         GorDeclineFractionalFlow = 4
         UsingPrimaryAndSecondaryCutDeclineModels = 5
     End Enum
+
+    Private ReadOnly m_ParentModel As ProductionModel
+    Public ReadOnly RateModel As DeclineModel_Rate
+    Public ReadOnly CutModel As DeclineModel_Cut
+    Public LiquidCalculationType As LiquidCalculationTypes = LiquidCalculationTypes.IndependentCutAndRateDeclines
+    Public LiquidRate_Initial As Double
+    Public LiquidRate_Terminal As Double
+    Public Gor_Initial As Double
+    Public Gor_Terminal As Double
+    Private m_LiquidRateStartOption As FUTUREApplication.ParameterSpecification = FUTUREApplication.ParameterSpecification.UserSpecified
+
+    Public Sub New(ByVal ParentProdModel As ProductionModel)
+        m_ParentModel = ParentProdModel
+        RateModel = New DeclineModel_Rate(DeclineModel.HydrocarbonFluids.Oil, ParentProdModel)
+        CutModel = New DeclineModel_Cut(ParentProdModel)
+    End Sub
+
+    Public ReadOnly Property ParentModel As ProductionModel
+        Get
+            Return m_ParentModel
+        End Get
+    End Property
+    ''' <summary>
+    ''' The decline that sets the pace: the cut decline when it is combined with a liquid trend,
+    ''' otherwise the rate decline.
+    ''' </summary>
+    Public ReadOnly Property PrimaryDeclineModel As DeclineModel
+        Get
+            If LiquidCalculationType = LiquidCalculationTypes.CutDeclineWithLiquidTrend Then Return CutModel
+            Return RateModel
+        End Get
+    End Property
+    Private ReadOnly Property UsesLiquidTrend As Boolean
+        Get
+            Return LiquidCalculationType = LiquidCalculationTypes.RateDeclineWithLiquidTrend OrElse LiquidCalculationType = LiquidCalculationTypes.CutDeclineWithLiquidTrend
+        End Get
+    End Property
+
+#Region "Values at a cumulative"
+    Private Function Trend(ByVal Initial As Double, ByVal Terminal As Double, ByVal CumOil As Double) As Double
+        Dim Primary As DeclineModel = PrimaryDeclineModel
+        Dim Span As Double = Primary.TechnicalUR - Primary.CumHydrocarbonAtPlateauEnd
+        Dim r As Double = If(Span <= 0, 0, Math.Max(0, Math.Min(1, (Primary.TechnicalUR - CumOil) / Span)))
+        Dim Value As Double = Terminal + r * (Initial - Terminal)
+        If Not Value >= 0 Then Value = 0
+        Return Value
+    End Function
+    Private Function LiquidRateAt(ByVal CumOil As Double) As Double
+        Select Case LiquidCalculationType
+            Case LiquidCalculationTypes.RateDeclineWithLiquidTrend, LiquidCalculationTypes.CutDeclineWithLiquidTrend
+                Return Trend(LiquidRate_Initial, LiquidRate_Terminal, CumOil)
+            Case Else
+                Dim Cut As Double = CutModel.dQ_dXAtCum(CumOil)
+                If Cut <= 0 Then Return 0
+                Return RateModel.dQ_dXAtCum(CumOil) / Cut
+        End Select
+    End Function
+    Private Function OilRateAt(ByVal CumOil As Double) As Double
+        If LiquidCalculationType = LiquidCalculationTypes.CutDeclineWithLiquidTrend Then Return CutModel.dQ_dXAtCum(CumOil) * LiquidRateAt(CumOil)
+        Return RateModel.dQ_dXAtCum(CumOil)
+    End Function
+    Private Function CutAt(ByVal CumOil As Double) As Double
+        If LiquidCalculationType = LiquidCalculationTypes.RateDeclineWithLiquidTrend Then
+            Dim Liquid As Double = LiquidRateAt(CumOil)
+            If Liquid <= 0 Then Return 0
+            Return Math.Min(1, RateModel.dQ_dXAtCum(CumOil) / Liquid)
+        End If
+        Return CutModel.dQ_dXAtCum(CumOil)
+    End Function
+    ''' <summary>
+    ''' Integral over cumulative oil of 1 / f(Q) from the prediction start (Simpson's rule).
+    ''' </summary>
+    Private Function IntegrateFromPredictionStart(ByVal CumOil As Double, ByVal f As Func(Of Double, Double)) As Double
+        Const STEPS As Integer = 100
+        Dim Q0 As Double = RateModel.CumHydrocarbonAtPredictionStart
+        Dim h As Double = (CumOil - Q0) / STEPS, Sum As Double = 0
+        If h = 0 Then Return 0
+        For i As Integer = 0 To STEPS
+            Dim v As Double = Math.Max(0.000000001, f(Q0 + i * h))
+            Sum += If(i = 0 OrElse i = STEPS, 1, If(i Mod 2 = 1, 4, 2)) / v
+        Next
+        Return Sum * h / 3
+    End Function
+    ''' <summary>
+    ''' Operating days from the prediction start to cumulative oil CumOil.
+    ''' </summary>
+    Private Function OperatingDaysSincePredictionStartAt(ByVal CumOil As Double) As Double
+        If LiquidCalculationType <> LiquidCalculationTypes.CutDeclineWithLiquidTrend Then Return RateModel.XFromCum(CumOil) - RateModel.XFromCum(RateModel.CumHydrocarbonAtPredictionStart)
+        Return IntegrateFromPredictionStart(CumOil, AddressOf OilRateAt)
+    End Function
+#End Region
+
+#Region "Current point"
+    Private m_CumOil As Double
+    Public Sub MoveToPointOnCurves_CumHC(ByVal CumOil As Double)
+        m_CumOil = CumOil
+        RateModel.MoveToPointOnCurves_CumHC(CumOil)
+        CutModel.MoveToPointOnCurves_CumHC(CumOil)
+    End Sub
+    Public Sub MoveToPointOnCurves_CumLiquid(ByVal CumLiquid As Double)
+        Dim Low As Double = PrimaryDeclineModel.CumHydrocarbonAtPlateauStart, High As Double = PrimaryDeclineModel.TechnicalUR
+        For i As Integer = 1 To 60
+            Dim Mid As Double = 0.5 * (Low + High)
+            MoveToPointOnCurves_CumHC(Mid)
+            If Me.CumLiquid < CumLiquid Then Low = Mid Else High = Mid
+        Next
+        MoveToPointOnCurves_CumHC(0.5 * (Low + High))
+    End Sub
+    Public Sub MoveToPointOnCurves_OperatingDaysSincePredictionStart(ByVal OperatingDays As Double)
+        If LiquidCalculationType <> LiquidCalculationTypes.CutDeclineWithLiquidTrend Then
+            RateModel.MoveToPointOnCurves_OperatingDaysSincePredictionStart(OperatingDays)
+            MoveToPointOnCurves_CumHC(RateModel.CumHydrocarbon)
+            Exit Sub
+        End If
+        Dim Low As Double = CutModel.CumHydrocarbonAtPredictionStart, High As Double = CutModel.URwithCutOff(CutModel.CutOff)
+        If OperatingDays <= 0 Then
+            MoveToPointOnCurves_CumHC(Low)
+            Exit Sub
+        End If
+        For i As Integer = 1 To 60
+            Dim Mid As Double = 0.5 * (Low + High)
+            If OperatingDaysSincePredictionStartAt(Mid) < OperatingDays Then Low = Mid Else High = Mid
+        Next
+        MoveToPointOnCurves_CumHC(0.5 * (Low + High))
+    End Sub
+    Public Sub MoveToPointOnCurves_Date(ByVal AtDate As Date)
+        MoveToPointOnCurves_OperatingDaysSincePredictionStart(m_ParentModel.OperatingDaysSincePredictionStart(AtDate.ToOADate))
+    End Sub
+    Public ReadOnly Property DateOfCurrentPointOnCurve As Date
+        Get
+            Dim Uptime As Double = m_ParentModel.Uptime
+            If Uptime <= 0 Then Uptime = 1
+            Dim Days As Double = OperatingDaysSincePredictionStartAt(m_CumOil) / Uptime
+            If Double.IsInfinity(Days) OrElse Double.IsNaN(Days) OrElse Math.Abs(Days) > 3000000.0 Then Return If(Days > 0, Date.MaxValue, Date.MinValue)
+            Return m_ParentModel.PredictionStartDate.AddDays(Days)
+        End Get
+    End Property
+    ''' <summary>
+    ''' Date from which both declines are defined: the later of their plateau starts.
+    ''' </summary>
+    Public ReadOnly Property DateOfStartOfFullyDefinedRange As Date
+        Get
+            Dim Saved As Double = m_CumOil
+            MoveToPointOnCurves_CumHC(Math.Max(RateModel.CumHydrocarbonAtPlateauStart, CutModel.CumHydrocarbonAtPlateauStart))
+            Dim Result As Date = DateOfCurrentPointOnCurve
+            MoveToPointOnCurves_CumHC(Saved)
+            Return Result
+        End Get
+    End Property
+    Public ReadOnly Property CumOil As Double
+        Get
+            Return m_CumOil
+        End Get
+    End Property
+    ''' <summary>
+    ''' Cumulative liquid at the current point: the entity's at prediction start plus the liquid
+    ''' produced with the oil since then.
+    ''' </summary>
+    Public ReadOnly Property CumLiquid As Double
+        Get
+            Return m_ParentModel.ParentAsSource.CumLiquidAtPredStart + IntegrateFromPredictionStart(m_CumOil, AddressOf CutAt)
+        End Get
+    End Property
+    Public ReadOnly Property HydrocarbonRate As Double
+        Get
+            Return OilRateAt(m_CumOil)
+        End Get
+    End Property
+    Public ReadOnly Property HydrocarbonCut As Double
+        Get
+            Return CutAt(m_CumOil)
+        End Get
+    End Property
+    Public ReadOnly Property LiquidRate As Double
+        Get
+            Return LiquidRateAt(m_CumOil)
+        End Get
+    End Property
+    Public ReadOnly Property WaterRate As Double
+        Get
+            Return Math.Max(0, LiquidRate - HydrocarbonRate)
+        End Get
+    End Property
+    Public ReadOnly Property Gor As Double
+        Get
+            Return Trend(Gor_Initial, Gor_Terminal, m_CumOil)
+        End Get
+    End Property
+    ''' <summary>
+    ''' GOR and liquid rate where inputs are given (the plateau end, or the prediction start).
+    ''' </summary>
+    Public Property Gor_AtChosenStart As Double
+        Get
+            If Module1.MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then Return Gor_Initial
+            Return Trend(Gor_Initial, Gor_Terminal, PrimaryDeclineModel.CumHydrocarbonAtPredictionStart)
+        End Get
+        Set(value As Double)
+            Gor_Initial = InitialFromValueAtChosenStart(value, Gor_Terminal)
+        End Set
+    End Property
+    Public Property LiquidRate_AtChosenStart As Double
+        Get
+            If Module1.MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then Return LiquidRate_Initial
+            Return Trend(LiquidRate_Initial, LiquidRate_Terminal, PrimaryDeclineModel.CumHydrocarbonAtPredictionStart)
+        End Get
+        Set(value As Double)
+            LiquidRate_Initial = InitialFromValueAtChosenStart(value, LiquidRate_Terminal)
+        End Set
+    End Property
+    Private Function InitialFromValueAtChosenStart(ByVal Value As Double, ByVal Terminal As Double) As Double
+        If Module1.MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then Return Value
+        Dim Primary As DeclineModel = PrimaryDeclineModel
+        Dim Span As Double = Primary.TechnicalUR - Primary.CumHydrocarbonAtPlateauEnd
+        Dim r As Double = If(Span <= 0, 1, Math.Max(0.000000001, Math.Min(1, (Primary.TechnicalUR - Primary.CumHydrocarbonAtPredictionStart) / Span)))
+        Return Terminal + (Value - Terminal) / r
+    End Function
+    ''' <summary>
+    ''' Largest cumulative oil for the adjustable points of the charts.
+    ''' </summary>
+    Public ReadOnly Property MaxCumOilForAdjPointSetup As Double
+        Get
+            With PrimaryDeclineModel
+                Return .URwithCutOff(.CutOff)
+            End With
+        End Get
+    End Property
+    Public ReadOnly Property MaxCumOilWithNonzeroLiquidRate As Double
+        Get
+            Return PrimaryDeclineModel.TechnicalUR
+        End Get
+    End Property
+#End Region
+
+#Region "Prediction start options"
+    Public Property LiquidRateStartOption(Optional ByVal MaintainOption As DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption = DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) As FUTUREApplication.ParameterSpecification
+        Get
+            Return m_LiquidRateStartOption
+        End Get
+        Set(value As FUTUREApplication.ParameterSpecification)
+            m_LiquidRateStartOption = value
+            SetLiquidRateToHonorPredictionStartOption()
+        End Set
+    End Property
+    ''' <summary>
+    ''' Makes the liquid trend pass through the liquid rate of the honoured record, keeping its
+    ''' terminal value. False if there is no such record.
+    ''' </summary>
+    Public Function SetLiquidRateToHonorPredictionStartOption() As Boolean
+        If m_LiquidRateStartOption = FUTUREApplication.ParameterSpecification.UserSpecified OrElse Not UsesLiquidTrend Then Return True
+        Dim TheWell As Well = TryCast(m_ParentModel.ParentMsEntity, Well)
+        If TheWell Is Nothing Then Return False
+        Dim Record As DatabaseProductionProfile = If(m_LiquidRateStartOption = FUTUREApplication.ParameterSpecification.HonorLastPriorWellTest, TheWell.LastWellTestPriorToStart, TheWell.LastHistoricalPriorToStart)
+        If Record Is Nothing OrElse Record.NoDataFound Then Return False
+        Dim Liquid As Double = Record.Oil.RatePerProductionDay(0) + Record.Water.RatePerProductionDay(0)
+        Dim Primary As DeclineModel = PrimaryDeclineModel
+        Dim Span As Double = Primary.TechnicalUR - Primary.CumHydrocarbonAtPlateauEnd
+        Dim r As Double = If(Span <= 0, 1, Math.Max(0.000000001, Math.Min(1, (Primary.TechnicalUR - Record.Oil.Cumulative(0)) / Span)))
+        LiquidRate_Initial = LiquidRate_Terminal + (Liquid - LiquidRate_Terminal) / r
+        Return True
+    End Function
+    Public Function SetAllValuesToHonorPredictionStartOptions() As Boolean
+        Dim RateOk As Boolean = RateModel.Set_dQ_dX_ToHonorPredictionStartOption()
+        Dim CutOk As Boolean = CutModel.Set_dQ_dX_ToHonorPredictionStartOption()
+        Dim LiquidOk As Boolean = SetLiquidRateToHonorPredictionStartOption()
+        Return RateOk And CutOk And LiquidOk
+    End Function
+#End Region
+
+#Region "Dragging points on charts"
+    Private Function OperatingDayRate(ByVal ChartRate As Double) As Double
+        Return ChartRate / m_ParentModel.FactorToConvertFromOperatingDayRateToChartRate
+    End Function
+    ''' <summary>
+    ''' The dragged oil rate (at its date) is honoured by the rate decline, keeping TechnicalUR.
+    ''' </summary>
+    Friend Sub MoveOilPointsOnRateTimeChart(ByVal OADates() As Double, ByVal RateVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
+        MoveToPointOnCurves_Date(Date.FromOADate(OADates(IndexOfPointBeingDragged)))
+        RateModel.PassThroughPoint(m_CumOil, OperatingDayRate(RateVals(IndexOfPointBeingDragged)), DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR)
+    End Sub
+    ''' <summary>
+    ''' The dragged water rate sets the cut at its date (oil over oil plus water).
+    ''' </summary>
+    Friend Sub MoveWaterPointOnRateTimeChart(ByVal OADates() As Double, ByVal RateVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
+        MoveToPointOnCurves_Date(Date.FromOADate(OADates(IndexOfPointBeingDragged)))
+        Dim Oil As Double = HydrocarbonRate, Water As Double = OperatingDayRate(RateVals(IndexOfPointBeingDragged))
+        If Oil + Water <= 0 Then Exit Sub
+        CutModel.PassThroughPoint(m_CumOil, Oil / (Oil + Water), DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR)
+    End Sub
+    Friend Sub MoveLiquidPointOnRateTimeChart(ByVal OADates() As Double, ByVal RateVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
+        MoveToPointOnCurves_Date(Date.FromOADate(OADates(IndexOfPointBeingDragged)))
+        SetLiquidTrendThroughPoint(m_CumOil, OperatingDayRate(RateVals(IndexOfPointBeingDragged)), IndexOfPointBeingDragged)
+    End Sub
+    Friend Sub MoveLiquidPointsOnRateCumChart(ByVal CumVals() As Double, ByVal LiquidRateVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
+        SetLiquidTrendThroughPoint(CumVals(IndexOfPointBeingDragged), OperatingDayRate(LiquidRateVals(IndexOfPointBeingDragged)), IndexOfPointBeingDragged)
+    End Sub
+    ''' <summary>
+    ''' The first point dragged sets the initial liquid rate, any later one the terminal rate, so
+    ''' that the trend passes through the dragged point.
+    ''' </summary>
+    Private Sub SetLiquidTrendThroughPoint(ByVal CumOil As Double, ByVal Liquid As Double, ByVal IndexOfPointBeingDragged As Integer)
+        Dim Primary As DeclineModel = PrimaryDeclineModel
+        Dim Span As Double = Primary.TechnicalUR - Primary.CumHydrocarbonAtPlateauEnd
+        Dim r As Double = If(Span <= 0, 1, Math.Max(0, Math.Min(1, (Primary.TechnicalUR - CumOil) / Span)))
+        If IndexOfPointBeingDragged = 0 OrElse r >= 1 Then
+            If r > 0 Then LiquidRate_Initial = Math.Max(0, LiquidRate_Terminal + (Liquid - LiquidRate_Terminal) / r)
+        ElseIf r < 1 Then
+            LiquidRate_Terminal = Math.Max(0, (Liquid - r * LiquidRate_Initial) / (1 - r))
+        End If
+    End Sub
+#End Region
+
+    Public ReadOnly Property ParameterSummaryDisplayString As String
+        Get
+            Dim sb As New System.Text.StringBuilder
+            sb.Append(m_ParentModel.AutoFitStatusString)
+            MoveToPointOnCurves_CumHC(PrimaryDeclineModel.CumHydrocarbonAtPredictionStart)
+            sb.Append("OIL AT RUN START" & vbLf & "Rate = " & Math.Round(HydrocarbonRate * m_ParentModel.FactorToConvertFromOperatingDayRateToChartRate) & " stb/d")
+            sb.Append(vbLf & "Water cut = " & Math.Round(100 * (1 - HydrocarbonCut), 1) & "%")
+            sb.Append(vbLf & "d_nom = " & Math.Round(RateModel.d_Nominal_PerOperatingYear * 100, 1) & "% per op year")
+            sb.Append(vbLf & RateModel.ParameterValuesString)
+            Return sb.ToString
+        End Get
+    End Property
+    Public Sub CopyAllValuesFromAnotherModel(ByVal ModelToBeCopied As DeclineModel_OilWater)
+        RateModel.CopyAllValuesFromAnotherModel(ModelToBeCopied.RateModel)
+        CutModel.CopyAllValuesFromAnotherModel(ModelToBeCopied.CutModel)
+        LiquidCalculationType = ModelToBeCopied.LiquidCalculationType
+        LiquidRate_Initial = ModelToBeCopied.LiquidRate_Initial
+        LiquidRate_Terminal = ModelToBeCopied.LiquidRate_Terminal
+        Gor_Initial = ModelToBeCopied.Gor_Initial
+        Gor_Terminal = ModelToBeCopied.Gor_Terminal
+        m_LiquidRateStartOption = ModelToBeCopied.m_LiquidRateStartOption
+    End Sub
+    Public Sub ScaleVolumes(ByVal Multiplier As Double)
+        RateModel.ScaleVolumes(Multiplier)
+        CutModel.ScaleVolumes(Multiplier)
+        LiquidRate_Initial *= Multiplier
+        LiquidRate_Terminal *= Multiplier
+        m_CumOil *= Multiplier
+    End Sub
 
 End Class

@@ -1,7 +1,48 @@
 ''' <summary>
-''' Decline of a hydrocarbon rate (oil or gas) against cumulative hydrocarbon.
+''' Decline of a hydrocarbon rate (oil or gas, per operating day) against cumulative hydrocarbon;
+''' X is operating days.
 ''' </summary>
 Public Class DeclineModel_Rate
     Inherits DeclineModel
+
+    Public Sub New(ByVal Fluid As HydrocarbonFluids, ByVal ParentProdModel As ProductionModel)
+        MyBase.New(Fluid, ParentProdModel)
+    End Sub
+
+    ''' <summary>
+    ''' Rate per operating day at the current point.
+    ''' </summary>
+    Public ReadOnly Property HydrocarbonRate As Double
+        Get
+            Return dQ_dX
+        End Get
+    End Property
+    Public Property GasRateOnPlateau As Double
+        Get
+            Return dQ_dX_OnPlateau
+        End Get
+        Set(value As Double)
+            dQ_dX_OnPlateau = value
+        End Set
+    End Property
+
+    Protected Overrides Function GetArray_Measured_dQ_dX() As Double()
+        Dim Profile As DatabaseProductionProfile = PrimaryMeasuredProductionProfile
+        If Profile Is Nothing OrElse Profile.NoDataFound Then Return Nothing
+        If HydrocarbonFluid = HydrocarbonFluids.Gas Then Return Profile.ProdGas.GetArray_RatePerProductionDay
+        Return Profile.Oil.GetArray_RatePerProductionDay
+    End Function
+    Friend Overrides Function GetArray_MeasuredCumulative() As Double()
+        Dim Profile As DatabaseProductionProfile = PrimaryMeasuredProductionProfile
+        If Profile Is Nothing OrElse Profile.NoDataFound Then Return Nothing
+        If HydrocarbonFluid = HydrocarbonFluids.Gas Then Return Profile.ProdGas.GetCumArray
+        Return Profile.Oil.GetCumArray
+    End Function
+
+    Public Overrides Sub ScaleVolumes(ByVal Multiplier As Double)
+        MyBase.ScaleVolumes(Multiplier)
+        dQ_dX_OnPlateau *= Multiplier
+        CutOff *= Multiplier
+    End Sub
 
 End Class

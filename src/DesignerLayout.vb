@@ -14,10 +14,11 @@ Friend Module DesignerLayout
             Dim c As Control = DirectCast(a(i), Control)
             If a(i + 1) IsNot Nothing Then c.Text = CStr(a(i + 1))
             If TypeOf c Is Label Then
-                c.Size = New Size(If(i = 0 AndAlso a.Length > 2, Math.Max(190, c.PreferredSize.Width), c.PreferredSize.Width), 20)
+                Dim w As Integer = TextRenderer.MeasureText(c.Text, c.Font).Width + 4
+                c.Size = New Size(If(i = 0 AndAlso a.Length > 2, Math.Max(190, w), w), 20)
                 c.Top = y + 3
             ElseIf TypeOf c Is ButtonBase OrElse TypeOf c Is CheckBox OrElse TypeOf c Is RadioButton Then
-                c.Size = New Size(c.PreferredSize.Width + 4, Math.Max(c.PreferredSize.Height, 23))
+                c.Size = New Size(TextRenderer.MeasureText(c.Text, c.Font).Width + If(TypeOf c Is Button, 20, 26), 23)
                 c.Top = y
             Else
                 If TypeOf c Is TextBox Then c.Width = 80
@@ -34,11 +35,24 @@ Friend Module DesignerLayout
 
     ''' <summary>Stacks the boxes down the container, starting a new column when one grows too tall.</summary>
     Friend Sub Stack(p As Control, ParamArray a() As Object)
-        Dim y0 As Integer = NextY(p), x As Integer = 6, y As Integer = y0, w As Integer = 0
+        Place(p, NextY(p), 6, a)
+    End Sub
+
+    ''' <summary>Stacks the boxes in a new column right of what the container already holds.</summary>
+    Friend Sub Col(p As Control, ParamArray a() As Object)
+        Dim x As Integer = 6
+        For Each c As Control In p.Controls
+            If c.Dock = DockStyle.None Then x = Math.Max(x, c.Right + 6)
+        Next
+        Place(p, 6, x, a)
+    End Sub
+
+    Private Sub Place(p As Control, y0 As Integer, x As Integer, a() As Object)
+        Dim y As Integer = y0, w As Integer = 0
         For i As Integer = 0 To a.Length - 2 Step 2
             Dim c As Control = DirectCast(a(i), Control)
             If a(i + 1) IsNot Nothing Then c.Text = CStr(a(i + 1))
-            If y > y0 AndAlso y + c.Height > 560 Then x += w + 6 : y = 6 : w = 0
+            If y > y0 AndAlso y + c.Height > 560 Then x += w + 6 : y = y0 : w = 0
             c.Location = New Point(x, y)
             p.Controls.Add(c)
             y += c.Height + 6 : w = Math.Max(w, c.Width)
@@ -67,9 +81,10 @@ Friend Module DesignerLayout
         If Not (TypeOf p Is GroupBox OrElse p.GetType() Is GetType(Panel)) Then Exit Sub
         Dim w As Integer = 0, h As Integer = 0
         For Each c As Control In p.Controls
+            If c.Dock <> DockStyle.None Then Exit Sub
             w = Math.Max(w, c.Right) : h = Math.Max(h, c.Bottom)
         Next
-        p.Size = New Size(Math.Max(p.Width, w + 8), Math.Max(p.Height, h + 8))
+        p.Size = New Size(w + 8, h + 8)
     End Sub
 
     ''' <summary>Names every control, tool strip item and grid column a WithEvents field of the form holds.</summary>

@@ -77,8 +77,8 @@ Friend Class EditConnectorForm
         Dim NodeNames As New List(Of String)
         Dim BaseNodeNames As New List(Of String)
 
-        For Each net In ParentModel.Networks
-            If net.NetworkType = NetworkTypeCase.OperationalCase Then
+        For Each net As Network In ParentModel.Networks
+            If net.NetworkType = Network.NetworkTypeList.ftProduction Then
                 NodeNames.AddRange(From x In net.NonBaseNodes Select x.Name)
             Else
                 BaseNodeNames.AddRange(From x In net.NonBaseNodes Select x.Name)

@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports FutureUtilities.Utilities.GraphicsUtilities
-Imports FutureUtilities.Utilities
+Imports FUTURE.Utilities
 Imports SpreadsheetGear
 
 Partial Friend Class EditNodeForm

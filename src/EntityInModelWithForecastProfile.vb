@@ -147,7 +147,7 @@ Public MustInherit Class EntityInModelWithForecastProfile
     ''' that step and the one before: cumulative plus rate over the decline rate. NaN where the
     ''' rate does not decline.
     ''' </summary>
-    Friend ReadOnly Property HistoricalAutofitEURs As Double()
+    Public ReadOnly Property HistoricalAutofitEURs As Double()
         Get
             If m_HistoricalAutofitEURs Is Nothing Then
                 With HistoricalProductionProfile
@@ -170,7 +170,7 @@ Public MustInherit Class EntityInModelWithForecastProfile
     ''' For each date of the historical profile, the liquid rate divided by the number of member
     ''' wells.
     ''' </summary>
-    Friend ReadOnly Property HistoricalLiquidRatesPerWell As Double()
+    Public ReadOnly Property HistoricalLiquidRatesPerWell As Double()
         Get
             If m_HistoricalLiquidRatesPerWell Is Nothing Then
                 Dim WellCount As Integer = Math.Max(1, WeightedNodes.InternalDictionary.Keys.OfType(Of Well).Count)

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports FutureUtilities.Utilities
+Imports FUTURE.Utilities
 Imports MindFusion.Diagramming
 Imports Syncfusion.Windows.Forms.Tools
 

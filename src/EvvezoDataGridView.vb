@@ -277,7 +277,7 @@ Public Class EvvezoDataGridView
     End Function
 
     Public Sub DeleteAllRowsInSelection()
-        For Each row In GetRowsWithSelectedCells()
+        For Each row As DataGridViewRow In GetRowsWithSelectedCells()
             Rows.Remove(row)
         Next
     End Sub
@@ -546,9 +546,9 @@ Public Class EvvezoDataGridView
             m_BuiltInMenu.Items.Add("Insert Row", Nothing, AddressOf InsertRowMenuItem_Click)
             m_BuiltInMenu.Items.Add("Delete Rows", Nothing, AddressOf DeleteRowsMenuItem_Click)
         End If
-        m_BuiltInMenu.Items(1).Enabled = Not ReadOnly
-        m_BuiltInMenu.Items(3).Enabled = Not ReadOnly AndAlso (DataSource Is Nothing OrElse AllowUserToAddRows)
-        m_BuiltInMenu.Items(4).Enabled = Not ReadOnly AndAlso AllowUserToDeleteRows
+        m_BuiltInMenu.Items(1).Enabled = Not Me.ReadOnly
+        m_BuiltInMenu.Items(3).Enabled = Not Me.ReadOnly AndAlso (DataSource Is Nothing OrElse AllowUserToAddRows)
+        m_BuiltInMenu.Items(4).Enabled = Not Me.ReadOnly AndAlso AllowUserToDeleteRows
         m_BuiltInMenu.Show(Me, e.Location)
     End Sub
 

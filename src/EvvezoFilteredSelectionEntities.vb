@@ -186,7 +186,7 @@ Public Class EvvezoFilteredSelectionEntities
                 Select Case dbRun.RunType
                     Case DatabaseRun.RunTypes.Model
                         referenceDBRun = dbRun
-                    Case DatabaseRun.RunTypes.Future, DatabaseRun.RunTypes.FlowCalculation
+                    Case DatabaseRun.RunTypes.Forecast
                         referenceDBRun = dbRun.ParentRun
                     Case Else
                         referenceDBRun = Nothing
@@ -213,7 +213,7 @@ Public Class EvvezoFilteredSelectionEntities
                 ' TryAdd drops repeated names silently. The empty value marks the type as
                 ' unknown until the reference lookups fill it in. Ordinal comparison keeps
                 ' names that differ only in case as separate entries.
-                For Each name In namesList
+                For Each name As String In namesList
                     If Not sqNames.ContainsKey(name) Then sqNames.Add(name, "")
                 Next
 

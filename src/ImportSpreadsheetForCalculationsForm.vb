@@ -21,9 +21,7 @@ Partial Friend Class ImportSpreadsheetForCalculationsForm
         Try
             ' The active model's database is offered first; without an active model the field is left empty.
             Dim activeModel = fMainForm.GetActiveModel(True)
-            If activeModel?(False) IsNot Nothing Then
-                DatabaseBrowseControl.Text = activeModel(False).Database.Address
-            End If
+            If activeModel IsNot Nothing Then DatabaseBrowseControl.Text = activeModel.Database.Address
         Catch ex As Exception
         End Try
     End Sub

@@ -182,6 +182,15 @@ Public Class InterTankFlow : Inherits EntityInModelWithForecastProfile
 #End Region
 
 #Region " Map "
+    ''' <summary>
+    ''' The map the entity is drawn on: the model's reservoirs map.
+    ''' </summary>
+    Public ReadOnly Property parentEntity As IEntityWithMapGUI
+        Get
+            Return ParentModel.MyReservoirsContainer
+        End Get
+    End Property
+
     Private ReadOnly Property IEntityWithGUI_Name As String Implements IEntityWithGUI.Name
         Get
             Return Name

@@ -24,6 +24,11 @@ Public Class LinearExpression
         AddLinearExpression(Coefficient, Expression)
     End Sub
 
+    Public Sub New(ByVal Name As String, ByVal Coefficient As Double, ByVal TheVariable As Variable)
+        Me.New(Name)
+        AddVariable(Coefficient, TheVariable)
+    End Sub
+
     Public Overrides Function ToString() As String
         Dim sb As New System.Text.StringBuilder
         For Each Kvp In m_VariableCoefficients

@@ -29,7 +29,7 @@ Public Class LoadEntityPropsFromExcel
         ScenarioComboBox.DisplayMember = "ScenarioName"
         ScenarioComboBox.DataSource = m_PM.ScenariosList
         ScenarioComboBox.DataBindings.Add("SelectedIndex", m_PM, "SelectedScenarioIndex", False, DataSourceUpdateMode.OnPropertyChanged)
-        ScenarioComboBox.DataBindings.Add("Enabled", m_PM, "IsAppliedToSingleScenario", False, DataSourceUpdateMode.Never)
+        ScenarioComboBox.Enabled = SingleScenarioRadioButton.Checked
 
         PreviewDataGridView.DataSource = m_PM.DataPreviewBindingSource
 
@@ -38,6 +38,11 @@ Public Class LoadEntityPropsFromExcel
         PropertyColumn.DisplayMember = "DisplayText"
         PropertyColumn.ValueType = GetType(EntityPropertyInformation)
         MappingsDataGridView.DataSource = m_PM.ColumnMappingsList
+    End Sub
+
+    Private Sub SingleScenarioRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles SingleScenarioRadioButton.CheckedChanged
+        ' The scenario is chosen only when the data go to a single scenario.
+        ScenarioComboBox.Enabled = SingleScenarioRadioButton.Checked
     End Sub
 
     Private Sub BrowseFileButton_Click(sender As Object, e As EventArgs) Handles BrowseFileButton.Click

@@ -393,7 +393,7 @@ Partial Public Class Model
 
     Protected Function SetUpCategoriesForSalesAllocationIfNecessary() As Integer
         Dim ErrorCounter As Integer
-        For Each Net In Networks
+        For Each Net As Network In Networks
             ' Sales allocation categories are set up only on networks that are not secondary.
             If Net.NetworkType = Network.NetworkTypeList.Secondary Then Continue For
             For Each N In Net.Nodes

@@ -277,7 +277,7 @@ Partial Public Class Node
                 Dim FloD_MinusSign_GreaterPressureFct_LowerPressureFct As Double
                 ' +1 for production networks and -1 otherwise, giving the sign used in the
                 ' reservoir pressure test below.
-                If Me.Node.ParentNetwork.NetworkType = Network.networkTypes.Production Then
+                If Me.Node.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                     FloD_MinusSign_GreaterPressureFct_LowerPressureFct = 1.0
                 Else
                     FloD_MinusSign_GreaterPressureFct_LowerPressureFct = -1.0
@@ -421,7 +421,7 @@ Partial Public Class Node
             End If
             ' A table of the wrong type for the network abandons the node before any state
             ' changes.
-            If Me.Node.ParentNetwork.NetworkType = Network.networkTypes.Production Then
+            If Me.Node.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                 If Pipeline_Table.TableType = DatabasePipeline.VFPTableTypes.Inj Then
                     Me.Node.Abandon("An injection lift table has been assigned, instead of a production lift table. ")
                     Exit Sub
@@ -572,7 +572,7 @@ Partial Public Class Node
             ' networks and from rising with flow in injection networks. Wells and multi-completion
             ' wells keep the sign the table gives.
             If Not Me.Node.NodeTypeIsBase And Not Me.Node.ForecastProperties.IsMultiCompletionWell Then
-                If Me.Node.ParentNetwork.NetworkType = Network.networkTypes.Production Then
+                If Me.Node.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                     If dBhp_dFLO < 0 Then dBhp_dFLO = 0
                 Else
                     If dBhp_dFLO > 0 Then dBhp_dFLO = 0

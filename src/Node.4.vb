@@ -31,7 +31,7 @@ Partial Public Class Node
         'Do not include power used in Total gas.
         'Make TotalGas equal to ProdGas minus lift gas used and minus lift gas options plus FG from FG generators.
 
-        If ForecastProperties.Status <> Node.NodeStates.Enabled Or Not Me.IsProducible Then Exit Sub
+        If ForecastProperties.Status <> NodeStates.Enabled Or Not Me.IsProducible Then Exit Sub
         Me.ProdGasIsIndeterminate = False
 
         Dim FractionOption As Choke.FractionToStepParentOptions = Me.EffectiveFractionToStepParentOption

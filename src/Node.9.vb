@@ -142,7 +142,7 @@ Partial Public Class Node
     Public Sub SetupVariables()
         ' Variables are created only for enabled nodes. Each variable is tagged with this node,
         ' and gas-lift allocation variables are numbered from 1.
-        If ForecastProperties.Status = FUTURE.Node.NodeStates.Enabled Then
+        If ForecastProperties.Status = NodeStates.Enabled Then
             'relevant to all node types
             m_GasLiftAllocationVariables = New List(Of Variable)
             Dim l_GasLiftAllocationVariable As Variable
@@ -264,7 +264,7 @@ Partial Public Class Node
 
     Friend Overrides Sub UpdateReportingProfile()
         ' Statuses ordered below ShutInForCurrentTimestep are not reported.
-        If ForecastProperties.Status >= Node.NodeStates.ShutInForCurrentTimestep Then MyBase.UpdateReportingProfile()
+        If ForecastProperties.Status >= NodeStates.ShutInForCurrentTimestep Then MyBase.UpdateReportingProfile()
     End Sub
 
 #End Region
@@ -370,7 +370,7 @@ Partial Public Class Node
     Friend Overrides Sub WriteResultsToDatabase_Uncompressed()
         'Can not guarantee that rates-split types can be determined for shut in wells because
         'branches headed by the wells may well have been abandoned.
-        If ForecastProperties.Status >= Node.NodeStates.ShutInForCurrentTimestep Then MyBase.WriteResultsToDatabase_Uncompressed()
+        If ForecastProperties.Status >= NodeStates.ShutInForCurrentTimestep Then MyBase.WriteResultsToDatabase_Uncompressed()
     End Sub
 
     Friend ReadOnly Property ConstraintPressureScalingFactor As Double

@@ -1,6 +1,6 @@
 Imports FUTUREThemeWinForms
 
-Imports FutureUtilities.Utilities
+Imports FUTURE.Utilities
 Imports Syncfusion.XlsIO
 Imports Syncfusion.Windows.Forms.Tools
 Imports Syncfusion.XlsIO.Implementation

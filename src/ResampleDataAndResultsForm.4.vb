@@ -1,4 +1,4 @@
-Imports FutureUtilities.Utilities
+Imports FUTURE.Utilities
 
 Partial Public Class ResampleDataAndResultsForm
   Inherits FutureBaseModalForm

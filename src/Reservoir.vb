@@ -182,17 +182,38 @@ Public Class Reservoir
     End Sub
 
     ''' <summary>
-    ''' Fluid fractions of the reservoir's current production, taken by wells whose production
-    ''' model is the reservoir's.
+    ''' The reservoir's fluid rate (per operating day) and fluid fractions for the step, taken by
+    ''' wells whose production model is the reservoir's. A table model gives them from its
+    ''' current look-up; otherwise they follow the reservoir's current production.
     ''' </summary>
     Friend Sub UpdatePotential()
-        Dim Total As Double = RatesCD.Oil + RatesCD.ProducedGas + RatesCD.Water
+        Dim OilRate, ProdGasRate, WaterRate As Double
+        Dim PM As ProductionModel = ForecastProperties.ProductionModel
+        If PM.ProductionModelType = ProductionModel.ProductionModelTypes.Table AndAlso Not PM.Table.NoDataAvailable AndAlso PM.Table.dOpDays_dx() > 0 Then
+            OilRate = PM.Table.dOil_dx / PM.Table.dOpDays_dx()
+            ProdGasRate = PM.Table.dProdGas_dx / PM.Table.dOpDays_dx()
+            WaterRate = PM.Table.dWater_dx / PM.Table.dOpDays_dx()
+        Else
+            OilRate = RatesCD.Oil
+            ProdGasRate = RatesCD.ProducedGas
+            WaterRate = RatesCD.Water
+        End If
+        Dim Total As Double = Math.Abs(OilRate) + Math.Abs(ProdGasRate) + Math.Abs(WaterRate)
+        m_FluidProductionRateInForecast = Total
         If Total > 0 Then
-            m_OFR = RatesCD.Oil / Total
-            m_PGFR = RatesCD.ProducedGas / Total
-            m_WFR = RatesCD.Water / Total
+            m_OFR = OilRate / Total
+            m_PGFR = ProdGasRate / Total
+            m_WFR = WaterRate / Total
         End If
     End Sub
+
+    Private m_FluidProductionRateInForecast As Double
+
+    Friend ReadOnly Property FluidProductionRateInForecast As Double
+        Get
+            Return m_FluidProductionRateInForecast
+        End Get
+    End Property
 
     Friend ReadOnly Property OFR As Double
         Get
@@ -307,6 +328,15 @@ Public Class Reservoir
 #End Region
 
 #Region " Map "
+    ''' <summary>
+    ''' The map the entity is drawn on: the model's reservoirs map.
+    ''' </summary>
+    Public ReadOnly Property parentEntity As IEntityWithMapGUI
+        Get
+            Return ParentModel.MyReservoirsContainer
+        End Get
+    End Property
+
     Public ReadOnly Property PictogramProps As PictogramModel Implements IEntityWithPrimaryDiagram.PictogramProps
         Get
             Return m_PictogramProps

@@ -243,6 +243,15 @@ Public Class ReservoirProperties : Inherits EntityInScenario
         End Get
     End Property
 
+    ''' <summary>
+    ''' The oil (stock-tank liquid) recovery limit, as OilUR_Limit.
+    ''' </summary>
+    Public ReadOnly Property LiquidUR_Limit(ByVal IncludeDisabledWells As Boolean, Optional ByVal ApplyReserveMultipliers As Boolean = True) As Double
+        Get
+            Return OilUR_Limit(IncludeDisabledWells, ApplyReserveMultipliers)
+        End Get
+    End Property
+
     Public ReadOnly Property ProducedGasUR_Limit(ByVal IncludeDisabledWells As Boolean, Optional ByVal ApplyReserveMultipliers As Boolean = True) As Double
         Get
             For Each WellProps As WellProperties In WellsProperties

@@ -74,6 +74,16 @@ Public Class Scenario
         End Set
     End Property
 
+    ''' <summary>
+    ''' The database run the scenario was last read from or saved to, so Scenario(False).ID gives
+    ''' its stored run ID.
+    ''' </summary>
+    Default Public ReadOnly Property myDBRun(ByVal RefreshOnlyInBackground As Boolean) As DatabaseRun
+        Get
+            Return DatabaseRunOpenedFrom(RefreshOnlyInBackground)
+        End Get
+    End Property
+
     Public ReadOnly Property IsActiveScenario As Boolean
         Get
             Return m_ParentModel.ActiveScenario Is Me

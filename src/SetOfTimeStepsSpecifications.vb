@@ -199,4 +199,21 @@ Public Class SetOfTimeStepsSpecifications
         End With
     End Sub
 
+    ''' <summary>
+    ''' Makes another set the same as this one: start date and a copy of each interval.
+    ''' </summary>
+    Friend Sub CopySettingTo(ByVal AnotherSet As SetOfTimeStepsSpecifications)
+        AnotherSet.Specifications.Clear()
+        For Each Spec As TimeStepsSpecification In Specifications
+            Dim NewSpec As New TimeStepsSpecification(AnotherSet)
+            NewSpec.EndDate = Spec.EndDate
+            NewSpec.StepLengthUnit = Spec.StepLengthUnit
+            NewSpec.PrimaryStepLength = Spec.PrimaryStepLength
+            NewSpec.NumberOfSubstepsPerPrimaryStep = Spec.NumberOfSubstepsPerPrimaryStep
+        Next
+        AnotherSet.EndDate = EndDate
+        AnotherSet.StartDate = StartDate
+        AnotherSet.ClearArraysOfStepDates()
+    End Sub
+
 End Class

@@ -25,6 +25,7 @@ Public Class SpreadsheetCalculation
     Private m_SaveAtEndOfCalculationFlag As Boolean
     Private m_FileAddress As String = ""
     Private m_SsgWorkbook As SpreadsheetGear.IWorkbook
+    Private m_CopyLocation As String = ""
     Private m_CurrentReadWriteStep As Integer
     Private m_CurrentDate As Date
     Private ReadOnly m_SpreadsheetInputOrExports As New List(Of SpreadsheetInputOrExport)
@@ -157,9 +158,9 @@ Public Class SpreadsheetCalculation
                     m_SsgWorkbook = ADONETUtilities.GetOrCreateSpreadsheetGearWorkbookForWriting(m_FileAddress)
                 Else
                     If DbSpreadsheet Is Nothing Then Throw New ApplicationException("Spreadsheet calculation '" & Name & "' has no spreadsheet. Please choose a spreadsheet stored in the database.")
-                    Dim copyLocation As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & "." & DbSpreadsheet.FileExtension.TrimStart("."c))
-                    DbSpreadsheet.WriteSpreadsheetToFile(copyLocation)
-                    m_SsgWorkbook = ADONETUtilities.GetSpreadsheetGearWorkbook(copyLocation)
+                    m_CopyLocation = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & "." & DbSpreadsheet.FileExtension.TrimStart("."c))
+                    DbSpreadsheet.WriteSpreadsheetToFile(m_CopyLocation)
+                    m_SsgWorkbook = ADONETUtilities.GetSpreadsheetGearWorkbook(m_CopyLocation)
                 End If
                 m_SsgWorkbook.WorkbookSet.CalculationOnDemand = True
             End If
@@ -177,7 +178,7 @@ Public Class SpreadsheetCalculation
             Dim cells As String = Address.Trim
             Dim separator As Integer = cells.LastIndexOf("!"c)
             If separator >= 0 Then
-                sheet = SsgWorkbook.Worksheets(cells.Substring(0, separator).Trim("'"c, "="c, " "c))
+                sheet = SsgWorkbook.Worksheets(cells.Substring(0, separator).Trim("'"c, "="c, " "c).Replace("''", "'"))
                 If sheet Is Nothing Then Throw New ApplicationException("Spreadsheet calculation '" & Name & "': no sheet named in '" & Address & "'.")
                 cells = cells.Substring(separator + 1)
             Else
@@ -212,6 +213,8 @@ Public Class SpreadsheetCalculation
     Public Sub DisposeOfSsgWorkbook()
         If m_SsgWorkbook IsNot Nothing Then m_SsgWorkbook.Close()
         m_SsgWorkbook = Nothing
+        If m_CopyLocation <> "" AndAlso File.Exists(m_CopyLocation) Then File.Delete(m_CopyLocation)
+        m_CopyLocation = ""
     End Sub
 #End Region
 

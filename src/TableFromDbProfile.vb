@@ -125,6 +125,10 @@ Public Class TableFromDbProfile
         End Get
     End Property
 
+    Public Function GetHistCumAtPredStart() As Double
+        Return HistoricalIndexAtPredictionStart
+    End Function
+
     Public Sub ReadPropertiesFromRecordSet(ByVal RS As FutureRecordSet)
         m_RunID = Utilities.RemoveDBNullsFromString(RS.Fields("TableRun").Value, "")
         m_Run = Nothing
@@ -259,6 +263,10 @@ Public Class TableFromDbProfile
         Return Numerator / Denominator
     End Function
 
+    Public Function OutPressure(ByVal ValOfIndexVariable As Double) As Double
+        If NoDataAvailable Then Return Double.NaN
+        Return Fns.OutPressure.f(TableIndex(ValOfIndexVariable))
+    End Function
     Public Function ReservoirOrInPressure(ByVal ValOfIndexVariable As Double) As Double
         If NoDataAvailable Then Return Double.NaN
         Return m_ReservoirOrInPressureFn.f(TableIndex(ValOfIndexVariable))

@@ -3,7 +3,7 @@ Option Strict On
 Imports Steema.TeeChart.Drawing
 Imports Steema.TeeChart.Styles
 Imports FUTURE.Charting
-Imports FutureUtilities.FUTUREApplication
+Imports FUTURE.FUTUREApplication
 
 Partial Friend Class frmFutureFPRChart
     Inherits frmFutureBaseChart

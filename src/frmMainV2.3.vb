@@ -223,7 +223,7 @@ Partial Public Class frmMainV2
         SetToolStripItemImage(HelpCreditsToolStripButton, "helpcredit")
     End Sub
 
-    Private Sub BackStage1_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub BackStage1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles BackStage1.SelectedIndexChanged
         Try
             ' The Exit tab is recognised by its caption, so any tab with the same text would also
             ' close the form.
@@ -382,7 +382,7 @@ Partial Public Class frmMainV2
     ''' selected. With no model, no explorer, or another dock active, the dialog opens without
     ''' Initialize being called.
     ''' </summary>
-    Private Sub ChangeModelPermissionsToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub ChangeModelPermissionsToolStripButton_Click(sender As Object, e As EventArgs) Handles ChangeModelPermissionsToolStripButton.Click
         Try
             Using permsForm As New frmPermissionsForDbRun
                 If ActiveDock Is ModelsDockPage Then
@@ -408,7 +408,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub VOLTSToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub VOLTSToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VOLTSToolStripMenuItem.Click
         Try
             Using eform As New ExportForVOLTS
                 eform.ShowDialog(Me)
@@ -418,7 +418,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub CompareModelsToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub CompareModelsToolStripButton_Click(sender As Object, e As EventArgs) Handles CompareModelsToolStripButton.Click
         Try
             Using compare As New CompareModelsForm
                 compare.ShowDialog(Me)

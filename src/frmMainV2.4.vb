@@ -54,7 +54,7 @@ Partial Public Class frmMainV2
     ''' is scanned after the previous type's deletes have run, so it sees the model as those deletes
     ''' left it.
     ''' </summary>
-    Private Sub DeleteEmptyEntitiesToolStripButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub DeleteEmptyEntitiesToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles DeleteEmptyEntitiesToolStripButton.Click
         'This form needs to find all the entities in the Run which have no lower items (wellsegments, networks, sub-models, nodes, leaves, etc...)
         'and then delete them. Primarily used for the removal of reservoirs with no entities below (i.e. no Wells) in them (BUG B-0279),
         'don't want to delete HCFields with no reservoirs or Reservoirs with no outgoing links either!
@@ -324,7 +324,7 @@ Partial Public Class frmMainV2
     ''' databases dock is active, it opens for the selected database item, or for the whole database
     ''' if no item is selected.
     ''' </summary>
-    Private Sub ModelApprovalsToolStripButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ModelApprovalsToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles ModelApprovalsToolStripButton.Click
         Try
             'we create a new instance so as we do not have to close it before reopening it, at a later stage
             'Also,must be on the same stack as the form that calls it.
@@ -361,7 +361,7 @@ Partial Public Class frmMainV2
 
 #Region "Help Menu Items"
 
-    Private Sub HelpContentsToolStripButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub HelpContentsToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles HelpContentsToolStripButton.Click
         Try
             System.Windows.Forms.Help.ShowHelp(Me, Me.HelpProvider1.HelpNamespace, HelpNavigator.TableOfContents)
         Catch ex As Exception
@@ -369,7 +369,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub HelpSearchToolStripButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub HelpSearchToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles HelpSearchToolStripButton.Click
         Try
             ' An empty search string opens the Find page with no term filled in.
             System.Windows.Forms.Help.ShowHelp(Me, Me.HelpProvider1.HelpNamespace, HelpNavigator.Find, "")
@@ -696,7 +696,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub CalculateToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveWithCalcOnFileTabToolStripButton.Click
+    Private Sub CalculateToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveWithCalcOnFileTabToolStripButton.Click, SaveWithCalcOnHomeTabToolStripButton.Click
         Try
             Me.ShowCalculateModelDialog(GetActiveModel(True))
         Catch ex As Exception

@@ -80,7 +80,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub HelpCreditsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HelpCreditsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpCreditsToolStripButton.Click
         Try
             Using Credit As New frmCredits
                 Credit.ShowDialog(Me)
@@ -90,7 +90,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub ExportChartAsPictureToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExportChartAsPictureToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportChartAsPictureToolStripButton.Click
 
         Try
             Using DP As New JPEGDeclinePlots
@@ -102,7 +102,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub UsersAndAdminsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub UsersAndAdminsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UsersAndAdminsToolStripButton.Click
         Try
             Using UandA As New frmUsersAndAdmins
                 UandA.ShowDialog(Me)
@@ -113,7 +113,7 @@ Partial Public Class frmMainV2
         End Try
 
     End Sub
-    Private Sub ProdDataFromDatabaseToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ProdDataFromDatabaseToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProdDataFromDatabaseToolStripButton.Click
         Try
             Using LoadFDB As New LoadProductionTableFromDatabase
                 LoadFDB.ShowDialog(Me)
@@ -126,7 +126,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub ProdDataFromExcelToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ProdDataFromExcelToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProdDataFromExcelToolStripButton.Click
         Try
             Using HistoryProfile As New LoadProductionTableFromExcel
                 HistoryProfile.ShowDialog(Me)
@@ -138,7 +138,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub ProdDataFromRSMToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ProdDataFromRSMToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProdDataFromRSMToolStripButton.Click
         Try
             Using LoadR As New LoadRSMData
                 LoadR.ShowDialog(Me)
@@ -150,7 +150,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub ImportVFPTableToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ImportVFPTableToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportVFPTableToolStripButton.Click
         Try
             Using LoadVFP As New LoadVFPTables
                 LoadVFP.ShowDialog(Me)
@@ -208,7 +208,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub ExportProfilesToExcelToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExportProfilesToExcelToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportProfilesToExcelToolStripButton.Click
         Try
             Using RD As New ResampleDataAndResultsForm
                 RD.ShowDialog(Me)
@@ -226,7 +226,7 @@ Partial Public Class frmMainV2
                                        Optional EditNetwork As Boolean = True, Optional ViewPlot As Boolean = True)
 
     End Sub
-    Private Sub RemoveUserLockToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RemoveUserLockToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveUserLockToolStripButton.Click
 
         Try
             Using LR As New LockedRunsForm
@@ -238,7 +238,7 @@ Partial Public Class frmMainV2
         End Try
 
     End Sub
-    Private Sub ChangeDBItemNameToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ChangeDBItemNameToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangeDBItemNameToolStripButton.Click
         Try
             ' Renaming is always refused. The exception sends the message through the usual GUI
             ' error handler.
@@ -250,7 +250,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub RefreshAllDBConnectionsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RefreshAllDBConnectionsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshAllDBConnectionsToolStripButton.Click
         Try
             FutureApp.DisposeOfAllFutureDatabasesInUse()
             ' After every database is disposed, this forces a full, blocking, compacting
@@ -283,7 +283,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub UndoToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub UndoToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UndoToolStripButton.Click
         Try
 
             Dim SelectedModel As Model = GetActiveModel(False)
@@ -306,13 +306,13 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub RedoToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RedoToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RedoToolStripButton.Click
 
         EvvezoTaskDialog.EvvezoMessageBox.Show("Feature not yet implemented")
 
     End Sub
 
-    Private Sub UpdateLicenseKeyToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub UpdateLicenseKeyToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateLicenseKeyToolStripButton.Click
         Try
             Using lk As New EnterPinForm
                 lk.ShowDialog(Me)
@@ -325,7 +325,7 @@ Partial Public Class frmMainV2
     End Sub
 
 
-    Private Sub ViewFPRChartToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewFPRChartButton.Click
+    Private Sub ViewFPRChartToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewFPRChartButton.Click, ViewFPRChartToolStripButton.Click
         Try
             'FPR vs Time plot
             If m_FPRSelectionForm Is Nothing Then
@@ -344,7 +344,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub ViewProfilesChartToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewForecastButton.Click
+    Private Sub ViewProfilesChartToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewForecastButton.Click, ViewProfilesChartToolStripButton.Click
         Dim NewCursor As System.Windows.Forms.Cursor
 
 
@@ -508,7 +508,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub HelpAboutToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HelpAboutToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpAboutToolStripButton.Click
         Try
             Using ab As New frmAbout
                 ab.ShowDialog(Me)

@@ -101,7 +101,7 @@ Partial Public Class frmMainV2
             ErrorsFromGUI(True, ex)
         End Try
     End Sub
-    Private Sub CreateFromExcelWellsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub CreateFromExcelWellsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles CreateFromExcelWellsToolStripMenuItem.Click
         Try
             Using xCreateWells As New CreateWellsFromExcel
 
@@ -122,7 +122,7 @@ Partial Public Class frmMainV2
             ErrorsFromGUI(True, ex)
         End Try
     End Sub
-    Private Sub CreateFromExcelCategoryMembershipToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub CreateFromExcelCategoryMembershipToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles CreateFromExcelCategoryMembershipToolStripMenuItem.Click
         Try
             Using xCategoryAssign As New CategoryMembershipFromExcel
                 xCategoryAssign.ShowDialog(Me)
@@ -131,7 +131,7 @@ Partial Public Class frmMainV2
             ErrorsFromGUI(True, ex)
         End Try
     End Sub
-    Private Sub CreateFromExcelCurbsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub CreateFromExcelCurbsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles CreateFromExcelCurbsToolStripMenuItem.Click
         Try
             ' The curbs form is kept in a field between calls. It is disposed and cleared only
             ' when closed with Cancel, so any other result reopens the same instance with its
@@ -148,7 +148,7 @@ Partial Public Class frmMainV2
             ErrorsFromGUI(True, ex)
         End Try
     End Sub
-    Private Sub CreateFromExcelPlannedChangesToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub CreateFromExcelPlannedChangesToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles CreateFromExcelPlannedChangesToolStripMenuItem.Click
         Try
             Using xCreatePlannedChanges As New CreatePlannedChangesFromExcel
 
@@ -158,7 +158,7 @@ Partial Public Class frmMainV2
             ErrorsFromGUI(True, ex)
         End Try
     End Sub
-    Private Sub CreateFromExcelOtherEntitiesToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub CreateFromExcelOtherEntitiesToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles CreateFromExcelReservoirsToolStripMenuItem.Click, CreateFromExcelHCFieldsToolStripMenuItem.Click, CreateFromExcelProjectsToolStripMenuItem.Click, CreateFromExcelNodesToolStripMenuItem.Click
         Try
             Using xCreateOtherEntities As New CreateOtherEntitiesFromExcel
                 Dim EntityType As String
@@ -317,7 +317,7 @@ Partial Public Class frmMainV2
             ErrorsFromGUI(True, ex)
         End Try
     End Sub
-    Private Sub ResetApprovalsToolStripButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ResetApprovalsToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles ResetApprovalsToolStripButton.Click
         Try
             Dim xModel As Model = FutureApp.ActiveModel
             If xModel Is Nothing Then Exit Sub
@@ -377,7 +377,7 @@ Partial Public Class frmMainV2
 #End Region
 
 #Region "Public routines"
-    Private Sub AddEntityToolStrip_Click(sender As Object, e As EventArgs) Handles AddNewProductionInjectionLinkToolStripMenuItem.Click
+    Private Sub AddEntityToolStrip_Click(sender As Object, e As EventArgs) Handles AddNewProductionInjectionLinkToolStripMenuItem.Click, AddNewWellElementToolStripMenuItem.Click, AddNewNodeToolStripMenuItem.Click, AddNewReservoirToolStripMenuItem.Click, AddNewCategorizationToolStripMenuItem.Click, AddNewActivityGroupToolStripMenuItem.Click, AddNewReportingGroupToolStripMenuItem.Click, AddNewHCFieldToolStripMenuItem.Click, AddNewInterTankFlowToolStripMenuItem.Click, AddNewNetworkToolStripMenuItem.Click, AddNewPlannedChangeToolStripMenuItem.Click, AddNewCurbToolStripMenuItem.Click, AddNewWorkSequenceToolStripMenuItem.Click, AddNewRecurrentPaymentToolStripMenuItem.Click, AddNewSpreadsheetCalculationToolStripMenuItem.Click
         Try
             ' A sender whose text maps to no entity type is ignored.
             Dim xEntityType As Type = GetEntityTypeFromToolStripItemText(sender)
@@ -634,7 +634,7 @@ Partial Public Class frmMainV2
 
     End Function
 
-    Private Sub EditSelectionToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub EditSelectionToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles EditSelectionToolStripMenuItem.Click, TableEditSelectionToolStripMenuItem.Click
         Try
             ' The table view is used only for the table menu item, and all other senders edit in
             ' the normal form.

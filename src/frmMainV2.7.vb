@@ -25,7 +25,7 @@ Partial Public Class frmMainV2
     ''' Only items whose direct owner is TableEditToolStripDropDownButton open the table view.
     ''' Items nested deeper, or owned elsewhere, use the single-entity view.
     ''' </summary>
-    Private Sub EditEntitiesToolStrip_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TableEditProductionInjectionLinkToolStripMenuItem.Click, EditProductionInjectionLinkToolStripMenuItem.Click
+    Private Sub EditEntitiesToolStrip_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TableEditProductionInjectionLinkToolStripMenuItem.Click, EditProductionInjectionLinkToolStripMenuItem.Click, EditWellElementToolStripMenuItem.Click, EditNodeToolStripMenuItem.Click, EditReservoirToolStripMenuItem.Click, EditCategorizationToolStripMenuItem.Click, EditActivityGroupToolStripMenuItem.Click, EditReportingGroupToolStripMenuItem.Click, EditHCFieldToolStripMenuItem.Click, EditInterTankFlowToolStripMenuItem.Click, EditNetworkToolStripMenuItem.Click, EditPlannedChangeToolStripMenuItem.Click, EditCurbToolStripMenuItem.Click, EditWorkSequenceToolStripMenuItem.Click, EditRecurrentPaymentToolStripMenuItem.Click, EditSpreadsheetCalculationToolStripMenuItem.Click, TableEditWellElementToolStripMenuItem.Click, TableEditNodeToolStripMenuItem.Click, TableEditReservoirToolStripMenuItem.Click, TableEditCategorizationToolStripMenuItem.Click, TableEditActivityGroupToolStripMenuItem.Click, TableEditReportingGroupToolStripMenuItem.Click, TableEditHCFieldToolStripMenuItem.Click, TableEditInterTankFlowToolStripMenuItem.Click, TableEditNetworkToolStripMenuItem.Click, TableEditPlannedChangeToolStripMenuItem.Click, TableEditCurbToolStripMenuItem.Click, TableEditWorkSequenceToolStripMenuItem.Click, TableEditRecurrentPaymentToolStripMenuItem.Click, TableEditSpreadsheetCalculationToolStripMenuItem.Click
         Try
             Dim clickedItem = TryCast(sender, ToolStripMenuItem)
             If clickedItem Is Nothing Then Exit Sub
@@ -625,7 +625,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub PHDWinToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub PHDWinToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PHDWinToolStripMenuItem.Click
         Try
             Using PHDWinDlg = New ExportForPHDWin()
                 PHDWinDlg.ShowDialog(Me)
@@ -635,7 +635,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub ExportPaymentProfilesToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub ExportPaymentProfilesToolStripButton_Click(sender As Object, e As EventArgs) Handles ExportPaymentProfilesToolStripButton.Click
         Try
             Using Payments = New ExportPaymentsForm()
                 Payments.ShowDialog(Me)
@@ -645,7 +645,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub ModelSettingsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ModelSettingsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ModelSettingsToolStripButton.Click
         Try
             Dim activeVersion As Model = GetActiveModel(False)
             If activeVersion IsNot Nothing Then
@@ -663,7 +663,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub PermissionsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PermissionsToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PermissionsToolStripButton.Click
         Try
             ' The active model is only checked here and is not passed to the permissions form.
             If FutureApp.ActiveModel IsNot Nothing Then
@@ -689,7 +689,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub RunMaintenanceNowToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub RunMaintenanceNowToolStripButton_Click(sender As Object, e As EventArgs) Handles RunMaintenanceNowToolStripButton.Click
         Try
             Dim myDialog As OpenFileDialog = (New FutureOpenFileDialog).OFD
             Dim FilterIndexField As Integer

@@ -31,7 +31,7 @@ Partial Public Class frmMainV2
         End Get
     End Property
 
-    Private Sub ImportSpreadsheetToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub ImportSpreadsheetToolStripButton_Click(sender As Object, e As EventArgs) Handles ImportSpreadsheetToolStripButton.Click
         Try
             Using frm As ImportSpreadsheetForCalculationsForm = New ImportSpreadsheetForCalculationsForm()
                 frm.ShowDialog(Me)
@@ -50,7 +50,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub AggregateProfilesToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub AggregateProfilesToolStripButton_Click(sender As Object, e As EventArgs) Handles AggregateProfilesToolStripButton.Click
         Try
             ' Aggregates are sums of well historicals, so they need an active model that has a
             ' historical spectre.
@@ -128,7 +128,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub ChangeSpectreGUIDToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub ChangeSpectreGUIDToolStripButton_Click(sender As Object, e As EventArgs) Handles ChangeSpectreGUIDToolStripButton.Click
         Try
             Using frm As ChangeDbItemGUID = New ChangeDbItemGUID
                 frm.ShowDialog(Me)
@@ -138,7 +138,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub SearchForModelToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub SearchForModelToolStripButton_Click(sender As Object, e As EventArgs) Handles SearchForModelToolStripButton.Click
         Try
             Using frm As SearchRunForm = New SearchRunForm
                 frm.ShowDialog(Me)
@@ -157,7 +157,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub UncompressProfileToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub UncompressProfileToolStripButton_Click(sender As Object, e As EventArgs) Handles UncompressProfileToolStripButton.Click
         Try
             Using frm As UncompressProfilesForm = New UncompressProfilesForm
                 frm.ShowDialog(Me)
@@ -218,7 +218,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub AnonymizeModelToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub AnonymizeModelToolStripButton_Click(sender As Object, e As EventArgs) Handles AnonymizeModelToolStripButton.Click
         Try
             Dim currentModel As Model = GetActiveModel(False)
             ' And binds tighter than OrElse, so this rejects a missing model or a model with
@@ -251,7 +251,7 @@ Partial Public Class frmMainV2
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub ImportPropertiesFromExcelToolStripButton_Click(sender As Object, e As System.EventArgs)
+    Private Sub ImportPropertiesFromExcelToolStripButton_Click(sender As Object, e As System.EventArgs) Handles ImportPropertiesFromExcelToolStripButton.Click
         ' Fetched outside the Try so that the Finally block can reach it.
         Dim modelUIControl As ModelMainGUIControl = fMainForm.GetActiveModelGUI(True)
         Try
@@ -273,7 +273,7 @@ Partial Public Class frmMainV2
             If modelUIControl IsNot Nothing Then modelUIControl.IsGUIRefreshSuspended = False
         End Try
     End Sub
-    Private Sub ReservesSummaryForSelectionToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub ReservesSummaryForSelectionToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles OilReservesSelectionToolStripMenuItem.Click, GasReservesSelectionToolStripMenuItem.Click
         Try
             Using frm As ReservesReportSelectionForm = New ReservesReportSelectionForm
                 ' This handler is shared, and the sender decides the preselected fluid: the gas
@@ -289,7 +289,7 @@ Partial Public Class frmMainV2
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub AddEditSpreadsheetExportsToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub AddEditSpreadsheetExportsToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles SpreadsheetExportsToolStripButton.Click
         Try
             Using frm As EditSpreadsheetExportForm = New EditSpreadsheetExportForm(FutureApp.ActiveModel)
                 frm.ShowDialog()
@@ -299,7 +299,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub OptionsButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub OptionsButton_Click(sender As System.Object, e As System.EventArgs) Handles BackstageOptionsButton.Click
         Try
             ShowOptions()
         Catch ex As Exception
@@ -309,7 +309,7 @@ Partial Public Class frmMainV2
             CloseBackStageIfOpen()
         End Try
     End Sub
-    Private Sub NewModelToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles NewModelButton.Click
+    Private Sub NewModelToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles NewModelButton.Click, NewModelToolStripButton.Click, BackstageHomeNewModelButton.Click, BackstageNewModelButton.Click
         Try
             CreateNewModel("", Nothing, "")
         Catch ex As Exception
@@ -318,7 +318,7 @@ Partial Public Class frmMainV2
             CloseBackStageIfOpen()
         End Try
     End Sub
-    Private Sub NewFTRSToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles NewFTRSButton.Click
+    Private Sub NewFTRSToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles NewFTRSButton.Click, NewFTRSToolStripButton.Click, BackstageHomeNewFTRSButton.Click, BackstageNewFTRSButton.Click
         Try
             ' The extension passed in chooses the kind of database file to create; ".ftrl" is used
             ' below.
@@ -329,7 +329,7 @@ Partial Public Class frmMainV2
             CloseBackStageIfOpen()
         End Try
     End Sub
-    Private Sub NewFTRLToolStripButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub NewFTRLToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles NewFTRLToolStripButton.Click, BackstageNewFTRLButton.Click
         Try
             CreateNewFutureDatabase(".ftrl")
         Catch ex As Exception
@@ -338,7 +338,7 @@ Partial Public Class frmMainV2
             CloseBackStageIfOpen()
         End Try
     End Sub
-    Private Sub HomeBrowseForModelButton_Click(sender As System.Object, e As System.EventArgs) Handles OpenModelButton.Click
+    Private Sub HomeBrowseForModelButton_Click(sender As System.Object, e As System.EventArgs) Handles OpenModelButton.Click, OpenModelBrowseToolStripMenuItem.Click, BackstageHomeBrowseForModelButton.Click, BackstageBrowseForModelButton.Click
         Try
             FileOpen_Renamed("")
         Catch ex As Exception
@@ -347,7 +347,7 @@ Partial Public Class frmMainV2
             CloseBackStageIfOpen()
         End Try
     End Sub
-    Private Sub OpenDatabaseBrowseToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles OpenDatabaseButton.Click
+    Private Sub OpenDatabaseBrowseToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles OpenDatabaseButton.Click, OpenDatabaseBrowseToolStripMenuItem.Click, BackstageBrowseForDatabaseButton.Click
         Try
             OpenDatabase()
         Catch ex As Exception
@@ -356,7 +356,7 @@ Partial Public Class frmMainV2
             CloseBackStageIfOpen()
         End Try
     End Sub
-    Private Sub SaveToolStripButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub SaveToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles QuickSaveToolStripButton.Click, BackstageSaveButton.Click
         Try
             SaveActiveModel(False, False, "")
         Catch ex As Exception
@@ -366,7 +366,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub OpenModelToolStripDropDownButton_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub OpenModelToolStripDropDownButton_DropDownOpening(sender As Object, e As EventArgs) Handles OpenModelToolStripDropDownButton.DropDownOpening
         Try
             UpdateToolStripWithCurrentDatabase(OpenFromCurrentDatabaseToolStripMenuItem, "From current database: ")
             ' Order matters: the separator is moved to the top first and then the item, so the
@@ -383,7 +383,7 @@ Partial Public Class frmMainV2
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub OpenDatabaseToolStripDropDownButton_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub OpenDatabaseToolStripDropDownButton_DropDownOpening(sender As Object, e As EventArgs) Handles OpenDatabaseToolStripDropDownButton.DropDownOpening
         Try
             UpdateToolStripWithCurrentDatabase(OpenCurrentDatabaseToolStripMenuItem, "Current database: ")
             Call MoveToolStripItemToTop(OpenCurrentDatabaseSeparator)
@@ -413,7 +413,7 @@ Partial Public Class frmMainV2
         items.Add(itemToMove)
 
     End Sub
-    Private Sub SaveAsToolStripDropDownButton_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub SaveAsToolStripDropDownButton_DropDownOpening(sender As Object, e As EventArgs) Handles SaveAsToolStripDropDownButton.DropDownOpening
         Try
             'Remove the (changable) event handlers...
             For Each itm As ToolStripItem In SaveAsToolStripDropDownButton.DropDownItems
@@ -534,7 +534,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub SaveAsBrowseToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub SaveAsBrowseToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveAsBrowseToolStripMenuItem.Click, BackstageSaveAsBrowseForDBButton.Click
         Try
             SaveActiveModel(True, True, "")
         Catch ex As Exception
@@ -543,7 +543,7 @@ Partial Public Class frmMainV2
             CloseBackStageIfOpen()
         End Try
     End Sub
-    Private Sub SaveAsInCurrentDBButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub SaveAsInCurrentDBButton_Click(sender As System.Object, e As System.EventArgs) Handles BackstageSaveAsInCurrentDBButton.Click
         Try
             SaveActiveModel(False, True, "")
         Catch ex As Exception
@@ -561,7 +561,7 @@ Partial Public Class frmMainV2
             CloseBackStageIfOpen()
         End Try
     End Sub
-    Private Sub ExitToolStripButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ExitToolStripButton_Click(sender As System.Object, e As System.EventArgs) Handles ExitToolStripButton.Click, BackstageExitButton.Click
         Try
             Me.Close()
         Catch ex As Exception
@@ -571,21 +571,21 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub EvvezoHomePageToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub EvvezoHomePageToolStripButton_Click(sender As Object, e As EventArgs) Handles EvvezoHomePageToolStripButton.Click
         Try
             Utilities.OpenURL("https://www.vendor.example")
         Catch ex As Exception
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub VideoTutorialsToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub VideoTutorialsToolStripButton_Click(sender As Object, e As EventArgs) Handles VideoTutorialsToolStripButton.Click
         Try
             Utilities.OpenURL("https://www.vendor.example/video")
         Catch ex As Exception
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub TechnicalReferenceToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub TechnicalReferenceToolStripButton_Click(sender As Object, e As EventArgs) Handles TechnicalReferenceToolStripButton.Click
         Try
             Utilities.OpenURL("https://www.vendor.example/docs/FutureTechnicalReference.pdf")
         Catch ex As Exception
@@ -593,7 +593,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Private Sub CustomerSupportToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub CustomerSupportToolStripButton_Click(sender As Object, e As EventArgs) Handles CustomerSupportToolStripButton.Click
         Try
             Utilities.OpenURL("https://support.vendor.example/support/home")
         Catch ex As Exception

@@ -15,7 +15,7 @@ Partial Public Class frmMainV2
 
 #Region "Main Tab Container"
 
-    Private Sub MainTabControlAdv_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub MainTabControlAdv_SelectedIndexChanged(sender As Object, e As EventArgs) Handles MainTabControlAdv.SelectedIndexChanged
         Try
             Dim NewActiveDock = GetDock(MainTabControlAdv.SelectedTab)
 
@@ -39,7 +39,7 @@ Partial Public Class frmMainV2
     ''' <summary>
     ''' Caption changes from docks that are not shown do not touch the form header.
     ''' </summary>
-    Private Sub ActiveCaptionChanged_Handler(sender As Object, e As FutureEventArgs)
+    Private Sub ActiveCaptionChanged_Handler(sender As Object, e As FutureEventArgs) Handles DatabasesDockPage.ActiveCaptionChanged, ModelsDockPage.ActiveCaptionChanged, ChartsDockPage.ActiveCaptionChanged, ReportsDockPage.ActiveCaptionChanged
         If sender Is ActiveDock Then RefreshFormHeader(False)
     End Sub
 
@@ -48,7 +48,7 @@ Partial Public Class frmMainV2
     ''' the Models tab. This happens only if that tab has content; otherwise the selection stays
     ''' where it is.
     ''' </summary>
-    Private Sub LastDockableControlClosed_Handler(sender As Object, e As FutureEventArgs)
+    Private Sub LastDockableControlClosed_Handler(sender As Object, e As FutureEventArgs) Handles DatabasesDockPage.LastDockableControlClosed, ModelsDockPage.LastDockableControlClosed, ChartsDockPage.LastDockableControlClosed, ReportsDockPage.LastDockableControlClosed
         If (sender Is ActiveDock) AndAlso (Not ModelsDockPage.IsDockEmpty) Then
             If (sender Is ChartsDockPage) OrElse (sender Is ReportsDockPage) Then
                 ActiveDock = ModelsDockPage
@@ -304,7 +304,7 @@ Partial Public Class frmMainV2
 
     End Sub
 
-    Private Sub RibbonControlAdv1_DpiChangedAfterParent(sender As Object, e As EventArgs)
+    Private Sub RibbonControlAdv1_DpiChangedAfterParent(sender As Object, e As EventArgs) Handles RibbonControlAdv1.DpiChangedAfterParent
 
     End Sub
 

@@ -142,6 +142,8 @@ Namespace Steema.TeeChart
             Next
             If Not AutomaticMinimum Then lo = m_Min
             If Not AutomaticMaximum Then hi = m_Max
+            If Logarithmic AndAlso hi <= 0 Then Return Tuple.Create(1.0, 10.0)
+            If Logarithmic AndAlso lo <= 0 Then lo = hi / 1000
             If lo > hi Then
                 If Logarithmic Then Return Tuple.Create(1.0, 10.0)
                 Return Tuple.Create(0.0, 1.0)
@@ -227,6 +229,9 @@ Namespace Steema.TeeChart
         ''' <summary>Date ticks: whole days below a month, month starts above.</summary>
         Private Sub DateTicks(lo As Double, hi As Double, rawDays As Double, result As List(Of Double))
             If Increment > rawDays Then rawDays = Increment
+            lo = Math.Max(lo, -657434)
+            hi = Math.Min(hi, 2958000)
+            If lo > hi Then Return
             If rawDays < 28 Then
                 Dim stp = Math.Max(1, Math.Ceiling(rawDays))
                 For v = Math.Ceiling(lo / stp) * stp To hi Step stp
@@ -234,18 +239,17 @@ Namespace Steema.TeeChart
                 Next
                 Return
             End If
-            hi = Math.Min(hi, 2958000)
             Dim months = 1
             For Each m In {1, 2, 3, 6, 12, 24, 60, 120, 240}
                 months = m
                 If m * 30.4 >= rawDays Then Exit For
             Next
-            Dim d0 = Date.FromOADate(Math.Max(lo, -657434))
+            Dim d0 = Date.FromOADate(lo)
             Dim d As New Date(d0.Year, 1, 1)
-            Do While d.ToOADate() < lo
+            Do While d.ToOADate() < lo AndAlso d.Year < 9979
                 d = d.AddMonths(months)
             Loop
-            While d.ToOADate() <= hi AndAlso result.Count < 1000
+            While d.ToOADate() <= hi AndAlso result.Count < 1000 AndAlso d.Year < 9979
                 result.Add(d.ToOADate())
                 d = d.AddMonths(months)
             End While

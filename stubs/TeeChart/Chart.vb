@@ -249,9 +249,14 @@ Namespace Steema.TeeChart
                     ControlPaint.DrawCheckBox(g, ix, y + 4, h - 4, h - 4, If(s.Visible, ButtonState.Checked, ButtonState.Normal) Or ButtonState.Flat)
                     ix += h + 2
                 End If
-                Using p As New Pen(s.Color, 2)
-                    g.DrawLine(p, ix, y + 2 + h \ 2, ix + 18, y + 2 + h \ 2)
-                End Using
+                Dim markers = TryCast(s, CustomPoint)
+                If markers IsNot Nothing AndAlso Not TypeOf s Is Line Then
+                    markers.Pointer.Draw(g, ix + 9, y + 2 + h \ 2, markers.Pointer.Brush.Color)
+                Else
+                    Using p As New Pen(s.Color, 2)
+                        g.DrawLine(p, ix, y + 2 + h \ 2, ix + 18, y + 2 + h \ 2)
+                    End Using
+                End If
                 g.DrawString(s.Title, f, If(s.Visible, Brushes.Black, Brushes.Gray), ix + 22, y + 3)
                 m_LegendItems.Add(New KeyValuePair(Of Rectangle, Series)(New Rectangle(x, y + 2, width, h), s))
                 y += h

@@ -206,11 +206,27 @@ Namespace Syncfusion.XlsIO
                 If value <> Ws.Name Then Ws.Name = value
             End Set
         End Property
-        ''' <summary>A range in A1 notation, e.g. "A1:D20".</summary>
+        ''' <summary>
+        ''' A range in A1 notation ("A1:D20"), on this sheet unless the address names another sheet
+        ''' of the workbook ("'Sheet 2'!A1:D20"), or a range named in the workbook.
+        ''' </summary>
         Public ReadOnly Property Range(address As String) As IRange
             Get
-                Dim a As New ExcelAddress(address.Replace("$", ""))
-                Return New IRange(Me, a.Start.Row, a.Start.Column, a.End.Row, a.End.Column)
+                Dim names As ExcelNamedRangeCollection = Workbook.Package.Workbook.Names
+                If names.ContainsKey(address.Trim) Then
+                    Dim named As ExcelNamedRange = names(address.Trim)
+                    Return New IRange(Workbook.Worksheets(named.Worksheet.Name), named.Start.Row, named.Start.Column, named.End.Row, named.End.Column)
+                End If
+                Dim cells As String = address.Trim.Replace("$", "")
+                Dim sheet As IWorksheet = Me
+                Dim separator As Integer = cells.LastIndexOf("!"c)
+                If separator >= 0 Then
+                    sheet = Workbook.Worksheets(cells.Substring(0, separator).Trim("'"c).Replace("''", "'"))
+                    cells = cells.Substring(separator + 1)
+                End If
+                If sheet Is Nothing Then Throw New ArgumentException("The workbook has no sheet named in '" & address & "'.")
+                Dim a As New ExcelAddress(cells)
+                Return New IRange(sheet, a.Start.Row, a.Start.Column, a.End.Row, a.End.Column)
             End Get
         End Property
         Public ReadOnly Property Range(row As Integer, column As Integer) As IRange

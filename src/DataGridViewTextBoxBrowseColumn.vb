@@ -1,0 +1,167 @@
+Imports System.Reflection
+
+''' <summary>
+''' A text column whose cells carry a small browse button, like EvvezoDropDownBrowseButtonControl
+''' does beside its box: the button picks the cell's value from a database, a colour, a shape, a
+''' file or a range of an Excel file, as BrowseButtonType says.
+''' </summary>
+Public Class DataGridViewTextBoxBrowseColumn
+    Inherits DataGridViewTextBoxColumn
+
+    Public Enum BrowseButtonTypes
+        BrowseDatabase
+        BrowseColor
+        BrowseShape
+        BrowseFile
+        BrowseExcelRange
+    End Enum
+
+    Private m_DatabaseAddress As String = ""
+    Private m_ItemType As EvvezoBrowser.TypesToOpen = EvvezoBrowser.TypesToOpen.All
+    Private m_ExcelFileAddress As String = ""
+    Private m_ColumnWithExcelFileAddresses As DataGridViewColumn
+
+    Public Property BrowseButtonType As BrowseButtonTypes = BrowseButtonTypes.BrowseDatabase
+
+    Public Sub New()
+        MyBase.New()
+        CellTemplate = New DataGridViewTextBoxBrowseCell
+    End Sub
+
+    Public Sub New(buttonType As BrowseButtonTypes)
+        Me.New()
+        BrowseButtonType = buttonType
+    End Sub
+
+    ''' <summary>The database and the kind of item the database browser offers.</summary>
+    Public Sub SetDatabaseAddressAndItemType(databaseAddress As String, itemType As EvvezoBrowser.TypesToOpen)
+        m_DatabaseAddress = databaseAddress
+        m_ItemType = itemType
+    End Sub
+
+    ''' <summary>The Excel file whose ranges are offered, when it is the same for every row.</summary>
+    Public Sub SetExcelFileAddress(fileAddress As String)
+        m_ExcelFileAddress = fileAddress
+    End Sub
+
+    ''' <summary>The column holding, row by row, the Excel file whose ranges are offered.</summary>
+    Public Sub SetColumnWithExcelFileAddresses(column As DataGridViewColumn)
+        m_ColumnWithExcelFileAddresses = column
+    End Sub
+
+    Public Overrides Function Clone() As Object
+        Dim copy = CType(MyBase.Clone(), DataGridViewTextBoxBrowseColumn)
+        copy.BrowseButtonType = BrowseButtonType
+        copy.m_DatabaseAddress = m_DatabaseAddress
+        copy.m_ItemType = m_ItemType
+        copy.m_ExcelFileAddress = m_ExcelFileAddress
+        copy.m_ColumnWithExcelFileAddresses = m_ColumnWithExcelFileAddresses
+        Return copy
+    End Function
+
+    ''' <summary>Shows the browser for the cell and returns the value picked, or Nothing when cancelled.</summary>
+    Friend Function Browse(cell As DataGridViewCell) As String
+        Dim current As String = If(cell.Value Is Nothing OrElse IsDBNull(cell.Value), "", CStr(cell.Value))
+        Select Case BrowseButtonType
+            Case BrowseButtonTypes.BrowseDatabase
+                Dim db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(m_DatabaseAddress)
+                Dim folderType = If(m_ItemType = EvvezoBrowser.TypesToOpen.Spectres, FUTUREDatabase.RecentFolderTypes.OpenSpectre, FUTUREDatabase.RecentFolderTypes.OpenRun)
+                Dim picked As String = FileUtilities.ShowOpenDBItemDialog(db, folderType, m_ItemType, HeaderText, current)
+                Return If(picked = "", Nothing, picked)
+            Case BrowseButtonTypes.BrowseColor
+                Using dialog As New ColorDialog With {.FullOpen = True}
+                    If current <> "" Then dialog.Color = ColorTranslator.FromHtml(current)
+                    If dialog.ShowDialog(cell.DataGridView.FindForm) <> DialogResult.OK Then Return Nothing
+                    Return ColorTranslator.ToHtml(dialog.Color)
+                End Using
+            Case BrowseButtonTypes.BrowseShape
+                Return PickFromList(cell, "Shape", ShapeIds(), current)
+            Case BrowseButtonTypes.BrowseFile
+                Using dialog As New OpenFileDialog With {.Filter = "Excel Workbook (*.xlsx;*.xlsm;*.xls)|*.xlsx;*.xlsm;*.xls|All files (*.*)|*.*", .CheckFileExists = False, .FileName = current}
+                    If dialog.ShowDialog(cell.DataGridView.FindForm) <> DialogResult.OK Then Return Nothing
+                    Return dialog.FileName
+                End Using
+            Case Else
+                Dim file As String = m_ExcelFileAddress
+                If m_ColumnWithExcelFileAddresses IsNot Nothing Then file = CStr(cell.OwningRow.Cells(m_ColumnWithExcelFileAddresses.Index).Value)
+                Dim range As String = InputBox("Range (for example Sheet1!A1:B10)" & If(String.IsNullOrEmpty(file), "", " in " & file) & ":", HeaderText, current)
+                Return If(range = "", Nothing, range)
+        End Select
+    End Function
+
+    ''' <summary>The ids of the stock diagram shapes.</summary>
+    Private Shared Function ShapeIds() As List(Of String)
+        Return GetType(MindFusion.Diagramming.Shapes).GetProperties(BindingFlags.Public Or BindingFlags.Static).
+            Where(Function(p) p.PropertyType Is GetType(MindFusion.Diagramming.Shape)).
+            Select(Function(p) CType(p.GetValue(Nothing, Nothing), MindFusion.Diagramming.Shape).Id).Where(Function(id) Not String.IsNullOrEmpty(id)).ToList
+    End Function
+
+    Private Shared Function PickFromList(cell As DataGridViewCell, title As String, items As List(Of String), current As String) As String
+        Using form As New Form With {.Text = title, .FormBorderStyle = FormBorderStyle.SizableToolWindow, .StartPosition = FormStartPosition.CenterParent, .Size = New Size(240, 320)}
+            Dim list As New ListBox With {.Dock = DockStyle.Fill}
+            list.Items.AddRange(items.ToArray)
+            list.SelectedItem = If(items.Contains(current), current, Nothing)
+            Dim ok As New Button With {.Text = "OK", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.OK}
+            form.Controls.Add(list)
+            form.Controls.Add(ok)
+            form.AcceptButton = ok
+            AddHandler list.DoubleClick, Sub() form.DialogResult = DialogResult.OK
+            If form.ShowDialog(cell.DataGridView.FindForm) <> DialogResult.OK OrElse list.SelectedItem Is Nothing Then Return Nothing
+            Return CStr(list.SelectedItem)
+        End Using
+    End Function
+
+End Class
+
+''' <summary>A text cell with a browse button drawn at its right edge.</summary>
+Public Class DataGridViewTextBoxBrowseCell
+    Inherits DataGridViewTextBoxCell
+
+    Private Const BUTTON_WIDTH As Integer = 18
+
+    Protected Overrides Sub Paint(graphics As Graphics, clipBounds As Rectangle, cellBounds As Rectangle, rowIndex As Integer, cellState As DataGridViewElementStates,
+                                  value As Object, formattedValue As Object, errorText As String, cellStyle As DataGridViewCellStyle,
+                                  advancedBorderStyle As DataGridViewAdvancedBorderStyle, paintParts As DataGridViewPaintParts)
+        MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts)
+        If rowIndex < 0 OrElse cellBounds.Width < 2 * BUTTON_WIDTH Then Exit Sub
+        Dim buttonBounds = ButtonRectangle(cellBounds.Size)
+        buttonBounds.Offset(cellBounds.Location)
+        ControlPaint.DrawButton(graphics, buttonBounds, If(IsReadOnly(rowIndex), ButtonState.Inactive, ButtonState.Normal))
+        TextRenderer.DrawText(graphics, "...", cellStyle.Font, buttonBounds, SystemColors.ControlText, TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)
+    End Sub
+
+    Private Shared Function ButtonRectangle(cellSize As Size) As Rectangle
+        Return New Rectangle(cellSize.Width - BUTTON_WIDTH - 1, 1, BUTTON_WIDTH, cellSize.Height - 3)
+    End Function
+
+    Private Function IsReadOnly(rowIndex As Integer) As Boolean
+        Return DataGridView Is Nothing OrElse DataGridView.ReadOnly OrElse (GetInheritedState(rowIndex) And DataGridViewElementStates.ReadOnly) <> 0
+    End Function
+
+    ''' <summary>A click on the button browses; the value picked goes into the cell as an edit of it.</summary>
+    Protected Overrides Sub OnMouseClick(e As DataGridViewCellMouseEventArgs)
+        MyBase.OnMouseClick(e)
+        Dim grid = DataGridView
+        If grid Is Nothing OrElse e.Button <> MouseButtons.Left OrElse IsReadOnly(e.RowIndex) Then Exit Sub
+        Dim cellBounds = grid.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False)
+        If Not ButtonRectangle(cellBounds.Size).Contains(e.Location) Then Exit Sub
+        Try
+            Dim column = TryCast(OwningColumn, DataGridViewTextBoxBrowseColumn)
+            If column Is Nothing Then Exit Sub
+            Dim picked As String = column.Browse(Me)
+            If picked Is Nothing Then Exit Sub
+            grid.CurrentCell = Me
+            If grid.BeginEdit(False) Then
+                grid.EditingControl.Text = picked
+                grid.NotifyCurrentCellDirty(True)
+                Dim evvezoGrid = TryCast(grid, EvvezoDataGridView)
+                If evvezoGrid Is Nothing OrElse evvezoGrid.AutoCommitBrowseDialogOnChange Then grid.EndEdit()
+            Else
+                Value = picked
+            End If
+        Catch ex As Exception
+            ErrorsFromGUI(True, ex)
+        End Try
+    End Sub
+
+End Class
