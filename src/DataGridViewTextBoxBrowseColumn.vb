@@ -3,7 +3,7 @@ Imports System.Reflection
 ''' <summary>
 ''' A text column whose cells carry a small browse button, like EvvezoDropDownBrowseButtonControl
 ''' does beside its box: the button picks the cell's value from a database, a colour, a shape, a
-''' file or a range of an Excel file, as BrowseButtonType says.
+''' font, a file or a range of an Excel file, as BrowseButtonType says.
 ''' </summary>
 Public Class DataGridViewTextBoxBrowseColumn
     Inherits DataGridViewTextBoxColumn
@@ -14,6 +14,7 @@ Public Class DataGridViewTextBoxBrowseColumn
         BrowseShape
         BrowseFile
         BrowseExcelRange
+        Font
     End Enum
 
     Private m_DatabaseAddress As String = ""
@@ -76,6 +77,13 @@ Public Class DataGridViewTextBoxBrowseColumn
                 End Using
             Case BrowseButtonTypes.BrowseShape
                 Return PickFromList(cell, "Shape", ShapeIds(), current)
+            Case BrowseButtonTypes.Font
+                Dim converter = System.ComponentModel.TypeDescriptor.GetConverter(GetType(Font))
+                Using dialog As New FontDialog
+                    If current <> "" Then dialog.Font = CType(converter.ConvertFromInvariantString(current), Font)
+                    If dialog.ShowDialog(cell.DataGridView.FindForm) <> DialogResult.OK Then Return Nothing
+                    Return converter.ConvertToInvariantString(dialog.Font)
+                End Using
             Case BrowseButtonTypes.BrowseFile
                 Using dialog As New OpenFileDialog With {.Filter = "Excel Workbook (*.xlsx;*.xlsm;*.xls)|*.xlsx;*.xlsm;*.xls|All files (*.*)|*.*", .CheckFileExists = False, .FileName = current}
                     If dialog.ShowDialog(cell.DataGridView.FindForm) <> DialogResult.OK Then Return Nothing

@@ -35,13 +35,14 @@ Public Class DatabaseProductionProfile
     Private m_CategoryLookup As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Private m_WellInformation As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
-    Public ReadOnly BSW, WOR, CGR, WGR, PGOR, TGOR, PGLR, TGLR, RVR As ProfileRatio
+    Public ReadOnly BSW, OilCut, WOR, CGR, WGR, PGOR, TGOR, PGLR, TGLR, RVR As ProfileRatio
 
     Public Sub New()
         For i As Integer = 0 To m_Arrays.Length - 1
             m_Arrays(i) = New RateAndCumulativeArray(Me, i)
         Next
         BSW = New ProfileRatio(Me, {FluidSet(Of Double).WATER_INDEX}, {FluidSet(Of Double).OIL_INDEX, FluidSet(Of Double).WATER_INDEX}, 1)
+        OilCut = New ProfileRatio(Me, {FluidSet(Of Double).OIL_INDEX}, {FluidSet(Of Double).OIL_INDEX, FluidSet(Of Double).WATER_INDEX}, 1)
         WOR = New ProfileRatio(Me, {FluidSet(Of Double).WATER_INDEX}, {FluidSet(Of Double).OIL_INDEX}, 1)
         CGR = New ProfileRatio(Me, {FluidSet(Of Double).CONDENSATE_INDEX}, {FluidSet(Of Double).PRODUCEDGAS_INDEX}, LIQUID_TO_METRIC / KSCF_TO_KM3)
         WGR = New ProfileRatio(Me, {FluidSet(Of Double).WATER_INDEX}, {FluidSet(Of Double).PRODUCEDGAS_INDEX}, LIQUID_TO_METRIC / KSCF_TO_KM3)
@@ -1166,6 +1167,22 @@ Public Class DatabaseProductionProfile
         ''' The ratio at each date times Multiplier (and the metric factor), or ValueWhenUndefined
         ''' where the denominator rate is zero.
         ''' </summary>
+        ''' <summary>
+        ''' The ratio at date Index (NaN where the denominator rate is zero).
+        ''' </summary>
+        Public ReadOnly Property Value(ByVal Index As Integer) As Double
+            Get
+                Dim n As Double = 0, d As Double = 0
+                For Each k As Integer In m_Numerator
+                    n += ParentProfile.m_Arrays(k).RatePerCalendarDay(Index)
+                Next
+                For Each k As Integer In m_Denominator
+                    d += ParentProfile.m_Arrays(k).RatePerCalendarDay(Index)
+                Next
+                If d = 0 Then Return Double.NaN
+                Return n / d
+            End Get
+        End Property
         Public Function GetArray(Optional ByVal IsMetric As Boolean = False, Optional ByVal Multiplier As Double = 1, Optional ByVal ValueWhenUndefined As Double = Double.NaN) As Double()
             Dim ub As Integer = ParentProfile.UpperBound
             Dim Result(ub) As Double

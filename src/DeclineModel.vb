@@ -33,7 +33,7 @@ Public MustInherit Class DeclineModel
         HonourSecondPoint = 1
     End Enum
     ''' <summary>
-    ''' Same values as FUTUREApplication.ParameterSpecification.
+    ''' Same values as ParameterSpecification.
     ''' </summary>
     Public Enum PredictionStartOptions As Integer
         UserSpecified = 0
@@ -59,7 +59,7 @@ Public MustInherit Class DeclineModel
     Public Area As Double
     Public MovableHCIIP As Double = 1000000.0
     Public UseDefaultBc As Boolean = True
-    Private m_PredictionStartOption As FUTUREApplication.ParameterSpecification = FUTUREApplication.ParameterSpecification.UserSpecified
+    Private m_PredictionStartOption As ParameterSpecification = ParameterSpecification.UserSpecified
     ' Current point
     Private m_CumHydrocarbon As Double
     Private m_dQ_dX As Double
@@ -239,11 +239,11 @@ Public MustInherit Class DeclineModel
             Return 1 - dQ_dXAtCum(Q) / m_dQ_dX_OnPlateau
         End Get
     End Property
-    Public Property PredictionStartOption As FUTUREApplication.ParameterSpecification
+    Public Property PredictionStartOption As ParameterSpecification
         Get
             Return m_PredictionStartOption
         End Get
-        Set(value As FUTUREApplication.ParameterSpecification)
+        Set(value As ParameterSpecification)
             m_PredictionStartOption = value
             OnParametersChanged()
         End Set
@@ -459,8 +459,8 @@ Public MustInherit Class DeclineModel
         Dim TheWell As Well = TryCast(ParentModel.ParentMsEntity, Well)
         If TheWell Is Nothing Then Return Nothing
         Select Case m_PredictionStartOption
-            Case FUTUREApplication.ParameterSpecification.HonorLastPriorHistorical : Return TheWell.LastHistoricalPriorToStart
-            Case FUTUREApplication.ParameterSpecification.HonorLastPriorWellTest : Return TheWell.LastWellTestPriorToStart
+            Case ParameterSpecification.HonorLastPriorHistorical : Return TheWell.LastHistoricalPriorToStart
+            Case ParameterSpecification.HonorLastPriorWellTest : Return TheWell.LastWellTestPriorToStart
             Case Else : Return Nothing
         End Select
     End Function
@@ -486,7 +486,7 @@ Public MustInherit Class DeclineModel
     ''' to do.
     ''' </summary>
     Public Function Set_dQ_dX_ToHonorPredictionStartOption(Optional ByVal MaintainOption As OptionsWhenSettingRatesToHonourPredStartOption = OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) As Boolean
-        If m_PredictionStartOption = FUTUREApplication.ParameterSpecification.UserSpecified Then Return True
+        If m_PredictionStartOption = ParameterSpecification.UserSpecified Then Return True
         Dim Q As Double = CumHydrocarbonAtPointThatPredictionStartHonours
         Dim Rate As Double = dQ_dXatPointThatPredictionStartHonours
         If Double.IsNaN(Q) OrElse Double.IsNaN(Rate) OrElse Rate <= 0 Then Return False
@@ -679,6 +679,102 @@ Public MustInherit Class DeclineModel
         Dim Slope As Double = If(sxx = 0, 0, sxy / sxx)
         Return TrendEndValues(cx, cy, cx, cy, Slope, SubsidiaryTrendActionOnNegativeValues.HonourFirstPoint)
     End Function
+#End Region
+
+#Region "Settings from the edit forms and charts"
+    Public ReadOnly Property ParentOilWaterDeclineModel As DeclineModel_OilWater
+        Get
+            Return ParentModel.OilWaterDeclineModel
+        End Get
+    End Property
+    ''' <summary>
+    ''' The value of dQ/dX at which the curve reaches TechnicalUR (zero, or a thousandth of the
+    ''' plateau value for a harmonic decline).
+    ''' </summary>
+    Public ReadOnly Property CutOffForTechnicalUR As Double
+        Get
+            If m_Equation = DeclineEquation.ftHarmonic Then Return m_dQ_dX_OnPlateau * Math.Exp(-HARMONIC_LOG_RATIO)
+            Return 0
+        End Get
+    End Property
+    ''' <summary>
+    ''' The plateau value, as the user gives it.
+    ''' </summary>
+    Public Property Specified_dQ_dX As Double
+        Get
+            Return m_dQ_dX_OnPlateau
+        End Get
+        Set(value As Double)
+            dQ_dX_OnPlateau = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' Sets TechnicalUR so that the curve falls to CutOffValue at cumulative UR, keeping the
+    ''' plateau.
+    ''' </summary>
+    Public Sub SetURwithCutOff(ByVal UR As Double, ByVal CutOffValue As Double)
+        If m_Equation = DeclineEquation.ftCcurve Then
+            MovableHCIIP = UR
+        Else
+            Dim Ratio As Double = If(m_dQ_dX_OnPlateau > 0, Math.Max(0, CutOffValue) / m_dQ_dX_OnPlateau, 0), u As Double
+            If Ratio >= 1 Then Exit Sub
+            Select Case m_Equation
+                Case DeclineEquation.ftHyperbolic : u = 1 - Ratio ^ (1 - m_bh)
+                Case DeclineEquation.ftHarmonic : u = If(Ratio > 0, Math.Min(1, -Math.Log(Ratio) / HARMONIC_LOG_RATIO), 1)
+                Case Else : u = 1 - Ratio
+            End Select
+            If u <= 0 OrElse UR <= m_CumAtPlateauEnd Then Exit Sub
+            m_TechnicalUR = m_CumAtPlateauEnd + (UR - m_CumAtPlateauEnd) / u
+        End If
+        OnParametersChanged()
+    End Sub
+    ''' <summary>
+    ''' Sets the plateau value and TechnicalUR so that the curve passes through (Q1, Rate1) and
+    ''' (Q2, Rate2), by bisection on TechnicalUR.
+    ''' </summary>
+    Public Sub Set_Plateau_dQ_dXandTechURFromTwoPointsIn_Q_and_dQ_dX(ByVal Q1 As Double, ByVal Rate1 As Double, ByVal Q2 As Double, ByVal Rate2 As Double)
+        If m_Equation = DeclineEquation.ftCcurve OrElse Q1 = Q2 OrElse Rate1 <= 0 Then Exit Sub
+        If Q2 < Q1 Then
+            Dim t As Double = Q1 : Q1 = Q2 : Q2 = t
+            t = Rate1 : Rate1 = Rate2 : Rate2 = t
+        End If
+        If Rate2 >= Rate1 Then Exit Sub
+        Dim Low As Double = Q2, High As Double = Q2 + 1000 * (Q2 - Math.Min(Q1, m_CumAtPlateauEnd) + 1)
+        For i As Integer = 1 To 100
+            Dim Mid As Double = 0.5 * (Low + High)
+            m_TechnicalUR = Mid
+            m_dQ_dX_OnPlateau = 1
+            Dim Shape1 As Double = dQ_dXAtCum(Q1), Shape2 As Double = dQ_dXAtCum(Q2)
+            If Shape1 <= 0 OrElse Rate1 * Shape2 / Shape1 < Rate2 Then Low = Mid Else High = Mid
+        Next
+        m_TechnicalUR = 0.5 * (Low + High)
+        m_dQ_dX_OnPlateau = 1
+        Dim Shape As Double = dQ_dXAtCum(Q1)
+        If Shape > 0 Then m_dQ_dX_OnPlateau = Rate1 / Shape
+        OnParametersChanged()
+    End Sub
+    Public Overridable Sub MoveToPointOnCurves_CumLiquid(ByVal CumLiquid As Double)
+        ParentOilWaterDeclineModel.MoveToPointOnCurves_CumLiquid(CumLiquid)
+        MoveToPointOnCurves_CumHC(ParentOilWaterDeclineModel.CumOil)
+    End Sub
+    ''' <summary>
+    ''' Dragging on a rate against cumulative chart: the first point sets the plateau value, a later
+    ''' one is honoured keeping TechnicalUR.
+    ''' </summary>
+    Friend Sub MovePointsOnRateCumChart(ByVal CumVals() As Double, ByVal RateVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
+        Dim Rate As Double = RateVals(IndexOfPointBeingDragged) / ParentModel.FactorToConvertFromOperatingDayRateToChartRate
+        If IndexOfPointBeingDragged = 0 OrElse (m_UsePlateau AndAlso CumVals(IndexOfPointBeingDragged) <= m_CumAtPlateauEnd) Then
+            dQ_dX_OnPlateau = Rate
+        Else
+            PassThroughPoint(CumVals(IndexOfPointBeingDragged), Rate, OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR)
+        End If
+    End Sub
+    Friend Sub MovePointsOnRateTimeChart(ByVal OADates() As Double, ByVal RateVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
+        MoveToPointOnCurves_Date(Date.FromOADate(OADates(IndexOfPointBeingDragged)))
+        Dim Cums(OADates.Length - 1) As Double
+        Cums(IndexOfPointBeingDragged) = m_CumHydrocarbon
+        MovePointsOnRateCumChart(Cums, RateVals, IndexOfPointBeingDragged)
+    End Sub
 #End Region
 
     Public Overridable Sub CopyAllValuesFromAnotherModel(ByVal ModelToBeCopied As DeclineModel)

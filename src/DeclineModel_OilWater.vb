@@ -24,7 +24,7 @@ Public Class DeclineModel_OilWater
     Public LiquidRate_Terminal As Double
     Public Gor_Initial As Double
     Public Gor_Terminal As Double
-    Private m_LiquidRateStartOption As FUTUREApplication.ParameterSpecification = FUTUREApplication.ParameterSpecification.UserSpecified
+    Private m_LiquidRateStartOption As ParameterSpecification = ParameterSpecification.UserSpecified
 
     Public Sub New(ByVal ParentProdModel As ProductionModel)
         m_ParentModel = ParentProdModel
@@ -249,11 +249,11 @@ Public Class DeclineModel_OilWater
 #End Region
 
 #Region "Prediction start options"
-    Public Property LiquidRateStartOption(Optional ByVal MaintainOption As DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption = DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) As FUTUREApplication.ParameterSpecification
+    Public Property LiquidRateStartOption(Optional ByVal MaintainOption As DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption = DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) As ParameterSpecification
         Get
             Return m_LiquidRateStartOption
         End Get
-        Set(value As FUTUREApplication.ParameterSpecification)
+        Set(value As ParameterSpecification)
             m_LiquidRateStartOption = value
             SetLiquidRateToHonorPredictionStartOption()
         End Set
@@ -263,10 +263,10 @@ Public Class DeclineModel_OilWater
     ''' terminal value. False if there is no such record.
     ''' </summary>
     Public Function SetLiquidRateToHonorPredictionStartOption() As Boolean
-        If m_LiquidRateStartOption = FUTUREApplication.ParameterSpecification.UserSpecified OrElse Not UsesLiquidTrend Then Return True
+        If m_LiquidRateStartOption = ParameterSpecification.UserSpecified OrElse Not UsesLiquidTrend Then Return True
         Dim TheWell As Well = TryCast(m_ParentModel.ParentMsEntity, Well)
         If TheWell Is Nothing Then Return False
-        Dim Record As DatabaseProductionProfile = If(m_LiquidRateStartOption = FUTUREApplication.ParameterSpecification.HonorLastPriorWellTest, TheWell.LastWellTestPriorToStart, TheWell.LastHistoricalPriorToStart)
+        Dim Record As DatabaseProductionProfile = If(m_LiquidRateStartOption = ParameterSpecification.HonorLastPriorWellTest, TheWell.LastWellTestPriorToStart, TheWell.LastHistoricalPriorToStart)
         If Record Is Nothing OrElse Record.NoDataFound Then Return False
         Dim Liquid As Double = Record.Oil.RatePerProductionDay(0) + Record.Water.RatePerProductionDay(0)
         Dim Primary As DeclineModel = PrimaryDeclineModel
@@ -326,6 +326,125 @@ Public Class DeclineModel_OilWater
     End Sub
 #End Region
 
+#Region "GOR and liquid trends"
+    Private m_GorStartOption As ParameterSpecification = ParameterSpecification.UserSpecified
+    Public Property GorStartOption(Optional ByVal MaintainOption As DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption = DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) As ParameterSpecification
+        Get
+            Return m_GorStartOption
+        End Get
+        Set(value As ParameterSpecification)
+            m_GorStartOption = value
+            SetGorToHonorPredictionStartOption(MaintainOption)
+        End Set
+    End Property
+    ''' <summary>
+    ''' The GOR start option, as the table edit form and the GOR option buttons call it.
+    ''' </summary>
+    Default Public Property Item(ByVal MaintainOption As DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption) As ParameterSpecification
+        Get
+            Return GorStartOption(MaintainOption)
+        End Get
+        Set(value As ParameterSpecification)
+            GorStartOption(MaintainOption) = value
+        End Set
+    End Property
+    Public Property Parameter(ByVal MaintainOption As DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption) As ParameterSpecification
+        Get
+            Return GorStartOption(MaintainOption)
+        End Get
+        Set(value As ParameterSpecification)
+            GorStartOption(MaintainOption) = value
+        End Set
+    End Property
+    Private Function HonouredRecord(ByVal StartOption As ParameterSpecification) As DatabaseProductionProfile
+        Dim TheWell As Well = TryCast(m_ParentModel.ParentMsEntity, Well)
+        If TheWell Is Nothing Then Return Nothing
+        Select Case StartOption
+            Case ParameterSpecification.HonorLastPriorHistorical : Return TheWell.LastHistoricalPriorToStart
+            Case ParameterSpecification.HonorLastPriorWellTest : Return TheWell.LastWellTestPriorToStart
+            Case Else : Return Nothing
+        End Select
+    End Function
+    Public ReadOnly Property CumOilAtPointThatGorStartHonours As Double
+        Get
+            Dim Record As DatabaseProductionProfile = HonouredRecord(m_GorStartOption)
+            If Record Is Nothing OrElse Record.NoDataFound Then Return Double.NaN
+            Return Record.Oil.Cumulative(0)
+        End Get
+    End Property
+    Public ReadOnly Property GorAtPointThatPredictionStartHonours As Double
+        Get
+            Dim Record As DatabaseProductionProfile = HonouredRecord(m_GorStartOption)
+            If Record Is Nothing OrElse Record.NoDataFound Then Return Double.NaN
+            Dim Oil As Double = Record.Oil.RatePerProductionDay(0)
+            If Oil = 0 Then Return 0
+            Return Record.ProdGas.RatePerProductionDay(0) / Oil
+        End Get
+    End Property
+    Public ReadOnly Property CumOilAtPointThatLiquidStartHonours As Double
+        Get
+            Dim Record As DatabaseProductionProfile = HonouredRecord(m_LiquidRateStartOption)
+            If Record Is Nothing OrElse Record.NoDataFound Then Return Double.NaN
+            Return Record.Oil.Cumulative(0)
+        End Get
+    End Property
+    Public ReadOnly Property LiquidRateAtPointThatLiquidRateStartHonours As Double
+        Get
+            Dim Record As DatabaseProductionProfile = HonouredRecord(m_LiquidRateStartOption)
+            If Record Is Nothing OrElse Record.NoDataFound Then Return Double.NaN
+            Return Record.Oil.RatePerProductionDay(0) + Record.Water.RatePerProductionDay(0)
+        End Get
+    End Property
+    ''' <summary>
+    ''' Keeps the terminal GOR and turns the trend to pass through the honoured record's GOR.
+    ''' </summary>
+    Public Function SetGorToHonorPredictionStartOption(Optional ByVal MaintainOption As DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption = DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) As Boolean
+        If m_GorStartOption = ParameterSpecification.UserSpecified Then Return True
+        Dim Cum As Double = CumOilAtPointThatGorStartHonours, Value As Double = GorAtPointThatPredictionStartHonours
+        If Double.IsNaN(Cum) OrElse Double.IsNaN(Value) Then Return False
+        SetGorTrendFromTwoPoints(Cum, Value, PrimaryDeclineModel.TechnicalUR, Gor_Terminal, DeclineModel.SubsidiaryTrendActionOnNegativeValues.HonourFirstPoint)
+        Return True
+    End Function
+    Public Sub SetGorTrendFromTwoPoints(ByVal Cum1 As Double, ByVal Gor1 As Double, ByVal Cum2 As Double, ByVal Gor2 As Double, ByVal ActionOnNegativeValues As DeclineModel.SubsidiaryTrendActionOnNegativeValues)
+        Dim Values() As Double = PrimaryDeclineModel.GetSubsidiaryTrendFromTwoPoints(Cum1, Gor1, Cum2, Gor2, ActionOnNegativeValues)
+        If Double.IsNaN(Values(0)) Then Exit Sub
+        Gor_Initial = Values(0)
+        Gor_Terminal = Values(1)
+    End Sub
+    Public Sub SetLiquidRateTrendFromTwoPoints(ByVal Cum1 As Double, ByVal Rate1 As Double, ByVal Cum2 As Double, ByVal Rate2 As Double, ByVal ActionOnNegativeValues As DeclineModel.SubsidiaryTrendActionOnNegativeValues)
+        Dim Values() As Double = PrimaryDeclineModel.GetSubsidiaryTrendFromTwoPoints(Cum1, Rate1, Cum2, Rate2, ActionOnNegativeValues)
+        If Double.IsNaN(Values(0)) Then Exit Sub
+        LiquidRate_Initial = Values(0)
+        LiquidRate_Terminal = Values(1)
+    End Sub
+    ''' <summary>
+    ''' Dragging GOR points: the dragged point and its neighbour (or the honoured record) define the
+    ''' trend.
+    ''' </summary>
+    Friend Sub MoveGorTrendPointsOnGorCumChart(ByVal CumVals() As Double, ByVal GorVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
+        Dim i As Integer = IndexOfPointBeingDragged
+        Dim j As Integer = If(i > 0, i - 1, Math.Min(1, CumVals.Length - 1))
+        If j = i Then Exit Sub
+        SetGorTrendFromTwoPoints(CumVals(j), GorVals(j), CumVals(i), GorVals(i), DeclineModel.SubsidiaryTrendActionOnNegativeValues.HonourSecondPoint)
+    End Sub
+    ''' <summary>
+    ''' A dragged gas rate at a date becomes the GOR there (gas over the oil rate at that date).
+    ''' </summary>
+    Friend Sub MoveGasPointsOnRateTimeChartUsingGorTrend(ByVal OADates() As Double, ByVal RateVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
+        Dim Cums(OADates.Length - 1) As Double, Gors(OADates.Length - 1) As Double
+        For k As Integer = 0 To OADates.Length - 1
+            MoveToPointOnCurves_Date(Date.FromOADate(OADates(k)))
+            Cums(k) = m_CumOil
+            Dim Oil As Double = HydrocarbonRate
+            Gors(k) = If(Oil > 0, RateVals(k) / m_ParentModel.FactorToConvertFromOperatingDayRateToChartRate / Oil, 0)
+        Next
+        MoveGorTrendPointsOnGorCumChart(Cums, Gors, IndexOfPointBeingDragged)
+    End Sub
+    Friend Sub MovePointsOnRateCumChart(ByVal CumVals() As Double, ByVal RateVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
+        PrimaryDeclineModel.MovePointsOnRateCumChart(CumVals, RateVals, IndexOfPointBeingDragged)
+    End Sub
+#End Region
+
     Public ReadOnly Property ParameterSummaryDisplayString As String
         Get
             Dim sb As New System.Text.StringBuilder
@@ -347,6 +466,7 @@ Public Class DeclineModel_OilWater
         Gor_Initial = ModelToBeCopied.Gor_Initial
         Gor_Terminal = ModelToBeCopied.Gor_Terminal
         m_LiquidRateStartOption = ModelToBeCopied.m_LiquidRateStartOption
+        m_GorStartOption = ModelToBeCopied.m_GorStartOption
     End Sub
     Public Sub ScaleVolumes(ByVal Multiplier As Double)
         RateModel.ScaleVolumes(Multiplier)

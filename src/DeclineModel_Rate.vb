@@ -17,6 +17,61 @@ Public Class DeclineModel_Rate
             Return dQ_dX
         End Get
     End Property
+    Public Property OilRateOnPlateau As Double
+        Get
+            Return dQ_dX_OnPlateau
+        End Get
+        Set(value As Double)
+            dQ_dX_OnPlateau = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' The rate on the plateau (AtChosenStart False) or at the prediction start (True).
+    ''' </summary>
+    Default Public Property Item(ByVal AtChosenStart As Boolean) As Double
+        Get
+            If Not AtChosenStart Then Return dQ_dX_OnPlateau
+            Return dQ_dXAtCum(CumHydrocarbonAtPredictionStart)
+        End Get
+        Set(value As Double)
+            If AtChosenStart Then
+                PassThroughPoint(CumHydrocarbonAtPredictionStart, value, OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR)
+            Else
+                dQ_dX_OnPlateau = value
+            End If
+        End Set
+    End Property
+    ''' <summary>
+    ''' Start option of the subsidiary trends: CGR and WGR for a gas decline, otherwise the
+    ''' prediction start option.
+    ''' </summary>
+    Default Public Property Item(ByVal MaintainOption As OptionsWhenSettingRatesToHonourPredStartOption) As ParameterSpecification
+        Get
+            Dim Gas As DeclineModel_Gas = TryCast(Me, DeclineModel_Gas)
+            If Gas IsNot Nothing Then Return Gas.CgrWgrStartOption(MaintainOption)
+            Return PredictionStartOption
+        End Get
+        Set(value As ParameterSpecification)
+            Dim Gas As DeclineModel_Gas = TryCast(Me, DeclineModel_Gas)
+            If Gas IsNot Nothing Then Gas.CgrWgrStartOption(MaintainOption) = value Else PredictionStartOption = value
+        End Set
+    End Property
+    Public Overloads Property PredictionStartOption(ByVal MaintainOption As OptionsWhenSettingRatesToHonourPredStartOption) As ParameterSpecification
+        Get
+            Return Item(MaintainOption)
+        End Get
+        Set(value As ParameterSpecification)
+            Item(MaintainOption) = value
+        End Set
+    End Property
+    Public Property CgrStartOption(Optional ByVal MaintainOption As OptionsWhenSettingRatesToHonourPredStartOption = OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) As ParameterSpecification
+        Get
+            Return Item(MaintainOption)
+        End Get
+        Set(value As ParameterSpecification)
+            Item(MaintainOption) = value
+        End Set
+    End Property
     Public Property GasRateOnPlateau As Double
         Get
             Return dQ_dX_OnPlateau

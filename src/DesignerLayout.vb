@@ -14,16 +14,17 @@ Friend Module DesignerLayout
             Dim c As Control = DirectCast(a(i), Control)
             If a(i + 1) IsNot Nothing Then c.Text = CStr(a(i + 1))
             If TypeOf c Is Label Then
-                Dim w As Integer = TextRenderer.MeasureText(c.Text, c.Font).Width + 4
+                Dim w As Integer = TextWidth(c) + 4
                 c.Size = New Size(If(i = 0 AndAlso a.Length > 2, Math.Max(190, w), w), 20)
+                c.AutoSize = (c.Width = w)
                 c.Top = y + 3
             ElseIf TypeOf c Is ButtonBase OrElse TypeOf c Is CheckBox OrElse TypeOf c Is RadioButton Then
-                c.Size = New Size(TextRenderer.MeasureText(c.Text, c.Font).Width + If(TypeOf c Is Button, 20, 26), 23)
+                c.Size = New Size(TextWidth(c) + If(TypeOf c Is Button, 20, 26), 23)
                 c.Top = y
             Else
-                If TypeOf c Is TextBox Then c.Width = 80
-                If TypeOf c Is ComboBox Then c.Width = 170
-                If TypeOf c Is DateTimePicker Then c.Width = 110
+                If TypeOf c Is TextBox AndAlso c.Width = 100 Then c.Width = 80
+                If TypeOf c Is ComboBox AndAlso c.Width = 121 Then c.Width = 170
+                If TypeOf c Is DateTimePicker AndAlso c.Width = 200 Then c.Width = 110
                 c.Top = y
             End If
             c.Left = x
@@ -35,7 +36,7 @@ Friend Module DesignerLayout
 
     ''' <summary>Stacks the boxes down the container, starting a new column when one grows too tall.</summary>
     Friend Sub Stack(p As Control, ParamArray a() As Object)
-        Place(p, NextY(p), 6, a)
+        Place(p, NextY(p), 6, a, 560)
     End Sub
 
     ''' <summary>Stacks the boxes in a new column right of what the container already holds.</summary>
@@ -44,15 +45,15 @@ Friend Module DesignerLayout
         For Each c As Control In p.Controls
             If c.Dock = DockStyle.None Then x = Math.Max(x, c.Right + 6)
         Next
-        Place(p, 6, x, a)
+        Place(p, 6, x, a, Integer.MaxValue)
     End Sub
 
-    Private Sub Place(p As Control, y0 As Integer, x As Integer, a() As Object)
+    Private Sub Place(p As Control, y0 As Integer, x As Integer, a() As Object, maxY As Integer)
         Dim y As Integer = y0, w As Integer = 0
         For i As Integer = 0 To a.Length - 2 Step 2
             Dim c As Control = DirectCast(a(i), Control)
             If a(i + 1) IsNot Nothing Then c.Text = CStr(a(i + 1))
-            If y > y0 AndAlso y + c.Height > 560 Then x += w + 6 : y = y0 : w = 0
+            If y > y0 AndAlso y + c.Height > maxY Then x += w + 6 : y = y0 : w = 0
             c.Location = New Point(x, y)
             p.Controls.Add(c)
             y += c.Height + 6 : w = Math.Max(w, c.Width)
@@ -67,6 +68,13 @@ Friend Module DesignerLayout
             p.Controls.Add(c)
         Next
     End Sub
+
+    ''' <summary>Width of the control's text in its font or in the OS font the forms switch to, whichever is wider.</summary>
+    Private Function TextWidth(c As Control) As Integer
+        Using f As New Font(FormTools.OSFont.FontFamily, c.Font.Size, c.Font.Style)
+            Return Math.Max(TextRenderer.MeasureText(c.Text, c.Font).Width, TextRenderer.MeasureText(c.Text, f).Width)
+        End Using
+    End Function
 
     Private Function NextY(p As Control) As Integer
         Dim y As Integer = If(TypeOf p Is GroupBox, 18, 6)

@@ -30,84 +30,51 @@ Partial Class EditCategorisationForm
         Me.Label4 = New System.Windows.Forms.Label()
         Me.RemarksTextBox = New System.Windows.Forms.TextBox()
         Me.SuspendLayout()
-        '
-        'Label1
-        '
         Me.Label1.Location = New System.Drawing.Point(12, 16)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(145, 15)
         Me.Label1.Text = "Categorisation Name"
-        '
-        'CategorisationNameTextBox
-        '
         Me.CategorisationNameTextBox.Location = New System.Drawing.Point(160, 13)
         Me.CategorisationNameTextBox.Name = "CategorisationNameTextBox"
         Me.CategorisationNameTextBox.Size = New System.Drawing.Size(250, 23)
         Me.CategorisationNameTextBox.TabIndex = 0
-        '
-        'Label2
-        '
         Me.Label2.Location = New System.Drawing.Point(12, 45)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(145, 15)
         Me.Label2.Text = "Applies To"
-        '
-        'AppliesToComboBox
-        '
         Me.AppliesToComboBox.Location = New System.Drawing.Point(160, 42)
         Me.AppliesToComboBox.Name = "AppliesToComboBox"
         Me.AppliesToComboBox.Size = New System.Drawing.Size(250, 23)
         Me.AppliesToComboBox.TabIndex = 1
         Me.AppliesToComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        '
-        'ApprovalManagerCheckBox
-        '
         Me.ApprovalManagerCheckBox.Location = New System.Drawing.Point(160, 71)
         Me.ApprovalManagerCheckBox.Name = "ApprovalManagerCheckBox"
         Me.ApprovalManagerCheckBox.Size = New System.Drawing.Size(250, 23)
         Me.ApprovalManagerCheckBox.TabIndex = 2
         Me.ApprovalManagerCheckBox.Text = "Show in approval manager"
-        '
-        'Label3
-        '
         Me.Label3.Location = New System.Drawing.Point(12, 103)
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(145, 15)
         Me.Label3.Text = "Categories"
-        '
-        'CategoriesDataGridView
-        '
         Me.CategoriesDataGridView.Location = New System.Drawing.Point(160, 100)
         Me.CategoriesDataGridView.Name = "CategoriesDataGridView"
         Me.CategoriesDataGridView.Size = New System.Drawing.Size(420, 160)
         Me.CategoriesDataGridView.TabIndex = 3
         Me.CategoriesDataGridView.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.CategoriesDataGridView.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.CategoryColumn})
-        '
-        'CategoryColumn
-        '
         Me.CategoryColumn.HeaderText = "Category"
         Me.CategoryColumn.Name = "CategoryColumn"
         Me.CategoryColumn.Width = 300
-        '
-        'Label4
-        '
         Me.Label4.Location = New System.Drawing.Point(12, 269)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(145, 15)
         Me.Label4.Text = "Remarks"
-        '
-        'RemarksTextBox
-        '
         Me.RemarksTextBox.Location = New System.Drawing.Point(160, 266)
         Me.RemarksTextBox.Name = "RemarksTextBox"
         Me.RemarksTextBox.Size = New System.Drawing.Size(420, 80)
         Me.RemarksTextBox.TabIndex = 4
         Me.RemarksTextBox.Multiline = True
         Me.RemarksTextBox.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        '
-        'EditCategorisationForm
-        '
         Me.ClientSize = New System.Drawing.Size(595, 400)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.CategorisationNameTextBox)

@@ -42,165 +42,96 @@ Partial Class EditInterTankFlow
         Me.Label9 = New System.Windows.Forms.Label()
         Me.RemarksTextBox = New System.Windows.Forms.TextBox()
         Me.SuspendLayout()
-        '
-        'Label1
-        '
         Me.Label1.Location = New System.Drawing.Point(12, 58)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(145, 15)
         Me.Label1.Text = "Flow Name"
-        '
-        'FlowNameTextBox
-        '
         Me.FlowNameTextBox.Location = New System.Drawing.Point(160, 55)
         Me.FlowNameTextBox.Name = "FlowNameTextBox"
         Me.FlowNameTextBox.Size = New System.Drawing.Size(200, 23)
         Me.FlowNameTextBox.TabIndex = 0
-        '
-        'Label2
-        '
         Me.Label2.Location = New System.Drawing.Point(12, 87)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(145, 15)
         Me.Label2.Text = "Source Reservoir"
-        '
-        'SourceReservoirComboBox
-        '
         Me.SourceReservoirComboBox.Location = New System.Drawing.Point(160, 84)
         Me.SourceReservoirComboBox.Name = "SourceReservoirComboBox"
         Me.SourceReservoirComboBox.Size = New System.Drawing.Size(200, 23)
         Me.SourceReservoirComboBox.TabIndex = 1
         Me.SourceReservoirComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        '
-        'Label3
-        '
         Me.Label3.Location = New System.Drawing.Point(12, 116)
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(145, 15)
         Me.Label3.Text = "End Reservoir"
-        '
-        'EndReservoirComboBox
-        '
         Me.EndReservoirComboBox.Location = New System.Drawing.Point(160, 113)
         Me.EndReservoirComboBox.Name = "EndReservoirComboBox"
         Me.EndReservoirComboBox.Size = New System.Drawing.Size(200, 23)
         Me.EndReservoirComboBox.TabIndex = 2
         Me.EndReservoirComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        '
-        'Label4
-        '
         Me.Label4.Location = New System.Drawing.Point(12, 145)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(145, 15)
         Me.Label4.Text = "Calculation Start"
-        '
-        'StartPointComboBox
-        '
         Me.StartPointComboBox.Location = New System.Drawing.Point(160, 142)
         Me.StartPointComboBox.Name = "StartPointComboBox"
         Me.StartPointComboBox.Size = New System.Drawing.Size(200, 23)
         Me.StartPointComboBox.TabIndex = 3
         Me.StartPointComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.StartPointComboBox.Items.AddRange(New Object() {"From Initial Equilibrium", "From Prediction Start"})
-        '
-        'Label5
-        '
         Me.Label5.Location = New System.Drawing.Point(12, 174)
         Me.Label5.Name = "Label5"
         Me.Label5.Size = New System.Drawing.Size(145, 15)
         Me.Label5.Text = "Hydrostatic Pressure Drop"
-        '
-        'PressureDropTextBox
-        '
         Me.PressureDropTextBox.Location = New System.Drawing.Point(160, 171)
         Me.PressureDropTextBox.Name = "PressureDropTextBox"
         Me.PressureDropTextBox.Size = New System.Drawing.Size(100, 23)
         Me.PressureDropTextBox.TabIndex = 4
-        '
-        'PressureUnitsLabel
-        '
         Me.PressureUnitsLabel.Location = New System.Drawing.Point(266, 174)
         Me.PressureUnitsLabel.Name = "PressureUnitsLabel"
         Me.PressureUnitsLabel.AutoSize = True
-        '
-        'Label6
-        '
         Me.Label6.Location = New System.Drawing.Point(12, 203)
         Me.Label6.Name = "Label6"
         Me.Label6.Size = New System.Drawing.Size(145, 15)
         Me.Label6.Text = "Oil Flow Index"
-        '
-        'OilIndexTextBox
-        '
         Me.OilIndexTextBox.Location = New System.Drawing.Point(160, 200)
         Me.OilIndexTextBox.Name = "OilIndexTextBox"
         Me.OilIndexTextBox.Size = New System.Drawing.Size(100, 23)
         Me.OilIndexTextBox.TabIndex = 5
-        '
-        'OilUnitsLabel
-        '
         Me.OilUnitsLabel.Location = New System.Drawing.Point(266, 203)
         Me.OilUnitsLabel.Name = "OilUnitsLabel"
         Me.OilUnitsLabel.AutoSize = True
-        '
-        'Label7
-        '
         Me.Label7.Location = New System.Drawing.Point(12, 232)
         Me.Label7.Name = "Label7"
         Me.Label7.Size = New System.Drawing.Size(145, 15)
         Me.Label7.Text = "Gas Flow Index"
-        '
-        'GasIndexTextBox
-        '
         Me.GasIndexTextBox.Location = New System.Drawing.Point(160, 229)
         Me.GasIndexTextBox.Name = "GasIndexTextBox"
         Me.GasIndexTextBox.Size = New System.Drawing.Size(100, 23)
         Me.GasIndexTextBox.TabIndex = 6
-        '
-        'GasUnitsLabel
-        '
         Me.GasUnitsLabel.Location = New System.Drawing.Point(266, 232)
         Me.GasUnitsLabel.Name = "GasUnitsLabel"
         Me.GasUnitsLabel.AutoSize = True
-        '
-        'Label8
-        '
         Me.Label8.Location = New System.Drawing.Point(12, 261)
         Me.Label8.Name = "Label8"
         Me.Label8.Size = New System.Drawing.Size(145, 15)
         Me.Label8.Text = "Water Flow Index"
-        '
-        'WaterIndexTextBox
-        '
         Me.WaterIndexTextBox.Location = New System.Drawing.Point(160, 258)
         Me.WaterIndexTextBox.Name = "WaterIndexTextBox"
         Me.WaterIndexTextBox.Size = New System.Drawing.Size(100, 23)
         Me.WaterIndexTextBox.TabIndex = 7
-        '
-        'WaterUnitsLabel
-        '
         Me.WaterUnitsLabel.Location = New System.Drawing.Point(266, 261)
         Me.WaterUnitsLabel.Name = "WaterUnitsLabel"
         Me.WaterUnitsLabel.AutoSize = True
-        '
-        'Label9
-        '
         Me.Label9.Location = New System.Drawing.Point(12, 290)
         Me.Label9.Name = "Label9"
         Me.Label9.Size = New System.Drawing.Size(145, 15)
         Me.Label9.Text = "Remarks"
-        '
-        'RemarksTextBox
-        '
         Me.RemarksTextBox.Location = New System.Drawing.Point(160, 287)
         Me.RemarksTextBox.Name = "RemarksTextBox"
         Me.RemarksTextBox.Size = New System.Drawing.Size(420, 110)
         Me.RemarksTextBox.TabIndex = 8
         Me.RemarksTextBox.Multiline = True
         Me.RemarksTextBox.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        '
-        'EditInterTankFlow
-        '
         Me.ClientSize = New System.Drawing.Size(595, 450)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.FlowNameTextBox)

@@ -21,17 +21,11 @@ Partial Class EditModificationForm
     Private Sub InitializeComponent()
         Me.ModificationPropertyGrid = New System.Windows.Forms.PropertyGrid()
         Me.SuspendLayout()
-        '
-        'ModificationPropertyGrid
-        '
         Me.ModificationPropertyGrid.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ModificationPropertyGrid.Name = "ModificationPropertyGrid"
         Me.ModificationPropertyGrid.PropertySort = System.Windows.Forms.PropertySort.Alphabetical
         Me.ModificationPropertyGrid.TabIndex = 0
         Me.ModificationPropertyGrid.ToolbarVisible = False
-        '
-        'EditModificationForm
-        '
         Me.ClientSize = New System.Drawing.Size(595, 560)
         Me.Controls.Add(Me.ModificationPropertyGrid)
         Me.Name = "EditModificationForm"

@@ -31,82 +31,49 @@ Partial Class EditNetworkForm
         Me.LineDisplayComboBox = New System.Windows.Forms.ComboBox()
         Me.RemarksTextBox = New System.Windows.Forms.TextBox()
         Me.SuspendLayout()
-        '
-        'Label1
-        '
         Me.Label1.Location = New System.Drawing.Point(12, 58)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(120, 15)
         Me.Label1.Text = "Network Name"
-        '
-        'Label2
-        '
         Me.Label2.Location = New System.Drawing.Point(12, 87)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(120, 15)
         Me.Label2.Text = "Network Type"
-        '
-        'Label3
-        '
         Me.Label3.Location = New System.Drawing.Point(12, 116)
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(120, 15)
         Me.Label3.Text = "Boundary Pressure"
-        '
-        'Label4
-        '
         Me.Label4.Location = New System.Drawing.Point(12, 145)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(120, 15)
         Me.Label4.Text = "Map Lines"
-        '
-        'Label5
-        '
         Me.Label5.Location = New System.Drawing.Point(12, 174)
         Me.Label5.Name = "Label5"
         Me.Label5.Size = New System.Drawing.Size(120, 15)
         Me.Label5.Text = "Remarks"
-        '
-        'NetworkNameTextBox
-        '
         Me.NetworkNameTextBox.Location = New System.Drawing.Point(140, 55)
         Me.NetworkNameTextBox.Name = "NetworkNameTextBox"
         Me.NetworkNameTextBox.Size = New System.Drawing.Size(200, 23)
         Me.NetworkNameTextBox.TabIndex = 0
-        '
-        'NetworkTypeComboBox
-        '
         Me.NetworkTypeComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.NetworkTypeComboBox.Items.AddRange(New Object() {"Production", "Water Injection", "Gas Injection"})
         Me.NetworkTypeComboBox.Location = New System.Drawing.Point(140, 84)
         Me.NetworkTypeComboBox.Name = "NetworkTypeComboBox"
         Me.NetworkTypeComboBox.Size = New System.Drawing.Size(200, 23)
         Me.NetworkTypeComboBox.TabIndex = 1
-        '
-        'BoundaryPressureTextBox
-        '
         Me.BoundaryPressureTextBox.Location = New System.Drawing.Point(140, 113)
         Me.BoundaryPressureTextBox.Name = "BoundaryPressureTextBox"
         Me.BoundaryPressureTextBox.Size = New System.Drawing.Size(100, 23)
         Me.BoundaryPressureTextBox.TabIndex = 2
-        '
-        'PressureUnitsLabel
-        '
         Me.PressureUnitsLabel.AutoSize = True
         Me.PressureUnitsLabel.Location = New System.Drawing.Point(246, 116)
         Me.PressureUnitsLabel.Name = "PressureUnitsLabel"
-        '
-        'LineDisplayComboBox
-        '
         Me.LineDisplayComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.LineDisplayComboBox.Items.AddRange(New Object() {"Straight", "Squared"})
         Me.LineDisplayComboBox.Location = New System.Drawing.Point(140, 142)
         Me.LineDisplayComboBox.Name = "LineDisplayComboBox"
         Me.LineDisplayComboBox.Size = New System.Drawing.Size(200, 23)
         Me.LineDisplayComboBox.TabIndex = 3
-        '
-        'RemarksTextBox
-        '
         Me.RemarksTextBox.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
@@ -115,9 +82,6 @@ Partial Class EditNetworkForm
         Me.RemarksTextBox.Name = "RemarksTextBox"
         Me.RemarksTextBox.Size = New System.Drawing.Size(440, 110)
         Me.RemarksTextBox.TabIndex = 4
-        '
-        'EditNetworkForm
-        '
         Me.ClientSize = New System.Drawing.Size(595, 340)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.Label2)

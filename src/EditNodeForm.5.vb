@@ -170,7 +170,7 @@ Partial Friend Class EditNodeForm
     ''' <summary>
     ''' Coordinates are stored on GUINode, not DataNode.
     ''' </summary>
-    Private Sub xCoordinateBox_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub xCoordinateBox_Validating(sender As Object, e As CancelEventArgs) Handles xCoordinateBox.Validating
         Try
             GUINode.XCoordinate = TextToNumericVar(xCoordinateBox.Text, 1, Double.NaN)
             MyModelEntity.RaiseUserActionCompletionEvents(Me)
@@ -180,7 +180,7 @@ Partial Friend Class EditNodeForm
         End Try
     End Sub
 
-    Private Sub yCoordinateBox_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub yCoordinateBox_Validating(sender As Object, e As CancelEventArgs) Handles yCoordinateBox.Validating
         Try
             GUINode.YCoordinate = TextToNumericVar(yCoordinateBox.Text, 1, Double.NaN)
             MyModelEntity.RaiseUserActionCompletionEvents(Me)
@@ -215,7 +215,7 @@ Partial Friend Class EditNodeForm
             MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
-    Private Sub MaximumConstraintsRadioButton_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub MaximumConstraintsRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles MaximumConstraintsRadioButton.CheckedChanged, EqualitiesConstraintsRadioButton.CheckedChanged, MinimumConstraintsRadioButton.CheckedChanged
         Try
             If m_Initialising Or m_ReadingFormDataFromEntity Then Return
             With CType(sender, RadioButton)
@@ -248,7 +248,7 @@ Partial Friend Class EditNodeForm
             MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
-    Private Sub IsSalesPointCheckBox_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub IsSalesPointCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles IsSalesPointCheckBox.CheckedChanged
         Try
             If m_Initialising Or m_ReadingFormDataFromEntity Then Return
             GUINode.IsSalesPoint = IsSalesPointCheckBox.Checked
@@ -319,7 +319,7 @@ Partial Friend Class EditNodeForm
             MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
-    Private Sub ControllablePressureDropCheckBox_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub ControllablePressureDropCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles ControllablePressureDropCheckBox.CheckedChanged
         Try
             If m_Initialising Or m_ReadingFormDataFromEntity Then Return
             DataNode.TopChoke.ControllablePressureDrop = ControllablePressureDropCheckBox.Checked
@@ -329,7 +329,7 @@ Partial Friend Class EditNodeForm
             MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
-    Private Sub ManifoldPressureRadioButton_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub ManifoldPressureRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles ManifoldPressureIsMaxRadioButton.CheckedChanged, ManifoldPressureIsEqualityRadioButton.CheckedChanged, ManifoldPressureIsMinRadioButton.CheckedChanged
         Try
             If m_Initialising Or m_ReadingFormDataFromEntity Then Return
             With CType(sender, RadioButton)
@@ -350,7 +350,7 @@ Partial Friend Class EditNodeForm
             MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
         End Try
     End Sub
-    Private Sub ManifoldPressureTextBox_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub ManifoldPressureTextBox_Validating(sender As Object, e As CancelEventArgs) Handles ManifoldPressureTextBox.Validating
         Try 'constraint fields can accept only numerical data. 
             ' IsNumeric follows the current culture. Empty or non-numeric text stores NaN directly
             ' instead of going through the converter, which differs from how the shared constraint

@@ -3,7 +3,7 @@ Option Strict On
 Partial Class EditNodeForm
     Inherits EditRunEntityForm
 
-    Private Sub PipeEndPressureRadioButton_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub PipeEndPressureRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles PipeEndPressureIsMaxRadioButton.CheckedChanged, PipeEndPressureIsEqualityRadioButton.CheckedChanged, PipeEndPressureIsMinRadioButton.CheckedChanged
 
         Try
             ' Handlers also fire when the form sets controls itself during load or while reading
@@ -39,7 +39,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub PipeEndPressureTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub PipeEndPressureTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles PipeEndPressureTextBox.Validating
         Try
             ' Text that is not numeric, including a blank box, stores NaN instead of raising a
             ' conversion error.
@@ -58,7 +58,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub FprDataCheckBox_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub FprDataCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles FprDataCheckBox.CheckedChanged
         Try
             If (Me.m_Initialising) Or (Me.m_ReadingFormDataFromEntity) Then
                 Exit Sub
@@ -73,7 +73,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub tubingNameBrowseButton_Click(sender As Object, e As EventArgs)
+    Private Sub tubingNameBrowseButton_Click(sender As Object, e As EventArgs) Handles tubingNameBrowseButton.Click
 
         Try
             Utilities.ShowOpenRunDialog(
@@ -93,7 +93,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub tubingNameTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub tubingNameTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles tubingNameTextBox.Validating
         Try
             Me.DataNode.CreatePipelineFromLongName(Me.tubingNameTextBox.Text)
             Me.MyModelEntity.RaiseUserActionCompletionEvents(Me)
@@ -131,7 +131,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub supplyCheckBox_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub supplyCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles LiftGasSupplyCheckBox.CheckedChanged, GHGSourceCheckBox.CheckedChanged
         Try
             If (Me.m_Initialising) Or (Me.m_ReadingFormDataFromEntity) Then
                 Exit Sub
@@ -153,7 +153,7 @@ Partial Class EditNodeForm
         End Try
     End Sub
 
-    Private Sub CalendarOrOperatingDayConstraints_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CalendarOrOperatingDayConstraints_CheckedChanged(sender As Object, e As EventArgs) Handles CalendarDayConstraintsRadioButton.CheckedChanged, OperatingDayConstraintsRadioButton.CheckedChanged
         Try
             If (Me.m_Initialising) Or (Me.m_ReadingFormDataFromEntity) Then
                 Exit Sub
@@ -197,7 +197,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub ConstraintScalingCheckBox_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub ConstraintScalingCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles ConstraintScalingCheckBox.CheckedChanged
         Try
             If (Me.m_Initialising) Or (Me.m_ReadingFormDataFromEntity) Then
                 Exit Sub
@@ -210,7 +210,7 @@ Partial Class EditNodeForm
         End Try
     End Sub
 
-    Private Sub ReferencePressureTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub ReferencePressureTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ReferencePressureTextBox.Validating
         Try
             If IsNumeric(Me.ReferencePressureTextBox.Text) Then
                 Me.DataNode.TopChoke.ReferencePressure = Me.ConvertFromGuiStringToFieldUnits(Me.ReferencePressureTextBox.Text, _
@@ -230,7 +230,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub PressureResidualTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub PressureResidualTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles PressureResidualTextBox.Validating
         Try
             If IsNumeric(Me.PressureResidualTextBox.Text) Then
                 Me.DataNode.MaxPressureResidual = Me.ConvertFromGuiStringToFieldUnits(Me.PressureResidualTextBox.Text,
@@ -250,7 +250,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub FractionAtZeroPressureTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub FractionAtZeroPressureTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles FractionAtZeroPressureTextBox.Validating
         Try
             ' There is no numeric check here. Text that cannot be converted ends up in the Catch
             ' block.
@@ -266,7 +266,7 @@ Partial Class EditNodeForm
     End Sub
 
 
-    Private Sub WaterCutAndGorConstraintTextBoxes_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub WaterCutAndGorConstraintTextBoxes_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles WaterCutConstraintTextBox.Validating, PgorConstraintTextBox.Validating, TgorConstraintTextBox.Validating
         Try
             ' Stays Nothing for non-numeric text and is passed to the converter as Nothing.
             Dim constraintText As String = Nothing
@@ -299,7 +299,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub LiftGasRadioButton_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub LiftGasRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles LiftGasFromWellsRadioButton.CheckedChanged, LiftGasCompressorRadioButton.CheckedChanged
 
         Try
             If (Me.m_Initialising) Or (Me.m_ReadingFormDataFromEntity) Then
@@ -325,7 +325,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub SalesAllocationMethodRadioButtons_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub SalesAllocationMethodRadioButtons_CheckedChanged(sender As Object, e As EventArgs) Handles SalesAllocationByWellHeadRatesRadioButton.CheckedChanged, SalesAllocationByFlowFromWellToNodeRadioButton.CheckedChanged
 
         Try
             If (Me.m_Initialising) Or (Me.m_ReadingFormDataFromEntity) Then
@@ -350,7 +350,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub AllocationCategoryComboBox_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub AllocationCategoryComboBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles AllocationCategoryComboBox.SelectedIndexChanged
         Try
             If (Me.m_Initialising) OrElse (Me.m_ReadingFormDataFromEntity) Then
                 Exit Sub
@@ -387,7 +387,7 @@ Partial Class EditNodeForm
         End If
     End Function
 
-    Private Sub CalculatePressuresCheckBox_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CalculatePressuresCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles CalculatePressuresCheckBox.CheckedChanged
         Try
             If Me.m_Initialising Or Me.m_ReadingFormDataFromEntity Then Exit Sub
 
@@ -409,7 +409,7 @@ Partial Class EditNodeForm
         End Try
     End Sub
 
-    Private Sub PCalcOption_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub PCalcOption_CheckedChanged(sender As Object, e As EventArgs) Handles PCalcVFPTableOption.CheckedChanged, PCalcLinearOption.CheckedChanged, PCalcHeadTableOption.CheckedChanged, PCalcRatioTableOption.CheckedChanged
         Try
             If Me.m_Initialising Or Me.m_ReadingFormDataFromEntity Then Exit Sub
 
@@ -546,7 +546,7 @@ Partial Class EditNodeForm
 
     End Sub
 
-    Private Sub RatePressureTable_Leave(sender As Object, e As EventArgs)
+    Private Sub RatePressureTable_Leave(sender As Object, e As EventArgs) Handles LiquidHeadDGV.Leave, GasCompressionDGV.Leave
 
         Try
             ' The grid is written first so that regularising works on the latest edits. Events are
@@ -562,7 +562,7 @@ Partial Class EditNodeForm
         End Try
     End Sub
 
-    Private Sub salesObjectiveTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub salesObjectiveTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles salesOilValueTextBox.Validating, salesGasValueTextBox.Validating, salesWaterValueTextBox.Validating, salesUDFValueTextBox.Validating, salesPowerCostTextBox.Validating, salesGHGCostTextBox.Validating
         Try
             With DirectCast(sender, TextBox)
                 Select Case .Name
@@ -618,7 +618,7 @@ Partial Class EditNodeForm
         End If
     End Sub
 
-    Private Sub GHGEmissionsRadioButton_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub GHGEmissionsRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles SpecifyGHGValuesRadioButton.CheckedChanged, CalculateGHGFromCompositionRadioButton.CheckedChanged
         Try
 
             Dim checkedRadioButton As RadioButton = CType(sender, RadioButton)

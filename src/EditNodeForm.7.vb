@@ -19,7 +19,7 @@ Partial Friend Class EditNodeForm
     ''' A conversion error goes to the Catch, which reports it and still raises the completion
     ''' events. e.Cancel is never set, so focus can always leave the box.
     ''' </summary>
-    Private Sub fuelGasTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub fuelGasTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles fuelGasTextBox.Validating
         Try
             DataNode.FuelGas_Per_kW = ConvertFromGuiStringToFieldUnits(fuelGasTextBox.Text, PhysicalQuantityList.Power, 1000, 1)
             MyModelEntity.RaiseUserActionCompletionEvents(Me)
@@ -29,7 +29,7 @@ Partial Friend Class EditNodeForm
         End Try
     End Sub
 
-    Private Sub fuelOilTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub fuelOilTextBox_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles fuelOilTextBox.Validating
         Try
             DataNode.FuelOil_Per_kW = ConvertFromGuiStringToFieldUnits(fuelOilTextBox.Text, PhysicalQuantityList.fuel_l__kWm_0_2, 1, 1)
             MyModelEntity.RaiseUserActionCompletionEvents(Me)
@@ -39,7 +39,7 @@ Partial Friend Class EditNodeForm
         End Try
     End Sub
 
-    Private Sub GeneratesPowerCheckBox_CheckedChanged(sender As Object, e As System.EventArgs)
+    Private Sub GeneratesPowerCheckBox_CheckedChanged(sender As Object, e As System.EventArgs) Handles GeneratesPowerCheckBox.CheckedChanged
         Try
             ' Setting Checked from code also fires this event, so the guard keeps form loading
             ' from writing back to DataNode.
@@ -54,7 +54,7 @@ Partial Friend Class EditNodeForm
 
     End Sub
 
-    Private Sub ShowOtherLinksButton_Click(sender As Object, e As EventArgs)
+    Private Sub ShowOtherLinksButton_Click(sender As Object, e As EventArgs) Handles ShowOtherLinksButton.Click
         Try
             ' Using disposes the dialog once ShowDialog returns.
             Using frm = New TableEditConnectorForm(MyModelEntity.ParentModel)

@@ -44,172 +44,97 @@ Partial Class EditRecurrentPaymentForm
         Me.RemarksLabel = New System.Windows.Forms.Label()
         Me.RemarksTextBox = New System.Windows.Forms.TextBox()
         Me.SuspendLayout()
-        '
-        'Label1
-        '
         Me.Label1.Location = New System.Drawing.Point(12, 58)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(145, 15)
         Me.Label1.Text = "Payment Name"
-        '
-        'PaymentNameTextBox
-        '
         Me.PaymentNameTextBox.Location = New System.Drawing.Point(160, 55)
         Me.PaymentNameTextBox.Name = "PaymentNameTextBox"
         Me.PaymentNameTextBox.Size = New System.Drawing.Size(200, 23)
         Me.PaymentNameTextBox.TabIndex = 0
-        '
-        'Label2
-        '
         Me.Label2.Location = New System.Drawing.Point(12, 87)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(145, 15)
         Me.Label2.Text = "Node"
-        '
-        'ParentNodeComboBox
-        '
         Me.ParentNodeComboBox.Location = New System.Drawing.Point(160, 84)
         Me.ParentNodeComboBox.Name = "ParentNodeComboBox"
         Me.ParentNodeComboBox.Size = New System.Drawing.Size(200, 23)
         Me.ParentNodeComboBox.TabIndex = 1
         Me.ParentNodeComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        '
-        'Label3
-        '
         Me.Label3.Location = New System.Drawing.Point(12, 116)
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(145, 15)
         Me.Label3.Text = "Currency"
-        '
-        'CurrencyComboBox
-        '
         Me.CurrencyComboBox.Location = New System.Drawing.Point(160, 113)
         Me.CurrencyComboBox.Name = "CurrencyComboBox"
         Me.CurrencyComboBox.Size = New System.Drawing.Size(200, 23)
         Me.CurrencyComboBox.TabIndex = 2
         Me.CurrencyComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        '
-        'Label4
-        '
         Me.Label4.Location = New System.Drawing.Point(12, 145)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(145, 15)
         Me.Label4.Text = "Cash Flow"
-        '
-        'CashFlowComboBox
-        '
         Me.CashFlowComboBox.Location = New System.Drawing.Point(160, 142)
         Me.CashFlowComboBox.Name = "CashFlowComboBox"
         Me.CashFlowComboBox.Size = New System.Drawing.Size(200, 23)
         Me.CashFlowComboBox.TabIndex = 3
         Me.CashFlowComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        '
-        'Label5
-        '
         Me.Label5.Location = New System.Drawing.Point(12, 174)
         Me.Label5.Name = "Label5"
         Me.Label5.Size = New System.Drawing.Size(145, 15)
         Me.Label5.Text = "Start Date"
-        '
-        'StartDatePicker
-        '
         Me.StartDatePicker.Location = New System.Drawing.Point(160, 171)
         Me.StartDatePicker.Name = "StartDatePicker"
         Me.StartDatePicker.Size = New System.Drawing.Size(200, 23)
         Me.StartDatePicker.TabIndex = 4
-        '
-        'Label6
-        '
         Me.Label6.Location = New System.Drawing.Point(12, 203)
         Me.Label6.Name = "Label6"
         Me.Label6.Size = New System.Drawing.Size(145, 15)
         Me.Label6.Text = "End Date"
-        '
-        'EndDatePicker
-        '
         Me.EndDatePicker.Location = New System.Drawing.Point(160, 200)
         Me.EndDatePicker.Name = "EndDatePicker"
         Me.EndDatePicker.Size = New System.Drawing.Size(200, 23)
         Me.EndDatePicker.TabIndex = 5
-        '
-        'Label7
-        '
         Me.Label7.Location = New System.Drawing.Point(12, 232)
         Me.Label7.Name = "Label7"
         Me.Label7.Size = New System.Drawing.Size(145, 15)
         Me.Label7.Text = "Payment Per Day"
-        '
-        'PerDayTextBox
-        '
         Me.PerDayTextBox.Location = New System.Drawing.Point(160, 229)
         Me.PerDayTextBox.Name = "PerDayTextBox"
         Me.PerDayTextBox.Size = New System.Drawing.Size(100, 23)
         Me.PerDayTextBox.TabIndex = 6
-        '
-        'TermsLabel
-        '
         Me.TermsLabel.Location = New System.Drawing.Point(12, 261)
         Me.TermsLabel.Name = "TermsLabel"
         Me.TermsLabel.Size = New System.Drawing.Size(145, 15)
         Me.TermsLabel.Text = "Flow-Rate Terms"
-        '
-        'TermsDataGridView
-        '
         Me.TermsDataGridView.Location = New System.Drawing.Point(160, 258)
         Me.TermsDataGridView.Name = "TermsDataGridView"
         Me.TermsDataGridView.Size = New System.Drawing.Size(600, 150)
         Me.TermsDataGridView.TabIndex = 7
         Me.TermsDataGridView.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.TermsDataGridView.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.TermNameColumn, Me.RateTypeColumn, Me.PerUnitColumn, Me.FromRateColumn, Me.UpToRateColumn, Me.TermRemarksColumn})
-        '
-        'TermNameColumn
-        '
         Me.TermNameColumn.HeaderText = "Name"
         Me.TermNameColumn.Name = "TermNameColumn"
-        '
-        'RateTypeColumn
-        '
         Me.RateTypeColumn.HeaderText = "Rate Type"
         Me.RateTypeColumn.Name = "RateTypeColumn"
-        '
-        'PerUnitColumn
-        '
         Me.PerUnitColumn.HeaderText = "Payment Per Unit"
         Me.PerUnitColumn.Name = "PerUnitColumn"
-        '
-        'FromRateColumn
-        '
         Me.FromRateColumn.HeaderText = "Applies From Rate"
         Me.FromRateColumn.Name = "FromRateColumn"
-        '
-        'UpToRateColumn
-        '
         Me.UpToRateColumn.HeaderText = "Applies Up To Rate"
         Me.UpToRateColumn.Name = "UpToRateColumn"
-        '
-        'TermRemarksColumn
-        '
         Me.TermRemarksColumn.HeaderText = "Remarks"
         Me.TermRemarksColumn.Name = "TermRemarksColumn"
-        '
-        'RemarksLabel
-        '
         Me.RemarksLabel.Location = New System.Drawing.Point(12, 419)
         Me.RemarksLabel.Name = "RemarksLabel"
         Me.RemarksLabel.Size = New System.Drawing.Size(145, 15)
         Me.RemarksLabel.Text = "Remarks"
-        '
-        'RemarksTextBox
-        '
         Me.RemarksTextBox.Location = New System.Drawing.Point(160, 416)
         Me.RemarksTextBox.Name = "RemarksTextBox"
         Me.RemarksTextBox.Size = New System.Drawing.Size(600, 80)
         Me.RemarksTextBox.TabIndex = 8
         Me.RemarksTextBox.Multiline = True
         Me.RemarksTextBox.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        '
-        'EditRecurrentPaymentForm
-        '
         Me.ClientSize = New System.Drawing.Size(780, 550)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.PaymentNameTextBox)

@@ -28,66 +28,39 @@ Partial Class EditReportingGroupForm
         Me.Label3 = New System.Windows.Forms.Label()
         Me.RemarksTextBox = New System.Windows.Forms.TextBox()
         Me.SuspendLayout()
-        '
-        'Label1
-        '
         Me.Label1.Location = New System.Drawing.Point(12, 16)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(145, 15)
         Me.Label1.Text = "Group Name"
-        '
-        'GroupNameTextBox
-        '
         Me.GroupNameTextBox.Location = New System.Drawing.Point(160, 13)
         Me.GroupNameTextBox.Name = "GroupNameTextBox"
         Me.GroupNameTextBox.Size = New System.Drawing.Size(250, 23)
         Me.GroupNameTextBox.TabIndex = 0
-        '
-        'Label2
-        '
         Me.Label2.Location = New System.Drawing.Point(12, 45)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(145, 15)
         Me.Label2.Text = "Members"
-        '
-        'MembersDataGridView
-        '
         Me.MembersDataGridView.Location = New System.Drawing.Point(160, 42)
         Me.MembersDataGridView.Name = "MembersDataGridView"
         Me.MembersDataGridView.Size = New System.Drawing.Size(420, 200)
         Me.MembersDataGridView.TabIndex = 1
         Me.MembersDataGridView.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.MembersDataGridView.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.MemberColumn, Me.ShareColumn})
-        '
-        'MemberColumn
-        '
         Me.MemberColumn.HeaderText = "Well or Node"
         Me.MemberColumn.Name = "MemberColumn"
         Me.MemberColumn.Width = 250
-        '
-        'ShareColumn
-        '
         Me.ShareColumn.HeaderText = "Share of Production"
         Me.ShareColumn.Name = "ShareColumn"
-        '
-        'Label3
-        '
         Me.Label3.Location = New System.Drawing.Point(12, 251)
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(145, 15)
         Me.Label3.Text = "Remarks"
-        '
-        'RemarksTextBox
-        '
         Me.RemarksTextBox.Location = New System.Drawing.Point(160, 248)
         Me.RemarksTextBox.Name = "RemarksTextBox"
         Me.RemarksTextBox.Size = New System.Drawing.Size(420, 80)
         Me.RemarksTextBox.TabIndex = 2
         Me.RemarksTextBox.Multiline = True
         Me.RemarksTextBox.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        '
-        'EditReportingGroupForm
-        '
         Me.ClientSize = New System.Drawing.Size(595, 385)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.GroupNameTextBox)

@@ -35,6 +35,8 @@ Friend Class EditReportingGroupForm
     ''' </summary>
     Friend Overrides Sub SetModelEntity_EntitySpecificPortion()
         GroupNameTextBox.BackColor = commonPropertiesColor
+        ' Rows go before the names they hold, so no row is left with a name not in the list.
+        MembersDataGridView.Rows.Clear()
         MemberColumn.Items.Clear()
         MemberColumn.Items.AddRange((From x In ParentModel.GetAllNodesAndWells Select CObj(x.Name)).ToArray)
     End Sub

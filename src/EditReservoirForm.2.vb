@@ -21,7 +21,7 @@ Partial Friend Class EditReservoirForm
 		m_initialising = True
 		Me.InitializeComponent()
 
-		FutureTools.FormTools.ApplyOSFontFiltered(Me, NextEntityButton, PreviousEntityButton)
+		FormTools.ApplyOSFontFiltered(Me, NextEntityButton, PreviousEntityButton)
 
 		m_initialising = False
 

@@ -242,7 +242,7 @@ Friend Class EditRunEntityForm
 
     End Function
 
-    Friend Function ConvertFromFieldToGuiUnitsString(ByVal Value As Double, ByVal PhyQuantity As PhysicalQuantityList, Optional ByVal MetricMultiplier As Double = 1, Optional ByVal FieldMultiplier As Double = 1) As String
+    Friend Function ConvertFromFieldToGuiUnitsString(ByVal Value As Double, Optional ByVal PhyQuantity As PhysicalQuantityList = PhysicalQuantityList.ftOther, Optional ByVal MetricMultiplier As Double = 1, Optional ByVal FieldMultiplier As Double = 1) As String
         Return ParentModel.ConvertFromFieldToGuiUnitsString(Value, PhyQuantity, MetricMultiplier, FieldMultiplier)
     End Function
 

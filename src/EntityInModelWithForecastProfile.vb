@@ -125,11 +125,15 @@ Public MustInherit Class EntityInModelWithForecastProfile
     End Sub
 
     ''' <summary>
-    ''' The categories holding this entity sum it, so they are refreshed too.
+    ''' The categories and reporting groups holding this entity sum it, so they are refreshed too.
     ''' </summary>
     Protected Overridable Sub RequireRefreshOfDependentHistoricalProfilesAndWeightedNodesLists()
         For Each MyCategory As Category In m_Categories.Values
             MyCategory.RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
+        Next
+        If ParentModel Is Nothing Then Exit Sub
+        For Each Group As ReportingGroup In GetReportingGroupsContainingMeInDefinition()
+            Group.RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
         Next
     End Sub
 
@@ -208,6 +212,10 @@ Public MustInherit Class EntityInModelWithForecastProfile
     ''' </summary>
     Friend Overrides Sub WritePropertiesToDatabase(ByVal Database As FUTUREDatabase, RunID As String)
         MyBase.WritePropertiesToDatabase(Database, RunID)
+        WriteWellMembershipToDatabase(Database, RunID)
+    End Sub
+
+    Protected Sub WriteWellMembershipToDatabase(ByVal Database As FUTUREDatabase, ByVal RunID As String)
         If Database.SqlInsertionForWellMembership Is Nothing Then Exit Sub
         With Database.SqlInsertionForWellMembership
             .ChangeValue("Run", RunID)
@@ -297,7 +305,8 @@ Public MustInherit Class EntityInModelWithForecastProfile
 
 #Region " Profiles "
     ''' <summary>
-    ''' Created on first use in a forecast run, with one slot per calculation step.
+    ''' Created on first use: in a forecast run with one slot per calculation step, in a model with
+    ''' the prediction-start slot only.
     ''' </summary>
     Public ReadOnly Property ResultsProfile As DatabaseProductionProfile
         Get
@@ -308,6 +317,9 @@ Public MustInherit Class EntityInModelWithForecastProfile
                 If ParentModel.MeAsForecastRun IsNot Nothing Then
                     m_ResultsProfile.ReDimArrays(ParentModel.MeAsForecastRun.NumberOfCalculationSteps, False)
                     m_ResultsProfile.DatesTakenFromParentForecastRunTimeStepArray = True
+                Else
+                    ' In a model only slot 0, the prediction start, is used.
+                    m_ResultsProfile.ReDimArrays(0, False)
                 End If
             End If
             Return m_ResultsProfile
@@ -373,12 +385,19 @@ Public MustInherit Class EntityInModelWithForecastProfile
         End If
     End Sub
 
+    ''' <summary>
+    ''' One row per date in the run's cumulatives and pressures.
+    ''' </summary>
     Friend Overridable Sub WriteResultsToDatabase_Uncompressed()
-        ReportingProfile.WriteToDatabaseRunWithTimeStepMerging(ParentModel.DatabaseRunOpenedFrom, 0)
+        ReportingProfile.WriteToCumulativesAndPressuresTableWithTimestepMerging(ParentModel.Database, ParentModel.ID, 0)
     End Sub
 
+    ''' <summary>
+    ''' The profile's arrays, added to the forecast run's group of profile-array rows, which the run
+    ''' submits.
+    ''' </summary>
     Friend Overridable Sub WriteResultsToDatabase_Compressed()
-        ReportingProfile.WriteToDatabaseRunWithTimeStepMerging(ParentModel.DatabaseRunOpenedFrom, 1)
+        ReportingProfile.WriteArraysToDatabase(ParentModel.ID, ParentModel.MeAsForecastRun.SqlInsertStringForProfileArrays)
     End Sub
 
     Public ReadOnly Property HistoricalProductionProfile As DatabaseProductionProfile
@@ -388,8 +407,15 @@ Public MustInherit Class EntityInModelWithForecastProfile
         End Get
     End Property
 
+    ''' <summary>
+    ''' The weighted sum of the historical profiles of the wells making up this entity.
+    ''' </summary>
     Protected Overridable Sub ReadHistoricalProductionProfile()
-        m_HistoricalProductionProfile = FutureApp.GetDatabaseProfile(ParentModel.HistoricalSpectre, Name, False)
+        Dim Members As New List(Of ItemWeightPair(Of String))
+        For Each NodeAndWeight As KeyValuePair(Of Node, DoubleFluidSet) In WeightedNodesForHistoricals.InternalDictionary
+            Members.Add(New ItemWeightPair(Of String)(NodeAndWeight.Key.Name, NodeAndWeight.Value))
+        Next
+        m_HistoricalProductionProfile = New DatabaseProductionProfile(ParentModel.HistoricalSpectre, Members)
         If m_HistoricalProductionProfile.NoDataFound Then SetDateOfFirstHistoricals(Date.MaxValue)
     End Sub
 
@@ -457,44 +483,56 @@ Public MustInherit Class EntityInModelWithForecastProfile
         End With
     End Sub
 
+    ''' <summary>
+    ''' Nodes and wells hold their own cumulatives at prediction start; any other entity sums its
+    ''' member wells, each by its share of the fluid.
+    ''' </summary>
+    Private Function CumAtPredStart(ByVal OwnValue As Func(Of EntityInModelWithForecastProfile, Double), ByVal Share As Func(Of DoubleFluidSet, Double)) As Double
+        If TypeOf Me Is Node Then Return OwnValue(Me)
+        Dim Sum As Double = 0
+        For Each NodeAndWeight As KeyValuePair(Of Node, DoubleFluidSet) In WeightedNodes.InternalDictionary
+            Sum += Share(NodeAndWeight.Value) * OwnValue(NodeAndWeight.Key)
+        Next
+        Return Sum
+    End Function
+
     Public Function CumOilAtPredStart() As Double
-        Return ResultsProfile.Oil.Cumulative(0)
+        Return CumAtPredStart(Function(e) e.ResultsProfile.Oil.Cumulative(0), Function(w) w.Oil)
     End Function
     Public Function CumWaterAtPredStart() As Double
-        Return ResultsProfile.Water.Cumulative(0)
+        Return CumAtPredStart(Function(e) e.ResultsProfile.Water.Cumulative(0), Function(w) w.Water)
     End Function
     Public Function CumLiquidAtPredStart() As Double
-        Return ResultsProfile.Oil.Cumulative(0) + ResultsProfile.Water.Cumulative(0)
+        Return CumOilAtPredStart() + CumWaterAtPredStart()
     End Function
     Public Function CumTotalGasAtPredStart() As Double
-        Return ResultsProfile.TotalGas.Cumulative(0)
+        Return CumAtPredStart(Function(e) e.ResultsProfile.TotalGas.Cumulative(0), Function(w) w.TotalGas)
     End Function
     Public Function CumProdGasAtPredStart() As Double
-        Return ResultsProfile.ProdGas.Cumulative(0)
+        Return CumAtPredStart(Function(e) e.ResultsProfile.ProdGas.Cumulative(0), Function(w) w.ProducedGas)
     End Function
     Public Function CumLiftGasAtPredStart() As Double
-        Return ResultsProfile.LiftGas.Cumulative(0)
+        Return CumAtPredStart(Function(e) e.ResultsProfile.LiftGas.Cumulative(0), Function(w) w.LiftGas)
     End Function
     Public Function CumWaterInjAtPredStart() As Double
-        Return ResultsProfile.InjectionWater.Cumulative(0)
+        Return CumAtPredStart(Function(e) e.ResultsProfile.InjectionWater.Cumulative(0), Function(w) w.InjectionWater)
     End Function
     Public Function CumGasInjAtPredStart() As Double
-        Return ResultsProfile.InjectionGas.Cumulative(0)
+        Return CumAtPredStart(Function(e) e.ResultsProfile.InjectionGas.Cumulative(0), Function(w) w.InjectionGas)
     End Function
     Public Function CumOpDaysAtPredStart() As Double
-        Return ResultsProfile.CumulativeOperatingDays(0)
+        Return CumAtPredStart(Function(e) e.ResultsProfile.CumulativeOperatingDays(0), Function(w) w.Oil)
     End Function
 #End Region
 
 #Region " Calculation steps "
     ''' <summary>
-    ''' Start of a forecast: fresh rates and results, and the cumulatives at prediction start.
+    ''' Start of a forecast: fresh rates, and the reporting profile to be built again. The results
+    ''' profile keeps the cumulatives at prediction start already set in it.
     ''' </summary>
     Friend Overridable Sub Initialise()
         RatesCD = New DoubleFluidSet
         m_ReportingProfile = Nothing
-        m_ResultsProfile = Nothing
-        ReadCumsAtPredStartFromHist()
     End Sub
 
     Friend Overridable Sub SetUpRateExpressions()

@@ -271,9 +271,18 @@ Public Class EvvezoDataGridView
 #Region "Rows"
 
     ''' <summary>Adds a row (with the given values, if any) and returns its index.</summary>
-    Public Function AddNewRow(Optional values As Object() = Nothing) As Integer
-        If values Is Nothing Then Return Rows.Add()
+    Public Function AddNewRow(ParamArray values As Object()) As Integer
+        If values Is Nothing OrElse values.Length = 0 Then Return Rows.Add()
         Return Rows.Add(values)
+    End Function
+
+    ''' <summary>The index of the row whose Tag is the entity, or -1.</summary>
+    Public Function RowIndexOfEntity(entity As Object) As Integer
+        If entity Is Nothing Then Return -1
+        For Each row As DataGridViewRow In Rows
+            If row.Tag Is entity Then Return row.Index
+        Next
+        Return -1
     End Function
 
     Public Sub DeleteAllRowsInSelection()

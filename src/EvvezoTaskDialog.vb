@@ -17,7 +17,7 @@ Public Module EvvezoTaskDialog
     ''' MessageBox.Show with the FUTURES caption when none is given.
     ''' </summary>
     Public Class EvvezoMessageBox
-        Public Function Show(Text As String, Optional Caption As String = "",
+        Public Shared Function Show(Text As String, Optional Caption As String = "",
                                     Optional Buttons As MessageBoxButtons = MessageBoxButtons.OK,
                                     Optional Icon As MessageBoxIcon = MessageBoxIcon.None,
                                     Optional DefaultButton As MessageBoxDefaultButton = MessageBoxDefaultButton.Button1) As DialogResult

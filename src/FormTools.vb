@@ -15,7 +15,6 @@ Public Module FormTools
     ''' <summary>
     ''' Gives the control and everything within it the OS font family, keeping each size and style.
     ''' </summary>
-    <System.Runtime.CompilerServices.Extension>
     Public Sub ApplyOSFont(TheControl As Control)
         ApplyOSFontFiltered(TheControl)
     End Sub

@@ -366,7 +366,7 @@ Friend Class FtrlContent
         Get
             ' Matched anywhere in the server name without regard to case; this drives the wake-up
             ' retry and the interactive sign-in.
-            If DatabaseType = DatabaseType.ftMicrosoftSQLServer And ServerName.Contains("database.windows.net", StringComparison.InvariantCultureIgnoreCase) Then
+            If DatabaseType = DatabaseType.ftMicrosoftSQLServer And ServerName.IndexOf("database.windows.net", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
                 Return True
             Else
                 Return False

@@ -31,6 +31,22 @@ Public Class GasComposition
             Point(Index)(iPhase) = value
         End Set
     End Property
+    Default Public Property Item(ByVal iPhase As Integer, ByVal Index As Integer) As Double
+        Get
+            Return Fraction(iPhase, Index)
+        End Get
+        Set(value As Double)
+            Fraction(iPhase, Index) = value
+        End Set
+    End Property
+    Public Property Ci(ByVal iPhase As Integer, Optional ByVal Index As Integer = 0) As Double
+        Get
+            Return Fraction(iPhase, Index)
+        End Get
+        Set(value As Double)
+            Fraction(iPhase, Index) = value
+        End Set
+    End Property
     Public Property C1(Optional ByVal Index As Integer = 0) As Double
         Get
             Return Fraction(1, Index)

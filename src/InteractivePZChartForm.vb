@@ -308,7 +308,7 @@ Friend Class InteractivePZChartForm
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        Me.ApplyOSFont()
+        ApplyOSFont(Me)
 
     End Sub
 

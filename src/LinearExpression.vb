@@ -88,9 +88,13 @@ Public Class LinearExpression
             Return Sum.Value
         End Get
     End Property
+    ''' <summary>
+    ''' Value with each variable at its value in the form the expression now holds, which is right
+    ''' both for an expression as built and for one rewritten by a solver.
+    ''' </summary>
     Public ReadOnly Property CurrentValue As Double
         Get
-            Return Item(True)
+            Return Item(False)
         End Get
     End Property
     Public ReadOnly Property Value As Double

@@ -398,7 +398,7 @@ Partial Friend Class MACTableForm
                 End If
             Next
             If IsFiltered Then
-                For Each filter In MyCurrentDGV.Filters
+                For Each filter As FilterForDgv In MyCurrentDGV.Filters
                     filter.ClearText()
                 Next
                 MyCurrentDGV.ApplyFilters()

@@ -20,8 +20,10 @@ Public Class MatBal
     Private m_OilCompressibilityAboveBubblePt As Double = 0.00001
     Private m_PoreCompressibility As Double = 0.000004
     Private m_EquilibriumFGLR As Double = Double.NaN
-    ' Cumulatives produced (+) or injected (-) from which the pressure is found.
-    Private m_CumOil, m_CumGas, m_CumWater As Double
+    ''' <summary>
+    ''' Oil, gas (free and dissolved) and water now in place, from which the pressure is found.
+    ''' </summary>
+    Public OIP, GIP, WIP As Double
     Private m_Pressure As Double = Double.NaN
 
     Public Sub New(ByVal Parent As ReservoirProperties)
@@ -127,6 +129,7 @@ Public Class MatBal
         m_OilCompressibilityAboveBubblePt = OilCompressibilityAboveBubblePt
         m_PoreCompressibility = PoreCompressibility
         m_EquilibriumFGLR = EquilibriumFGLR
+        OIP = STOIIP : GIP = GIIP : WIP = WIIP
         m_Pressure = Double.NaN
     End Sub
 
@@ -208,14 +211,14 @@ Public Class MatBal
 
 #Region "State"
     ''' <summary>
-    ''' Takes the reservoir's cumulatives at prediction start as the produced volumes, leaving out
-    ''' any flow between tanks.
+    ''' In place at prediction start: initially in place less the reservoir's cumulatives produced
+    ''' (plus those injected), leaving out any flow between tanks.
     ''' </summary>
     Public Sub Initialise_IgnoringInterTankFlows()
         If m_Parent Is Nothing Then Exit Sub
-        m_CumOil = m_Parent.CumOilAtPredStart
-        m_CumGas = m_Parent.CumProdGasAtPredStart - m_Parent.CumGasInjAtPredStart
-        m_CumWater = m_Parent.CumWaterAtPredStart - m_Parent.CumWaterInjAtPredStart
+        OIP = m_STOIIP - m_Parent.CumOilAtPredStart
+        GIP = m_GIIP - m_Parent.CumProdGasAtPredStart + m_Parent.CumGasInjAtPredStart
+        WIP = m_WIIP - m_Parent.CumWaterAtPredStart + m_Parent.CumWaterInjAtPredStart
         m_Pressure = Double.NaN
     End Sub
     ''' <summary>
@@ -243,11 +246,7 @@ Public Class MatBal
         Dim FreeGasInitial As Double = Math.Max(0, m_GIIP - SGIIP)
         Dim PoreVolumeInitial As Double = m_STOIIP * m_OilFVF + m_WIIP * WATER_FVF + FreeGasInitial * InitialGasFVF
         Dim PoreVolume As Double = PoreVolumeInitial * (1 - m_PoreCompressibility * (Pi - p))
-        Dim OilLeft As Double = Math.Max(0, m_STOIIP - m_CumOil)
-        Dim GasLeft As Double = m_GIIP - m_CumGas
-        Dim FreeGas As Double = Math.Max(0, GasLeft - OilLeft * SolutionGORAt(p))
-        Dim FluidVolume As Double = OilLeft * OilFVFAt(p) + (m_WIIP - m_CumWater) * WATER_FVF + FreeGas * GasFVFAt(p)
-        Return FluidVolume - PoreVolume
+        Return ReservoirFluidVolumeFromSurfaceVolumesAndPressure(Math.Max(0, OIP), GIP, WIP, p, True) - PoreVolume
     End Function
 
     Public ReadOnly Property Pressure As Double
@@ -256,6 +255,40 @@ Public Class MatBal
             Return m_Pressure
         End Get
     End Property
+    ''' <summary>
+    ''' Reservoir volume (rb) of surface volumes of oil, gas and water at pressure p. With
+    ''' GasIncludesSolutionGas, the gas dissolved in the oil at p is taken off the gas first.
+    ''' </summary>
+    Public Function ReservoirFluidVolumeFromSurfaceVolumesAndPressure(ByVal Oil As Double, ByVal Gas As Double, ByVal Water As Double, ByVal p As Double, ByVal GasIncludesSolutionGas As Boolean) As Double
+        Dim FreeGas As Double = Gas
+        If GasIncludesSolutionGas Then FreeGas = Math.Max(0, Gas - Oil * SolutionGORAt(p))
+        Return Oil * OilFVFAt(p) + Water * WATER_FVF + FreeGas * GasFVFAt(p)
+    End Function
+    Public Function GasFVFAtGivenPressure(ByVal p As Double) As Double
+        Return GasFVFAt(p)
+    End Function
+    ''' <summary>
+    ''' Condensate-gas ratio now: the initial ratio, falling in proportion to pressure below the
+    ''' initial pressure as condensate drops out in the reservoir.
+    ''' </summary>
+    Public ReadOnly Property CurrentCGR As Double
+        Get
+            If m_InitResPress <= 0 Then Return m_InitialCGR
+            Return m_InitialCGR * Math.Min(1, Pressure / m_InitResPress)
+        End Get
+    End Property
+    ''' <summary>
+    ''' Pressure whose pseudo-pressure is m (bisection up to three times the initial pressure).
+    ''' </summary>
+    Public Function PressureFromPseudoPressure(ByVal m As Double) As Double
+        Dim Low As Double = ATMOSPHERIC_PRESSURE, High As Double = 3 * Math.Max(m_InitResPress, ATMOSPHERIC_PRESSURE)
+        If m <= 0 Then Return Low
+        For i As Integer = 1 To 60
+            Dim Mid As Double = 0.5 * (Low + High)
+            If PseudoPressure(Mid) < m Then Low = Mid Else High = Mid
+        Next
+        Return 0.5 * (Low + High)
+    End Function
     Public ReadOnly Property Zfact As Double
         Get
             Return ZFactorAt(Pressure)

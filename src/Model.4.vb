@@ -296,7 +296,7 @@ Partial Public Class Model
             Me.Delete()
             ' Collects every generation, blocking and compacting, so that the memory of the closed
             ' model is reclaimed straight away.
-            GC.Collect(GC.MaxGeneration, GCCollectionMode.Aggressive, True, True)
+            GC.Collect(GC.MaxGeneration, GCCollectionMode.Forced, True, True)
         End If
         Return ToEnd
 

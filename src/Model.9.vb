@@ -222,7 +222,7 @@ Partial Public Class Model
             MyFutureUserSettings.AllowRateAndCutDeclinesToChangeEachOthersURs = m_cutAndRateDeclineSettingToRestore
 
             ' Blocking, compacting full collection to return the memory freed above.
-            GC.Collect(GC.MaxGeneration, GCCollectionMode.Aggressive, True, True)
+            GC.Collect(GC.MaxGeneration, GCCollectionMode.Forced, True, True)
 
             If UseGUIs Then
 

@@ -20,15 +20,6 @@ Public Class ParentChildDataGridView
         Return CType(Rows(rowIndex), MasterParentChildDataGridViewRow)
     End Function
 
-    ''' <summary>The index of the row whose Tag is the entity, or -1.</summary>
-    Public Function RowIndexOfEntity(entity As Object) As Integer
-        If entity Is Nothing Then Return -1
-        For Each row As DataGridViewRow In Rows
-            If row.Tag Is entity Then Return row.Index
-        Next
-        Return -1
-    End Function
-
     ''' <summary>Moves the row to the given index.</summary>
     Public Sub SetRowIndex(row As DataGridViewRow, newIndex As Integer)
         If row.Index = newIndex Then Exit Sub

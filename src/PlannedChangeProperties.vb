@@ -732,7 +732,7 @@ Public Class PlannedChangeProperties
         Dim linkageText As String = Utilities.RemoveDBNullsFromString(RS.Fields("CompletionLinkage").Value, ActivityProperties.LinkageToGroup.ToGroupEnd.ToString())
         ' Enum.Parse throws for text that is not a LinkageToGroup name. A null column falls back
         ' to ToGroupEnd.
-        CompletionLinkage = [Enum].Parse(Of ActivityProperties.LinkageToGroup)(linkageText)
+        CompletionLinkage = CType([Enum].Parse(GetType(ActivityProperties.LinkageToGroup), linkageText), ActivityProperties.LinkageToGroup)
         CompletionLag = Utilities.RemoveDBNulls(RS.Fields("CompletionLag").Value, 0.0#)
     End Sub
 

@@ -145,11 +145,11 @@ Public Class ProductionModel
     ''' <summary>
     ''' Start option of the gas model's CGR and WGR trends.
     ''' </summary>
-    Public Property GasDeclineModel(ByVal MaintainOption As DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption) As FUTUREApplication.ParameterSpecification
+    Public Property GasDeclineModel(ByVal MaintainOption As DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption) As ParameterSpecification
         Get
             Return m_GasDeclineModel.CgrWgrStartOption(MaintainOption)
         End Get
-        Set(value As FUTUREApplication.ParameterSpecification)
+        Set(value As ParameterSpecification)
             m_GasDeclineModel.CgrWgrStartOption(MaintainOption) = value
         End Set
     End Property

@@ -172,6 +172,7 @@ Public Class ReportingGroup
                 .SubmitCurrentValuesToGroup()
             Next
         End With
+        WriteWellMembershipToDatabase(Database, RunID)
     End Sub
 
     ''' <summary>

@@ -167,6 +167,17 @@ Public Class Reservoir
         If ParentModel.MeAsForecastRun.Forecast.IsVariantForecast Then Exit Sub
         Dim DaysIn As Double = ParentModel.TotalDaysInCurrentTimeStep
         With ResultsProfile
+            If TimeIndex = 1 Then
+                ' The wells have read their cumulatives at prediction start by the end of the first
+                ' step; the reservoir's start from their sum.
+                SetStartCumulative(.Oil, CumOilAtPredStart)
+                SetStartCumulative(.TotalGas, CumTotalGasAtPredStart)
+                SetStartCumulative(.ProdGas, CumProdGasAtPredStart)
+                SetStartCumulative(.Water, CumWaterAtPredStart)
+                SetStartCumulative(.LiftGas, CumLiftGasAtPredStart)
+                SetStartCumulative(.InjectionGas, CumGasInjAtPredStart)
+                SetStartCumulative(.InjectionWater, CumWaterInjAtPredStart)
+            End If
             .Oil.Cumulative(TimeIndex) += RatesCD.Oil * DaysIn
             .Condensate.Cumulative(TimeIndex) += RatesCD.Condensate * DaysIn
             .TotalGas.Cumulative(TimeIndex) += RatesCD.TotalGas * DaysIn
@@ -179,6 +190,11 @@ Public Class Reservoir
             .InjectionWater.Cumulative(TimeIndex) += RatesCD.InjectionWater * DaysIn
             .ReservoirOrInPressure(TimeIndex - 1) = ForecastProperties.Pressure
         End With
+    End Sub
+
+    Private Shared Sub SetStartCumulative(ByVal Fluid As DatabaseProductionProfile.RateAndCumulativeArray, ByVal StartValue As Double)
+        Fluid.Cumulative(1) += StartValue - Fluid.Cumulative(0)
+        Fluid.Cumulative(0) = StartValue
     End Sub
 
     ''' <summary>

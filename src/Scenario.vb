@@ -225,8 +225,16 @@ Public Class Scenario
                 NameParameter.Value = NameValue
                 Command.Parameters.Add(NameParameter)
             End If
+            ' Filled row by row, so no key constraints are taken over from the table.
             Using Reader As IDataReader = Command.ExecuteReader()
-                Table.Load(Reader, LoadOption.OverwriteChanges)
+                For i As Integer = 0 To Reader.FieldCount - 1
+                    Table.Columns.Add(Reader.GetName(i), Reader.GetFieldType(i))
+                Next
+                Dim Values(Reader.FieldCount - 1) As Object
+                While Reader.Read()
+                    Reader.GetValues(Values)
+                    Table.Rows.Add(Values)
+                End While
             End Using
         End Using
         Return Table
@@ -326,9 +334,12 @@ Public Class Scenario
             Return m_DateCreated
         End Get
     End Property
+    ''' <summary>
+    ''' A scenario's run is known by its scenario name.
+    ''' </summary>
     Public Overrides ReadOnly Property Name_ReadOnly As String
         Get
-            Return m_ParentModel.Name_ReadOnly
+            Return ScenarioName
         End Get
     End Property
     Public Overrides ReadOnly Property StartDate As Date

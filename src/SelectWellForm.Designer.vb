@@ -17,9 +17,6 @@ Partial Class SelectWellForm
     ' Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    ' NOTE: The following procedure is required by the Windows Form Designer
-    ' It can be modified using the Windows Form Designer.  
-    ' Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         Me.FilterGroupBox = New System.Windows.Forms.GroupBox()
@@ -30,14 +27,8 @@ Partial Class SelectWellForm
         Me.FilterGroupBox.SuspendLayout()
         Me.TableLayoutPanel2.SuspendLayout()
         Me.SuspendLayout()
-        '
-        'ParentControlsPanel
-        '
         Me.ParentControlsPanel.Location = New System.Drawing.Point(0, 103)
         Me.ParentControlsPanel.Size = New System.Drawing.Size(302, 279)
-        '
-        'FilterGroupBox
-        '
         Me.FilterGroupBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.FilterGroupBox.AutoSize = True
@@ -48,9 +39,6 @@ Partial Class SelectWellForm
         Me.FilterGroupBox.TabIndex = 0
         Me.FilterGroupBox.TabStop = False
         Me.FilterGroupBox.Text = "Filter Wells"
-        '
-        'TableLayoutPanel2
-        '
         Me.TableLayoutPanel2.AutoSize = True
         Me.TableLayoutPanel2.ColumnCount = 1
         Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -66,9 +54,6 @@ Partial Class SelectWellForm
         Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
         Me.TableLayoutPanel2.Size = New System.Drawing.Size(290, 78)
         Me.TableLayoutPanel2.TabIndex = 5
-        '
-        'currentNodeOption
-        '
         Me.currentNodeOption.AutoEllipsis = True
         Me.currentNodeOption.Checked = True
         Me.currentNodeOption.Dock = System.Windows.Forms.DockStyle.Fill
@@ -78,9 +63,6 @@ Partial Class SelectWellForm
         Me.currentNodeOption.TabIndex = 0
         Me.currentNodeOption.TabStop = True
         Me.currentNodeOption.Text = "Current node"
-        '
-        'listAllOption
-        '
         Me.listAllOption.AutoEllipsis = True
         Me.listAllOption.Dock = System.Windows.Forms.DockStyle.Fill
         Me.listAllOption.Location = New System.Drawing.Point(3, 55)
@@ -88,9 +70,6 @@ Partial Class SelectWellForm
         Me.listAllOption.Size = New System.Drawing.Size(284, 20)
         Me.listAllOption.TabIndex = 2
         Me.listAllOption.Text = "List all"
-        '
-        'currentReservoirOption
-        '
         Me.currentReservoirOption.AutoEllipsis = True
         Me.currentReservoirOption.Dock = System.Windows.Forms.DockStyle.Fill
         Me.currentReservoirOption.Location = New System.Drawing.Point(3, 29)
@@ -99,9 +78,6 @@ Partial Class SelectWellForm
         Me.currentReservoirOption.TabIndex = 1
         Me.currentReservoirOption.TabStop = True
         Me.currentReservoirOption.Text = "Current reservoir"
-        '
-        'SelectWellForm
-        '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.ClientSize = New System.Drawing.Size(302, 394)
         Me.Controls.Add(Me.FilterGroupBox)

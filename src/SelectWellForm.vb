@@ -57,7 +57,7 @@ Friend Class SelectWellForm
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        ApplyOSFont(Me)
+        FormTools.ApplyOSFont(Me)
         If filterOption = filterOptions.currentReservoir Then
             currentReservoirOption.Checked = True
         Else

@@ -53,6 +53,28 @@ Public Class SortableBindingList(Of T)
         OnListChanged(New ListChangedEventArgs(ListChangedType.Reset, -1))
     End Sub
 
+    Protected Overrides ReadOnly Property SupportsSearchingCore As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    ''' <summary>The index of the first item whose property holds the key (compared by reference or Equals), or -1.</summary>
+    Protected Overrides Function FindCore(prop As PropertyDescriptor, key As Object) As Integer
+        For i As Integer = 0 To Count - 1
+            Dim value As Object = prop.GetValue(Items(i))
+            If value Is key OrElse Object.Equals(value, key) Then Return i
+        Next
+        Return -1
+    End Function
+
+    ''' <summary>The index of the first item whose named property holds the key, or -1.</summary>
+    Public Overloads Function Find(propertyName As String, key As Object) As Integer
+        Dim prop = TypeDescriptor.GetProperties(GetType(T)).Find(propertyName, False)
+        If prop Is Nothing Then Throw New ArgumentException("No property " & propertyName & " on " & GetType(T).Name)
+        Return FindCore(prop, key)
+    End Function
+
     Protected Overrides Sub RemoveSortCore()
         m_IsSorted = False
         m_SortProperty = Nothing

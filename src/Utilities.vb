@@ -2603,13 +2603,13 @@ Friend Module Utilities
 
         'Use next line to get number of columns from the first row for until we
         'find that a row contains a different number of columns than the first row
-        NumberOfColumns = RowsFromClipboard(0).Split(ColSeparators, StringSplitOptions.None).GetUpperBound(0)
+        NumberOfColumns = RowsFromClipboard(0).Split({ColSeparators}, StringSplitOptions.None).GetUpperBound(0)
 
         ' The bounds are upper bounds, not counts.
         ReDim Output2DArray(NumberOfColumns, NumberOfRows)
 
         For j = 0 To NumberOfRows
-            CellsInThisRow = RowsFromClipboard(j).Split(ColSeparators, StringSplitOptions.None)
+            CellsInThisRow = RowsFromClipboard(j).Split({ColSeparators}, StringSplitOptions.None)
 
             ' One row with a different column count turns the whole result into a single empty
             ' cell.

@@ -561,14 +561,14 @@ Partial Friend Class frmFutureProfileChart
     End Sub
 
 #Region "MultiFlo3"
-    Private Function AddFastLineToChart(chartToAddTo As Charting.EvvezoTeeChart, datesArray() As Date, Yvalues_Array() As Double, curveTitle As String, curveColor As System.Drawing.Color, lineWidth As Integer, useStairs As Boolean, profile As DatabaseProductionProfile) As FastLine
+    Private Overloads Function AddFastLineToChart(chartToAddTo As Charting.EvvezoTeeChart, datesArray() As Date, Yvalues_Array() As Double, curveTitle As String, curveColor As System.Drawing.Color, lineWidth As Integer, useStairs As Boolean, profile As DatabaseProductionProfile) As FastLine
         ' The caller's useStairs is ANDed with the shared toggle. A curve asked for as a plain
         ' line never steps, and a stepped one steps only while the box is ticked. The "Date" label
         ' marks the x values as dates.
         Return AddFastLineToChart(chartToAddTo, "Date", datesArray, Yvalues_Array, curveTitle, curveColor, lineWidth, DashStyle.Solid, useStairs And m_UseStairs, profile)
 
     End Function
-    Private Function AddFastLineToChart(chartToAddTo As Charting.EvvezoTeeChart, xValuesArray() As Double, Yvalues_Array() As Double, curveTitle As String, curveColor As System.Drawing.Color, lineWidth As Integer, useStairs As Boolean, profile As DatabaseProductionProfile) As FastLine
+    Private Overloads Function AddFastLineToChart(chartToAddTo As Charting.EvvezoTeeChart, xValuesArray() As Double, Yvalues_Array() As Double, curveTitle As String, curveColor As System.Drawing.Color, lineWidth As Integer, useStairs As Boolean, profile As DatabaseProductionProfile) As FastLine
         ' Same rule as the date overload, but the x values are cumulative volumes, so the x axis
         ' is labelled "Cumulative".
         Return AddFastLineToChart(chartToAddTo, "Cumulative", xValuesArray, Yvalues_Array, curveTitle, curveColor, lineWidth, DashStyle.Solid, useStairs And m_UseStairs, profile)

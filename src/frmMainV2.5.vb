@@ -255,7 +255,7 @@ Partial Public Class frmMainV2
             FutureApp.DisposeOfAllFutureDatabasesInUse()
             ' After every database is disposed, this forces a full, blocking, compacting
             ' collection so the released objects are reclaimed now rather than later.
-            GC.Collect(GC.MaxGeneration, GCCollectionMode.Aggressive, True, True)
+            GC.Collect(GC.MaxGeneration, GCCollectionMode.Forced, True, True)
 
         Catch exc As Exception
 

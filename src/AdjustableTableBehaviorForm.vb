@@ -1,0 +1,7 @@
+Public Class AdjustableTableBehaviorForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,7 @@
+Public Class ChangeDbItemGUID
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,7 @@
+Public Class ChangeLogForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,7 @@
+Public Class CompareModelsForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

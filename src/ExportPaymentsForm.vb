@@ -1,0 +1,7 @@
+Public Class ExportPaymentsForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,7 @@
+Public Class FPRSelectionForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

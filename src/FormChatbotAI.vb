@@ -1,0 +1,7 @@
+Public Class FormChatbotAI
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,7 @@
+Public Class LockedRunsForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

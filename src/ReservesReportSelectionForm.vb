@@ -1,0 +1,7 @@
+Public Class ReservesReportSelectionForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,7 @@
+Public Class SearchRunForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,7 @@
+Public Class TableEditWellDeclineOptionsForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,7 @@
+Public Class UncompressProfilesForm
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,7 @@
+Public Class frmAbout
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

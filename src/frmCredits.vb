@@ -1,0 +1,7 @@
+Public Class frmCredits
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

@@ -1,0 +1,9 @@
+Public Class rename_Renamed
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    Friend Cancelled As Boolean
+
+End Class
