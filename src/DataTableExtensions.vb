@@ -114,4 +114,22 @@ Public Module DataTableExtensions
         Return Result
     End Function
 
+    ''' <summary>
+    ''' Removes the named column when the table has it; True when one was removed.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function TryRemoveColumn(Table As DataTable, ColumnName As String) As Boolean
+        If Not Table.Columns.Contains(ColumnName) OrElse Not Table.Columns.CanRemove(Table.Columns(ColumnName)) Then Return False
+        Table.Columns.Remove(ColumnName)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The values of the named column converted to T, as an array; DBNull gives the default of T.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function GetColumnDataAsArray(Of T)(Table As DataTable, ColumnName As String) As T()
+        Return GetColumnDataAsList(Of T)(Table, ColumnName).ToArray
+    End Function
+
 End Module

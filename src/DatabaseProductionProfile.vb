@@ -41,6 +41,24 @@ Public Class DatabaseProductionProfile
         For i As Integer = 0 To m_Arrays.Length - 1
             m_Arrays(i) = New RateAndCumulativeArray(Me, i)
         Next
+        Oil = m_Arrays(FluidSet(Of Double).OIL_INDEX)
+        TotalGas = m_Arrays(FluidSet(Of Double).TOTALGAS_INDEX)
+        LiftGas = m_Arrays(FluidSet(Of Double).LIFTGAS_INDEX)
+        ProdGas = m_Arrays(FluidSet(Of Double).PRODUCEDGAS_INDEX)
+        Water = m_Arrays(FluidSet(Of Double).WATER_INDEX)
+        InjectionGas = m_Arrays(FluidSet(Of Double).INJECTIONGAS_INDEX)
+        InjectionWater = m_Arrays(FluidSet(Of Double).INJECTIONWATER_INDEX)
+        Condensate = m_Arrays(FluidSet(Of Double).CONDENSATE_INDEX)
+        SolutionGas = m_Arrays(FluidSet(Of Double).SOLUTIONGAS_INDEX)
+        UserDefinedFluid = m_Arrays(FluidSet(Of Double).USERDEFINEDFLUID_INDEX)
+        Liquid = m_Arrays(FluidSet(Of Double).LIQUID_INDEX)
+        PowerSupplied = m_Arrays(FluidSet(Of Double).POWERSUPPLIED_INDEX)
+        PowerUsed = m_Arrays(FluidSet(Of Double).POWERUSED_INDEX)
+        PowerGenerated = m_Arrays(FluidSet(Of Double).POWERGENERATED_INDEX)
+        GHG = m_Arrays(FluidSet(Of Double).GHG_INDEX)
+        LiftGasUsed = m_Arrays(FluidSet(Of Double).LIFTGASUSED_INDEX)
+        Voidage = m_Arrays(FluidSet(Of Double).VOIDAGE_INDEX)
+        Replacement = m_Arrays(FluidSet(Of Double).REPLACEMENT_INDEX)
         BSW = New ProfileRatio(Me, {FluidSet(Of Double).WATER_INDEX}, {FluidSet(Of Double).OIL_INDEX, FluidSet(Of Double).WATER_INDEX}, 1)
         OilCut = New ProfileRatio(Me, {FluidSet(Of Double).OIL_INDEX}, {FluidSet(Of Double).OIL_INDEX, FluidSet(Of Double).WATER_INDEX}, 1)
         WOR = New ProfileRatio(Me, {FluidSet(Of Double).WATER_INDEX}, {FluidSet(Of Double).OIL_INDEX}, 1)
@@ -158,95 +176,23 @@ Public Class DatabaseProductionProfile
 
 #Region "Fluids"
     Public ReadOnly Property Oil As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).OIL_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property TotalGas As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).TOTALGAS_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property LiftGas As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).LIFTGAS_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property ProdGas As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).PRODUCEDGAS_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property Water As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).WATER_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property InjectionGas As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).INJECTIONGAS_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property InjectionWater As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).INJECTIONWATER_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property Condensate As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).CONDENSATE_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property SolutionGas As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).SOLUTIONGAS_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property UserDefinedFluid As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).USERDEFINEDFLUID_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property Liquid As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).LIQUID_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property PowerSupplied As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).POWERSUPPLIED_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property PowerUsed As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).POWERUSED_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property PowerGenerated As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).POWERGENERATED_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property GHG As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).GHG_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property LiftGasUsed As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).LIFTGASUSED_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property Voidage As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).VOIDAGE_INDEX)
-        End Get
-    End Property
     Public ReadOnly Property Replacement As RateAndCumulativeArray
-        Get
-            Return m_Arrays(FluidSet(Of Double).REPLACEMENT_INDEX)
-        End Get
-    End Property
 #End Region
 
     ''' <summary>
@@ -497,6 +443,12 @@ Public Class DatabaseProductionProfile
                 Next
             Next
         End If
+        If Not m_Dates.SequenceEqual(Other.m_Dates) Then
+            ' Different dates: both are read at every date of either, then added date by date.
+            Dim AllDates() As Date = m_Dates.Union(Other.m_Dates).OrderBy(Function(d) d).ToArray
+            TakeArraysFrom(ResampledTo(AllDates))
+            Other = Other.ResampledTo(AllDates)
+        End If
         Dim n As Integer = Math.Min(UpperBound, Other.UpperBound)
         For f As Integer = 0 To m_Arrays.Length - 1
             For i As Integer = 0 To n
@@ -541,6 +493,29 @@ Public Class DatabaseProductionProfile
         Target.EntityName = EntityName
         Target.EntityType = EntityType
         Target.m_NoDataFound = Target.UpperBound < 0
+    End Sub
+    ''' <summary>
+    ''' Copy of the profile read at the given dates.
+    ''' </summary>
+    Private Function ResampledTo(ByVal NewDates() As Date) As DatabaseProductionProfile
+        Dim Result As New DatabaseProductionProfile With {.ParentRun = ParentRun, .Entity = Entity}
+        Result.ReDimArrays(NewDates.Length - 1, False)
+        Array.Copy(NewDates, Result.m_Dates, NewDates.Length)
+        CopyArraysToProfileWithSubSetOfDates(Result)
+        Return Result
+    End Function
+    Private Sub TakeArraysFrom(ByVal Other As DatabaseProductionProfile)
+        m_Dates = Other.m_Dates
+        CumulativeOperatingDays = Other.CumulativeOperatingDays : UptimeFraction = Other.UptimeFraction
+        ActiveWells = Other.ActiveWells : AbandonedWells = Other.AbandonedWells : FlowingWells = Other.FlowingWells
+        ProducingWells = Other.ProducingWells : InjectingWells = Other.InjectingWells : ShutInWells = Other.ShutInWells
+        LocalReservoirPressure = Other.LocalReservoirPressure : ReservoirOrInPressure = Other.ReservoirOrInPressure : OutPressure = Other.OutPressure
+        For f As Integer = 0 To m_Arrays.Length - 1
+            m_Arrays(f).Cumulative = Other.m_Arrays(f).Cumulative
+            m_Arrays(f).Array = Other.m_Arrays(f).Array
+            m_Arrays(f).RateCapacity = Other.m_Arrays(f).RateCapacity
+        Next
+        RatesCalculatedFromCumulatives = Other.RatesCalculatedFromCumulatives
     End Sub
     Private Function IndexAtOrBefore(ByVal d As Date) As Integer
         Dim Result As Integer = -1
@@ -745,19 +720,19 @@ Public Class DatabaseProductionProfile
                 Continue For
             End If
             Dim FirstMember As Boolean = UpperBound < 0
-            AddAnotherProfileToMe(Member, 1)
             If Pair.Weight IsNot Nothing Then
-                ' Each fluid is weighted separately, so undo the unit weight added above.
+                ' Each fluid is weighted separately, on a copy of the member's profile.
+                Dim Weighted As DatabaseProductionProfile = Member.ResampledTo(Member.m_Dates)
                 For f As Integer = 0 To m_Arrays.Length - 1
                     Dim w As Double = Pair.Weight(f)
-                    If w <> 1 Then
-                        For i As Integer = 0 To Math.Min(UpperBound, Member.UpperBound)
-                            m_Arrays(f).Cumulative(i) += (w - 1) * Member.m_Arrays(f).Cumulative(i)
-                            m_Arrays(f).Array(i) += (w - 1) * Member.m_Arrays(f).RatePerCalendarDay(i)
-                        Next
-                    End If
+                    For i As Integer = 0 To Weighted.UpperBound
+                        Weighted.m_Arrays(f).Cumulative(i) *= w
+                        Weighted.m_Arrays(f).RateCapacity(i) *= w
+                    Next
                 Next
+                Member = Weighted
             End If
+            AddAnotherProfileToMe(Member, 1)
             If FirstMember Then RatesCalculatedFromCumulatives = Member.RatesCalculatedFromCumulatives
         Next
         m_NoDataFound = UpperBound < 0
@@ -779,9 +754,7 @@ Public Class DatabaseProductionProfile
             For f As Integer = 0 To m_Arrays.Length - 1
                 Dim Name As String = FluidColumnNames(f)
                 .ChangeValue(Name, ConvertDoubleArrayToByteArray(m_Arrays(f).Cumulative, True))
-                If f <> FluidSet(Of Double).LIQUID_INDEX OrElse True Then
-                    .ChangeValue(Name & "PerCalendarDay", ConvertDoubleArrayToByteArray(m_Arrays(f).GetArray_RatePerCalendarDay(False), True))
-                End If
+                .ChangeValue(Name & "PerCalendarDay", ConvertDoubleArrayToByteArray(m_Arrays(f).GetArray_RatePerCalendarDay(False), True))
                 If f <> FluidSet(Of Double).CONDENSATE_INDEX AndAlso f <> FluidSet(Of Double).SOLUTIONGAS_INDEX Then
                     .ChangeValue(Name & "Capacity", ConvertDoubleArrayToByteArray(m_Arrays(f).RateCapacity, True))
                 End If

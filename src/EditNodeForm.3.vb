@@ -177,7 +177,7 @@ Partial Friend Class EditNodeForm
 		NetworkNameLabel.Text = node.ParentNetwork.Name
 		
 		' Only Inactive unchecks the box. Every other status shows as active.
-		If properties.Status = RunEntityStatusOptions.Inactive Then
+		If properties.Status = NodeStates.Disabled Then
 			pf1_activecheck.Checked = False
 		Else
 			pf1_activecheck.Checked = True
@@ -187,7 +187,7 @@ Partial Friend Class EditNodeForm
         ' Sales options
         IsSalesPointCheckBox.Checked = node.IsSalesPoint
         ' Any method other than ByWellHeadRates selects the flow-from-well option.
-        If node.SalesAllocationMethod = SalesAllocationMethodOptions.ByWellHeadRates Then
+        If node.SalesAllocationMethod = FUTURE.Node.SalesAllocationMethods.WellHeadRates Then
             SalesAllocationByWellHeadRatesRadioButton.Checked = True
         Else
             SalesAllocationByFlowFromWellToNodeRadioButton.Checked = True

@@ -106,7 +106,7 @@ Partial Friend Class EditNodeForm
                 '   Reversibility option not available for pressure calcualtion 
                 '   (Otherwise the "effective" parent/inlet alternates between pressure 
                 '    connected parent, and the two flow connected parents.)
-                If DataNode.PressureCalcType <> NodeProperties.PressureCalcTypes.NotApplicable Then
+                If DataNode.PressureCalcType <> NodeProperties.PressureCalcTypes.None Then
                     ' These messages are advisory only. The checkbox value is still written to
                     ' DataNode below.
                     ShowInformationMessage(Me, "Reversible flow is not valid when the pressure calculation option is active.")

@@ -188,7 +188,7 @@ Partial Class EditNodeForm
         Row(CarryThroughGroupBox, FractionNotesLabel, "(Specify values between zero and one.)")
         Row(SplitTabPage, Label29, "Fractions of the flow carried through to the step-parent node")
         Stack(SplitTabPage, CarryThroughGroupBox, "Carry-through to step-parent")
-        gridConversionFactors.Columns.AddRange({colGas, colOil, Water, colUdf}) : gridConversionFactors.AllowUserToAddRows = False : gridConversionFactors.Size = New Size(480, 150)
+        gridConversionFactors.Columns.AddRange({colGas, colOil, Water, colUdf}) : gridConversionFactors.AllowUserToAddRows = False : gridConversionFactors.Size = New Size(520, 200)
         colGas.HeaderText = "To gas" : colOil.HeaderText = "To oil" : Water.HeaderText = "To water" : colUdf.HeaderText = "To UDF"
         Row(ConversionTabPage, ConversionCheckBox, "Convert fluids at this node")
         Row(ConversionTabPage, gridConversionFactors, Nothing)

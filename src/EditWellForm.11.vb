@@ -387,7 +387,7 @@ Partial Friend Class EditWellForm
         Try
             If m_Initialising Or m_ReadingFormDataFromEntity Then Return
             If DirectCast(sender, RadioButton).Checked = False Then Return
-            If GUIWellSegment.ProfileType <> ModellingOrder.Normal Then
+            If GUIWellSegment.ProfileType <> Well.ProfileTypes.Simple Then
                 EvvezoTaskDialog.EvvezoMsgBox("The primary control on infill or incremental wells needs always to be 'Rates from Production Model'", MsgBoxStyle.Information, "Evvezo FUTURES")
             ElseIf MyModelEntity.ParentModel.PrimaryWellControlIsAlwaysProdModelRates Then
                 EvvezoTaskDialog.EvvezoMsgBox("The primary control on wells is currently fixed, in Model settings, to be always 'Rates from Production Model'", MsgBoxStyle.Information, "Evvezo FUTURES")

@@ -539,7 +539,7 @@ Partial Class EditWellForm
 
         ' Only the ShutIn status unchecks the active box. Every other status shows the well as
         ' active.
-        If DataWellSegment.Status = ActivityProperties.OnStreamTypes.ShutIn Then
+        If DataWellSegment.Status = NodeStates.Disabled Then
             wf1_activecheck.CheckState = System.Windows.Forms.CheckState.Unchecked
         Else
             wf1_activecheck.CheckState = System.Windows.Forms.CheckState.Checked

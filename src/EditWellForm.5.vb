@@ -78,7 +78,7 @@ Partial Class EditWellForm
         ' Inactive well: on tab pages 0 to 3 only wf1_activecheck, wf1_name, wf1_par, wf1_res and
         ' Label1 to Label3 stay enabled. Pages past index 3 are left as they are. SSTab1 must hold
         ' at least four pages, or the index throws.
-        If DataWellSegment.Status = WellProperties.WellStatusTypes.Inactive Then
+        If DataWellSegment.Status = NodeStates.Disabled Then
             For pageIndex = 0 To 3
                 For Each ctl In SSTab1.TabPages(pageIndex).Controls
                     If Not (ctl Is wf1_activecheck Or ctl Is wf1_name Or ctl Is wf1_par Or ctl Is wf1_res Or ctl Is Label1 Or ctl Is Label2 Or ctl Is Label3) Then
@@ -131,7 +131,7 @@ Partial Class EditWellForm
             End If
         End If
 
-        If GUIWellSegment.ProfileType = Well.ProfileTypes.Base Then
+        If GUIWellSegment.ProfileType = Well.ProfileTypes.Simple Then
             IncrementGroupBox.Enabled = False
         Else
             IncrementGroupBox.Enabled = True
@@ -418,7 +418,7 @@ Partial Class EditWellForm
             ControllablePressureDropCheckBox.Enabled = False
         End If
 
-        If DataWellSegment.LocalReservoirPressureOption = WellProperties.LocalReservoirPressureOptions.FromReservoirModel Then
+        If DataWellSegment.LocalReservoirPressureOption = WellProperties.LocalReservoirPressureOptions.FromReservoir Then
             ResDatumShiftGroupBox.Enabled = True
         Else
             ResDatumShiftGroupBox.Enabled = False

@@ -333,68 +333,175 @@ Public MustInherit Class EntityInModelWithForecastProfile
     End Property
 
     ''' <summary>
-    ''' For entities summing their wells it is built from them; otherwise it is the results profile
-    ''' chosen for reporting.
+    ''' The results at the report (primary) steps of a forecast run. For entities summing their
+    ''' wells it is the weighted sum of the wells' reporting profiles; otherwise UpdateReportingProfile
+    ''' fills it from the results profile at each report step.
     ''' </summary>
     Public ReadOnly Property ReportingProfile As DatabaseProductionProfile
         Get
-            If m_ReportingProfile Is Nothing Then UpdateReportingProfile()
+            If m_ReportingProfile Is Nothing Then
+                If UsesSumOfWellsForProfiles Then
+                    m_ReportingProfile = GetReportingProfileFromSumOfWells()
+                Else
+                    m_ReportingProfile = NewProfileAtReportSteps()
+                End If
+            End If
             Return m_ReportingProfile
         End Get
     End Property
 
+    Private Function NewProfileAtReportSteps() As DatabaseProductionProfile
+        Dim Profile As New DatabaseProductionProfile
+        Profile.Entity = Me
+        Profile.EntityName = Name
+        Profile.SetParentRunName(ParentModel.Name)
+        Dim Run As ForecastRun = ParentModel.MeAsForecastRun
+        If Run IsNot Nothing AndAlso Run.ReportStepArray IsNot Nothing Then
+            Profile.ReDimArrays(Run.NumberOfReportingSteps, False)
+            Profile.DatesArray = CType(Run.ReportStepArray.Clone, Date())
+        Else
+            Profile.ReDimArrays(0, False)
+        End If
+        Profile.RatesCalculatedFromCumulatives = True
+        Return Profile
+    End Function
+
+    ''' <summary>
+    ''' The report step ending at or last before the given calculation step; -1 before the first.
+    ''' </summary>
+    Private Shared Function ReportIndexOfTimeStep(ByVal Run As ForecastRun, ByVal TimeIndex As Integer) As Integer
+        Dim StepDate As Date = Run.TimeStepArray(Math.Min(TimeIndex, Run.TimeStepArray.GetUpperBound(0)))
+        Dim ReportIndex As Integer = -1
+        For r As Integer = 0 To Run.ReportStepArray.GetUpperBound(0)
+            If Run.ReportStepArray(r) <= StepDate Then ReportIndex = r Else Exit For
+        Next
+        Return ReportIndex
+    End Function
+
+    ''' <summary>
+    ''' Takes the cumulatives (and the pressure and uptime of the step just ended) of the current
+    ''' calculation step into the reporting profile at its report step. Entities summing their
+    ''' wells build theirs again when next asked.
+    ''' </summary>
     Friend Overridable Sub UpdateReportingProfile()
         If UsesSumOfWellsForProfiles Then
-            m_ReportingProfile = GetReportingProfileFromSumOfWells()
-        Else
-            m_ReportingProfile = ResultsProfileForReporting
+            m_ReportingProfile = Nothing
+            Exit Sub
         End If
+        Dim Run As ForecastRun = ParentModel.MeAsForecastRun
+        If Run Is Nothing Then Exit Sub
+        Dim Source As DatabaseProductionProfile = ResultsProfileForReporting
+        Dim t As Integer = Math.Min(Run.CurrentTimeStepIndex, Source.UpperBound)
+        Dim r As Integer = ReportIndexOfTimeStep(Run, t)
+        If r < 0 OrElse r > ReportingProfile.UpperBound Then Exit Sub
+        With ReportingProfile
+            For i As Integer = 0 To FluidSet(Of Double).UpperBound
+                .RateAndCumulativeArrays(i).Cumulative(r) = Source.RateAndCumulativeArrays(i).Cumulative(t)
+            Next
+            .CumulativeOperatingDays(r) = Source.CumulativeOperatingDays(t)
+            If r > 0 AndAlso t > 0 Then
+                .ReservoirOrInPressure(r - 1) = Source.ReservoirOrInPressure(t - 1)
+                .UptimeFraction(r - 1) = Source.UptimeFraction(t - 1)
+            End If
+        End With
     End Sub
 
     Friend Function GetReportingProfileFromSumOfWells() As DatabaseProductionProfile
-        Dim SumProfile As New DatabaseProductionProfile
-        SumProfile.Entity = Me
-        SumProfile.SetParentRunName(ParentModel.Name)
-        If ParentModel.MeAsForecastRun IsNot Nothing Then
-            SumProfile.ReDimArrays(ParentModel.MeAsForecastRun.NumberOfCalculationSteps, False)
-            SumProfile.DatesTakenFromParentForecastRunTimeStepArray = True
-        End If
+        Dim SumProfile As DatabaseProductionProfile = NewProfileAtReportSteps()
         For Each NodeAndWeight As KeyValuePair(Of Node, DoubleFluidSet) In WeightedNodes.InternalDictionary
             ' The oil share stands for the member's share of its whole profile.
-            SumProfile.AddAnotherProfileToMe(NodeAndWeight.Key.ResultsProfileForReporting, NodeAndWeight.Value.Oil)
+            SumProfile.AddAnotherProfileToMe(NodeAndWeight.Key.ReportingProfile, NodeAndWeight.Value.Oil)
         Next
         Return SumProfile
     End Function
 
     ''' <summary>
-    ''' Cuts the reporting profile back to the steps calculated so far.
+    ''' Cuts the reporting profile back to the report steps calculated so far.
     ''' </summary>
     Friend Sub TrimReportingProfile()
-        If m_ReportingProfile Is Nothing OrElse ParentModel.MeAsForecastRun Is Nothing Then Exit Sub
-        Dim LastStep As Integer = ParentModel.MeAsForecastRun.LastCompletedTimeStepIndex
-        If LastStep < m_ReportingProfile.UpperBound Then m_ReportingProfile.ReDimArrays(LastStep, True)
+        Dim Run As ForecastRun = ParentModel.MeAsForecastRun
+        If m_ReportingProfile Is Nothing OrElse Run Is Nothing Then Exit Sub
+        Dim LastReportIndex As Integer = Math.Max(0, ReportIndexOfTimeStep(Run, Run.LastCompletedTimeStepIndex))
+        If LastReportIndex < m_ReportingProfile.UpperBound Then m_ReportingProfile.ReDimArrays(LastReportIndex, True)
     End Sub
 
     ''' <summary>
-    ''' Drops the results profile unless it is the one kept for reporting.
+    ''' Frees the results profile once reported, keeping its prediction-start slot.
     ''' </summary>
     Friend Overridable Sub DeleteUnneededProfiles()
         If m_ResultsProfile IsNot Nothing AndAlso m_ResultsProfile IsNot m_ReportingProfile Then
-            m_ResultsProfile.Delete()
-            m_ResultsProfile = Nothing
+            m_ResultsProfile.ReDimArrays(0, True)
         End If
     End Sub
 
+    Private m_ReportStepsWritten As Integer
+
     ''' <summary>
-    ''' One row per date in the run's cumulatives and pressures.
+    ''' Adds a row to the run's cumulatives and pressures for each report step reported since the
+    ''' last call, with the cumulatives and the mean calendar-day rates over the step.
     ''' </summary>
     Friend Overridable Sub WriteResultsToDatabase_Uncompressed()
-        ReportingProfile.WriteToCumulativesAndPressuresTableWithTimestepMerging(ParentModel.Database, ParentModel.ID, 0)
+        Dim Run As ForecastRun = ParentModel.MeAsForecastRun
+        Dim Profile As DatabaseProductionProfile = ReportingProfile
+        Dim LastReportIndex As Integer = Math.Min(ReportIndexOfTimeStep(Run, Run.CurrentTimeStepIndex), Profile.UpperBound)
+        With Run.SqlInsertStringForProdProfile
+            For r As Integer = m_ReportStepsWritten To LastReportIndex
+                Dim Days As Double = If(r > 0, (Profile.Dates(r) - Profile.Dates(r - 1)).TotalDays, 0)
+                Dim PerDay = Function(Fluid As DatabaseProductionProfile.RateAndCumulativeArray) As Object
+                                 If r = 0 OrElse Days <= 0 Then Return Nothing
+                                 Return (Fluid.Cumulative(r) - Fluid.Cumulative(r - 1)) / Days
+                             End Function
+                .ChangeValue("Run", Run.ID)
+                .ChangeValue("Name", Name)
+                .ChangeValue("EntityId", Id)
+                .ChangeValue("DatePoint", Profile.Dates(r))
+                .ChangeValue("CalendarDaysInPeriod", Days)
+                .ChangeValue("Oil", Profile.Oil.Cumulative(r))
+                .ChangeValue("OilPerCalendarDay", PerDay(Profile.Oil))
+                .ChangeValue("Condensate", Profile.Condensate.Cumulative(r))
+                .ChangeValue("CondensatePerCalendarDay", PerDay(Profile.Condensate))
+                .ChangeValue("Gas", Profile.TotalGas.Cumulative(r))
+                .ChangeValue("GasPerCalendarDay", PerDay(Profile.TotalGas))
+                .ChangeValue("ProducedGas", Profile.ProdGas.Cumulative(r))
+                .ChangeValue("ProducedGasPerCalendarDay", PerDay(Profile.ProdGas))
+                .ChangeValue("SolutionGas", Profile.SolutionGas.Cumulative(r))
+                .ChangeValue("SolutionGasPerCalendarDay", PerDay(Profile.SolutionGas))
+                .ChangeValue("Water", Profile.Water.Cumulative(r))
+                .ChangeValue("WaterPerCalendarDay", PerDay(Profile.Water))
+                .ChangeValue("LiftGas", Profile.LiftGas.Cumulative(r))
+                .ChangeValue("LiftGasPerCalendarDay", PerDay(Profile.LiftGas))
+                .ChangeValue("LiftGasUsed", Profile.LiftGasUsed.Cumulative(r))
+                .ChangeValue("LiftGasUsedPerCalendarDay", PerDay(Profile.LiftGasUsed))
+                .ChangeValue("Voidage", Profile.Voidage.Cumulative(r))
+                .ChangeValue("VoidagePerCalendarDay", PerDay(Profile.Voidage))
+                .ChangeValue("Replacement", Profile.Replacement.Cumulative(r))
+                .ChangeValue("ReplacementPerCalendarDay", PerDay(Profile.Replacement))
+                .ChangeValue("InjectionGas", Profile.InjectionGas.Cumulative(r))
+                .ChangeValue("InjectionGasPerCalendarDay", PerDay(Profile.InjectionGas))
+                .ChangeValue("InjectionWater", Profile.InjectionWater.Cumulative(r))
+                .ChangeValue("InjectionWaterPerCalendarDay", PerDay(Profile.InjectionWater))
+                .ChangeValue("UserFluid", Profile.UserDefinedFluid.Cumulative(r))
+                .ChangeValue("UserFluidPerCalendarDay", PerDay(Profile.UserDefinedFluid))
+                .ChangeValue("PowerSupplied", Profile.PowerSupplied.Cumulative(r))
+                .ChangeValue("PowerSuppliedPerCalendarDay", PerDay(Profile.PowerSupplied))
+                .ChangeValue("PowerUsed", Profile.PowerUsed.Cumulative(r))
+                .ChangeValue("PowerUsedPerCalendarDay", PerDay(Profile.PowerUsed))
+                .ChangeValue("PowerGenerated", Profile.PowerGenerated.Cumulative(r))
+                .ChangeValue("PowerGeneratedPerCalendarDay", PerDay(Profile.PowerGenerated))
+                .ChangeValue("GHG", Profile.GHG.Cumulative(r))
+                .ChangeValue("GHGPerCalendarDay", PerDay(Profile.GHG))
+                .ChangeValue("OperatingDays", Profile.CumulativeOperatingDays(r))
+                .ChangeValue("ReservoirOrInPressure", If(r > 0, CObj(Profile.ReservoirOrInPressure(r - 1)), Nothing))
+                .ChangeValue("UptimeFraction", If(r > 0, CObj(Profile.UptimeFraction(r - 1)), Nothing))
+                .SubmitCurrentValuesToGroup()
+            Next
+        End With
+        m_ReportStepsWritten = Math.Max(m_ReportStepsWritten, LastReportIndex + 1)
     End Sub
 
     ''' <summary>
-    ''' The profile's arrays, added to the forecast run's group of profile-array rows, which the run
-    ''' submits.
+    ''' The reporting profile's arrays, added to the forecast run's group of profile-array rows,
+    ''' which the run submits.
     ''' </summary>
     Friend Overridable Sub WriteResultsToDatabase_Compressed()
         ReportingProfile.WriteArraysToDatabase(ParentModel.ID, ParentModel.MeAsForecastRun.SqlInsertStringForProfileArrays)
@@ -533,6 +640,7 @@ Public MustInherit Class EntityInModelWithForecastProfile
     Friend Overridable Sub Initialise()
         RatesCD = New DoubleFluidSet
         m_ReportingProfile = Nothing
+        m_ReportStepsWritten = 0
     End Sub
 
     Friend Overridable Sub SetUpRateExpressions()

@@ -644,7 +644,7 @@ Partial Public Class EntityMapGUI
         Dim strAncestorsText As String
         Dim strDescendantsText As String
         ' For inflow networks, parents lie downstream, so the two labels are swapped.
-        If network.NetworkType = EntityWithMapGUI.FlowDirection.In Then
+        If network.NetworkType = FUTURE.Network.NetworkTypeList.ftProduction Then
             strAncestorsText = "Downstream Nodes"
             strDescendantsText = "Upstream Nodes"
         Else

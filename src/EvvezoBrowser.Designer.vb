@@ -153,7 +153,7 @@ Partial Class EvvezoBrowser
             il.ColorDepth = ColorDepth.Depth32Bit : il.Images.AddRange(images)
         Next
         With TreeView : .Dock = DockStyle.Fill : .HideSelection = False : .ImageList = TreeNodeImageList : .SelectedImageIndex = 3 : .ContextMenuStrip = ListViewContextMenuStrip : End With
-        With ListView : .Dock = DockStyle.Fill : .View = View.Details : .FullRowSelect = True : .SmallImageList = ListViewSmallImageList : .LargeImageList = ListViewLargeImageList : .ContextMenuStrip = RunSpectreContextMenuStrip : End With
+        With ListView : .Dock = DockStyle.Fill : .View = View.Details : .FullRowSelect = True : .LabelEdit = True : .SmallImageList = ListViewSmallImageList : .LargeImageList = ListViewLargeImageList : .ContextMenuStrip = RunSpectreContextMenuStrip : End With
         SplitContainer1.Dock = DockStyle.Fill : SplitContainer1.Panel1.Controls.Add(TreeView) : SplitContainer1.Panel2.Controls.Add(ListView)
         Controls.Add(SplitContainer1) : Name = "EvvezoBrowser" : Size = New Size(600, 400)
     End Sub

@@ -78,7 +78,7 @@ Public Class FPRDataArray
         Get
             Dim show As Boolean = False
             If MyFutureUserSettings.FprChart_ShowThp = True Then
-                If FlowType = FprFlowType.THP Then
+                If FlowType = FprFlowType.Pipe Then
                     show = True
                 ElseIf FlowType = FprFlowType.Reservoir Then
                     Select Case CalcType
@@ -104,13 +104,13 @@ Public Class FPRDataArray
             Dim prefix As String
             Dim suffix As String
             Select Case FlowType
-                Case FprFlowType.THP
+                Case FprFlowType.Pipe
                     prefix = "VLP"
                     Select Case CalcType
                         Case "Linear"
                             suffix = "-Linear"
                     End Select
-                Case FprFlowType.BFP, FprFlowType.Reservoir
+                Case FprFlowType.Reservoir
                     prefix = "IPR"
                     Select Case CalcType
                         Case "Linear"
@@ -129,7 +129,7 @@ Public Class FPRDataArray
     Public ReadOnly Property BoundarySubString() As String
         Get
             Select Case FlowType
-                Case FprFlowType.THP
+                Case FprFlowType.Pipe
                     Return "_THP_"
                 Case FprFlowType.Reservoir
                     Return "_Reservoir_"

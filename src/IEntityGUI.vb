@@ -30,6 +30,12 @@ Public Interface IEntityWithGUI
     ReadOnly Property ToolTipForGUI() As String
     ReadOnly Property DetailsTextForGUI() As String
     Property RotationAngle As Single
+    ReadOnly Property LeftCoordinate As Single
+    ReadOnly Property TopCoordinate As Single
+    ''' <summary>
+    ''' The entity whose map shows this one.
+    ''' </summary>
+    ReadOnly Property parentEntity As IEntityWithMapGUI
 
     ''' <summary>
     ''' Pushes diagram edits back into the entity.

@@ -2,6 +2,7 @@ Friend Module IModelViewMapExtensions
     ''' <summary>
     ''' Returns Nothing, rather than throwing, when the map or its represented entity is Nothing.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ParentModel(xModelViewMap As IModelViewMap) As Model
         If xModelViewMap Is Nothing OrElse xModelViewMap.EntityRepresented Is Nothing Then
             Return Nothing

@@ -182,10 +182,22 @@ Public Class InterTankFlow : Inherits EntityInModelWithForecastProfile
 #End Region
 
 #Region " Map "
+    Public ReadOnly Property LeftCoordinate As Single Implements IEntityWithGUI.LeftCoordinate
+        Get
+            Return 0
+        End Get
+    End Property
+
+    Public ReadOnly Property TopCoordinate As Single Implements IEntityWithGUI.TopCoordinate
+        Get
+            Return 0
+        End Get
+    End Property
+
     ''' <summary>
     ''' The map the entity is drawn on: the model's reservoirs map.
     ''' </summary>
-    Public ReadOnly Property parentEntity As IEntityWithMapGUI
+    Public ReadOnly Property parentEntity As IEntityWithMapGUI Implements IEntityWithGUI.parentEntity
         Get
             Return ParentModel.MyReservoirsContainer
         End Get

@@ -511,7 +511,7 @@ Friend Class InteractiveBSWCumChartForm
                                     If myAdjustableLineSeries.AdjustablePoints(2).CurrentFunctionX < .CumHydrocarbonAtPlateauEnd Then
                                         'initial value of the 3rd adjustable point:
                                         If .CutOff < .dQ_dX_OnPlateau Then
-                                            myAdjustableLineSeries.AdjustablePoints(2).CurrentFunctionX = 0.5 * (.CumHydrocarbonAtPlateauEnd + .get_URwithCutOff(.CutOff))
+                                            myAdjustableLineSeries.AdjustablePoints(2).CurrentFunctionX = 0.5 * (.CumHydrocarbonAtPlateauEnd + .URwithCutOff(.CutOff))
                                         Else
                                             myAdjustableLineSeries.AdjustablePoints(2).CurrentFunctionX = 0.5 * (.CumHydrocarbonAtPlateauEnd + .TechnicalUR)
                                         End If
@@ -623,14 +623,14 @@ Friend Class InteractiveBSWCumChartForm
                                     If WORAdjustableLine.AdjustablePoints(2).CurrentFunctionX < .CumHydrocarbonAtPlateauEnd Then
                                         'initial value of the 3rd adjustable point:
                                         If .CutOff < .dQ_dX_OnPlateau Then
-                                            WORAdjustableLine.AdjustablePoints(2).CurrentFunctionX = 0.5 * (.CumHydrocarbonAtPlateauEnd + .get_URwithCutOff(.CutOff))
+                                            WORAdjustableLine.AdjustablePoints(2).CurrentFunctionX = 0.5 * (.CumHydrocarbonAtPlateauEnd + .URwithCutOff(.CutOff))
                                         Else
                                             WORAdjustableLine.AdjustablePoints(2).CurrentFunctionX = 0.5 * (.CumHydrocarbonAtPlateauEnd + .TechnicalUR)
                                         End If
                                     End If
                                     ' A point 2 beyond the UR with cut-off is reset to
                                     ' MaxCumOilForAdjPointSetup.
-                                    If WORAdjustableLine.AdjustablePoints(2).CurrentFunctionX > .get_URwithCutOff(.CutOff) Then
+                                    If WORAdjustableLine.AdjustablePoints(2).CurrentFunctionX > .URwithCutOff(.CutOff) Then
                                         WORAdjustableLine.AdjustablePoints(2).CurrentFunctionX = .ParentOilWaterDeclineModel.MaxCumOilForAdjPointSetup
                                     End If
                                 End If

@@ -371,7 +371,7 @@ Friend Class InteractivePZChartForm
                         If TL1.AdjustablePoints(2).CurrentFunctionX < .CumHydrocarbonAtPlateauEnd Then
                             ' When the cutoff is at or above the plateau dQ/dX, the midpoint uses
                             ' the technical UR instead of the UR at cutoff.
-                            If .cutoff < .DeclineModel_Rate.dQ_dX_OnPlateau Then
+                            If .cutoff < .dQ_dX_OnPlateau Then
                                 TL1.AdjustablePoints(2).CurrentFunctionX = 0.5 * (.CumHydrocarbonAtPlateauEnd + .URwithCutOff(.CutOff))
                             Else
                                 TL1.AdjustablePoints(2).CurrentFunctionX = 0.5 * (.CumHydrocarbonAtPlateauEnd + .TechnicalUR)

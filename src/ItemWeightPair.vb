@@ -12,7 +12,7 @@ Public Class ItemWeightPair(Of T)
     Public Sub New(MyItem As T)
         Item = MyItem
         Weight = New DoubleFluidSet()
-        For i = 0 To FluidLayerNames.Length - 1
+        For i = 0 To DoubleFluidSet.UpperBound
             Weight(i) = 1
         Next
     End Sub

@@ -168,7 +168,7 @@ L0:
                     If thisReservoir IsNot Nothing Then
                         For Each constituentWell In thisReservoir.WellSegments
                             ' Only wells in case-level networks are collected.
-                            If constituentWell.ParentNetwork.NetworkType = F_CASE_LEVEL Then
+                            If constituentWell.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                                 wellNames.Add(constituentWell.Name)
                             End If
                         Next
@@ -194,7 +194,7 @@ L0:
                         thisGroup.Initialise()
                         For Each constituentWell In thisGroup.GetFullWellMembership.Keys
                             ' Same case-level filter as for reservoirs.
-                            If constituentWell.ParentNetwork.NetworkType = F_CASE_LEVEL Then
+                            If constituentWell.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                                 wellNames.Add(constituentWell.Name)
                             End If
                         Next
@@ -258,7 +258,7 @@ L0:
 
             WellListJPEG.Items.Clear()
             For Each tempNetwork In m_Run.Networks
-                If tempNetwork.NetworkType = F_CASE_LEVEL Then
+                If tempNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                     For Each baseNode In tempNetwork.Nodes
                         If baseNode.NodeTypeIsBase Then
                             wellList.Add(baseNode)
@@ -296,7 +296,7 @@ L0:
 
             WellListJPEG.Items.Clear()
             For Each tempNetwork In m_Run.Networks
-                If tempNetwork.NetworkType = F_CASE_LEVEL Then
+                If tempNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                     For Each baseNode In tempNetwork.Nodes
                         ' Non-base nodes only, because base nodes are the wells themselves.
                         If Not baseNode.NodeTypeIsBase Then

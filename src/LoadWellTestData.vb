@@ -314,9 +314,9 @@ Friend Class LoadWellTestData
         Try
             Dim mymodel As Model
             mymodel = fMainForm.GetActiveModel(True)
-            If mymodel Is Nothing = False AndAlso mymodel.Database(False) Is Nothing = False Then
+            If mymodel Is Nothing = False AndAlso mymodel.Database Is Nothing = False Then
 
-                Me.FuturesDBBrowseControl.Text = mymodel.Database(False).Address
+                Me.FuturesDBBrowseControl.Text = mymodel.Database.Address
 
                 If mymodel.WellTestSpectre Is Nothing = False Then Me.WelltestSpectreBrowseControl.Text = mymodel.WellTestSpectre.longname
                 If mymodel.HistoricalSpectre Is Nothing = False Then Me.HistoricalSpectreBrowseControl.Text = mymodel.HistoricalSpectre.longname

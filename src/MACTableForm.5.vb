@@ -90,8 +90,8 @@ Partial Friend Class MACTableForm
                     yFieldOIP = ParentModel.ConvertFromFieldToGuiUnitsDbl(yFieldOIP / 1000000, PhysicalQuantityList.ftLiquidCumulative, 1, 1)
                     ' Each cell is written only when its formatted text differs, so a repeated
                     ' refresh of the same row leaves unchanged cells alone.
-                    If CStr(dgvWellSummary(l_ScenarioCounter, 0).Value) <> FormatNumber(yFieldOIP, 2) Then
-                        dgvWellSummary(l_ScenarioCounter, 0).Value = FormatNumber(yFieldOIP, 2)
+                    If CStr(dgvWellSummary(l_ScenarioCounter, 0).Value) <> Strings.FormatNumber(yFieldOIP, 2) Then
+                        dgvWellSummary(l_ScenarioCounter, 0).Value = Strings.FormatNumber(yFieldOIP, 2)
                     End If
                 End If
                 ' Secondary gas in place applies only to gas, so this row is always blank in the
@@ -100,8 +100,8 @@ Partial Friend Class MACTableForm
                     dgvWellSummary(l_ScenarioCounter, 1).Value = ""
                 End If
                 yCumOilAtStart = ParentModel.ConvertFromFieldToGuiUnitsDbl(yCumOilAtStart / 1000000, PhysicalQuantityList.ftLiquidCumulative, 1, 1)
-                If CStr(dgvWellSummary(l_ScenarioCounter, 2).Value) <> FormatNumber(yCumOilAtStart, 2) Then
-                    dgvWellSummary(l_ScenarioCounter, 2).Value = FormatNumber(yCumOilAtStart, 2)
+                If CStr(dgvWellSummary(l_ScenarioCounter, 2).Value) <> Strings.FormatNumber(yCumOilAtStart, 2) Then
+                    dgvWellSummary(l_ScenarioCounter, 2).Value = Strings.FormatNumber(yCumOilAtStart, 2)
                 End If
                 If Double.IsNaN(yFieldOIP) Then
                     If CStr(dgvWellSummary(l_ScenarioCounter, 3).Value) <> "" Then
@@ -118,8 +118,8 @@ Partial Friend Class MACTableForm
                 If Not Double.IsNaN(yCumOilInclDisabled) Then
                     yCumOilInclDisabled = ParentModel.ConvertFromFieldToGuiUnitsDbl(yCumOilInclDisabled / 1000000, PhysicalQuantityList.ftLiquidCumulative, 1, 1)
                 End If
-                If CStr(dgvWellSummary(l_ScenarioCounter, 4).Value) <> FormatNumber(yCumOilInclDisabled, 2) Then
-                    dgvWellSummary(l_ScenarioCounter, 4).Value = FormatNumber(yCumOilInclDisabled, 2)
+                If CStr(dgvWellSummary(l_ScenarioCounter, 4).Value) <> Strings.FormatNumber(yCumOilInclDisabled, 2) Then
+                    dgvWellSummary(l_ScenarioCounter, 4).Value = Strings.FormatNumber(yCumOilInclDisabled, 2)
                 End If
                 If Double.IsNaN(yFieldOIP) Then
                     If CStr(dgvWellSummary(l_ScenarioCounter, 5).Value) <> "" Then
@@ -171,16 +171,16 @@ Partial Friend Class MACTableForm
                 Else
                     yFieldGIP = ParentModel.ConvertFromFieldToGuiUnitsDbl(yFieldGIP / 1000000, PhysicalQuantityList.ftGasCumulative, 0.001, 1)
                     ySecondryGIP = ParentModel.ConvertFromFieldToGuiUnitsDbl(yFieldSecondaryGIP / 1000000, PhysicalQuantityList.ftGasCumulative, 0.001, 1)
-                    If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 0).Value) <> FormatNumber(yFieldGIP, 2) Then
-                        dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 0).Value = FormatNumber(yFieldGIP, 2)
+                    If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 0).Value) <> Strings.FormatNumber(yFieldGIP, 2) Then
+                        dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 0).Value = Strings.FormatNumber(yFieldGIP, 2)
                     End If
-                    If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 1).Value) <> FormatNumber(ySecondryGIP, 2) Then
-                        dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 1).Value = FormatNumber(ySecondryGIP, 2)
+                    If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 1).Value) <> Strings.FormatNumber(ySecondryGIP, 2) Then
+                        dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 1).Value = Strings.FormatNumber(ySecondryGIP, 2)
                     End If
                 End If
                 yCumGasAtStart = ParentModel.ConvertFromFieldToGuiUnitsDbl(yCumGasAtStart, PhysicalQuantityList.ftGasCumulative, 0.000000001, 0.000001)
-                If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 2).Value) <> FormatNumber(yCumGasAtStart, 2) Then
-                    dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 2).Value = FormatNumber(yCumGasAtStart, 2)
+                If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 2).Value) <> Strings.FormatNumber(yCumGasAtStart, 2) Then
+                    dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 2).Value = Strings.FormatNumber(yCumGasAtStart, 2)
                 End If
                 If Double.IsNaN(yFieldGIP) Then
                     If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 3).Value) <> "" Then
@@ -196,8 +196,8 @@ Partial Friend Class MACTableForm
                 If Not Double.IsNaN(yCumGasInclDisabled) Then
                     yCumGasInclDisabled = ParentModel.ConvertFromFieldToGuiUnitsDbl(yCumGasInclDisabled / 1000000, PhysicalQuantityList.ftGasCumulative, 0.001, 1)
                 End If
-                If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 4).Value) <> FormatNumber(yCumGasInclDisabled, 2) Then
-                    dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 4).Value = FormatNumber(yCumGasInclDisabled, 2)
+                If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 4).Value) <> Strings.FormatNumber(yCumGasInclDisabled, 2) Then
+                    dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 4).Value = Strings.FormatNumber(yCumGasInclDisabled, 2)
                 End If
                 If Double.IsNaN(yFieldGIP) Then
                     If CStr(dgvWellSummary(l_ScenarioCounter + m_NumberOfRunScenarios, 5).Value) <> "" Then

@@ -136,7 +136,7 @@ Public Class MapLabel
     ''' <summary>
     ''' Link to other items in model
     ''' </summary>
-    Public Property parentEntity As IEntityWithMapGUI
+    Public Property parentEntity As IEntityWithMapGUI Implements IEntityWithGUI.parentEntity
         Get
             Return Me.m_ParentEntity
         End Get
@@ -316,12 +316,12 @@ Public Class MapLabel
         End Get
     End Property
 
-    Public ReadOnly Property TopCoordinate As Single
+    Public ReadOnly Property TopCoordinate As Single Implements IEntityWithGUI.TopCoordinate
         Get
             Return Me.m_bounds.Top
         End Get
     End Property
-    Public ReadOnly Property LeftCoordinate As Single
+    Public ReadOnly Property LeftCoordinate As Single Implements IEntityWithGUI.LeftCoordinate
         Get
             Return Me.m_bounds.Left
         End Get

@@ -363,6 +363,15 @@ Partial Public Class Model
         End Get
     End Property
 
+    ''' <summary>
+    ''' model(False) is the database run the model was opened from (Run.DatabaseRunOpenedFrom).
+    ''' </summary>
+    Default Public ReadOnly Property CategorisationsApplyingToType(RefreshOnlyInBackground As Boolean) As DatabaseRun
+        Get
+            Return DatabaseRunOpenedFrom(RefreshOnlyInBackground)
+        End Get
+    End Property
+
     Public ReadOnly Property InterTankFlows As List(Of InterTankFlow)
         Get
             Return m_InterTankFlows

@@ -314,7 +314,7 @@ Partial Public Class Model
             If FutureApp.Models.Contains(Me) Then FutureApp.Models.Remove(Me)
             If UseGUIs Then
                 ' Only an Access database has its main connection closed here.
-                If Database.DatabaseType = DatabaseTypes.Access Then
+                If Database.DatabaseType = DatabaseType.ftMicrosoftJet Then
                     Database.CloseMainConnection()
                 End If
                 Database.RaiseGuiNeedsUpdatingEvent(Me)

@@ -416,10 +416,10 @@ Partial Public Class Model
     ''' </summary>
     Friend Sub ResetAllApprovalsToWorking()
         For Each Act As Activity In Me.GetActivities
-            If Act.ApprovalStatus > EntityInModel.ApprovalStates.NotApplicable Then Act.SetApprovalStatusWithChecks(EntityInModel.ApprovalStates.Working)
+            If Act.ApprovalStatus > EntityInModel.ApprovalStates.Working Then Act.SetApprovalStatusWithChecks(EntityInModel.ApprovalStates.Working)
         Next
         For Each Nd As Node In Me.NonBaseNodes
-            If Nd.ApprovalStatus > EntityInModel.ApprovalStates.NotApplicable Then Nd.SetApprovalStatusWithChecks(EntityInModel.ApprovalStates.Working)
+            If Nd.ApprovalStatus > EntityInModel.ApprovalStates.Working Then Nd.SetApprovalStatusWithChecks(EntityInModel.ApprovalStates.Working)
         Next
     End Sub
 

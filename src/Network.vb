@@ -49,7 +49,7 @@ Public Class Network
         ' skips any status between Disabled and Enabled.
         For i = EnabledNonbaseNodesWithAncestorsPreceeding.Count - 1 To 0 Step -1
             Dim N As Node = EnabledNonbaseNodesWithAncestorsPreceeding(i)
-            If N.ForecastProperties.Status >= NodeStatusList.Enabled Then
+            If N.ForecastProperties.Status >= NodeStates.Enabled Then
                 N.ApplyMaxWellCount(N.ForecastProperties.MaxWellCount)
             End If
         Next
@@ -138,7 +138,7 @@ Public Class Network
         Dim NodesPreceedingHashSet As New HashSet(Of Node)
         Dim RemainingNodes As New List(Of Node)
         For Each N In Nodes
-            If Not N.NodeTypeIsBase And N.ForecastProperties.Status > NodeStatusList.Disabled Then
+            If Not N.NodeTypeIsBase And N.ForecastProperties.Status > NodeStates.Disabled Then
                 RemainingNodes.Add(N)
             End If
         Next
@@ -171,7 +171,7 @@ Public Class Network
         Dim Added As Boolean = False
         ' OrElse binds looser than And. The head node always qualifies; any other node needs its
         ' parent placed, and its step parent placed, absent or disabled.
-        If NodeToAdd.IsHeadNode OrElse NodesPreceedingHashSet.Contains(NodeToAdd.ParentNode) And (NodeToAdd.StepParentNode Is Nothing OrElse (NodesPreceedingHashSet.Contains(NodeToAdd.StepParentNode) Or NodeToAdd.StepParentNode.ForecastProperties.Status <= NodeStatusList.Disabled)) Then
+        If NodeToAdd.IsHeadNode OrElse NodesPreceedingHashSet.Contains(NodeToAdd.ParentNode) And (NodeToAdd.StepParentNode Is Nothing OrElse (NodesPreceedingHashSet.Contains(NodeToAdd.StepParentNode) Or NodeToAdd.StepParentNode.ForecastProperties.Status <= NodeStates.Disabled)) Then
             NodesPreceedingList.Add(NodeToAdd)
             NodesPreceedingHashSet.Add(NodeToAdd)
             RemainingList.Remove(NodeToAdd)
@@ -179,7 +179,7 @@ Public Class Network
             ' Depth-first recursion places ready descendants straight after their parent. Children
             ' still waiting on a step parent stay for a later pass.
             For Each ChildNode In NodeToAdd.ChildNodes
-                If Not ChildNode.NodeTypeIsBase And ChildNode.ForecastProperties.Status > NodeStatusList.Disabled Then
+                If Not ChildNode.NodeTypeIsBase And ChildNode.ForecastProperties.Status > NodeStates.Disabled Then
                     AddToNodesPreceedingListIfPossible(ChildNode, NodesPreceedingList, NodesPreceedingHashSet, RemainingList)
                 End If
             Next

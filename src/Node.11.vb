@@ -332,7 +332,7 @@ Partial Public Class Node
             ' The choke split applies only when there is a step-parent and TopChoke sends All
             ' to it. Otherwise the three choke shares stay 0, so the parent gets the full
             ' transformation factor and the step-parent gets nothing.
-            If Me.StepParentNode IsNot Nothing AndAlso NodeProps.TopChoke.FractionToStepParent = FractionToStepParentOptions.All Then
+            If Me.StepParentNode IsNot Nothing AndAlso NodeProps.TopChoke.FractionToStepParent = Choke.FractionToStepParentOptions.All Then
                 HistChokeGasTransmission = 1.0# - NodeProps.TopChoke.GasCarryThroughFactor
                 HistChokeOilTransmission = 1.0# - NodeProps.TopChoke.OilCarryThroughFactor
                 HistChokeWaterTransmission = 1.0# - NodeProps.TopChoke.WaterCarryThroughFactor
@@ -679,7 +679,7 @@ Partial Public Class Node
     ''' <summary>
     ''' The map parent is always the owning network.
     ''' </summary>
-    Public ReadOnly Property parentEntity() As IEntityWithMapGUI
+    Public ReadOnly Property parentEntity() As IEntityWithMapGUI Implements IEntityWithGUI.parentEntity
         Get
             Return Me.ParentNetwork
         End Get

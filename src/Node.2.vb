@@ -38,7 +38,7 @@ Partial Public Class Node
                                         ChildRates.Water * .WaterToOilTransFactor +
                                         ChildRates.UserDefinedFluid * .UdfToOilTransFactor
                             'aggregate the child rates to this (parent) node, by well:
-                            AddToRatesCdByWell(UseFraction * (GasPart + LiquidPart), ProductionProfile.RateTypeListForForecast.Oil, ChildWellKVP.Key)
+                            AddToRatesCdByWell(UseFraction * (GasPart + LiquidPart), DoubleFluidSet.OIL_INDEX, ChildWellKVP.Key)
 
                             ' Zero oil gives NaN or Infinity. NaN fails >= 0 and becomes 0, and
                             ' Infinity fails <= 1 and becomes 1, so the ratio always ends between
@@ -108,7 +108,7 @@ Partial Public Class Node
                                         ChildRates.UserDefinedFluid * .UdfToUdfTransFactor
 
                             'aggregate the child rates to this (parent) node:
-                            AddToRatesCdByWell(UseFraction * UdfRate_Cd, ProductionProfile.RateTypeListForForecast.UserDefinedFluid, ChildWellKVP.Key)
+                            AddToRatesCdByWell(UseFraction * UdfRate_Cd, DoubleFluidSet.USERDEFINEDFLUID_INDEX, ChildWellKVP.Key)
                         End With
                     Next
 
@@ -509,7 +509,7 @@ Partial Public Class Node
             End If
 
             'Allocated value to step-parent:
-            If Not NoFlowExpressionsNeededToFromStepParent And .TopChoke.FractionToStepParent <> clsPosted_Misc.FractionToStepParent.Zero And RateToFromStepParentExpressions IsNot Nothing Then
+            If Not NoFlowExpressionsNeededToFromStepParent And .TopChoke.FractionToStepParent <> Choke.FractionToStepParentOptions.None And RateToFromStepParentExpressions IsNot Nothing Then
                 ' For example, a node ID of 1000 gives 1 - 1000/9999990 ≈ 0.9999, so each
                 ' step-parent value is scaled by a factor that depends on the node ID.
                 Dim AllocatedFraction As Double = (1 - FutureApp.NameToID(Name) / 9999990)
@@ -739,7 +739,7 @@ Partial Public Class Node
         Get
             ' This is True when there is no step parent, or when a nonzero fraction goes to a step
             ' parent that is not producible.
-            If StepParentNode Is Nothing OrElse (ForecastProperties.TopChoke.FractionToStepParent <> clsPosted_Misc.FractionToStepParent.Zero And StepParentNode.IsProducible = False) Then
+            If StepParentNode Is Nothing OrElse (ForecastProperties.TopChoke.FractionToStepParent <> Choke.FractionToStepParentOptions.None And StepParentNode.IsProducible = False) Then
                 Return True
             Else
                 Return False
@@ -750,7 +750,7 @@ Partial Public Class Node
         Get
             ' This is True only when a step parent exists, a nonzero fraction goes to it, and the
             ' parent is not producible.
-            If StepParentNode IsNot Nothing And (ForecastProperties.TopChoke.FractionToStepParent <> clsPosted_Misc.FractionToStepParent.Zero And ParentNode.IsProducible = False) Then
+            If StepParentNode IsNot Nothing And (ForecastProperties.TopChoke.FractionToStepParent <> Choke.FractionToStepParentOptions.None And ParentNode.IsProducible = False) Then
                 Return True
             Else
                 Return False

@@ -889,7 +889,7 @@ Partial Public Class Node
                 .InjectionWater.RateCapacity(TimeIndex - 1) = Me.MaxInjectionWaterRateInCalculations * lScalingFactor
 
                 ' Outside Forecast networks, the production capacities are NaN rather than 0.
-                If Me.ParentNetwork.NetworkType = CategoryTypes.Forecast Then
+                If Me.ParentNetwork.NetworkType = FUTURE.Network.NetworkTypeList.ftProduction Then
                     .Oil.RateCapacity(TimeIndex - 1) = Me.MaxOilRateInCalculations * lScalingFactor
                     .TotalGas.RateCapacity(TimeIndex - 1) = Me.MaxTotalGasRateInCalculations * lScalingFactor
                     .ProdGas.RateCapacity(TimeIndex - 1) = Me.MaxProdGasRateInCalculations * lScalingFactor

@@ -265,7 +265,7 @@ Partial Public Class Node
             Next
 
             'Calculate the fraction of fluid passing through this Node TO StepParent (OK if stepparent has no variables or solutions)
-            If Me.ForecastProperties.TopChoke.FractionToStepParent <> ConstraintsCollection.FactorTypes.ZeroThroughput Then
+            If Me.ForecastProperties.TopChoke.FractionToStepParent <> Choke.FractionToStepParentOptions.None Then
                 ' A factor of 1 sends everything on to the parent, so nothing is split toward the
                 ' step parent.
                 If Me.NoFlowExpressionsNeededToFromStepParent Then

@@ -903,7 +903,7 @@ Partial Public Class Node
 
 #Region "Implementations of IEntityWithGUI interface"
 
-    Private ReadOnly Property LeftCoordinate As Single
+    Private ReadOnly Property LeftCoordinate As Single Implements IEntityWithGUI.LeftCoordinate
         Get
             If PictogramProps IsNot Nothing Then
                 Return PictogramProps.PictureBoxLeft
@@ -913,7 +913,7 @@ Partial Public Class Node
         End Get
     End Property
 
-    Private ReadOnly Property TopCoordinate As Single
+    Private ReadOnly Property TopCoordinate As Single Implements IEntityWithGUI.TopCoordinate
         Get
             If PictogramProps IsNot Nothing Then
                 Return PictogramProps.PictureBoxTop

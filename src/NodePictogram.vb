@@ -178,7 +178,7 @@ Friend Class NodePictogram
 
     Protected Overrides Function GetDynamicFillColor() As System.Drawing.Color
         ' Shut-in nodes are drawn with no fill.
-        If NodeRepresented.EntityInActiveScenario.Status = NodeStatus.shutin Then Return Color.Transparent
+        If NodeRepresented.EntityInActiveScenario.Status = NodeStates.ShutInForCurrentTimestep Then Return Color.Transparent
         Return MyBase.GetDynamicFillColor()
     End Function
 

@@ -523,7 +523,7 @@ Public Class PipelineTable
     ''' TableParametersFromRates. Every table that is not a Producer goes the injector route.
     ''' </summary>
     Friend Function RatesFromTableParameters(ByVal FloVal As Double, ByVal GfrVal As Double, ByVal WfrVal As Double, ByVal AlqVal As Double) As Double()
-        If Me.TableType = DatabasePipeline.VFPTableTypes.Producer Then
+        If Me.TableType = DatabasePipeline.VFPTableTypes.Prod Then
             Return RatesFromTableParameters_PROD(FloVal, GfrVal, WfrVal, AlqVal)
         Else
             Return RatesFromTableParameters_INJ(FloVal, GfrVal, WfrVal, AlqVal)

@@ -318,14 +318,18 @@ Public Class ProductionModel
     ''' gas:liquid) trend.
     ''' </summary>
     Public Function ChartGasRateFromOADate(ByVal OADate As Double) As Double
-        If IsTable Then Return ChartRate(Table.GasRateFromOADate(OADate))
+        Return ChartRate(GasRateFromOADate(OADate))
+    End Function
+    Private Function GasRateFromOADate(ByVal OADate As Double) As Double
+        If IsTable Then Return Table.GasRateFromOADate(OADate)
         If UsingGasDecline Then
             m_GasDeclineModel.MoveToPointOnCurves_Date(Date.FromOADate(OADate))
-            Return ChartRate(m_GasDeclineModel.HydrocarbonRate)
+            Return m_GasDeclineModel.HydrocarbonRate
         End If
         m_OilWaterDeclineModel.MoveToPointOnCurves_Date(Date.FromOADate(OADate))
         Dim OilRate As Double = m_OilWaterDeclineModel.HydrocarbonRate
-        Return ChartRate(m_FGLRmodel.FGLR * m_OilWaterDeclineModel.LiquidRate + ParentAsSource.CurrentSolutionGOR * OilRate)
+        If GasOptionWithDecline = GasOptionsWithDecline.GorTrend Then Return m_OilWaterDeclineModel.Gor * OilRate
+        Return m_FGLRmodel.FGLR * m_OilWaterDeclineModel.LiquidRate + ParentAsSource.CurrentSolutionGOR * OilRate
     End Function
     Public Function ChartInjectionGasRateFromOADate(ByVal OADate As Double) As Double
         Return ChartRate(Table.InjectionGasRateFromOADate(OADate))
@@ -349,6 +353,7 @@ Public Class ProductionModel
     Public Function PGORFromCumulativeOil(ByVal CumulativeOil As Double) As Double
         If IsTable Then Return Table.PGORFromCumulativeOil(CumulativeOil)
         m_OilWaterDeclineModel.MoveToPointOnCurves_CumHC(CumulativeOil)
+        If GasOptionWithDecline = GasOptionsWithDecline.GorTrend Then Return m_OilWaterDeclineModel.Gor
         Dim OilCut As Double = m_OilWaterDeclineModel.HydrocarbonCut
         If OilCut <= 0 Then Return 0
         Return ParentAsSource.CurrentSolutionGOR + m_FGLRmodel.FGLRfromCumLiquid(m_OilWaterDeclineModel.CumLiquid) / OilCut
@@ -412,7 +417,7 @@ Public Class ProductionModel
     End Property
     Public ReadOnly Property PotentialGasRateAtPredictionStart As Double
         Get
-            Return ChartGasRateFromOADate(PredictionStartDate.ToOADate) / FactorToConvertFromOperatingDayRateToChartRate
+            Return GasRateFromOADate(PredictionStartDate.ToOADate)
         End Get
     End Property
     Public ReadOnly Property PotentialInjectionWaterRateAtPredictionStart As Double

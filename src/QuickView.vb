@@ -20,7 +20,7 @@ Public Class QuickView
         OwningEntity.ParentModel.RaiseEntityAdded(New FutureEventArgs(Me))
     End Sub
 
-    Public ReadOnly Property parentEntity As IEntityWithMapGUI
+    Public ReadOnly Property parentEntity As IEntityWithMapGUI Implements IEntityWithGUI.parentEntity
         Get
             Return m_parentEntity
         End Get
@@ -110,6 +110,18 @@ Public Class QuickView
 #End Region
 
 #Region " IEntityWithGUI "
+    Public ReadOnly Property LeftCoordinate As Single Implements IEntityWithGUI.LeftCoordinate
+        Get
+            Return m_ViewPort.Left
+        End Get
+    End Property
+
+    Public ReadOnly Property TopCoordinate As Single Implements IEntityWithGUI.TopCoordinate
+        Get
+            Return m_ViewPort.Top
+        End Get
+    End Property
+
     Public ReadOnly Property ParentContainer As MapContainerLabel Implements IEntityWithGUI.ParentContainer
         Get
             Return Nothing

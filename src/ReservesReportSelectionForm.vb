@@ -1,7 +1,54 @@
+''' <summary>
+''' Reserves summary for chosen entities: picks a Model run (the active Model's by default), the
+''' fluid and the entities, and opens the report in the reports dock.
+''' </summary>
 Public Class ReservesReportSelectionForm
+
+    Private m_Run As DatabaseRun
 
     Public Sub New()
         InitializeComponent()
+        If FutureApp.ActiveModel IsNot Nothing Then SetRun(FutureApp.ActiveModel.DatabaseRunOpenedFrom)
+    End Sub
+
+    Private Sub SetRun(ByVal Run As DatabaseRun)
+        m_Run = Run
+        RunTextBox.Text = If(Run Is Nothing, "", Run.LongName)
+        EntitiesSelection.FillTable(Run)
+    End Sub
+
+    Private Sub BrowseButton_Click(sender As Object, e As EventArgs) Handles BrowseButton.Click
+        Try
+            Using OFD As New FutureOpenFileDialog
+                OFD.OFD.Title = "Specify database"
+                If OFD.OFD.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+                Dim xDb As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(OFD.OFD.FileName)
+                If xDb Is Nothing Then Exit Sub
+                Dim xRun As String = FileUtilities.ShowOpenDBItemDialog(xDb, FUTUREDatabase.RecentFolderTypes.OpenRun, EvvezoBrowser.TypesToOpen.Models)
+                If Not String.IsNullOrWhiteSpace(xRun) Then SetRun(xDb.DatabaseRunFromLongName(xRun))
+            End Using
+        Catch ex As Exception
+            ErrorsFromGUI(True, ex, "", Nothing)
+        End Try
+    End Sub
+
+    Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
+        Try
+            If m_Run Is Nothing Then Exit Sub
+            SetMicePointers(Cursors.WaitCursor)
+            Dim Fluid As ReportViewer.DisplayFluids = If(OilRadioButton.Checked, ReportViewer.DisplayFluids.Oil, If(GasRadioButton.Checked, ReportViewer.DisplayFluids.Gas, ReportViewer.DisplayFluids.Both))
+            Dim Viewer As New ReportViewer(m_Run, Fluid, ReportViewer.ReportTypes.ReservesForSelection)
+            Viewer.EntityAndTypeNames = EntitiesSelection.GetChosenEntityAndTypeNames
+            If Viewer.IsDataPresent Then
+                Viewer.UpdateDisplayedReport()
+                Viewer.ShowOnMainForm(fMainForm.ReportsDockPage)
+            End If
+            Me.DialogResult = DialogResult.OK
+        Catch ex As Exception
+            ErrorsFromGUI(True, ex, "", Nothing)
+        Finally
+            SetMicePointers(Cursors.Default)
+        End Try
     End Sub
 
 End Class

@@ -112,7 +112,7 @@ Public Class Reservoir
 
     Public ReadOnly Property ActiveWellCountForMapDisplay As Double
         Get
-            Return m_WellSegments.Where(Function(w) CType(w.EntityInActiveScenario, WellProperties).Status > WellProperties.WellStatusList.ftTemporaryShutIn).Count
+            Return m_WellSegments.Where(Function(w) CType(w.EntityInActiveScenario, WellProperties).Status > NodeStates.ShutInForCurrentTimestep).Count
         End Get
     End Property
 
@@ -344,10 +344,22 @@ Public Class Reservoir
 #End Region
 
 #Region " Map "
+    Public ReadOnly Property LeftCoordinate As Single Implements IEntityWithGUI.LeftCoordinate
+        Get
+            Return If(PictogramProps Is Nothing, 0, PictogramProps.PictureBoxLeft)
+        End Get
+    End Property
+
+    Public ReadOnly Property TopCoordinate As Single Implements IEntityWithGUI.TopCoordinate
+        Get
+            Return If(PictogramProps Is Nothing, 0, PictogramProps.PictureBoxTop)
+        End Get
+    End Property
+
     ''' <summary>
     ''' The map the entity is drawn on: the model's reservoirs map.
     ''' </summary>
-    Public ReadOnly Property parentEntity As IEntityWithMapGUI
+    Public ReadOnly Property parentEntity As IEntityWithMapGUI Implements IEntityWithGUI.parentEntity
         Get
             Return ParentModel.MyReservoirsContainer
         End Get

@@ -202,7 +202,7 @@ Public Class ReservoirProperties : Inherits EntityInScenario
         Get
             Dim CumulativeNumber As Double
             For Each WellProps As WellProperties In GetWellsProperties
-                If WellProps.Well.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction And WellProps.Status > WellProperties.WellStatusList.ftTemporaryShutIn Then
+                If WellProps.Well.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction And WellProps.Status > NodeStates.ShutInForCurrentTimestep Then
                     CumulativeNumber = CumulativeNumber + WellProps.WellCountContribution
                 End If
             Next
@@ -230,7 +230,7 @@ Public Class ReservoirProperties : Inherits EntityInScenario
     Default Public ReadOnly Property OilUR_Limit(ByVal IncludeDisabledWells As Boolean, Optional ByVal ApplyReserveMultipliers As Boolean = True) As Double
         Get
             For Each WellProps As WellProperties In WellsProperties
-                If IncludeDisabledWells = True OrElse WellProps.Status > WellProperties.WellStatusList.ftTemporaryShutIn Then
+                If IncludeDisabledWells = True OrElse WellProps.Status > NodeStates.ShutInForCurrentTimestep Then
                     If ApplyReserveMultipliers = True Then
                         OilUR_Limit = OilUR_Limit + WellProps.OilUR_Limit
                     Else
@@ -255,7 +255,7 @@ Public Class ReservoirProperties : Inherits EntityInScenario
     Public ReadOnly Property ProducedGasUR_Limit(ByVal IncludeDisabledWells As Boolean, Optional ByVal ApplyReserveMultipliers As Boolean = True) As Double
         Get
             For Each WellProps As WellProperties In WellsProperties
-                If IncludeDisabledWells = True Or WellProps.Status > WellProperties.WellStatusList.ftTemporaryShutIn Then
+                If IncludeDisabledWells = True Or WellProps.Status > NodeStates.ShutInForCurrentTimestep Then
                     If ApplyReserveMultipliers = True Then
                         ProducedGasUR_Limit = ProducedGasUR_Limit + WellProps.ProducedGasUR_Limit
                     Else

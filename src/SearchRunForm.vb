@@ -1,7 +1,42 @@
+''' <summary>
+''' Finds runs in the open databases whose name contains the text typed, or whose GUID equals it,
+''' and opens the one chosen.
+''' </summary>
 Public Class SearchRunForm
 
-    Public Sub New()
-        InitializeComponent()
+    Private Sub SearchButton_Click(sender As Object, e As EventArgs) Handles SearchButton.Click
+        Try
+            Dim Text As String = Trim(SearchTextBox.Text)
+            If Text = "" Then Exit Sub
+            ResultsListView.Items.Clear()
+            For Each Db As FUTUREDatabase In FutureApp.FutureDatabasesInUse.ToList
+                Db.CheckIfFoldersAndRunsNeedRefreshing(False)
+                For Each Run As DatabaseRun In Db.DatabaseRuns.Values
+                    If Run.Name.IndexOf(Text, StringComparison.OrdinalIgnoreCase) >= 0 OrElse String.Equals(Run.ID, Text, StringComparison.OrdinalIgnoreCase) Then
+                        Dim Item As ListViewItem = ResultsListView.Items.Add(Run.LongName)
+                        Item.SubItems.Add(Run.RunType.ToString)
+                        Item.SubItems.Add(Run.DateLastModified.ToString)
+                        Item.SubItems.Add(Db.Address)
+                        Item.Tag = Run
+                    End If
+                Next
+            Next
+        Catch ex As Exception
+            ErrorsFromGUI(True, ex, "", Nothing)
+        End Try
+    End Sub
+
+    Private Sub OpenButton_Click(sender As Object, e As EventArgs) Handles OpenButton.Click, ResultsListView.DoubleClick
+        Try
+            If ResultsListView.SelectedItems.Count = 0 Then Exit Sub
+            SetMicePointers(Cursors.WaitCursor)
+            CType(ResultsListView.SelectedItems(0).Tag, DatabaseRun).Open()
+            Me.DialogResult = DialogResult.OK
+        Catch ex As Exception
+            ErrorsFromGUI(True, ex, "", Nothing)
+        Finally
+            SetMicePointers(Cursors.Default)
+        End Try
     End Sub
 
 End Class

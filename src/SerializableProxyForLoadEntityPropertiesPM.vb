@@ -31,7 +31,7 @@ Imports System.ComponentModel
             ScenarioOptionString = .ScenarioOption.ToString
             ' The scenario name is only recorded for AppendAsCases. For any other option
             ' SelectedScenarioName stays Nothing.
-            If .ScenarioOption = LoadEntityPropsFromExcelPresentationModel.ScenarioOptions.AppendAsCases Then
+            If .ScenarioOption = LoadEntityPropsFromExcelPresentationModel.ScenarioOptions.ApplyToSingleScenario Then
                 SelectedScenarioName = .SelectedScenario.ScenarioName
 
             End If

@@ -1780,7 +1780,7 @@ Friend Module Utilities
 
                 ' A well is offered only if it has no implementation work, no historical
                 ' production at run start, and a status ordered after Inactive.
-                If xWellProps.ImplementationWork IsNot Nothing Or xWell.HistoricalProductionExistsAtRunStart Or xWellProps.Status <= WellStatuses.Inactive Then
+                If xWellProps.ImplementationWork IsNot Nothing Or xWell.HistoricalProductionExistsAtRunStart Or xWellProps.Status <= NodeStates.AncestorDisabled Then
                     WellIsInSelection = False
                 Else
                     WellIsInSelection = True

@@ -977,7 +977,7 @@ Partial Public Class Well
     ''' well table at the table's current index value.
     ''' </summary>
     Private Sub SetCurrentLocalReservoirPressure()
-        If ForecastProperties.LocalReservoirPressureOption = WellProperties.LocalReservoirPressureOptions.CurrentReservoirPressure Then
+        If ForecastProperties.LocalReservoirPressureOption = WellProperties.LocalReservoirPressureOptions.FromReservoir Then
             m_CurrentLocalReservoirPressure = ParentReservoir.ForecastProperties.Pressure * ReservoirWellDatumShiftFactor
         Else
             With ForecastProperties.ProductionModel.TableFromProfile
@@ -2482,7 +2482,7 @@ Partial Public Class Well
     ''' gives 3150 / 3000 = 1.05.
     ''' </summary>
     Friend Sub SetReservoirWellDatumShiftFactor()
-        If ForecastProperties.ResWellDatumShiftOption <> PreviousOrPredefinedValueSetting.Predefined Then _
+        If ForecastProperties.ResWellDatumShiftOption <> ParameterSpecification.UserSpecified Then _
            Throw New NotImplementedException(Name & " - Reservoir-Well Datum Shift honoring last prior is work in progress. Please contact Evvezo - tel +44 20 7946 0000 or email support@vendor.example. ")
 
         Dim ReservoirPressure As Double = ParentReservoir.ForecastProperties.Pressure
