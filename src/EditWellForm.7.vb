@@ -144,7 +144,7 @@ Partial Friend Class EditWellForm
         ' scenario, so the list and the recorded scenario always match.
         m_ScenarioOfWellPropertiesForOtherDeclines = ActiveScenario
         For Each wel As Well In WellsForOtherDeclines
-            wellProp = wel.Data(m_ScenarioOfWellPropertiesForOtherDeclines)
+            wellProp = wel(m_ScenarioOfWellPropertiesForOtherDeclines)
             m_WellPropertiesForOtherDeclines.Add(wellProp)
         Next
     End Sub

@@ -56,7 +56,7 @@ Partial Friend Class EditWellForm
                     If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                         GUIWellSegment.CumWaterAtPredStart = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
                     Else
-                        GUIWellSegment.CumulativeWaterInj() = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
+                        GUIWellSegment.CumWaterInjAtPredStart = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
                     End If
                 Else
                     ' Non-numeric text zeroes only the water cumulative that matches the network
@@ -64,7 +64,7 @@ Partial Friend Class EditWellForm
                     If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                         GUIWellSegment.CumWaterAtPredStart = 0 ' so that it's greater than past cum at start.
                     Else
-                        GUIWellSegment.CumulativeWaterInj() = 0
+                        GUIWellSegment.CumWaterInjAtPredStart = 0
                     End If
 
                 End If
@@ -311,7 +311,7 @@ Partial Friend Class EditWellForm
     Private Sub wf1_watercut_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles wf1_watercut.Validating
         Try
             ' Watercut now moved to choke
-            DataWellSegment.TopChoke.AbandonmentWaterCut() = TextToNumericVar(
+            DataWellSegment.TopChoke.AbandonmentWaterCut = TextToNumericVar(
                 Me.wf1_watercut.Text, 1, Double.NaN)
 
             MyModelEntity.RaiseUserActionCompletionEvents(Me)
@@ -325,7 +325,7 @@ Partial Friend Class EditWellForm
     Private Sub wf1_gor_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles wf1_gor.Validating
         Try
 
-            DataWellSegment.TopChoke.AbandonmentPGOR() =
+            DataWellSegment.TopChoke.AbandonmentPGOR =
                  ConvertFromGuiStringToFieldUnits(wf1_gor.Text, PhysicalQuantityList.ftGOR, 1, 1)
 
             MyModelEntity.RaiseUserActionCompletionEvents(Me)

@@ -90,10 +90,10 @@ Friend Class EditWorkSequenceForm
             selectedRows.Add(dgvWorkSequenceTable.Rows(RowIndex))
         End If
         Dim WorkItems = DataWorkSequence
-        For Each row In selectedRows
+        For Each row As DataGridViewRow In selectedRows
             ' + binds before &, so 3 items give "WorkItem 4".
             Dim newItem As New WorkItem(WorkItems, "WorkItem " & WorkItems.Count + 1)
-            newItem.MoveTo(row.Index)
+            newItem.MoveTo(row.Index, newItem.ParentSequenceProperties)
         Next
         ' The selection is saved so RestoreSavedSelection in
         ' ReadFormDataFromEntity_EntitySpecificPortion can reapply it once the table is rebuilt.
@@ -134,7 +134,7 @@ Friend Class EditWorkSequenceForm
         End If
 
         dgvWorkSequenceTable.StoreSelection(True)
-        For Each row In Rows
+        For Each row As DataGridViewRow In Rows
             ' The clmID Tag set in RefreshTable is the link from a grid row to its WorkItem.
             CType(row.Cells("clmID").Tag, WorkItem).Delete()
         Next
@@ -269,7 +269,7 @@ Friend Class EditWorkSequenceForm
 
             dgvWorkSequenceTable.ClearSelection()
             Dim WorkItems = DataWorkSequence
-            For Each row In RowsToMove
+            For Each row As DataGridViewRow In RowsToMove
                 WorkItems(row.Index).Move(rowCount)
                 ' The grid rows are not reordered here, so row.Index is still the old position and
                 ' the selection follows the item to its new index.

@@ -15,6 +15,12 @@ Public Class EvvezoListTable
 
     Private Const NAME_COLUMN As String = "EntityName"
 
+    ''' <summary>A list to select from: no row editing menu unless a form turns it on.</summary>
+    Public Sub New()
+        MyBase.New()
+        IsBuiltInContextMenuEnabled = False
+    End Sub
+
     ''' <summary>
     ''' Lists the run's entity names of the given kind, sorted; Nothing empties the list. The
     ''' reference run is not needed here, since the list shows names only.

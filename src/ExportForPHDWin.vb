@@ -117,8 +117,8 @@ L0:
         dbBox.Text = ActiveModel.Database.Address
         m_FutureDB = ActiveModel.Database
 
-        If Not ActiveModel.Spectre(False) Is Nothing Then
-            futureRunBox.Text = ActiveModel.Spectre(False).LongName
+        If Not ActiveModel.DatabaseRunOpenedFrom(False) Is Nothing Then
+            futureRunBox.Text = ActiveModel.DatabaseRunOpenedFrom(False).LongName
         End If
 
         If Not ActiveModel.Database Is Nothing Then

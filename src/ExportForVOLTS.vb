@@ -89,8 +89,8 @@ Private Sub ExportForVOLTS_Load(ByVal eventSender As System.Object, ByVal eventA
     ' This triggers DBBox_TextChanged, which clears the case boxes. The case name must therefore
     ' be set after this line.
     dbBox.Text = thisRun.Database.Address
-    If Not thisRun(False) Is Nothing Then
-        futureRunBox.Text = thisRun(False).LongName
+    If Not thisRun.DatabaseRunOpenedFrom(False) Is Nothing Then
+        futureRunBox.Text = thisRun.DatabaseRunOpenedFrom(False).LongName
     End If
 
     'The following code loads the boxes with the values already initialised. so that

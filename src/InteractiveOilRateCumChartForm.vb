@@ -58,7 +58,7 @@ Friend Class InteractiveOilRateCumChartForm
             Color = MyFutureUserSettings.ColorForWaterInjection
         Else
             Phase = "Gas"
-            Color = ChartColorForInjectionGas
+            Color = FUTUREApplication.ChartColorForInjectionGas
         End If
 
         With Me.Chart1.Axes
@@ -268,12 +268,12 @@ Friend Class InteractiveOilRateCumChartForm
 
             With HistPtSeries
                 .Title = "Oil_History"
-                .Color = ChartColorForOil
+                .Color = FUTUREApplication.ChartColorForOil
                 With .Pointer
                     .Style = Styles.PointerStyles.DiagCross
                     .HorizSize = .HorizSize \ 2
                     .VertSize = .VertSize \ 2
-                    .Pen.Color = ChartColorForOil
+                    .Pen.Color = FUTUREApplication.ChartColorForOil
                     .Pen.Width = 2
                 End With
                 Dim ProdProfile = MyModelEntityWithForecastProfile.HistoricalProductionProfile.Oil
@@ -372,12 +372,12 @@ Friend Class InteractiveOilRateCumChartForm
                 Dim HistPtSeries As New Steema.TeeChart.Styles.Points(Me.Chart1.Chart)
                 With HistPtSeries
                     .Title = "Oil_Test"
-                    .Color = ChartColorForOil
+                    .Color = FUTUREApplication.ChartColorForOil
                     With .Pointer
                         .Style = Styles.PointerStyles.Circle
                         .HorizSize = 2
                         .VertSize = 2
-                        .Pen.Color = ChartColorForOil
+                        .Pen.Color = FUTUREApplication.ChartColorForOil
                     End With
                     Dim ProdProfile = MyModelEntity.AsWellSegment.WellTestProfile.Oil
 
@@ -457,8 +457,8 @@ Friend Class InteractiveOilRateCumChartForm
             End If
             AdjLine.Title = "Oil_" & ScenarioEntity.ParentScenario.ScenarioName
             With AdjLine
-                .FastLine.Color = ChartColorForOil
-                .AdjustablePointsSeries.Pointer.Brush.Color = ChartColorForOil
+                .FastLine.Color = FUTUREApplication.ChartColorForOil
+                .AdjustablePointsSeries.Pointer.Brush.Color = FUTUREApplication.ChartColorForOil
             End With
 
             MainPhaseAdjustableLines.Add(AdjLine)
@@ -639,7 +639,7 @@ Friend Class InteractiveOilRateCumChartForm
                                 'allow decline end point only for hyperbolic
                                 CType(AdjLine.AdjustablePointsSeries(3), Styles.SeriesPoint).Color = Color.Transparent
                             Else
-                                CType(AdjLine.AdjustablePointsSeries(3), Styles.SeriesPoint).Color = ChartColorForCondensate
+                                CType(AdjLine.AdjustablePointsSeries(3), Styles.SeriesPoint).Color = FUTUREApplication.ChartColorForCondensate
                             End If
                             ' This block must run after point 2 has been positioned, because a
                             ' hidden point 1 is derived from points 0 and 2.
@@ -650,7 +650,7 @@ Friend Class InteractiveOilRateCumChartForm
                                 AdjLine.AdjustablePoints(1).CurrentFunctionX = 0.9 * AdjLine.AdjustablePoints(0).CurrentFunctionX + 0.1 * AdjLine.AdjustablePoints(2).CurrentFunctionX
                             Else
                                 'Put color to second point
-                                CType(AdjLine.AdjustablePointsSeries(1), Styles.SeriesPoint).Color = ChartColorForOil
+                                CType(AdjLine.AdjustablePointsSeries(1), Styles.SeriesPoint).Color = FUTUREApplication.ChartColorForOil
                             End If
                         End With
                     End With

@@ -937,7 +937,7 @@ Public Class LoadEntityPropsFromExcelPresentationModel
             ' FindOrCreateScenario may add scenarios, and the count taken before and after reports
             ' how many were added.
             Dim scenarioEntity = m_DestinationModel.FindOrCreateScenario(scenarioNames(n))
-            Dim foundEntityInScenario = entityTuple.Item1.Item(scenarioEntity)
+            Dim foundEntityInScenario = entityTuple.Item1(scenarioEntity)
             ' Work sequences repeat the entity name on every work item row, so repeats are
             ' skipped. For any other type, a repeated entity in the same scenario is an error.
             If entitiesInScenarioList.Contains(foundEntityInScenario) Then
@@ -975,7 +975,7 @@ Public Class LoadEntityPropsFromExcelPresentationModel
             Dim entityTuple = fMainForm.FindOrCreateEntityInModel(entityNames(n), SelectedEntityType, m_DestinationModel, groupEdit)
             If entityTuple.Item2 Then newlyCreatedEntites.Add(entityTuple.Item1)
             Dim scenarioEntity = destinationScenario
-            Dim foundEntityInScenario = entityTuple.Item1.Item(scenarioEntity)
+            Dim foundEntityInScenario = entityTuple.Item1(scenarioEntity)
             If entitiesInScenarioList.Contains(foundEntityInScenario) Then
                 'by doing nothing here we abort the addition of the item twice into the list but the item is already in the list from before so there is no need to refind or create it
                 If SelectedEntityType IsNot GetType(WorkSequence) Then

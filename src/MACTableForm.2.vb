@@ -549,7 +549,7 @@ Partial Friend Class MACTableForm
             ' There is one enabled and one total column per run scenario. Both arrays must hold at
             ' least m_NumberOfRunScenarios entries; with 3 scenarios, indices 0 to 2 are used.
             For iScenario As Integer = 0 To m_NumberOfRunScenarios - 1
-                curNodeProp = CType(aNode.Item(ParentModel.Scenarios(iScenario)), NodeProperties)
+                curNodeProp = CType(aNode(ParentModel.Scenarios(iScenario)), NodeProperties)
                 .Cells(m_N_EnabledWellsClms(iScenario).Index).Value = curNodeProp.EnabledWellCount
                 .Cells(m_N_TotalWellsClms(iScenario).Index).Value = curNodeProp.TotalWellCount
             Next
@@ -645,7 +645,7 @@ Partial Friend Class MACTableForm
             Dim curAct As ModificationProperties
 
             For iScenario As Integer = 0 To m_NumberOfRunScenarios - 1
-                curAct = CType(aMod.Item(ParentModel.Scenarios(iScenario)), ModificationProperties)
+                curAct = CType(aMod(ParentModel.Scenarios(iScenario)), ModificationProperties)
                 Dim aCell As DataGridViewCell = .Cells(m_M_ImplementationDate(iScenario).Index)
                 Dim bCell As DataGridViewCell = .Cells(m_M_TerminationDate(iScenario).Index)
                 ' This is an exact type match, so a subclass of Curb takes the Else branch. Only a

@@ -79,7 +79,7 @@ Partial Friend Class MACTableForm
                 ' The per-scenario column arrays are sized from ParentModel.Scenarios.Count, so
                 ' m_NumberOfRunScenarios must not exceed it.
                 For ScenNum As Integer = 0 To m_NumberOfRunScenarios - 1
-                    WellPropsThisScenario = CType(WellProps.WellPropertiesForThisScenario(ParentModel.Scenarios(ScenNum)), WellProperties)
+                    WellPropsThisScenario = CType(WellProps(ParentModel.Scenarios(ScenNum)), WellProperties)
 
                     Dim Color As Color
                     Dim Remark As String
@@ -100,7 +100,7 @@ Partial Friend Class MACTableForm
                     ' gas remaining.
                     Try
                         If ShowOilIsCorrect Then
-                            DblVal = ParentModel.ConvertFromFieldToGuiUnitsDbl(WellPropsThisScenario.CumOilAtPredStart(True) / 1000000, PhysicalQuantityList.ftLiquidCumulative, 1, 1) 'convert from sm3 to GUI liq volume
+                            DblVal = ParentModel.ConvertFromFieldToGuiUnitsDbl(WellPropsThisScenario.CumOilAtPredStart() / 1000000, PhysicalQuantityList.ftLiquidCumulative, 1, 1) 'convert from sm3 to GUI liq volume
                         Else
                             DblVal = Double.NaN
                         End If

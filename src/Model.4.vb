@@ -641,8 +641,8 @@ Partial Public Class Model
                                     If pm.TableIsAdjustable = False Then
                                         If pm.Table.NoDataAvailable = False Then
                                             Dim a = pm.TableFromProfile.Run.EntitiesWithProfiles
-                                            Dim roURLimit As Double = wp.GetOilUR_Limit
-                                            Dim rwURLimit As Double = wp.GetProducedGasUR_Limit
+                                            Dim roURLimit As Double = wp.OilUR_Limit
+                                            Dim rwURLimit As Double = wp.ProducedGasUR_Limit
                                         End If
                                     End If
 
@@ -664,7 +664,7 @@ Partial Public Class Model
                             pm = Nothing
 
                             ' Read only so that the pipeline table is refreshed.
-                            Dim RefreshUtp As Boolean = wp.TopPipeline
+                            Dim RefreshUtp As PipelineTable = wp.TopPipeline
 
                         Catch ex As Exception
                             If Not IsClosing Then
@@ -700,7 +700,7 @@ Partial Public Class Model
 
                             Try
 
-                                Dim RefreshUtp As Boolean = NdP.TopPipeline
+                                Dim RefreshUtp As PipelineTable = NdP.TopPipeline
 
                             Catch ex As Exception
                                 If Not IsClosing Then

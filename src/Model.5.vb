@@ -39,10 +39,10 @@ Partial Public Class Model
         Dim ExistingWorkItem As WorkItem
         ' An object being renamed may keep its current name; only a different holder of the name
         ' counts as a duplicate.
-        If Entities.TryGetValue(TestName, Entity) AndAlso Entity IsNot ObjectToBeRenamed Then
+        If Entities.Contains(TestName) AndAlso Entities(TestName) IsNot ObjectToBeRenamed Then
             NameIsNotUnique = True
-            ExistingTypeAsString = Entity.GetType.Name
-        ElseIf OtherWorkItems.TryGetValue(TestName, ExistingWorkItem) AndAlso ExistingWorkItem IsNot ObjectToBeRenamed Then
+            Entity = Entities(TestName) : ExistingTypeAsString = Entity.GetType.Name
+        ElseIf OtherWorkItems.Contains(TestName) AndAlso OtherWorkItems(TestName) IsNot ObjectToBeRenamed Then
             NameIsNotUnique = True
             ExistingTypeAsString = "WorkItem"
         End If

@@ -398,12 +398,12 @@ Partial Public Class Model
         Dim Folder As String = FolderID
 
         Dim TypeOfDatabase = Database.DatabaseType
-        Dim ExistingRun As DatabaseRun = DatabaseRun
+        Dim ExistingRun As DatabaseRun = DatabaseRunOpenedFrom
         Dim FolderToPutRunsIn As Folder = Database.DatabaseFolderFromId(FolderID)
         If FolderToPutRunsIn Is Nothing Then FolderToPutRunsIn = Database.HeadFolder
 
-        If DatabaseRun IsNot Nothing Then
-            With DatabaseRun
+        If DatabaseRunOpenedFrom IsNot Nothing Then
+            With DatabaseRunOpenedFrom
                 ' Same folder and same name means an in-place replace, which is refused while
                 ' other models use this one as input.
                 If .ParentFolder.ID = Folder And .Name = Name Then 'Same name- replace.
@@ -429,7 +429,7 @@ Partial Public Class Model
         ' A run with this name in the target folder is only acceptable when it is the run this
         ' model came from.
         If RunWithSameName IsNot Nothing Then
-            If DatabaseRun Is Nothing OrElse RunWithSameName.ID <> DatabaseRun.ID Then
+            If DatabaseRunOpenedFrom Is Nothing OrElse RunWithSameName.ID <> DatabaseRunOpenedFrom.ID Then
                 Throw New ApplicationException("There Is an existing Model With the same name In the same folder.")
             End If
         End If
@@ -596,14 +596,14 @@ Partial Public Class Model
         DatabaseRunOpenedFromID = ID
 
         MyFutureUserSettings.MostRecentDatabase = Database.Address
-        MyFutureUserSettings.MostRecentRun = DatabaseRun.LongName
+        MyFutureUserSettings.MostRecentRun = DatabaseRunOpenedFrom.LongName
 
         If Not fMainForm Is Nothing And MeAsForecastRun Is Nothing Then
-            fMainForm.AddDBRunToMRU(DatabaseRun)
+            fMainForm.AddDBRunToMRU(DatabaseRunOpenedFrom)
         End If
 
         ' The saved run stays locked by this session.
-        DatabaseRun.SetLock(SessionRunID)
+        DatabaseRunOpenedFrom.SetLock(SessionRunID)
 
         ' Access lists, the saved flag, the completion command and the save message apply only
         ' when this model is not a forecast run.
@@ -651,7 +651,7 @@ Partial Public Class Model
 
             ChangesMadeButNotSaved = False
 
-            DatabaseRun.SubmitPropsWriteCompleteCommand()
+            DatabaseRunOpenedFrom.SubmitPropsWriteCompleteCommand()
 
             Dim AlsoWriteStausBar As Boolean = True
             Call New LogEntry With {.AboutRun = Me, .AlsoWriteStatusBar = AlsoWriteStausBar, .TextOfEntry = "Model  saved In " & Database.Address}.WriteAndClear

@@ -178,7 +178,7 @@ Friend Class NodePictogram
 
     Protected Overrides Function GetDynamicFillColor() As System.Drawing.Color
         ' Shut-in nodes are drawn with no fill.
-        If NodeRepresented.EntityInActiveScenario.Status = NodeStates.ShutInForCurrentTimestep Then Return Color.Transparent
+        If CType(NodeRepresented.EntityInActiveScenario, NodeProperties).Status = NodeStates.ShutInForCurrentTimestep Then Return Color.Transparent
         Return MyBase.GetDynamicFillColor()
     End Function
 
@@ -190,10 +190,10 @@ Friend Class NodePictogram
             ' shows, for example, "A" then "[3 / 5 wells]". A node with none shows just its
             ' name.
             If Not .ParentModel.ActiveScenario Is Nothing Then
-                totalWells = .EntityInActiveScenario.TotalWellCount
+                totalWells = CType(.EntityInActiveScenario, NodeProperties).TotalWellCount
             End If
             If totalWells > 0 Then
-                enabledWells = .EntityInActiveScenario.EnabledWellCount
+                enabledWells = CType(.EntityInActiveScenario, NodeProperties).EnabledWellCount
                 Return String.Format("{0}{3}[{1} / {2} wells]", .Name, enabledWells, totalWells, Environment.NewLine)
             Else
                 Return .Name

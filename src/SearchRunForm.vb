@@ -6,13 +6,13 @@ Public Class SearchRunForm
 
     Private Sub SearchButton_Click(sender As Object, e As EventArgs) Handles SearchButton.Click
         Try
-            Dim Text As String = Trim(SearchTextBox.Text)
-            If Text = "" Then Exit Sub
+            Dim Wanted As String = Trim(SearchTextBox.Text)
+            If Wanted = "" Then Exit Sub
             ResultsListView.Items.Clear()
             For Each Db As FUTUREDatabase In FutureApp.FutureDatabasesInUse.ToList
                 Db.CheckIfFoldersAndRunsNeedRefreshing(False)
                 For Each Run As DatabaseRun In Db.DatabaseRuns.Values
-                    If Run.Name.IndexOf(Text, StringComparison.OrdinalIgnoreCase) >= 0 OrElse String.Equals(Run.ID, Text, StringComparison.OrdinalIgnoreCase) Then
+                    If Run.Name.IndexOf(Wanted, StringComparison.OrdinalIgnoreCase) >= 0 OrElse String.Equals(Run.ID, Wanted, StringComparison.OrdinalIgnoreCase) Then
                         Dim Item As ListViewItem = ResultsListView.Items.Add(Run.LongName)
                         Item.SubItems.Add(Run.RunType.ToString)
                         Item.SubItems.Add(Run.DateLastModified.ToString)

@@ -524,7 +524,7 @@ Partial Public Class frmMainV2
             Dim referenceRun As Model = fMainForm.GetActiveModel(True)
             ' With no active model, HistoricalRun stays Nothing and the form is opened with
             ' Nothing.
-            HistoricalRun = referenceRun?.Item(False)
+            HistoricalRun = referenceRun?(False)
 
             Using recoverHistoricModelForm As New OpenPreviousVersionForm(HistoricalRun)
                 Dim userReponse As DialogResult = recoverHistoricModelForm.ShowDialog(Me)

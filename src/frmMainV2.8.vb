@@ -224,7 +224,7 @@ Partial Public Class frmMainV2
             ' And binds tighter than OrElse, so this rejects a missing model or a model with
             ' neither spectre. OrElse keeps the spectre checks from running when there is no
             ' model.
-            If currentModel Is Nothing OrElse currentModel.HistoricalSpectre Is Nothing And currentModel.ForecastSpectre Is Nothing Then
+            If currentModel Is Nothing OrElse currentModel.HistoricalSpectre Is Nothing And currentModel.WellTestSpectre Is Nothing Then
                 EvvezoMsgBox("Anonymization can only be applied to a saved Model that uses a historical spectre.", MsgBoxStyle.Exclamation, "Evvezo FUTURES")
                 Return
             End If
