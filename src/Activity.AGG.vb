@@ -437,7 +437,7 @@ End Class
             Dim Cums(count - 1) As Double
             For Count1 As Integer = 0 To ScenarioList.Count - 1
                 Dim Scen As Scenario = ScenarioList(Count1)
-                Dim WellProps As ActivityBaseProperties = DirectCast(.ForecastProperties.Item(Scen), ActivityBaseProperties)
+                Dim WellProps As ActivityBaseProperties = DirectCast(.ForecastProperties.EntityInOtherScenario(Scen), ActivityBaseProperties)
                 ' Each scenario gives one CDF point: the start as an OLE date number and the
                 ' scenario's DurationsProbability as the cumulative value. Points are in
                 ' increasing order of that probability.

@@ -70,7 +70,7 @@ Public Class Curb
         For k As Integer = 0 To Scenarios.Count - 1
             Dim Sc As Scenario = Scenarios.Item(k)
             ' Every scenario must have a CurbProperties entry for this curb, or the cast fails.
-            Dim thisScProperties As CurbProperties = DirectCast(Me.ForecastProperties.Item(Sc), CurbProperties)
+            Dim thisScProperties As CurbProperties = DirectCast(Me.ForecastProperties.EntityInOtherScenario(Sc), CurbProperties)
             ' Duration in days, fractions kept. A termination 30.5 days after implementation gives
             ' 30.5.
             durations(k) = (thisScProperties.TerminationDate - thisScProperties.ImplementationDate).TotalDays

@@ -132,4 +132,18 @@ Public Module DataTableExtensions
         Return GetColumnDataAsList(Of T)(Table, ColumnName).ToArray
     End Function
 
+    ''' <summary>
+    ''' The dictionary as a table of two columns, "KeysColumn" and "ValuesColumn", a row per entry.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function ToDataTable(Of TKey, TValue)(Dictionary As IDictionary(Of TKey, TValue)) As DataTable
+        Dim Result As New DataTable
+        Result.Columns.Add("KeysColumn", GetType(TKey))
+        Result.Columns.Add("ValuesColumn", GetType(TValue))
+        For Each Entry As KeyValuePair(Of TKey, TValue) In Dictionary
+            Result.Rows.Add(Entry.Key, Entry.Value)
+        Next
+        Return Result
+    End Function
+
 End Module

@@ -5,10 +5,10 @@ Option Strict On
 ''' EditNodeForm, MACTableForm). Controls are given as (control, text) pairs; a text of Nothing
 ''' leaves the control's text as it is.
 ''' </summary>
-Friend Module DesignerLayout
+Friend NotInheritable Class DesignerLayout
 
     ''' <summary>Places the controls side by side in one row under what the container already holds.</summary>
-    Friend Sub Row(p As Control, ParamArray a() As Object)
+    Friend Shared Sub Row(p As Control, ParamArray a() As Object)
         Dim y As Integer = NextY(p), x As Integer = 8
         For i As Integer = 0 To a.Length - 2 Step 2
             Dim c As Control = DirectCast(a(i), Control)
@@ -35,12 +35,12 @@ Friend Module DesignerLayout
     End Sub
 
     ''' <summary>Stacks the boxes down the container, starting a new column when one grows too tall.</summary>
-    Friend Sub Stack(p As Control, ParamArray a() As Object)
+    Friend Shared Sub Stack(p As Control, ParamArray a() As Object)
         Place(p, NextY(p), 6, a, 560)
     End Sub
 
     ''' <summary>Stacks the boxes in a new column right of what the container already holds.</summary>
-    Friend Sub Col(p As Control, ParamArray a() As Object)
+    Friend Shared Sub Col(p As Control, ParamArray a() As Object)
         Dim x As Integer = 6
         For Each c As Control In p.Controls
             If c.Dock = DockStyle.None Then x = Math.Max(x, c.Right + 6)
@@ -48,7 +48,7 @@ Friend Module DesignerLayout
         Place(p, 6, x, a, Integer.MaxValue)
     End Sub
 
-    Private Sub Place(p As Control, y0 As Integer, x As Integer, a() As Object, maxY As Integer)
+    Private Shared Sub Place(p As Control, y0 As Integer, x As Integer, a() As Object, maxY As Integer)
         Dim y As Integer = y0, w As Integer = 0
         For i As Integer = 0 To a.Length - 2 Step 2
             Dim c As Control = DirectCast(a(i), Control)
@@ -62,7 +62,7 @@ Friend Module DesignerLayout
     End Sub
 
     ''' <summary>Adds the controls docked as given; the first one added lies on top.</summary>
-    Friend Sub DockIn(p As Control, d As DockStyle, ParamArray cs() As Control)
+    Friend Shared Sub DockIn(p As Control, d As DockStyle, ParamArray cs() As Control)
         For Each c As Control In cs
             c.Dock = d
             p.Controls.Add(c)
@@ -70,13 +70,13 @@ Friend Module DesignerLayout
     End Sub
 
     ''' <summary>Width of the control's text in its font or in the OS font the forms switch to, whichever is wider.</summary>
-    Private Function TextWidth(c As Control) As Integer
+    Private Shared Function TextWidth(c As Control) As Integer
         Using f As New Font(FormTools.OSFont.FontFamily, c.Font.Size, c.Font.Style)
             Return Math.Max(TextRenderer.MeasureText(c.Text, c.Font).Width, TextRenderer.MeasureText(c.Text, f).Width)
         End Using
     End Function
 
-    Private Function NextY(p As Control) As Integer
+    Private Shared Function NextY(p As Control) As Integer
         Dim y As Integer = If(TypeOf p Is GroupBox, 18, 6)
         For Each c As Control In p.Controls
             If c.Dock = DockStyle.None Then y = Math.Max(y, c.Bottom + 3)
@@ -85,7 +85,7 @@ Friend Module DesignerLayout
     End Function
 
     ''' <summary>Grows a group box or plain panel to hold its children.</summary>
-    Friend Sub Fit(p As Control)
+    Friend Shared Sub Fit(p As Control)
         If Not (TypeOf p Is GroupBox OrElse p.GetType() Is GetType(Panel)) Then Exit Sub
         Dim w As Integer = 0, h As Integer = 0
         For Each c As Control In p.Controls
@@ -96,7 +96,7 @@ Friend Module DesignerLayout
     End Sub
 
     ''' <summary>Names every control, tool strip item and grid column a WithEvents field of the form holds.</summary>
-    Friend Sub NameAll(owner As Object)
+    Friend Shared Sub NameAll(owner As Object)
         Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly
         For Each f In owner.GetType().GetFields(flags)
             Dim a = DirectCast(Attribute.GetCustomAttribute(f, GetType(Runtime.CompilerServices.AccessedThroughPropertyAttribute)), Runtime.CompilerServices.AccessedThroughPropertyAttribute)
@@ -108,4 +108,4 @@ Friend Module DesignerLayout
         Next
     End Sub
 
-End Module
+End Class

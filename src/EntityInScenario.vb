@@ -62,7 +62,7 @@ Public MustInherit Class EntityInScenario
             Else
                 EntityInOtherModel = OtherScenario.ParentModel.EntityFoundFromNameAndType(Me.ModelEntity.Name, Me.ModelEntity.GetType, True)
             End If
-            Return EntityInOtherModel.EntityInOtherScenario(OtherScenario)
+            Return EntityInOtherModel.EntityInSpecifiedScenario(OtherScenario)
         End Get
     End Property
 

@@ -406,7 +406,7 @@ Public Class ForecastRun
         ' New parent nodes for planned changes are tied by name only after all networks exist. A
         ' parent already set in the copy is kept.
         For Each PlannedChangeOld As PlannedChange In ParentModel.PlannedChanges
-            PlannedChangeProperties = PlannedChangeOld.Item(m_ParentScenario)
+            PlannedChangeProperties = PlannedChangeOld.EntityInSpecifiedScenario(m_ParentScenario)
             If Not PlannedChangeProperties.NewParentNode Is Nothing Then
                 Dim PlannedChangeProperties2 As PlannedChangeProperties = PlannedChangeFoundFromName(PlannedChangeOld.Name, True).EntityInActiveScenario
                 If PlannedChangeProperties2.NewParentNode Is Nothing Then PlannedChangeProperties2.NewParentNode = NodeFoundFromName(PlannedChangeProperties.NewParentNode.Name, True, True)

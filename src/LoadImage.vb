@@ -21,7 +21,7 @@ Partial Friend Class LoadImage
         FUTURE.FormTools.ApplyOSFont(Me)
 
 
-		fMainForm.SetHelpTopicID(Me, HelpTopic.Load_Images_That_Accompany_Futures_or_Runs)
+		fMainForm.SetHelpTopicID(Me, HelpTopics.Load_Images_That_Accompany_Futures_or_Runs)
 
         ImageFileBrowseControl.Initialize("ImageFiles", ftrBrowserMode.Open, "")
         DatabaseBrowseControl.Initialize("Databases", ftrBrowserMode.Open, "")

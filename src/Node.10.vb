@@ -201,7 +201,7 @@ Partial Public Class Node
             If Double.IsNaN(CalculatedValueOnCompressorTable) Then CalculatedValueOnCompressorTable = ParentNetwork.ForecastProperties.BoundaryPressure
 
             For i = 0 To NumberOfCalcs
-                BoundaryPressure = .PRES(i)
+                BoundaryPressure = .FloVals(i)
                 ' Each table entry .PRES(i) is multiplied by the three ratios to give the oil, gas
                 ' and water rates for that point.
                 tmpOilFlow = OilWaterRatioForPipelineTableCalculation * BoundaryPressure

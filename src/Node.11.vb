@@ -299,7 +299,7 @@ Partial Public Class Node
     Friend ReadOnly Property HistoricalNodeProperties As NodeProperties
         Get
             ' Historical values always come from the first scenario.
-            Return DirectCast(Me.Item(Me.ParentModel.Scenarios(0)), NodeProperties)
+            Return DirectCast(Me.EntityInSpecifiedScenario(Me.ParentModel.Scenarios(0)), NodeProperties)
         End Get
     End Property
 
@@ -458,7 +458,7 @@ Partial Public Class Node
             If IsOutside.IsProhibitedViolation Then
                 If AbandonIfProhibitedViolation Then
                     Select Case IsOutside.TypeOfViolation
-                        Case PipelineTable.BoundViolationTypes.AboveGasLiftLimits
+                        Case PipelineTable.BoundsViolationTypes.MoreThanMaximum
                     End Select
                     Dim Message As String = "Calculation of local reservoir pressure from THP uses values outside of the tubing table's range. " & IsOutside.Message
                     Me.Abandon(Message)
@@ -580,6 +580,7 @@ Partial Public Class Node
         Protected m_dBhp_dWater As Double
         Protected m_dBhp_dThp As Double
         Protected m_HadInitialEstimateOfLinearisationPoint As Boolean
+        Protected m_Status As NodeStates
 
         Friend MustOverride Sub UpdateLinearConstants()
 

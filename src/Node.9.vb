@@ -443,7 +443,7 @@ Partial Public Class Node
 
         With PressureTableCalculationInUse
             ManifoldBhpForSelectedRates = .ManifoldPressure_Exact(l_Oil, l_Gas, l_Water, OutletPressureBeyondChoke, l_LiftGas)
-            ManifoldBhpForSelectedRates_Reference = .Item(l_Oil, l_Gas, l_Water, OutletPressureBeyondChoke, l_LiftGas)
+            ManifoldBhpForSelectedRates_Reference = .ManifoldPressure_LinearApproximation(l_Oil, l_Gas, l_Water, OutletPressureBeyondChoke, l_LiftGas)
         End With
 
         ' The residual is the absolute gap between the two evaluations of manifold pressure at the
@@ -684,7 +684,7 @@ Partial Public Class Node
         ' Two points are written, both at the same outlet pressure. Index 0 has zero rates and
         ' index 1 has twice the current op-day rates to the parent. Lift gas stays zero at both
         ' points, so gla is written as zeros.
-        ta(0) = Me.Item(0.0, 0.0, 0.0, ThisOutletPressure, 0.0)
+        ta(0) = Me.ManifoldPressure_LinearApproximation(0.0, 0.0, 0.0, ThisOutletPressure, 0.0)
         ' 2x operating day rates
         Dim x0 As Double = 2.0 * RatesToParentCD.Oil * FactorToConvertRatesFromCalDayWithMultiplierToOpDayWithoutMultiplier
         Dim x1 As Double = 2.0 * RatesToParentCD.TotalGas * FactorToConvertRatesFromCalDayWithMultiplierToOpDayWithoutMultiplier
@@ -693,7 +693,7 @@ Partial Public Class Node
         ra(1) = x1
         wa(1) = x2
         pa(1) = ThisOutletPressure
-        ta(1) = Me.Item(x0, x1, x2, ThisOutletPressure, 0.0)
+        ta(1) = Me.ManifoldPressure_LinearApproximation(x0, x1, x2, ThisOutletPressure, 0.0)
 
         ' Each array is serialised to bytes in the same index order, so index i of every array
         ' describes the same point.

@@ -39,6 +39,8 @@ Partial Public Class Node
     Private m_ParentNetwork As Network
 
     Private m_PipelineTableCalculation As PipelineTable_Calculation
+    Private m_CompressorTableCalculation As CompressorTable_Calculation
+    Private m_PumpTableCalculation As PumpTable_Calculation
 #End Region
 
 #Region "Constants and rates"

@@ -37,7 +37,7 @@ Friend Class ScenarioEdit
 
         ' Nothing is restored once the scenario is no longer in the model.
         If MsEntityAfterUndo.ParentModel.Scenarios.Contains(ParentScenario) Then
-            Dim MsScenarioToBeRolledBack As EntityInScenario = MsEntityAfterUndo.ItemInOtherScenario(ParentScenario)
+            Dim MsScenarioToBeRolledBack As EntityInScenario = MsEntityAfterUndo.EntityInSpecifiedScenario(ParentScenario)
             Dim SQLString As String = "SELECT * FROM " & MsScenarioToBeRolledBack.DatabaseTableName & " WHERE Run = '" & m_GUID & "'"
             Dim RS As FutureRecordSet = FutureApp.DBForUndoChanges.OpenReadOnlyRecordSet(SQLString)
             MsScenarioToBeRolledBack.ReadPropertiesFromRecordSet(RS, m_GUID, FutureApp.DBForUndoChanges)
