@@ -621,7 +621,7 @@ Partial Public Class AdjustableTable
 
             ' ORDER BY X returns points in increasing x, which SetUpFromArraysIndX requires.
             sql = "SELECT * FROM AdjustableTables WHERE Run = '" & Replace(RunID, "'", "''") & "' AND Name = '" & Replace(Parent.ParentMsEntity.Name, "'", "''") & "' ORDER BY X"
-            dt = DatabaseToRead.OpenDataTable(sql)
+            dt = DatabaseToRead.OpenDataTable(sql, Nothing)
             If dt.Rows.Count = 0 Then ThereIsNotATable = True
         End If
 

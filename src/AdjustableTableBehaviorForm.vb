@@ -4,14 +4,18 @@
 ''' </summary>
 Public Class AdjustableTableBehaviorForm
 
+    Private ReadOnly m_Initialising As Boolean = True
+
     Public Sub New()
         InitializeComponent()
         KeepBSWForLiquidCheckBox.Checked = MyFutureUserSettings.KeepBSWfixedWhenAdjustingLiquidRate
         KeepBSWForOilCheckBox.Checked = MyFutureUserSettings.KeepBSWfixedWhenAdjustingOilRate
         KeepOilForBSWCheckBox.Checked = MyFutureUserSettings.KeepOilRateFixedWhenAdjustingBSW
+        m_Initialising = False
     End Sub
 
     Private Sub CheckBoxes_CheckedChanged(sender As Object, e As EventArgs) Handles KeepBSWForLiquidCheckBox.CheckedChanged, KeepBSWForOilCheckBox.CheckedChanged, KeepOilForBSWCheckBox.CheckedChanged
+        If m_Initialising Then Exit Sub
         Try
             MyFutureUserSettings.KeepBSWfixedWhenAdjustingLiquidRate = KeepBSWForLiquidCheckBox.Checked
             MyFutureUserSettings.KeepBSWfixedWhenAdjustingOilRate = KeepBSWForOilCheckBox.Checked

@@ -24,7 +24,7 @@ Partial Class DBItemViewer
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.DBItemViewerSplitContainer = New System.Windows.Forms.SplitContainer()
-        Me.DBItemDataGridView = New System.Windows.Forms.DataGridView()
+        Me.DBItemDataGridView = New EvvezoDataGridView()
         Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.CopyToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.UnitsTitleLabel = New System.Windows.Forms.Label()
@@ -221,7 +221,7 @@ Partial Class DBItemViewer
     End Sub
 
     Friend WithEvents DBItemViewerSplitContainer As SplitContainer
-    Friend WithEvents DBItemDataGridView As DataGridView
+    Friend WithEvents DBItemDataGridView As EvvezoDataGridView
     Friend WithEvents ContextMenuStrip1 As ContextMenuStrip
     Friend WithEvents CopyToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents UnitsTitleLabel As Label

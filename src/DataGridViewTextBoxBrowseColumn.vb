@@ -98,7 +98,7 @@ Public Class DataGridViewTextBoxBrowseColumn
     End Function
 
     ''' <summary>The ids of the stock diagram shapes.</summary>
-    Private Shared Function ShapeIds() As List(Of String)
+    Friend Shared Function ShapeIds() As List(Of String)
         Return GetType(MindFusion.Diagramming.Shapes).GetProperties(BindingFlags.Public Or BindingFlags.Static).
             Where(Function(p) p.PropertyType Is GetType(MindFusion.Diagramming.Shape)).
             Select(Function(p) CType(p.GetValue(Nothing, Nothing), MindFusion.Diagramming.Shape).Id).Where(Function(id) Not String.IsNullOrEmpty(id)).ToList

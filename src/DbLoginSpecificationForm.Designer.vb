@@ -19,9 +19,6 @@ Partial Class DbLoginSpecificationForm
         Me.Cancel_Button = New Button()
         Me.Layout1.SuspendLayout()
         Me.SuspendLayout()
-        '
-        'Layout1
-        '
         Me.Layout1.ColumnCount = 2
         Me.Layout1.ColumnStyles.Add(New ColumnStyle(SizeType.Absolute, 130.0!))
         Me.Layout1.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100.0!))
@@ -45,7 +42,6 @@ Partial Class DbLoginSpecificationForm
         Me.Layout1.Controls.Add(Me.TestButton, 0, 9)
         Me.Layout1.Controls.Add(Me.OK_Button, 1, 9)
         Me.Layout1.Controls.Add(Me.Cancel_Button, 1, 10)
-        '
         Me.DatabaseTypeComboBox.DropDownStyle = ComboBoxStyle.DropDownList
         Me.DatabaseTypeComboBox.Items.AddRange(New Object() {"Microsoft SQL Server", "Oracle"})
         Me.DatabaseTypeComboBox.Dock = DockStyle.Fill
@@ -65,9 +61,6 @@ Partial Class DbLoginSpecificationForm
         Me.OK_Button.Text = "OK"
         Me.Cancel_Button.Text = "Cancel"
         Me.Cancel_Button.DialogResult = DialogResult.Cancel
-        '
-        'DbLoginSpecificationForm
-        '
         Me.AcceptButton = Me.OK_Button
         Me.CancelButton = Me.Cancel_Button
         Me.ClientSize = New Size(440, 350)

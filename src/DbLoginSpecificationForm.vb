@@ -23,13 +23,14 @@ Public Class DbLoginSpecificationForm
     End Sub
 
     ''' <summary>
-    ''' Copies the boxes into the login. A blank or non-numeric port is 0 (the default port).
+    ''' Copies the boxes into the login. A blank or non-numeric port is 0 (SQL Server's default
+    ''' port), or 1521 for Oracle.
     ''' </summary>
     Private Sub ReadBoxes()
         With m_Content
             .DatabaseType = If(DatabaseTypeComboBox.SelectedIndex = 1, DatabaseType.ftOracle, DatabaseType.ftMicrosoftSQLServer)
             .ServerName = Trim(ServerTextBox.Text)
-            .Port = If(IsNumeric(PortTextBox.Text), CInt(PortTextBox.Text), 0)
+            .Port = If(IsNumeric(PortTextBox.Text), CInt(PortTextBox.Text), If(.DatabaseType = DatabaseType.ftOracle, 1521, 0))
             .DatabaseName = Trim(DatabaseTextBox.Text)
             .UserName = Trim(UserTextBox.Text)
             .DatabasePassword = PasswordTextBox.Text

@@ -84,7 +84,7 @@ Partial Friend Class EditWellForm
                     ' (UR, cutoff).
                     Case ParameterSpecification.UserSpecified
                         If MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then
-                            .dQ_dX_OnPlateau(False) = RateStart
+                            .dQ_dX_OnPlateau = RateStart
                             .SetURwithCutOff(URofFUT_fieldunits, CutOffVal)
                         Else
                             'we would want to back extrapolate from this point

@@ -56,7 +56,7 @@ Partial Friend Class EditWellForm
                     If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                         GUIWellSegment.CumWaterAtPredStart = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
                     Else
-                        GUIWellSegment.CumWaterInjAtPredStart = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
+                        GUIWellSegment.CumulativeWaterInj(0) = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
                     End If
                 Else
                     ' Non-numeric text zeroes only the water cumulative that matches the network
@@ -64,7 +64,7 @@ Partial Friend Class EditWellForm
                     If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
                         GUIWellSegment.CumWaterAtPredStart = 0 ' so that it's greater than past cum at start.
                     Else
-                        GUIWellSegment.CumWaterInjAtPredStart = 0
+                        GUIWellSegment.CumulativeWaterInj(0) = 0
                     End If
 
                 End If

@@ -584,7 +584,7 @@ Partial Public Class EntityMapGUI
                 xSaveFileDialog.DefaultExt = "png"
                 xSaveFileDialog.Filter = "PNG files|*.png"
                 xSaveFileDialog.AddExtension = True
-                xSaveFileDialog.CheckWriteAccess = True
+                ' .NET Framework's SaveFileDialog always checks that the file can be created (CheckWriteAccess = True of .NET 5+).
                 xSaveFileDialog.OverwritePrompt = True
                 If xSaveFileDialog.ShowDialog(fMainForm) = DialogResult.OK Then
                     Dim diagramImage As System.Drawing.Image

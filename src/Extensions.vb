@@ -75,4 +75,13 @@ Public Module Extensions
         Next
     End Sub
 
+    ''' <summary>
+    ''' Moves the item (its first occurrence) to the given index of the list.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Sub Move(Of T)(List As List(Of T), Item As T, NewIndex As Integer)
+        List.Remove(Item)
+        List.Insert(NewIndex, Item)
+    End Sub
+
 End Module

@@ -434,7 +434,7 @@ Public Class EvvezoDropdownBrowseMRU
             If Me.FileBrowserMode = ftrBrowserMode.Open Then
                 entryIsValid = System.IO.File.Exists(entryToValidate)
             Else
-                entryIsValid = System.IO.Path.Exists(System.IO.Path.GetDirectoryName(entryToValidate))
+                entryIsValid = System.IO.Directory.Exists(System.IO.Path.GetDirectoryName(entryToValidate))
             End If
         Else
             If Me.FileBrowserMode = ftrBrowserMode.Open Then

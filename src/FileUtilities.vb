@@ -155,7 +155,7 @@ Module FileUtilities
         Using saveAsDialog As New frmSaveAsExplorer(targetDB.Address, recentFolderType)
             With saveAsDialog
                 .DialogTitle = dialogTitle
-                .SaveAsEvvezoBrowser.DatabaseItemTypeFilter(True) = dbItemFilter
+                .SaveAsEvvezoBrowser.TypeToOpen(True) = dbItemFilter
                 ' Only the short name goes in the box. The folder comes from the browser's current
                 ' position.
                 .NameTextBox.Text = DatabaseItem.ShortNameFromLongNameString(initialValue)

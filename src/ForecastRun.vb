@@ -1617,7 +1617,7 @@ Public Class ForecastRun
                     End If
                 End If
             Next
-            For Each Node As Node In network.ProducibleBaseNodes 'note that this includes multicompletion wells since these are made base nodes for the calculation. 
+            For Each Node As Well In network.ProducibleBaseNodes 'note that this includes multicompletion wells since these are made base nodes for the calculation. 
                 Node.SetupFluidRateExpressionsAndFluidFractionsAfterIncrements() 'Sets up terms related to fluid rates and fluid fractions
             Next
 
@@ -2172,7 +2172,7 @@ Public Class ForecastRun
             SetOfReservoirs.TakeGroupOfConnectedReservoirs(TemporaryListOfReservoirsWithMaterialBalance.First, TemporaryListOfReservoirsWithMaterialBalance)
         End While
 
-        For Each Partition In PartitionOfConnectedReservoirsWithMaterialBalance
+        For Each Partition As Reservoir.SetOfConnectedReservoirs In PartitionOfConnectedReservoirsWithMaterialBalance
             Partition.CalculatePressuresDuringHistory()
         Next
     End Sub

@@ -180,6 +180,10 @@ Public Class FuturesUserSettings
     Public Property MapAlignmentXML As String
     Public Property ImageDirectory As String
     Public Property LastStartedVersionString As String
+    ''' <summary>Address (base URL) and key of the AI assistant service, and the model it uses; set in Options.</summary>
+    Public Property AIServiceAddress As String = ""
+    Public Property AIServiceKey As String = ""
+    Public Property AIModel As String = "gpt-4o-mini"
     Friend Sub Save()
         Dim serializer As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(Me.GetType)
         ' This must use the same Unicode encoding as ReadFromFile. False overwrites the whole file

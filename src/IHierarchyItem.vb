@@ -21,4 +21,7 @@ Friend Interface IEntityWithProbabilityDistribution
     Function SetUpReservesDistribution() As Boolean
     Function SetUpRatesDistribution() As Boolean
     Function SetUpDurationsDistribution() As Boolean
+    ReadOnly Property ReservesDistribution As RandomVariable
+    ReadOnly Property RatesDistribution As RandomVariable
+    ReadOnly Property DurationsDistribution As RandomVariable
 End Interface

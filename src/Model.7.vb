@@ -211,7 +211,7 @@ Partial Public Class Model
             Do Until RS.EOF
                 Try
                     Dim Net As Network = NetworkFoundFromName(RS.Fields("Network").Value, True)
-                    Net.ReadMapDiagramPropertiesFromRecordSet(RS)
+                    Net.MapModel.ReadMapPropertiesFromRecordSet(RS)
                     Net.MapModel.ReadLabelsAndContainersFromDatabase(DbRun.ID, DbRun.Database, True)
 
                 Catch f As Exception

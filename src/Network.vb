@@ -541,7 +541,7 @@ Public Class Network
         ' value.
         NetworkType = CType(RS.Fields("Type").Value, NetworkTypeList)
 
-        Call CType(Me, IEntityWithMapGUI).ReadMapDiagramPropertiesFromRecordSet(RS)
+        MapModel.ReadMapPropertiesFromRecordSet(RS)
         Remarks = New System.Text.StringBuilder(Utilities.RemoveDBNullsFromString(RS.Fields("Remarks").Value, ""))
     End Sub
 

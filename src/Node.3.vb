@@ -137,7 +137,7 @@ Partial Public Class Node
                 ' Skipped when the multiplier is exactly 1, since scaling by 1 leaves the
                 ' expression unchanged.
                 If PowerUsedMultiplierAfterPlannedChanges <> 1 Then
-                    .PowerUsed.ApplyMultiplierToCoefficients(PowerUsedMultiplierAfterPlannedChanges)
+                    .PowerUsed.ApplyMultiplierToCoefficients(NeumaierDouble.FromDouble(PowerUsedMultiplierAfterPlannedChanges))
                     ' ApplyMultiplierToCoefficients scales only the linear terms, so the constant
                     ' is scaled here as well. For example, a constant of 90 with a multiplier of
                     ' 1.2 becomes 108.

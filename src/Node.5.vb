@@ -151,7 +151,7 @@ Partial Public Class Node
                     RateToFromStepParentCompositionExpresssions.H2S = RateCompositionExpressions.H2S
                     RateToFromStepParentCompositionExpresssions.Other = RateCompositionExpressions.Other
                     For i As Integer = 1 To 7
-                        RateToFromStepParentCompositionExpresssions.Ci(i) = RateCompositionExpressions.Ci(i)
+                        RateToFromStepParentCompositionExpresssions.C(i) = RateCompositionExpressions.C(i)
                     Next
                     RateToFromStepParentCompositionExpresssions.N2 = RateCompositionExpressions.N2
                     RateToFromStepParentCompositionExpresssions.GasMass = RateCompositionExpressions.GasMass

@@ -491,6 +491,53 @@ Partial Public Class Node
         Paste_INTERNAL(Destination, Nothing, CutOrCopy, Parent_Edit, IncludeSubEntities)
     End Sub
 
+    ''' <summary>
+    ''' Pastes this node under the destination node, with the nodes below it when asked. A cut within
+    ''' the same model moves the node (and so its subtree). Otherwise a copy is made, or, in another
+    ''' model, a same-named node is overwritten when the user so chooses; a cut then deletes the
+    ''' source. NewTopNode is the node made at the top of this paste (Nothing there); it is skipped
+    ''' among the children, so that a node pasted below itself does not copy its own copy.
+    ''' </summary>
+    Private Sub Paste_INTERNAL(Destination As EntityInModel, NewTopNode As Node, CutOrCopy As DatabaseItem.CutCopyStates, Parent_Edit As UserEdit, IncludeSubEntities As Boolean)
+        Dim DestinationNode As Node = CType(Destination, Node)
+        Dim DestinationModel As Model = DestinationNode.ParentModel
+        If CutOrCopy = DatabaseItem.CutCopyStates.ftCut AndAlso DestinationModel Is ParentModel Then
+            Dim EditObj As New UserEdit(Me, Parent_Edit)
+            ParentNode = DestinationNode
+            Exit Sub
+        End If
+
+        Dim NewName As String = Name
+        Dim NewNode As Node = Nothing
+        If DestinationModel IsNot ParentModel Then NewNode = DestinationModel.NodeFoundFromName(NewName, True, False)
+        If NewNode IsNot Nothing AndAlso NewNode.GetType Is Me.GetType AndAlso Not IsNewCopyRequiredInPaste(DestinationModel) Then
+            Dim EditObj As New UserEdit(NewNode, Parent_Edit)
+            NewNode.ParentNode = DestinationNode
+        Else
+            DestinationModel.NameCheck(NewName, Nothing, True)
+            If NodeTypeIsBase Then
+                ' A well keeps its reservoir within the model; in another model it needs one of the same name.
+                Dim ThisWell As Well = CType(Me, Well)
+                Dim NewReservoir As Reservoir = If(DestinationModel Is ParentModel, ThisWell.ParentReservoir, DestinationModel.ReservoirFoundFromName(ThisWell.ParentReservoir.Name, True))
+                NewNode = New Well(DestinationNode, NewReservoir, NewName)
+            Else
+                NewNode = New Node(DestinationModel, NewName, DestinationModel.UseGUIs)
+                NewNode.ParentNode = DestinationNode
+            End If
+            Dim NewNodeEdit As New UserEdit(NewNode, Parent_Edit)
+            NewNodeEdit.NewlyCreatedEntityFlag = True
+        End If
+        CopySettingsAndRelatedEntitiesTo(NewNode)
+
+        If IncludeSubEntities Then
+            If NewTopNode Is Nothing Then NewTopNode = NewNode
+            For Each Child As Node In ChildNodes.GetRange(0, ChildNodes.Count)
+                If Child IsNot NewTopNode Then Child.Paste_INTERNAL(NewNode, NewTopNode, CutOrCopy, Parent_Edit, True)
+            Next
+        End If
+        If CutOrCopy = DatabaseItem.CutCopyStates.ftCut Then Delete(Nothing)
+    End Sub
+
 #End Region ' Copy/Paste Methods
 
 #Region " Methods To Check For Abandonment Changes In Forecast Run; Reopen, Abandon In Impacts And Rates Setting "

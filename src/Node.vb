@@ -219,6 +219,14 @@ Partial Public Class Node
     Public Sub New()
     End Sub
 
+    ''' <summary>
+    ''' A node shown on a map gets its pictogram here; wells and copies made without GUIs have none.
+    ''' </summary>
+    Public Sub New(ByVal Parent_Model As Model, ByVal NameOfNode As String, ByVal HasPictogram As Boolean)
+        MyBase.New(Parent_Model, NameOfNode)
+        If HasPictogram Then m_PictogramProps = New PictogramModel(Me)
+    End Sub
+
     Protected Overrides ReadOnly Property IsAssignableToReportingGroup As Boolean
         Get
             Return True
@@ -799,7 +807,7 @@ Partial Public Class Node
             Dim uptime As Double = ForecastProperties.Uptime
             Dim referenceRate As Double
             If uptime > 0 Then
-                referenceRate = RatesCD(ParentModel.BoePerKscfProdGas) / uptime
+                referenceRate = RatesCD.ReferenceFluidWeight(ParentModel.BoePerKscfProdGas) / uptime
             End If
             Return referenceRate
         End Get

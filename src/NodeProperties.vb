@@ -191,7 +191,7 @@ Public Class NodeProperties : Inherits ActivityProperties
                 isItAMultiCompletion = False
             Else
                 For Each childNode In Node.ChildNodes
-                    Dim childNodeProps As NodeProperties = childNode.NodeProperties(ParentScenario)
+                    Dim childNodeProps As NodeProperties = childNode.EntityInSpecifiedScenario(ParentScenario)
                     ' A child rules this out if it is not a base type, has its own pipeline, or is
                     ' active without pressure calculation. Disabled children are exempt only from
                     ' the last test.
@@ -473,7 +473,7 @@ Public Class NodeProperties : Inherits ActivityProperties
                 If childNode.NodeTypeIsBase Then
                     ' Every base-type child must carry WellProperties for this scenario, or the
                     ' cast throws.
-                    TotalWellCount += CType(childNode.NodeProperties(ParentScenario), WellProperties).WellCountContribution
+                    TotalWellCount += CType(childNode.EntityInSpecifiedScenario(ParentScenario), WellProperties).WellCountContribution
                 End If
             Next childNode
         End Get
@@ -483,7 +483,7 @@ Public Class NodeProperties : Inherits ActivityProperties
             EnabledWellCount = 0
             For Each childNode As Node In Node.ChildNodes
                 If childNode.NodeTypeIsBase Then
-                    Dim childNodeProps As WellProperties = CType(childNode.NodeProperties(ParentScenario), WellProperties)
+                    Dim childNodeProps As WellProperties = CType(childNode.EntityInSpecifiedScenario(ParentScenario), WellProperties)
                     ' Only Disabled is left out. AncestorDisabled, abandoned and shut-in wells
                     ' still count.
                     If childNodeProps.Status <> NodeStates.Disabled Then EnabledWellCount += childNodeProps.WellCountContribution
@@ -777,7 +777,7 @@ Public Class NodeProperties : Inherits ActivityProperties
     End Property
     Public ReadOnly Property ParentNetworkProperties As NetworkProperties
         Get
-            Return CType(Node.ParentNetwork(ParentScenario), NetworkProperties)
+            Return CType(Node.ParentNetwork.EntityInSpecifiedScenario(ParentScenario), NetworkProperties)
         End Get
     End Property
     Public Function GetChildNodeProperties() As List(Of NodeProperties)

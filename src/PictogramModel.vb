@@ -585,6 +585,43 @@ Public Class PictogramModel
         End With
     End Sub
 
+    ''' <summary>
+    ''' Reads back what WritePictogramPropertiesToSqlInsertion wrote. The container is looked up by
+    ''' name on the owner's map; when that map or container is not there yet, listeners are asked.
+    ''' </summary>
+    Friend Sub ReadPictogramPropertiesFromRecordSet(RS As FutureRecordSet)
+        UpdateCoordinates(CSng(RemoveDBNulls(RS.Fields("PictureBoxLeft").Value, 0.0)), CSng(RemoveDBNulls(RS.Fields("PictureBoxTop").Value, 0.0)), False)
+        ShapeID = RemoveDBNullsFromString(RS.Fields("ShapeID").Value)
+        FillColorName = RemoveDBNullsFromString(RS.Fields("FillColor").Value)
+        PictogramSize = RemoveDBNulls(RS.Fields("PictogramSize").Value, 0.0)
+        RotationAngle = CSng(RemoveDBNulls(RS.Fields("RotationAngle").Value, 0.0))
+        Dim FontFamilyName As String = RemoveDBNullsFromString(RS.Fields("TextFontFamilyName").Value)
+        If FontFamilyName = "" Then
+            textFont = Nothing
+        Else
+            Dim Style As Drawing.FontStyle = If(RemoveDBNullsFromBoolean(RS.Fields("TextIsBold").Value), Drawing.FontStyle.Bold, Drawing.FontStyle.Regular) Or
+                If(RemoveDBNullsFromBoolean(RS.Fields("TextIsItalic").Value), Drawing.FontStyle.Italic, Drawing.FontStyle.Regular)
+            textFont = New Drawing.Font(FontFamilyName, CSng(RemoveDBNulls(RS.Fields("TextFontSizeInPoint").Value, 8.25)), Style, Drawing.GraphicsUnit.Point)
+        End If
+        TextColorName = RemoveDBNullsFromString(RS.Fields("TextColorName").Value)
+        TextPositionAsString = RemoveDBNullsFromString(RS.Fields("TextPosition").Value)
+        If Me.m_OwnerIsNode Then
+            ParentLineColourName = RemoveDBNullsFromString(RS.Fields("ParentLineColour").Value)
+            ParentLineWidth = RemoveDBNulls(RS.Fields("ParentLineWidth").Value, 0.0)
+            StepParentLineColourName = RemoveDBNullsFromString(RS.Fields("StepParentLineColour").Value)
+            StepParentLineWidth = RemoveDBNulls(RS.Fields("StepParentLineWidth").Value, 0.0)
+        End If
+        Dim ContainerName As String = RemoveDBNullsFromString(RS.Fields("ParentContainer").Value)
+        Dim Map As IEntityWithMapGUI = If(TypeOf m_OwningEntity Is IEntityWithGUI, DirectCast(m_OwningEntity, IEntityWithGUI).parentEntity, Nothing)
+        If ContainerName = "" Then
+            UpdateParentContainer(Nothing, False)
+        ElseIf Map IsNot Nothing AndAlso Map.MapModel IsNot Nothing AndAlso Map.MapModel.MapContainerFoundFromName(ContainerName) IsNot Nothing Then
+            UpdateParentContainer(Map.MapModel.MapContainerFoundFromName(ContainerName), False)
+        Else
+            RaiseEvent ParentContainerFromNameNeeded(ContainerName)
+        End If
+    End Sub
+
     ' String properties for special Colors as Strings 
     Public Property FillColorName As String
         Get

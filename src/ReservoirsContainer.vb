@@ -82,7 +82,7 @@ Public Class ReservoirsContainer
     Friend Overrides Sub ReadPropertiesFromRecordSet(ByVal RS As FutureRecordSet, ByVal RunID As String, ByVal DatabaseToRead As FUTUREDatabase)
         DirectCast(Me, EntityInModel).Name = RemoveDBNullsFromString(RS.Fields(DatabaseFieldHoldingName()).Value, "")
         Id = RemoveDBNullsFromIdString(RS.Fields("Id").Value)
-        Me.ReadMapDiagramPropertiesFromRecordSet(RS)
+        MapModel.ReadMapPropertiesFromRecordSet(RS)
         Remarks = New StringBuilder(RemoveDBNullsFromString(RS.Fields("Remarks").Value, ""))
     End Sub
 

@@ -4,6 +4,10 @@
 ''' </summary>
 Public Class SearchRunForm
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     Private Sub SearchButton_Click(sender As Object, e As EventArgs) Handles SearchButton.Click
         Try
             Dim Wanted As String = Trim(SearchTextBox.Text)

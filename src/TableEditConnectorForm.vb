@@ -33,7 +33,7 @@ Public Class TableEditConnectorForm
         Dim AllProductionNodes As New List(Of Node)
 
         ' Only NonBaseNodes are offered, so base nodes can never be chosen as a link source.
-        For Each Network In ParentModel.Networks.Where(Function(n) n.NetworkType = Network.NetworkTypeList.ftProduction)
+        For Each Network In ParentModel.Networks.Where(Function(n) n.NetworkType = FUTURE.Network.NetworkTypeList.ftProduction)
             AllProductionNodes.AddRange(Network.NonBaseNodes)
         Next
 
@@ -45,7 +45,7 @@ Public Class TableEditConnectorForm
 
         ' Every network that is not a production network counts as injection, so its non-base
         ' nodes appear as end nodes, whatever its other type.
-        For Each Network In ParentModel.Networks.Where(Function(n) n.NetworkType <> Network.NetworkTypeList.ftProduction)
+        For Each Network In ParentModel.Networks.Where(Function(n) n.NetworkType <> FUTURE.Network.NetworkTypeList.ftProduction)
             AllInjectionNodes.AddRange(Network.NonBaseNodes)
         Next
 

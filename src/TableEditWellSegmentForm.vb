@@ -1093,7 +1093,7 @@ Partial Public Class TableEditWellSegmentForm
                         IsAdjustableTable = True
                     Else
                         IsNonAdjustableTable = True
-                        Dim xParentNode As Node = ParentModel.NodeFoundFromName(.Cells("Parent Node").Value)
+                        Dim xParentNode As Node = ParentModel.NodeFoundFromName(.Cells("Parent Node").Value, False)
                         If CStr(.Cells("Profile Type").Value) <> "Incremental" And xParentNode.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then IsLookupBySpectre = True
                         If CStr(.Cells("Join of Table to History").Value) = GetEnumDescription(Of TableFromDbProfile.TableJoinOptions)(TableFromDbProfile.TableJoinOptions.SpecifyPoints) Then IsLookUpByCum = True
                     End If

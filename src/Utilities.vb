@@ -943,7 +943,7 @@ Friend Module Utilities
     End Function
 
     'Begin code for writing to log 
-    Public Sub WriteToLog(Message As String, AlsoWriteStatusBar As Boolean, AboutRun As Model, EntryType As LogEntry.EntryTypes)
+    Public Sub WriteToLog(Message As String, Optional AlsoWriteStatusBar As Boolean = False, Optional AboutRun As Model = Nothing, Optional EntryType As LogEntry.EntryTypes = LogEntry.EntryTypes.Information)
 
         Try
             If FutureApp Is Nothing Then Exit Sub
@@ -1776,7 +1776,7 @@ Friend Module Utilities
         For Each xRes As Reservoir In currentWorkSeqProps.ModelEntity.ParentModel.Reservoirs
             For Each xWell As Well In xRes.WellSegments
 
-                Dim xWellProps As WellProperties = xWell.GetInScen(currentWorkSeqProps.ParentScenario)
+                Dim xWellProps As WellProperties = xWell.EntityInSpecifiedScenario(currentWorkSeqProps.ParentScenario)
 
                 ' A well is offered only if it has no implementation work, no historical
                 ' production at run start, and a status ordered after Inactive.
@@ -1805,7 +1805,7 @@ Friend Module Utilities
         Dim PlannedChangeIsInSelection As Boolean
         For Each xPC As PlannedChange In currentWorkSequenceProps.ParentScenario.ParentModel.PlannedChanges
 
-            Dim xPCProps As PlannedChangeProperties = xPC.GetInScen(currentWorkSequenceProps.ParentScenario)
+            Dim xPCProps As PlannedChangeProperties = xPC.EntityInSpecifiedScenario(currentWorkSequenceProps.ParentScenario)
 
             PlannedChangeIsInSelection = False
 
@@ -1892,7 +1892,7 @@ Friend Module Utilities
         Dim CurbIsInSelection As Boolean
         For Each xCurb As Curb In currentWorkSequenceProps.ParentScenario.ParentModel.Curbs
 
-            Dim xCurbProps As CurbProperties = xCurb.GetInScen(currentWorkSequenceProps.ParentScenario)
+            Dim xCurbProps As CurbProperties = xCurb.EntityInSpecifiedScenario(currentWorkSequenceProps.ParentScenario)
 
             CurbIsInSelection = False
 

@@ -3288,7 +3288,7 @@ Partial Public Class Well
             End If
             .Constant_NeumaierDouble += -BhpConstant
             Dim Multiplier As Double = 1 / dBhp_dThp
-            .ApplyMultiplierToCoefficients(Multiplier)
+            .ApplyMultiplierToCoefficients(NeumaierDouble.FromDouble(Multiplier))
             .Constant_NeumaierDouble *= Multiplier
         End With
     End Sub
@@ -3730,8 +3730,8 @@ Partial Public Class Well
         IdOfSpectrefromWhichHistCumsRead = RemoveDBNullsFromString(RS.Fields("DBfromWhichHistCumsRead").Value, "")
         NameForWhichHistCumsRead = Name
 
-        CumOilAtPredStart = RemoveDBNulls(RS.Fields("CumOilAtPredictionStart").Value, 0.0)
-        CumWaterAtPredStart = RemoveDBNulls(RS.Fields("CumWaterAtPredictionStart").Value, 0.0)
+        CumulativeOil(0) = RemoveDBNulls(RS.Fields("CumOilAtPredictionStart").Value, 0.0)
+        CumulativeWater(0) = RemoveDBNulls(RS.Fields("CumWaterAtPredictionStart").Value, 0.0)
         CumulativeGasInj(0) = RemoveDBNulls(RS.Fields("CumInjGasAtPredictionStart").Value, 0.0)
         CumulativeWaterInj(0) = RemoveDBNulls(RS.Fields("CumInjWaterAtPredictionStart").Value, 0.0)
         ' Lift gas and operating-day cums are read from the row only when history reading is on.
@@ -4219,7 +4219,7 @@ Partial Public Class Well
 
     End Function
 
-    Friend ReadOnly Property DurationsDistribution As RandomVariable
+    Friend ReadOnly Property DurationsDistribution As RandomVariable Implements IEntityWithProbabilityDistribution.DurationsDistribution
         Get
             Return StartDistribution
 
@@ -4272,7 +4272,7 @@ Partial Public Class Well
         Return True
     End Function
 
-    Friend ReadOnly Property ReservesDistribution As RandomVariable
+    Friend ReadOnly Property ReservesDistribution As RandomVariable Implements IEntityWithProbabilityDistribution.ReservesDistribution
         Get
             Return m_ReservesDistribution
         End Get
@@ -4326,7 +4326,7 @@ Partial Public Class Well
         Return True
     End Function
 
-    Friend ReadOnly Property RatesDistribution As RandomVariable
+    Friend ReadOnly Property RatesDistribution As RandomVariable Implements IEntityWithProbabilityDistribution.RatesDistribution
         Get
             Return m_RatesDistribution
         End Get

@@ -954,7 +954,7 @@ Public Class WellProperties
         ' produce at production-model rates and the stored flag is ignored. If ParentModel is
         ' Nothing, the lifted comparison gives Nothing, which If treats as False, so the stored
         ' flag is read instead.
-        If ParentModel?.DBformat < 517 AndAlso (ProductionModel.ProductionModelType = ProductionModel.ProductionModelTypes.Decline Or ProductionModel.ProductionModelType = ProductionModel.ProductionModelTypes.GasOnly) Then
+        If ParentModel?.DatabaseRunOpenedFrom?.DBformat < 517 AndAlso (ProductionModel.ProductionModelType = ProductionModel.ProductionModelTypes.Decline Or ProductionModel.ProductionModelType = ProductionModel.ProductionModelTypes.GasOnly) Then
             PrimaryControlIsProdModelRates = True
         Else
             PrimaryControlIsProdModelRates = RemoveDBNullsFromBoolean(RS.Fields("ProduceAtTableRates").Value, True)

@@ -24,7 +24,7 @@ Public Class WorkSequenceProperties
     Public Sub AddExistingWorkItem(ByRef WorkItemToAdd As WorkItem)
         Dim aWorkItem As WorkItem
 
-        aWorkItem = WorkItemToAdd.CurrentPlaceInSequence
+        aWorkItem = Me(WorkItemToAdd.CurrentPlaceInSequence)
         aWorkItem = WorkItems.Last
         WorkItemToAdd.Delete(True)
         ' The item is appended, so after recalculation it starts at the old last item's finish.

@@ -3,6 +3,10 @@
 ''' </summary>
 Public Class frmExplorerNewItemName
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
         ' A blank name is not accepted; the dialog stays open.
         If String.IsNullOrWhiteSpace(NewItemNameTextBox.Text) Then Exit Sub

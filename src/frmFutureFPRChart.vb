@@ -284,7 +284,7 @@ Partial Friend Class frmFutureFPRChart
     ''' </summary>
     ''' <returns>True if any data was added</returns>
     Public Function AddFlowPressureCurvesForOneEntityAtFirstDate(ByVal DBrun As DatabaseRun, ByVal entityName As String,
-                                                                 ByVal plotAsReference As Boolean) As Boolean
+                                                                 Optional ByVal plotAsReference As Boolean = False) As Boolean
         AddFlowPressureCurvesForOneEntityAtFirstDate = False
         If DBrun.RunType = DatabaseRun.RunTypes.Forecast Then
             Dim DBFPR = New DatabaseFlowPressureRelation(DBrun, entityName)

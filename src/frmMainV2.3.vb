@@ -386,7 +386,7 @@ Partial Public Class frmMainV2
         Try
             Using permsForm As New frmPermissionsForDbRun
                 If ActiveDock Is ModelsDockPage Then
-                    Dim run As DatabaseRun = GetActiveModel()
+                    Dim run As DatabaseRun = GetActiveModel(False)?(False)
                     ' A Nothing model skips Initialize but still shows the dialog.
                     If run IsNot Nothing Then permsForm.Initialize(run)
                 ElseIf ActiveDock Is DatabasesDockPage Then

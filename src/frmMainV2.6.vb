@@ -576,7 +576,7 @@ Partial Public Class frmMainV2
         End If
         If xEntity IsNot Nothing Then
             If showEditForm Then
-                GUIEditSpecificEntity(xEntity)
+                GUIEditSpecificEntity(xEntity, True)
 
                 ' Editing can leave the new network deleted or being deleted, and only a network
                 ' that survives is brought into the map view.
@@ -628,7 +628,7 @@ Partial Public Class frmMainV2
 
         End Select
         If xEntity IsNot Nothing Then
-            GUIEditSpecificEntity(xEntity)
+            GUIEditSpecificEntity(xEntity, True)
         End If
         Return xEntity
 
@@ -641,7 +641,7 @@ Partial Public Class frmMainV2
             Dim ShowInTable As Boolean = (sender Is TableEditSelectionToolStripMenuItem)
             Dim xModelGUI As ModelMainGUIControl = GetActiveModelGUI(False)
             If xModelGUI IsNot Nothing Then
-                GUIEditEntities(xModelGUI.GetSelectedEntities(), ShowInTable)
+                GUIEditEntities(xModelGUI.GetSelectedEntities(), ShowInTable, False)
             Else
                 EvvezoMessageBox.Show("There is no active model to edit.", "Edit Entity")
             End If

@@ -4,6 +4,10 @@
 ''' </summary>
 Public Class rename_Renamed
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     Friend Cancelled As Boolean
 
     Private Sub rename_Renamed_Shown(sender As Object, e As EventArgs) Handles Me.Shown
@@ -20,10 +24,6 @@ Public Class rename_Renamed
         newNameBox.Text = Trim(newNameBox.Text)
         Cancelled = False
         Me.DialogResult = DialogResult.OK
-    End Sub
-
-    Private Sub Cancel_Button_Click(sender As Object, e As EventArgs) Handles Cancel_Button.Click
-        Cancelled = True
     End Sub
 
     Private Sub rename_Renamed_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
