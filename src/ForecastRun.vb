@@ -2139,6 +2139,23 @@ Public Class ForecastRun
         End If
     End Sub
 
+    ''' <summary>
+    ''' Sales points allocating by flow from well to node gather their wells' path profiles during
+    ''' the calculation; those allocating by wellhead rates get them here, shared from their own
+    ''' sales, so that every sales point holds what each well of the tranche brings it.
+    ''' </summary>
+    Private Sub RollUpThisTranche_Execution()
+        For Each SalesPoint As Node In SalesPointNodes
+            If SalesPoint.SalesAllocationMethod = Node.SalesAllocationMethods.WellHeadRates Then
+                Dim Wells As New List(Of Well)
+                For Each Lower As Node In SalesPoint.AllLowerNodes
+                    If TypeOf Lower Is Well AndAlso CType(Lower, Well).IsIncludedInForecast Then Wells.Add(CType(Lower, Well))
+                Next
+                SalesPoint.SetPathProfilesForWellsInTrancheFromWellheadRates(Wells)
+            End If
+        Next
+    End Sub
+
     Private Sub ExecuteCalculationQueueAction() Implements IForecastCalculation.ExecuteCalculationQueueAction
         RollUpThisTranche()
     End Sub

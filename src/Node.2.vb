@@ -279,6 +279,36 @@ Partial Public Class Node
             Return m_PathProfilesForWellsInTranche
         End Get
     End Property
+
+    ''' <summary>
+    ''' For a sales point allocating its sales by wellhead rates: what the point receives of each
+    ''' fluid in each step is shared among the wells in proportion to what they produce of it in that
+    ''' step, and kept as their path profiles through the point.
+    ''' </summary>
+    Friend Sub SetPathProfilesForWellsInTrancheFromWellheadRates(Wells As List(Of Well))
+        Dim NumberOfSteps As Integer = ParentModel.MeAsForecastRun.NumberOfCalculationSteps
+        m_PathProfilesForWellsInTranche = New Dictionary(Of Well, DatabaseProductionProfile)
+        For Each W As Well In Wells
+            Dim Profile As New DatabaseProductionProfile With {.Entity = W, .DatesTakenFromParentForecastRunTimeStepArray = True}
+            Profile.ReDimArrays(NumberOfSteps, False)
+            m_PathProfilesForWellsInTranche.Add(W, Profile)
+        Next
+        For i As Integer = 0 To 17
+            For t As Integer = 1 To Math.Min(NumberOfSteps, ResultsProfile.UpperBound)
+                Dim PointIncrement As Double = ResultsProfile.RateAndCumulativeArrays(i).Cumulative(t) - ResultsProfile.RateAndCumulativeArrays(i).Cumulative(t - 1)
+                Dim WellsIncrement As Double = 0
+                For Each W As Well In Wells
+                    WellsIncrement += W.ResultsProfile.RateAndCumulativeArrays(i).Cumulative(t) - W.ResultsProfile.RateAndCumulativeArrays(i).Cumulative(t - 1)
+                Next
+                For Each W As Well In Wells
+                    Dim WellIncrement As Double = W.ResultsProfile.RateAndCumulativeArrays(i).Cumulative(t) - W.ResultsProfile.RateAndCumulativeArrays(i).Cumulative(t - 1)
+                    With m_PathProfilesForWellsInTranche(W).RateAndCumulativeArrays(i)
+                        .Cumulative(t) = .Cumulative(t - 1) + If(WellsIncrement = 0, 0.0, PointIncrement * WellIncrement / WellsIncrement)
+                    End With
+                Next
+            Next
+        Next
+    End Sub
     Private Sub UpdatePathProfilesForWellsInTranche(TimeIndex As Integer)
 
         Dim DaysInTimeStep As Double = (ParentModel.MeAsForecastRun.Date_EndOfCurrentTimeStep - ParentModel.MeAsForecastRun.Date_StartOfCurrentTimeStep).TotalDays
