@@ -25,9 +25,9 @@ Partial Friend Class EditWellForm
                     ' The converted oil value is multiplied by 10^6 before it is stored, so an
                     ' entry converting to 2.5 is stored as 2,500,000. The gas value below is
                     ' stored without that factor.
-                    GUIWellSegment.CumOilAtPredStart = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(oilCumAtStartTextBox.Text, PhysicalQuantityList.ftOil))
+                    GUIWellSegment.CumulativeOil(0) = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(oilCumAtStartTextBox.Text, PhysicalQuantityList.ftOil))
                 Else
-                    GUIWellSegment.CumOilAtPredStart = 0 ' so that it's greater than past cum at start.
+                    GUIWellSegment.CumulativeOil(0) = 0 ' so that it's greater than past cum at start.
                 End If
             End If
 
@@ -37,15 +37,15 @@ Partial Friend Class EditWellForm
                     ' injection is cleared. On any other network it is an injection cumulative and
                     ' production is cleared, so at most one of the two is nonzero afterwards.
                     If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
-                        GUIWellSegment.CumProdGasAtPredStart = ftCDbl(ConvertFromGuiStringToFieldUnits(gasCumAtStartTextBox.Text, PhysicalQuantityList.ftGas))
-                        GUIWellSegment.CumGasInjAtPredStart = 0
+                        GUIWellSegment.CumulativeProducedGas(0) = ftCDbl(ConvertFromGuiStringToFieldUnits(gasCumAtStartTextBox.Text, PhysicalQuantityList.ftGas))
+                        GUIWellSegment.CumulativeGasInj(0) = 0
                     Else
-                        GUIWellSegment.CumProdGasAtPredStart = 0
-                        GUIWellSegment.CumGasInjAtPredStart = ftCDbl(ConvertFromGuiStringToFieldUnits(gasCumAtStartTextBox.Text, PhysicalQuantityList.ftGas))
+                        GUIWellSegment.CumulativeProducedGas(0) = 0
+                        GUIWellSegment.CumulativeGasInj(0) = ftCDbl(ConvertFromGuiStringToFieldUnits(gasCumAtStartTextBox.Text, PhysicalQuantityList.ftGas))
                     End If
                 Else
-                    GUIWellSegment.CumProdGasAtPredStart = 0
-                    GUIWellSegment.CumGasInjAtPredStart = 0 ' so that it's greater than past cum at start.
+                    GUIWellSegment.CumulativeProducedGas(0) = 0
+                    GUIWellSegment.CumulativeGasInj(0) = 0 ' so that it's greater than past cum at start.
                 End If
             End If
 
@@ -54,7 +54,7 @@ Partial Friend Class EditWellForm
                     ' Water follows the same network split: produced water on gas production
                     ' networks, injected water otherwise. Both branches scale by 10^6.
                     If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
-                        GUIWellSegment.CumWaterAtPredStart = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
+                        GUIWellSegment.CumulativeWater(0) = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
                     Else
                         GUIWellSegment.CumulativeWaterInj(0) = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(waterCumAtStartTextBox.Text, PhysicalQuantityList.ftWater))
                     End If
@@ -62,7 +62,7 @@ Partial Friend Class EditWellForm
                     ' Non-numeric text zeroes only the water cumulative that matches the network
                     ' type; the other one is left unchanged.
                     If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
-                        GUIWellSegment.CumWaterAtPredStart = 0 ' so that it's greater than past cum at start.
+                        GUIWellSegment.CumulativeWater(0) = 0 ' so that it's greater than past cum at start.
                     Else
                         GUIWellSegment.CumulativeWaterInj(0) = 0
                     End If

@@ -1322,32 +1322,32 @@ Partial Public Class TableEditWellSegmentForm
                 Select Case .ParentNetwork.NetworkType
                     Case Network.NetworkTypeList.ftProduction
                         If IsNumeric(xRow.Cells("Oil at start").Value) Then
-                            .CumOilAtPredStart = 1000000.0# * ConvertFromGuiStringToFieldUnits(xRow.Cells("Oil at start").Value, PhysicalQuantityList.ftLiquidCumulative)
+                            .CumulativeOil(0) = 1000000.0# * ConvertFromGuiStringToFieldUnits(xRow.Cells("Oil at start").Value, PhysicalQuantityList.ftLiquidCumulative)
                         Else
-                            .CumOilAtPredStart = 0.0#
+                            .CumulativeOil(0) = 0.0#
                         End If
                         If IsNumeric(xRow.Cells("Total Gas at start").Value) Then
-                            .CumProdGasAtPredStart = ConvertFromGuiStringToFieldUnits(xRow.Cells("Total Gas at start").Value, PhysicalQuantityList.ftGasCumulative, 1000000000.0#, 1000000.0#)
+                            .CumulativeProducedGas(0) = ConvertFromGuiStringToFieldUnits(xRow.Cells("Total Gas at start").Value, PhysicalQuantityList.ftGasCumulative, 1000000000.0#, 1000000.0#)
                         Else
-                            .CumProdGasAtPredStart = 0.0#
+                            .CumulativeProducedGas(0) = 0.0#
                         End If
                         If IsNumeric(xRow.Cells("Water at start").Value) Then
-                            .CumWaterAtPredStart = 1000000.0# * ConvertFromGuiStringToFieldUnits(xRow.Cells("Water at start").Value, PhysicalQuantityList.ftLiquidCumulative)
+                            .CumulativeWater(0) = 1000000.0# * ConvertFromGuiStringToFieldUnits(xRow.Cells("Water at start").Value, PhysicalQuantityList.ftLiquidCumulative)
                         Else
-                            .CumWaterAtPredStart = 0.0#
+                            .CumulativeWater(0) = 0.0#
                         End If
 
 
                     Case Else
                         If IsNumeric(xRow.Cells("Total Gas at start").Value) Then
-                            .CumGasInjAtPredStart = ConvertFromGuiStringToFieldUnits(xRow.Cells("Total Gas at start").Value, PhysicalQuantityList.ftGasCumulative, 1000000000.0#, 1000000.0#)
+                            .CumulativeGasInj(0) = ConvertFromGuiStringToFieldUnits(xRow.Cells("Total Gas at start").Value, PhysicalQuantityList.ftGasCumulative, 1000000000.0#, 1000000.0#)
                         Else
-                            .CumGasInjAtPredStart = 0.0#
+                            .CumulativeGasInj(0) = 0.0#
                         End If
                         If IsNumeric(xRow.Cells("Water at start").Value) Then
-                            .CumWaterInjAtPredStart = 1000000.0# * ConvertFromGuiStringToFieldUnits(xRow.Cells("Water at start").Value, PhysicalQuantityList.ftLiquidCumulative)
+                            .CumulativeWaterInj(0) = 1000000.0# * ConvertFromGuiStringToFieldUnits(xRow.Cells("Water at start").Value, PhysicalQuantityList.ftLiquidCumulative)
                         Else
-                            .CumWaterInjAtPredStart = 0.0#
+                            .CumulativeWaterInj(0) = 0.0#
                         End If
                 End Select
             End If
