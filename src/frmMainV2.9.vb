@@ -300,11 +300,11 @@ Partial Public Class frmMainV2
 #Region "Events"
 
 
-    Private Sub frmMainV2_DpiChanged(sender As Object, e As DpiChangedEventArgs) Handles Me.DpiChanged
+    Private Sub frmMainV2_DpiChanged(sender As Object, e As DpiChangedEventArgs)
 
     End Sub
 
-    Private Sub RibbonControlAdv1_DpiChangedAfterParent(sender As Object, e As EventArgs) Handles RibbonControlAdv1.DpiChangedAfterParent
+    Private Sub RibbonControlAdv1_DpiChangedAfterParent(sender As Object, e As EventArgs)
 
     End Sub
 
