@@ -25,6 +25,13 @@ Public Class CreateEntitiesFromExcel
         Return New List(Of EntityInModel)
     End Function
 
+    Private Sub CreateEntitiesFromExcel_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' Derived designers may set a smaller size: the form grows to show the whole layout.
+        Dim width As Integer = Math.Max(ClientSize.Width, 645)
+        Dim height As Integer = MainTableLayoutPanel.GetPreferredSize(New Size(width, 0)).Height
+        ClientSize = New Size(width, Math.Max(ClientSize.Height, height))
+    End Sub
+
     Private Sub BrowseWorkbookButton_Click(sender As Object, e As EventArgs) Handles BrowseWorkbookButton.Click
         Try
             Using ofd As New OpenFileDialog

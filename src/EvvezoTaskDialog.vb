@@ -107,7 +107,7 @@ Public Module EvvezoTaskDialog
                                        .StartPosition = If(Owner Is Nothing, FormStartPosition.CenterScreen, FormStartPosition.CenterParent)}
             Dim Layout As New TableLayoutPanel With {.AutoSize = True, .ColumnCount = 2, .Padding = New Padding(12), .Dock = DockStyle.Fill}
             Layout.Controls.Add(New PictureBox With {.Image = DialogIcon.ToBitmap, .SizeMode = PictureBoxSizeMode.AutoSize, .Margin = New Padding(0, 0, 12, 0)}, 0, 0)
-            Dim Messages As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.TopDown}
+            Dim Messages As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False}
             If Not String.IsNullOrEmpty(Instruction) Then
                 Messages.Controls.Add(New Label With {.Text = Instruction, .AutoSize = True, .MaximumSize = New Size(480, 0), .ForeColor = Color.DarkBlue,
                                                       .Font = New Font(SystemFonts.MessageBoxFont.FontFamily, SystemFonts.MessageBoxFont.Size * 1.3F)})
