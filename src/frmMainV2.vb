@@ -322,7 +322,7 @@ Partial Public Class frmMainV2
   ''' indexer throws KeyNotFoundException, so TryGetValue is the call to use when the model may not
   ''' have been registered.
   ''' </summary>
-  Private ModelAndGUIMap As Dictionary(Of Model, ModelMainGUIControl)
+  Private ModelAndGUIMap As New Dictionary(Of Model, ModelMainGUIControl)
 
 #Region "Events"
 
