@@ -61,13 +61,7 @@ Public Class CreateEntitiesFromExcel
             If String.IsNullOrWhiteSpace(DataBox.Text) Then Throw New ApplicationException("Please specify the Excel range holding the list.")
             Utilities.SetToWaitCursor()
             Dim table As DataTable = ExcelUtilities.GetDataTableFromXLSIORange(TextWorkbook.Text, DataBox.Text, Syncfusion.XlsIO.ExcelExportDataTableOptions.ComputedFormulaValues Or Syncfusion.XlsIO.ExcelExportDataTableOptions.DefaultStyleColumnTypes)
-            Dim dataArray(table.Rows.Count - 1, table.Columns.Count - 1) As Object
-            For r As Integer = 0 To table.Rows.Count - 1
-                For c As Integer = 0 To table.Columns.Count - 1
-                    If Not IsDBNull(table.Rows(r)(c)) Then dataArray(r, c) = table.Rows(r)(c)
-                Next
-            Next
-            Dim created As List(Of EntityInModel) = CreateEntitiesFromDataArray(dataArray)
+            Dim created As List(Of EntityInModel) = CreateEntitiesFromDataArray(table.To2DArray(False, True))
             Utilities.SetToDefaultCursor()
             If created.Count > 0 Then
                 FutureApp.ActiveModel.ChangesMadeButNotSaved = True

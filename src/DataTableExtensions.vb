@@ -5,16 +5,16 @@ Public Module DataTableExtensions
 
     ''' <summary>
     ''' The table's values as a 2-D array (rows, columns), with the column names as a first row when
-    ''' asked.
+    ''' asked, and empty (DBNull) cells left Nothing when asked.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension>
-    Public Function To2DArray(Table As DataTable, IncludeColumnNames As Boolean) As Object(,)
+    Public Function To2DArray(Table As DataTable, IncludeColumnNames As Boolean, Optional DBNullAsNothing As Boolean = False) As Object(,)
         Dim Offset As Integer = If(IncludeColumnNames, 1, 0)
         Dim Result(Table.Rows.Count + Offset - 1, Table.Columns.Count - 1) As Object
         For c = 0 To Table.Columns.Count - 1
             If IncludeColumnNames Then Result(0, c) = Table.Columns(c).ColumnName
             For r = 0 To Table.Rows.Count - 1
-                Result(r + Offset, c) = Table.Rows(r)(c)
+                If Not (DBNullAsNothing AndAlso IsDBNull(Table.Rows(r)(c))) Then Result(r + Offset, c) = Table.Rows(r)(c)
             Next
         Next
         Return Result

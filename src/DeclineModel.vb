@@ -456,13 +456,7 @@ Public MustInherit Class DeclineModel
     ''' start), or Nothing.
     ''' </summary>
     Protected Function RecordThatPredictionStartHonours() As DatabaseProductionProfile
-        Dim TheWell As Well = TryCast(ParentModel.ParentMsEntity, Well)
-        If TheWell Is Nothing Then Return Nothing
-        Select Case m_PredictionStartOption
-            Case ParameterSpecification.HonorLastPriorHistorical : Return TheWell.LastHistoricalPriorToStart
-            Case ParameterSpecification.HonorLastPriorWellTest : Return TheWell.LastWellTestPriorToStart
-            Case Else : Return Nothing
-        End Select
+        Return ParentModel.RecordHonouredBy(m_PredictionStartOption)
     End Function
     Public Overridable ReadOnly Property CumHydrocarbonAtPointThatPredictionStartHonours As Double
         Get
@@ -516,12 +510,13 @@ Public MustInherit Class DeclineModel
         Return True
     End Function
     ''' <summary>
-    ''' Sets the curve from a nominal decline D_PerOpYear and a point (CumHC, Rate) on it: on the
+    ''' Sets the curve from a nominal decline D_PerOpDay (per operating day: the edit forms divide
+    ''' the typed yearly figure by 365.25) and a point (CumHC, Rate) on it: on the
     ''' plateau the point gives the plateau value; past it, the plateau value is chosen so the curve
     ''' passes through the point, and TechnicalUR follows from D.
     ''' </summary>
-    Public Sub SetParametersFrom_D_and_dQ_dX(ByVal D_PerOpYear As Double, ByVal CumHC As Double, ByVal Rate As Double, ByVal CumAtPredStartHonoured As Double)
-        If D_PerOpYear <= 0 OrElse Rate <= 0 Then Exit Sub
+    Public Sub SetParametersFrom_D_and_dQ_dX(ByVal D_PerOpDay As Double, ByVal CumHC As Double, ByVal Rate As Double, ByVal CumAtPredStartHonoured As Double)
+        If D_PerOpDay <= 0 OrElse Rate <= 0 Then Exit Sub
         If Not m_UsePlateau Then
             m_CumAtPlateauEnd = CumHC
             m_CumAtPlateauStart = CumHC
@@ -531,7 +526,7 @@ Public MustInherit Class DeclineModel
         Else
             ' Keep the nominal decline at the point: q(Q) for a decline starting at the point,
             ' extended back to the plateau end.
-            Dim D As Double = D_PerOpYear / DAYS_PER_YEAR
+            Dim D As Double = D_PerOpDay
             m_dQ_dX_OnPlateau = Rate
             Dim Span As Double = Rate * InitialShapeSlope / D
             Dim u As Double = (CumHC - m_CumAtPlateauEnd) / (CumHC - m_CumAtPlateauEnd + Span)
@@ -541,7 +536,7 @@ Public MustInherit Class DeclineModel
             OnParametersChanged()
             Exit Sub
         End If
-        d_Nominal_PerOperatingYear = D_PerOpYear
+        d_Nominal = D_PerOpDay
     End Sub
     ''' <summary>
     ''' Sets the plateau value, keeping the nominal decline; the plateau runs at least to CumHC.

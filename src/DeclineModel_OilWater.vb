@@ -208,8 +208,7 @@ Public Class DeclineModel_OilWater
     ''' </summary>
     Public Property Gor_AtChosenStart As Double
         Get
-            If Module1.MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then Return Gor_Initial
-            Return Trend(Gor_Initial, Gor_Terminal, PrimaryDeclineModel.CumHydrocarbonAtPredictionStart)
+            Return ValueAtChosenStart(Gor_Initial, Gor_Terminal)
         End Get
         Set(value As Double)
             Gor_Initial = InitialFromValueAtChosenStart(value, Gor_Terminal)
@@ -217,13 +216,16 @@ Public Class DeclineModel_OilWater
     End Property
     Public Property LiquidRate_AtChosenStart As Double
         Get
-            If Module1.MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then Return LiquidRate_Initial
-            Return Trend(LiquidRate_Initial, LiquidRate_Terminal, PrimaryDeclineModel.CumHydrocarbonAtPredictionStart)
+            Return ValueAtChosenStart(LiquidRate_Initial, LiquidRate_Terminal)
         End Get
         Set(value As Double)
             LiquidRate_Initial = InitialFromValueAtChosenStart(value, LiquidRate_Terminal)
         End Set
     End Property
+    Private Function ValueAtChosenStart(ByVal Initial As Double, ByVal Terminal As Double) As Double
+        If Module1.MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then Return Initial
+        Return Trend(Initial, Terminal, PrimaryDeclineModel.CumHydrocarbonAtPredictionStart)
+    End Function
     Private Function InitialFromValueAtChosenStart(ByVal Value As Double, ByVal Terminal As Double) As Double
         If Module1.MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then Return Value
         Dim Primary As DeclineModel = PrimaryDeclineModel
@@ -356,25 +358,16 @@ Public Class DeclineModel_OilWater
             GorStartOption(MaintainOption) = value
         End Set
     End Property
-    Private Function HonouredRecord(ByVal StartOption As ParameterSpecification) As DatabaseProductionProfile
-        Dim TheWell As Well = TryCast(m_ParentModel.ParentMsEntity, Well)
-        If TheWell Is Nothing Then Return Nothing
-        Select Case StartOption
-            Case ParameterSpecification.HonorLastPriorHistorical : Return TheWell.LastHistoricalPriorToStart
-            Case ParameterSpecification.HonorLastPriorWellTest : Return TheWell.LastWellTestPriorToStart
-            Case Else : Return Nothing
-        End Select
-    End Function
     Public ReadOnly Property CumOilAtPointThatGorStartHonours As Double
         Get
-            Dim Record As DatabaseProductionProfile = HonouredRecord(m_GorStartOption)
+            Dim Record As DatabaseProductionProfile = m_ParentModel.RecordHonouredBy(m_GorStartOption)
             If Record Is Nothing OrElse Record.NoDataFound Then Return Double.NaN
             Return Record.Oil.Cumulative(0)
         End Get
     End Property
     Public ReadOnly Property GorAtPointThatPredictionStartHonours As Double
         Get
-            Dim Record As DatabaseProductionProfile = HonouredRecord(m_GorStartOption)
+            Dim Record As DatabaseProductionProfile = m_ParentModel.RecordHonouredBy(m_GorStartOption)
             If Record Is Nothing OrElse Record.NoDataFound Then Return Double.NaN
             Dim Oil As Double = Record.Oil.RatePerProductionDay(0)
             If Oil = 0 Then Return 0
@@ -383,14 +376,14 @@ Public Class DeclineModel_OilWater
     End Property
     Public ReadOnly Property CumOilAtPointThatLiquidStartHonours As Double
         Get
-            Dim Record As DatabaseProductionProfile = HonouredRecord(m_LiquidRateStartOption)
+            Dim Record As DatabaseProductionProfile = m_ParentModel.RecordHonouredBy(m_LiquidRateStartOption)
             If Record Is Nothing OrElse Record.NoDataFound Then Return Double.NaN
             Return Record.Oil.Cumulative(0)
         End Get
     End Property
     Public ReadOnly Property LiquidRateAtPointThatLiquidRateStartHonours As Double
         Get
-            Dim Record As DatabaseProductionProfile = HonouredRecord(m_LiquidRateStartOption)
+            Dim Record As DatabaseProductionProfile = m_ParentModel.RecordHonouredBy(m_LiquidRateStartOption)
             If Record Is Nothing OrElse Record.NoDataFound Then Return Double.NaN
             Return Record.Oil.RatePerProductionDay(0) + Record.Water.RatePerProductionDay(0)
         End Get

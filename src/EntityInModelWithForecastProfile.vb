@@ -8,7 +8,9 @@ Public MustInherit Class EntityInModelWithForecastProfile
     Inherits EntityInModel
 
     ''' <summary>
-    ''' Fluid indices, matching the FluidSet indices; the last ones have no fluid-set slot.
+    ''' Fluid indices, matching the FluidSet indices. The slots of flows with no node constraint
+    ''' (solution gas 8, power used 12 and generated 13, voidage 16, replacement 17) carry the
+    ''' names that Node.MaxRateInCalculations treats as unconstrained.
     ''' </summary>
     Public Enum ORate
         Oil = 0
@@ -19,21 +21,16 @@ Public MustInherit Class EntityInModelWithForecastProfile
         Injection_Gas = 5
         Injection_Water = 6
         Condensate = 7
-        SolGas = 8
+        HeatLossed = 8
         UDF = 9
         Liquid = 10
         PowerSupplied = 11
-        PowerUsed = 12
-        PowerGenerated = 13
+        HotFluid = 12
+        CooledFluid = 13
         GHG = 14
         LiftUsed = 15
-        Voidage = 16
-        Replacement = 17
-        HeatLossed = 18
-        HotFluid = 19
-        CooledFluid = 20
-        FlowingTemperature = 21
-        LiftGasInjectionTemperature = 22
+        FlowingTemperature = 16
+        LiftGasInjectionTemperature = 17
     End Enum
 
     ' Rates per calendar day in the current calculation step.
@@ -55,8 +52,12 @@ Public MustInherit Class EntityInModelWithForecastProfile
         MyBase.New()
     End Sub
 
+    ''' <summary>
+    ''' The results profile is made at once: the node accessors of the cumulatives use it directly.
+    ''' </summary>
     Public Sub New(ByVal Parent_Model As Model, ByVal EntityName As String)
         MyBase.New(Parent_Model, EntityName)
+        m_ResultsProfile = ResultsProfile
     End Sub
 
 #Region " Kind of entity "
@@ -343,6 +344,8 @@ Public MustInherit Class EntityInModelWithForecastProfile
                     m_ReportingProfile = GetReportingProfileFromSumOfWells()
                 Else
                     m_ReportingProfile = NewProfileAtReportSteps()
+                    ' Every report step starts at the cumulatives at prediction start.
+                    If ParentModel.MeAsForecastRun IsNot Nothing Then CarryCumulativesForward(ResultsProfileForReporting, 0, 0)
                 End If
             End If
             Return m_ReportingProfile
@@ -393,15 +396,27 @@ Public MustInherit Class EntityInModelWithForecastProfile
         Dim t As Integer = Math.Min(Run.CurrentTimeStepIndex, Source.UpperBound)
         Dim r As Integer = ReportIndexOfTimeStep(Run, t)
         If r < 0 OrElse r > ReportingProfile.UpperBound Then Exit Sub
+        CarryCumulativesForward(Source, t, r)
         With ReportingProfile
-            For i As Integer = 0 To FluidSet(Of Double).UpperBound
-                .RateAndCumulativeArrays(i).Cumulative(r) = Source.RateAndCumulativeArrays(i).Cumulative(t)
-            Next
-            .CumulativeOperatingDays(r) = Source.CumulativeOperatingDays(t)
             If r > 0 AndAlso t > 0 Then
                 .ReservoirOrInPressure(r - 1) = Source.ReservoirOrInPressure(t - 1)
                 .UptimeFraction(r - 1) = Source.UptimeFraction(t - 1)
             End If
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Puts the cumulatives of calculation step t into report step r and every later one, so the
+    ''' report steps an entity no longer reports (once abandoned) keep its last cumulatives.
+    ''' </summary>
+    Private Sub CarryCumulativesForward(ByVal Source As DatabaseProductionProfile, ByVal t As Integer, ByVal r As Integer)
+        With ReportingProfile
+            For k As Integer = r To .UpperBound
+                For i As Integer = 0 To FluidSet(Of Double).UpperBound
+                    .RateAndCumulativeArrays(i).Cumulative(k) = Source.RateAndCumulativeArrays(i).Cumulative(t)
+                Next
+                .CumulativeOperatingDays(k) = Source.CumulativeOperatingDays(t)
+            Next
         End With
     End Sub
 
@@ -637,6 +652,10 @@ Public MustInherit Class EntityInModelWithForecastProfile
     ''' profile keeps the cumulatives at prediction start already set in it.
     ''' </summary>
     Friend Overridable Sub Initialise()
+        ' A results profile made while the entity was copied into the run is stretched to the
+        ' run's calculation steps, keeping its prediction-start slot.
+        Dim Run As ForecastRun = ParentModel.MeAsForecastRun
+        If Run IsNot Nothing AndAlso ResultsProfile.UpperBound < Run.NumberOfCalculationSteps Then ResultsProfile.ReDimArrays(Run.NumberOfCalculationSteps, True)
         RatesCD = New DoubleFluidSet
         m_ReportingProfile = Nothing
         m_ReportStepsWritten = 0
@@ -647,10 +666,14 @@ Public MustInherit Class EntityInModelWithForecastProfile
         RateCompositionExpressions = New CompositionExpressionsSet
     End Sub
 
+    ''' <summary>
+    ''' Drops the terms of the last solution. Empty sets are left, because Node and Well build
+    ''' theirs again by clearing and adding to them.
+    ''' </summary>
     Friend Overridable Sub SetAllRateTermsToNothing()
         If RateExpressions IsNot Nothing Then RateExpressions.Delete()
-        RateExpressions = Nothing
-        RateCompositionExpressions = Nothing
+        RateExpressions = New RateExpressionsSet
+        RateCompositionExpressions = New CompositionExpressionsSet
     End Sub
 
     Public Overridable Sub ReadSolutionValuesFromVariablesAndExpressions()

@@ -54,7 +54,7 @@ Partial Public Class EntityMapGUI
     Private Sub UpdateHighlight()
         ' While locked, alpha values stay as they were last computed, even when the selection or
         ' options change.
-        If LockHighlightCheckBox.Checked Then Exit Sub
+        If LockHighlightCheckBox.Checked OrElse DisplayedMap Is Nothing Then Exit Sub
         Dim primaryEntityPictogram As PrimaryEntityBasePictogram
         Dim baseTransparencyAlphaValue As Integer = m_transparencyAlphaValue
         Dim noTransparencyAlphaValue As Integer = 255

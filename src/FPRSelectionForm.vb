@@ -18,18 +18,7 @@ Public Class FPRSelectionForm
     End Sub
 
     Private Sub BrowseButton_Click(sender As Object, e As EventArgs) Handles BrowseButton.Click
-        Try
-            Using OFD As New FutureOpenFileDialog
-                OFD.OFD.Title = "Specify database"
-                If OFD.OFD.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
-                Dim xDb As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(OFD.OFD.FileName)
-                If xDb Is Nothing Then Exit Sub
-                Dim xRun As String = FileUtilities.ShowOpenDBItemDialog(xDb, FUTUREDatabase.RecentFolderTypes.OpenRun, EvvezoBrowser.TypesToOpen.Models)
-                If Not String.IsNullOrWhiteSpace(xRun) Then SetRun(xDb.DatabaseRunFromLongName(xRun))
-            End Using
-        Catch ex As Exception
-            ErrorsFromGUI(True, ex, "", Nothing)
-        End Try
+        BrowseForModelRun(Me, AddressOf SetRun)
     End Sub
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click

@@ -23,20 +23,12 @@ Public Class GasComposition
     ''' <summary>
     ''' Mole fraction of hydrocarbon component C1 to C7 (iPhase 1 to 7).
     ''' </summary>
-    Public Property Fraction(ByVal iPhase As Integer, Optional ByVal Index As Integer = 0) As Double
+    Default Public Property Fraction(ByVal iPhase As Integer, Optional ByVal Index As Integer = 0) As Double
         Get
             Return Point(Index)(iPhase)
         End Get
         Set(value As Double)
             Point(Index)(iPhase) = value
-        End Set
-    End Property
-    Default Public Property Item(ByVal iPhase As Integer, ByVal Index As Integer) As Double
-        Get
-            Return Fraction(iPhase, Index)
-        End Get
-        Set(value As Double)
-            Fraction(iPhase, Index) = value
         End Set
     End Property
     Public Property Ci(ByVal iPhase As Integer, Optional ByVal Index As Integer = 0) As Double

@@ -264,28 +264,35 @@ Public Class GenericDatabase
         Dim Writeable = TryCast(Me, GenericWriteableDatabase)
         If Writeable IsNot Nothing Then Writeable.PauseUntilBackgroundTransactionsExecuted("")
         If ConnectionToUse Is Nothing Then ConnectionToUse = MainConnection
-        Dim Table As New DataTable
         Using cmd As IDbCommand = ConnectionToUse.CreateCommand()
             cmd.CommandText = Sql
             If MyFutureUserSettings.StandardDatabaseTimeOut > 0 Then cmd.CommandTimeout = MyFutureUserSettings.StandardDatabaseTimeOut
-            ' Filled row by row rather than by DataTable.Load, which would add the key constraints the
-            ' reader reports for table columns and so reject joins that repeat a key.
             Using Reader As IDataReader = cmd.ExecuteReader()
-                For i = 0 To Reader.FieldCount - 1
-                    Dim ColumnName As String = Reader.GetName(i), UniqueName As String = ColumnName, n As Integer = 0
-                    While Table.Columns.Contains(UniqueName)
-                        n += 1
-                        UniqueName = ColumnName & n.ToString
-                    End While
-                    Table.Columns.Add(UniqueName, Reader.GetFieldType(i))
-                Next
-                Dim Values(Reader.FieldCount - 1) As Object
-                While Reader.Read()
-                    Reader.GetValues(Values)
-                    Table.Rows.Add(Values)
-                End While
+                Return TableFromReader(Reader)
             End Using
         End Using
+    End Function
+
+    ''' <summary>
+    ''' The reader's rows as a table. Filled row by row rather than by DataTable.Load, which would
+    ''' add the key constraints the reader reports for table columns and so reject joins that
+    ''' repeat a key; a repeated column name gets a number.
+    ''' </summary>
+    Friend Shared Function TableFromReader(ByVal Reader As IDataReader) As DataTable
+        Dim Table As New DataTable
+        For i = 0 To Reader.FieldCount - 1
+            Dim ColumnName As String = Reader.GetName(i), UniqueName As String = ColumnName, n As Integer = 0
+            While Table.Columns.Contains(UniqueName)
+                n += 1
+                UniqueName = ColumnName & n.ToString
+            End While
+            Table.Columns.Add(UniqueName, Reader.GetFieldType(i))
+        Next
+        Dim Values(Reader.FieldCount - 1) As Object
+        While Reader.Read()
+            Reader.GetValues(Values)
+            Table.Rows.Add(Values)
+        End While
         Return Table
     End Function
 

@@ -787,9 +787,9 @@ Partial Public Class GenericWriteableDatabase
     If Not BackgroundSqlThreadsToBeUsed Then Exit Sub
     Dim myTime As DateTime = DateAndTime.Now
 
-    ' Waits until the queue is empty. With ContinueOnceMemoryAvailable it also stops as soon as
-    ' the memory check passes.
-    While m_QueueOfTransactionsForBackgroundWriting.Count > 0 AndAlso (ContinueOnceMemoryAvailable = False OrElse IsMemoryAvailableForQueuedCommands = False)
+    ' Waits until the queue is empty and no worker is still executing the last item it took.
+    ' With ContinueOnceMemoryAvailable it also stops as soon as the memory check passes.
+    While (m_QueueOfTransactionsForBackgroundWriting.Count > 0 OrElse m_NumberOfBackgroundWritingTasksRunning > 0) AndAlso (ContinueOnceMemoryAvailable = False OrElse IsMemoryAvailableForQueuedCommands = False)
       ' The limit in milliseconds is 100 × StandardDatabaseTimeOut. For example, a setting of 600
       ' gives 60,000 ms.
       If (DateAndTime.Now - myTime).TotalMilliseconds > 100 * MyFutureUserSettings.StandardDatabaseTimeOut Then Throw New ApplicationException("Time-out exceeded for background SQL execution for database " & [Address] & vbCr & vbCr & "If you are in the middle of a 'Quick Save As..', this may have failed. It is recommended you try again after increasing the database command time-out limit (Main Menu > Tools > Options")

@@ -127,6 +127,7 @@ Partial Class MACTableForm
         For Each c In {clmUserName, DataGridViewTextBoxColumn15, DataGridViewTextBoxColumn6} : c.HeaderText = "User Name" : Next
         For Each g In {dgvWellApproval, dgvNodeApproval, dgvModificationApproval} : g.AllowUserToAddRows = False : g.RowHeadersVisible = False : g.ReadOnly = True : g.Width = 340 : Next
         dgvWellSummary.AllowUserToAddRows = False : dgvWellSummary.RowHeadersVisible = False : dgvWellSummary.ReadOnly = True
+        For Each g In {WellsDGV, NodesDGV, ModificationsDGV} : g.AllowUserToAddRows = False : Next
         For Each l In {WellApprovalLabel, NodeApprovalLabel, ModificationApprovalLabel} : l.Text = "Approval History" : l.TextAlign = ContentAlignment.MiddleRight : Next
         SummaryLabel.Text = "Reservoir Summary"
         FlowLayoutPanel1.Controls.AddRange({DisplayWellsItalicsCheckBox, ItalicsWellsLabel}) : FlowLayoutPanel2.Controls.AddRange({DisplayWellsStrikeOutCheckBox, StrikeOutWellsLabel})

@@ -44,7 +44,7 @@ Partial Class MACTableForm
     ''' Passing False rebuilds all three tables at once; passing True holds back full rebuilds until
     ''' False is passed again or F5 is pressed.
     ''' </summary>
-    Friend Sub UpdateGUIRefreshState(newValue As Boolean)
+    Friend Overrides Sub UpdateGUIRefreshState(newValue As Boolean)
         SuspendRefresh = newValue
     End Sub
 

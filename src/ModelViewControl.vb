@@ -95,7 +95,8 @@ Partial Public Class ModelViewControl
             If Me.IsAncestorSiteInDesignMode Then Return
 
             If Me.Visible Then
-                ToolStripManager.RevertMerge(ParentModelGUI.BaseModelContextMenuStrip)
+                ' With nothing merged yet, Windows Forms returns False here while Mono throws ArgumentNullException: both mean nothing to revert.
+                Try : ToolStripManager.RevertMerge(ParentModelGUI.BaseModelContextMenuStrip) : Catch ex As ArgumentNullException : End Try
                 ToolStripManager.Merge(ViewSpecificContextMenu, ParentModelGUI.BaseModelContextMenuStrip)
             End If
         Catch Ex As Exception

@@ -82,6 +82,19 @@ Public Class ProductionModel
             Return TryCast(m_Parent.ModelEntity, EntityInModelWithForecastProfile)
         End Get
     End Property
+    ''' <summary>
+    ''' The record a start option honours (the well's last historical or well-test record before
+    ''' the start), or Nothing.
+    ''' </summary>
+    Friend Function RecordHonouredBy(ByVal StartOption As ParameterSpecification) As DatabaseProductionProfile
+        Dim TheWell As Well = TryCast(ParentMsEntity, Well)
+        If TheWell Is Nothing Then Return Nothing
+        Select Case StartOption
+            Case ParameterSpecification.HonorLastPriorHistorical : Return TheWell.LastHistoricalPriorToStart
+            Case ParameterSpecification.HonorLastPriorWellTest : Return TheWell.LastWellTestPriorToStart
+            Case Else : Return Nothing
+        End Select
+    End Function
     Public ReadOnly Property Uptime As Double
         Get
             Dim WellProps As WellProperties = TryCast(m_Parent, WellProperties)
@@ -514,11 +527,34 @@ Public Class ProductionModel
     Public Sub InitialiseIndexVariables()
         If IsTable Then
             Table.ValueOfIndexVariable = Table.StartValue
-        ElseIf UsingGasDecline Then
-            m_GasDeclineModel.MoveToPointOnCurves_CumHC(m_GasDeclineModel.CumHydrocarbonAtPredictionStart)
-        Else
-            m_OilWaterDeclineModel.MoveToPointOnCurves_CumHC(m_OilWaterDeclineModel.PrimaryDeclineModel.CumHydrocarbonAtPredictionStart)
+            Exit Sub
         End If
+        ' An oil decline with its gas from a gas decline uses both.
+        If UsingGasDecline Then m_GasDeclineModel.MoveToPointOnCurves_CumHC(m_GasDeclineModel.CumHydrocarbonAtPredictionStart)
+        If Not UsingGasDecline OrElse UsingDecline Then m_OilWaterDeclineModel.MoveToPointOnCurves_CumHC(m_OilWaterDeclineModel.PrimaryDeclineModel.CumHydrocarbonAtPredictionStart)
+    End Sub
+    ''' <summary>
+    ''' Moves the current point on by the volumes of a calculation step, in the model's own volumes
+    ''' (without the reserves multiplier): a table along its index variable (a date-indexed table
+    ''' follows the run's dates by itself), the declines along their cumulatives.
+    ''' </summary>
+    Public Sub MoveOnByStepVolumes(ByVal Oil As Double, ByVal ProdGas As Double, ByVal Water As Double, ByVal OperatingDays As Double, ByVal InjectionGas As Double, ByVal InjectionWater As Double)
+        If IsTable Then
+            With Table
+                Select Case .IndexVariable
+                    Case TableIndexVariables.ftOil : .ValueOfIndexVariable += Oil
+                    Case TableIndexVariables.ftProdGas : .ValueOfIndexVariable += ProdGas
+                    Case TableIndexVariables.ftWater : .ValueOfIndexVariable += Water
+                    Case TableIndexVariables.ftLiquid : .ValueOfIndexVariable += Oil + Water
+                    Case TableIndexVariables.ftOperatingDays : .ValueOfIndexVariable += OperatingDays
+                    Case TableIndexVariables.ftInjectionGas : .ValueOfIndexVariable += InjectionGas
+                    Case TableIndexVariables.ftInjectionWater : .ValueOfIndexVariable += InjectionWater
+                End Select
+            End With
+            Exit Sub
+        End If
+        If UsingGasDecline Then m_GasDeclineModel.MoveToPointOnCurves_CumHC(m_GasDeclineModel.CumHydrocarbon + ProdGas)
+        If Not UsingGasDecline OrElse UsingDecline Then m_OilWaterDeclineModel.MoveToPointOnCurves_CumHC(m_OilWaterDeclineModel.CumOil + Oil)
     End Sub
     ''' <summary>
     ''' Injectors in a network need a table: a decline model of a well in an injection network is

@@ -4,31 +4,21 @@
 ''' Stored in Projects, one row per project.
 ''' </summary>
 Public Class Project
-    Inherits EntityInModelWithForecastProfile
+    Inherits ProjectOrProjectGroup
 
     Private m_ProjectGroup As ProjectGroup
-    Private m_Color As Color = Color.LightGreen
-    Private m_Description As String = ""
-    Friend WellElementCountWhenLastChecked As Integer
-    Friend ModificationCountWhenLastChecked As Integer
 
     Public Sub New()
-        MyBase.New()
+        MyBase.New(Color.LightGreen)
     End Sub
 
     Public Sub New(ByVal Parent_Model As Model, ByVal NameOfProject As String)
-        MyBase.New(Parent_Model, NameOfProject)
+        MyBase.New(Parent_Model, NameOfProject, Color.LightGreen)
     End Sub
 
     Friend Overrides ReadOnly Property CollectionOfParentModel As IList
         Get
             Return ParentModel.Projects
-        End Get
-    End Property
-
-    Friend Overrides ReadOnly Property HasScenarioProperties As Boolean
-        Get
-            Return False
         End Get
     End Property
 
@@ -53,28 +43,10 @@ Public Class Project
         End Set
     End Property
 
-    Public Property Color As Color
-        Get
-            Return m_Color
-        End Get
-        Set(ByVal value As Color)
-            m_Color = value
-        End Set
-    End Property
-
-    Public Property Description As String
-        Get
-            Return m_Description
-        End Get
-        Set(ByVal value As String)
-            m_Description = value
-        End Set
-    End Property
-
     ''' <summary>
     ''' The activities assigned to this project.
     ''' </summary>
-    Friend Function GetActivities() As List(Of ActivityBase)
+    Friend Overrides Function GetActivities() As List(Of ActivityBase)
         Return (From Entity In ParentModel.Entities.OfType(Of ActivityBase)() Where Entity.Project Is Me).ToList
     End Function
 
@@ -103,19 +75,9 @@ Public Class Project
         End Get
     End Property
 
-    Protected Overrides Function GetWeightedNodes() As WeightedSet(Of Node)
-        Dim Result As New WeightedSet(Of Node)
-        For Each Activity As ActivityBase In GetActivities()
-            If TypeOf Activity Is Node Then Result.Add(New ItemWeightPair(Of Node)(CType(Activity, Node)))
-        Next
-        Return Result
-    End Function
-
     Public Overrides Sub CopySettingsTo(ByVal AnotherEntity As Entity)
         MyBase.CopySettingsTo(AnotherEntity)
         With CType(AnotherEntity, Project)
-            .Color = Color
-            .Description = Description
             If ProjectGroup Is Nothing Then
                 .ProjectGroup = Nothing
             Else
@@ -144,24 +106,17 @@ Public Class Project
     End Function
 
     Protected Overrides Sub WritePropertiesToSqlInsertion(ByVal SharedSqlInsertion As SqlInsertion)
-        With SharedSqlInsertion
-            .ChangeValue("Project", Name)
-            .ChangeValue("Description", Description)
-            .ChangeValue("IndexNumber", ParentModel.Projects.IndexOf(Me))
-            .ChangeValue("ProjectGroup", If(ProjectGroup Is Nothing, "", ProjectGroup.Name))
-            .ChangeValue("Color", ColorTranslator.ToHtml(Color))
-        End With
+        MyBase.WritePropertiesToSqlInsertion(SharedSqlInsertion)
+        SharedSqlInsertion.ChangeValue("ProjectGroup", If(ProjectGroup Is Nothing, "", ProjectGroup.Name))
     End Sub
 
     ''' <summary>
     ''' Project groups are read before projects, so the group is found by name.
     ''' </summary>
     Friend Overrides Sub ReadPropertiesFromRecordSet(ByVal RS As FutureRecordSet, ByVal RunID As String, ByVal DatabaseToRead As FUTUREDatabase)
-        Description = RemoveDBNullsFromString(RS.Fields("Description").Value, "")
+        MyBase.ReadPropertiesFromRecordSet(RS, RunID, DatabaseToRead)
         Dim GroupName As String = RemoveDBNullsFromString(RS.Fields("ProjectGroup").Value, "")
         If GroupName <> "" Then ProjectGroup = ParentModel.ProjectGroupFoundFromName(GroupName, False)
-        Dim ColorName As String = RemoveDBNullsFromString(RS.Fields("Color").Value, "")
-        If ColorName <> "" Then Color = ColorTranslator.FromHtml(ColorName)
     End Sub
 
 End Class

@@ -3,30 +3,19 @@
 ''' in a group directly (ActivityBase.ProjectGroupOverriding). Stored in ProjectGroups.
 ''' </summary>
 Public Class ProjectGroup
-    Inherits EntityInModelWithForecastProfile
-
-    Private m_Color As Color = Color.LightBlue
-    Private m_Description As String = ""
-    Friend WellElementCountWhenLastChecked As Integer
-    Friend ModificationCountWhenLastChecked As Integer
+    Inherits ProjectOrProjectGroup
 
     Public Sub New()
-        MyBase.New()
+        MyBase.New(Color.LightBlue)
     End Sub
 
     Public Sub New(ByVal Parent_Model As Model, ByVal NameOfProjectGroup As String)
-        MyBase.New(Parent_Model, NameOfProjectGroup)
+        MyBase.New(Parent_Model, NameOfProjectGroup, Color.LightBlue)
     End Sub
 
     Friend Overrides ReadOnly Property CollectionOfParentModel As IList
         Get
             Return ParentModel.ProjectGroups
-        End Get
-    End Property
-
-    Friend Overrides ReadOnly Property HasScenarioProperties As Boolean
-        Get
-            Return False
         End Get
     End Property
 
@@ -38,24 +27,6 @@ Public Class ProjectGroup
         Return "ProjectGroup"
     End Function
 
-    Public Property Color As Color
-        Get
-            Return m_Color
-        End Get
-        Set(ByVal value As Color)
-            m_Color = value
-        End Set
-    End Property
-
-    Public Property Description As String
-        Get
-            Return m_Description
-        End Get
-        Set(ByVal value As String)
-            m_Description = value
-        End Set
-    End Property
-
     Public ReadOnly Property Projects As List(Of Project)
         Get
             Return (From p In ParentModel.Projects Where p.ProjectGroup Is Me).ToList
@@ -65,7 +36,7 @@ Public Class ProjectGroup
     ''' <summary>
     ''' The activities in the group, through its projects or put in it directly.
     ''' </summary>
-    Friend Function GetActivities() As List(Of ActivityBase)
+    Friend Overrides Function GetActivities() As List(Of ActivityBase)
         Return (From Entity In ParentModel.Entities.OfType(Of ActivityBase)() Where Entity.ProjectGroupResultant Is Me).ToList
     End Function
 
@@ -98,22 +69,6 @@ Public Class ProjectGroup
         End Get
     End Property
 
-    Protected Overrides Function GetWeightedNodes() As WeightedSet(Of Node)
-        Dim Result As New WeightedSet(Of Node)
-        For Each Activity As ActivityBase In GetActivities()
-            If TypeOf Activity Is Node Then Result.Add(New ItemWeightPair(Of Node)(CType(Activity, Node)))
-        Next
-        Return Result
-    End Function
-
-    Public Overrides Sub CopySettingsTo(ByVal AnotherEntity As Entity)
-        MyBase.CopySettingsTo(AnotherEntity)
-        With CType(AnotherEntity, ProjectGroup)
-            .Color = Color
-            .Description = Description
-        End With
-    End Sub
-
     Protected Overrides Sub Delete_EntitySpecific()
         MyBase.Delete_EntitySpecific()
         For Each GroupProject As Project In Projects
@@ -133,20 +88,5 @@ Public Class ProjectGroup
         Insertion.AddField("Color", Nothing, FutureDataType.ftString)
         Return Insertion
     End Function
-
-    Protected Overrides Sub WritePropertiesToSqlInsertion(ByVal SharedSqlInsertion As SqlInsertion)
-        With SharedSqlInsertion
-            .ChangeValue("ProjectGroup", Name)
-            .ChangeValue("Description", Description)
-            .ChangeValue("IndexNumber", ParentModel.ProjectGroups.IndexOf(Me))
-            .ChangeValue("Color", ColorTranslator.ToHtml(Color))
-        End With
-    End Sub
-
-    Friend Overrides Sub ReadPropertiesFromRecordSet(ByVal RS As FutureRecordSet, ByVal RunID As String, ByVal DatabaseToRead As FUTUREDatabase)
-        Description = RemoveDBNullsFromString(RS.Fields("Description").Value, "")
-        Dim ColorName As String = RemoveDBNullsFromString(RS.Fields("Color").Value, "")
-        If ColorName <> "" Then Color = ColorTranslator.FromHtml(ColorName)
-    End Sub
 
 End Class

@@ -27,6 +27,12 @@ Public Class ReservoirsContainer
         End Get
     End Property
 
+    Friend Overrides ReadOnly Property HasScenarioProperties As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
     Public Overloads ReadOnly Property Name As String Implements IEntityWithMapGUI.Name
         Get
             ' The cast calls the inherited Name; calling Me.Name here would re-enter this

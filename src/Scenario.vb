@@ -211,7 +211,6 @@ Public Class Scenario
     ''' </summary>
     Friend Shared Function RowsOfRun(ByVal Database As FUTUREDatabase, ByVal TableName As String, ByVal RunID As String, Optional ByVal NameField As String = Nothing, Optional ByVal NameValue As String = Nothing) As DataTable
         Database.PauseUntilBackgroundTransactionsExecuted("")
-        Dim Table As New DataTable
         Using Command As IDbCommand = Database.CreateIDbCommand()
             Command.CommandText = "SELECT * FROM " & TableName & " WHERE Run = " & Database.FormattedParameterName("Run")
             Dim RunParameter As IDbDataParameter = Database.CreateIDbDataParameter(FutureDataType.ftString)
@@ -227,17 +226,9 @@ Public Class Scenario
             End If
             ' Filled row by row, so no key constraints are taken over from the table.
             Using Reader As IDataReader = Command.ExecuteReader()
-                For i As Integer = 0 To Reader.FieldCount - 1
-                    Table.Columns.Add(Reader.GetName(i), Reader.GetFieldType(i))
-                Next
-                Dim Values(Reader.FieldCount - 1) As Object
-                While Reader.Read()
-                    Reader.GetValues(Values)
-                    Table.Rows.Add(Values)
-                End While
+                Return GenericDatabase.TableFromReader(Reader)
             End Using
         End Using
-        Return Table
     End Function
     ''' <summary>
     ''' Reads the scenario's Runs row and the properties of every entity in it. Returns the number

@@ -251,8 +251,7 @@ Public Class TableFromDbProfile
     ''' </summary>
     Private Function RateFromCumulative(ByVal Fn As xyFunction, ByVal CumAtJoin As Double, ByVal Cumulative As Double) As Double
         If NoDataAvailable Then Return 0
-        Dim t As Double = Fn.InvF(Cumulative - CumAtJoin + Fn.f(JoinTableCumulative))
-        Return RatePerOpDay(Fn, t)
+        Return RatePerOpDay(Fn, TableIndexAtCumulative(Fn, CumAtJoin, Cumulative))
     End Function
     Private Function RateFromOADate(ByVal Fn As xyFunction, ByVal OADate As Double) As Double
         If NoDataAvailable Then Return 0
@@ -346,7 +345,7 @@ Public Class TableFromDbProfile
     End Function
     Friend Overrides Function LiquidRateFromCumulativeOil(ByVal CumulativeOil As Double) As Double
         If NoDataAvailable Then Return 0
-        Dim t As Double = Fns.Oil.InvF(CumulativeOil - Parent.ParentAsSource.CumOilAtPredStart + Fns.Oil.f(JoinTableCumulative))
+        Dim t As Double = TableIndexAtCumulative(Fns.Oil, Parent.ParentAsSource.CumOilAtPredStart, CumulativeOil)
         Return RatePerOpDay(Fns.Oil, t) + RatePerOpDay(Fns.Water, t)
     End Function
     Public Overrides Function ProdGasRateFromProdGasCumulative(ByVal CumulativeProdGas As Double) As Double

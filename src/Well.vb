@@ -2823,6 +2823,21 @@ Partial Public Class Well
     End Sub
 
     ''' <summary>
+    ''' After the step's cumulatives, the production model moves on by the step's volumes, taken
+    ''' back to its own volumes by the reserves multiplier.
+    ''' </summary>
+    Protected Overrides Sub UpdateCumulatives_EntitySpecificPortion(ByVal TimeIndex As Integer)
+        MyBase.UpdateCumulatives_EntitySpecificPortion(TimeIndex)
+        Dim Days As Double = ParentModel.TotalDaysInCurrentTimeStep
+        Dim Multiplier As Double = ReservesMultiplierAfterPlannedChangesAndInfillWellsAndReservoirEffects
+        If Not Multiplier > 0 Then Multiplier = 1
+        Dim OpDays As Double = If(RatesCD.IsAllZero(0.000001), 0, Days * ForecastProperties.Uptime)
+        With RatesCD
+            ForecastProperties.ProductionModel.MoveOnByStepVolumes(.Oil * Days / Multiplier, .ProducedGas * Days / Multiplier, .Water * Days / Multiplier, OpDays, .InjectionGas * Days / Multiplier, .InjectionWater * Days / Multiplier)
+        End With
+    End Sub
+
+    ''' <summary>
     ''' Sets OFR, PGFR and WFR from the production model, and for tables also the fluid rate per
     ''' operating day. It returns False after abandoning the well, and rewraps any exception with
     ''' the well name.

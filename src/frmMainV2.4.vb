@@ -523,7 +523,8 @@ Partial Public Class frmMainV2
             Utilities.SetMicePointers(Cursors.Default)
 
             ' Only warns when the process is not using server GC. Loading carries on either way.
-            If GCSettings.IsServerGC = False Then
+            ' Mono has no server GC (its IsServerGC is always False), so the check is for the .NET Framework only.
+            If GCSettings.IsServerGC = False AndAlso Type.GetType("Mono.Runtime") Is Nothing Then
                 EvvezoTaskDialog.EvvezoMsgBox("Problem with memory management (i.e. IsServerGC = FALSE). Please contact Evvezo - tel +44 20 7946 0000 or email support@vendor.example. ", MsgBoxStyle.Critical, "Evvezo FUTURES")
             End If
 

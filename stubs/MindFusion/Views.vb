@@ -641,6 +641,8 @@ Namespace MindFusion.Diagramming.WinForms
             m_Tabs.Items.Clear()
             If m_Document Is Nothing Then Return
             If CurrentPage IsNot Nothing AndAlso Not m_Document.Pages.Contains(CurrentPage) Then CurrentPage = Nothing
+            ' A tabbed view always shows a page while its document has one.
+            If CurrentPage Is Nothing AndAlso m_Document.Pages.Count > 0 Then CurrentPage = m_Document.Pages(0)
             For Each p In m_Document.Pages
                 Dim page As DiagramPage = p
                 Dim b As New ToolStripButton(page.Title) With {.Tag = page, .Checked = page Is CurrentPage, .AutoSize = True}

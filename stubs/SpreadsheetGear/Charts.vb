@@ -17,52 +17,35 @@ End Namespace
 
 Namespace SpreadsheetGear.Shapes
     Public Class IShapes
-        Implements IEnumerable(Of IShape)
+        Inherits IListOf(Of IShape)
         Private ReadOnly m_Sheet As IWorksheet
-        Private ReadOnly m_List As New List(Of IShape)
         Friend Sub New(sheet As IWorksheet)
             m_Sheet = sheet
         End Sub
         ''' <summary>Adds a chart at the given position and size, in points.</summary>
         Public Function AddChart(left As Double, top As Double, width As Double, height As Double) As IShape
-            Dim i As Integer = m_List.Count + 1
-            Do While m_Sheet.Ws.Drawings(ShapeName(i)) IsNot Nothing OrElse m_List.Exists(Function(s) s.Name = ShapeName(i))
+            Dim i As Integer = List.Count + 1
+            Do While m_Sheet.Ws.Drawings(ShapeName(i)) IsNot Nothing OrElse List.Exists(Function(s) s.Name = ShapeName(i))
                 i += 1
             Loop
             Dim shape As New IShape(ShapeName(i), left, top, width, height)
             shape.Chart = New Charts.IChart(m_Sheet)
-            m_List.Add(shape)
+            List.Add(shape)
             Return shape
         End Function
         Private Shared Function ShapeName(i As Integer) As String
             Return "Chart " & i
         End Function
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_List.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(index As Integer) As IShape
-            Get
-                Return m_List(index)
-            End Get
-        End Property
         Friend Sub DrawCharts()
-            For Each shape As IShape In m_List
+            For Each shape As IShape In List
                 shape.Chart.Draw(m_Sheet.Ws, shape)
             Next
         End Sub
         Friend Sub Rebind()
-            For Each shape As IShape In m_List
+            For Each shape As IShape In List
                 shape.Chart.Drawn = Nothing
             Next
         End Sub
-        Public Function GetEnumerator() As IEnumerator(Of IShape) Implements IEnumerable(Of IShape).GetEnumerator
-            Return m_List.GetEnumerator()
-        End Function
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return m_List.GetEnumerator()
-        End Function
     End Class
 
     Public Class IShape
@@ -176,29 +159,12 @@ Namespace SpreadsheetGear.Charts
     End Class
 
     Public Class ISeriesCollection
-        Implements IEnumerable(Of ISeries)
-        Friend ReadOnly List As New List(Of ISeries)
+        Inherits IListOf(Of ISeries)
         Public Function Add() As ISeries
             Dim series As New ISeries
             series.Name = "Series" & (List.Count + 1)
             List.Add(series)
             Return series
-        End Function
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(index As Integer) As ISeries
-            Get
-                Return List(index)
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator(Of ISeries) Implements IEnumerable(Of ISeries).GetEnumerator
-            Return List.GetEnumerator()
-        End Function
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
         End Function
     End Class
 

@@ -35,6 +35,28 @@ Namespace SpreadsheetGear
         [Double]
     End Enum
 
+    ''' <summary>What the collections of this library share: a list read by index and enumerated.</summary>
+    Public MustInherit Class IListOf(Of T)
+        Implements IEnumerable(Of T)
+        Friend ReadOnly List As New List(Of T)
+        Default Public ReadOnly Property Item(index As Integer) As T
+            Get
+                Return List(index)
+            End Get
+        End Property
+        Public ReadOnly Property Count As Integer
+            Get
+                Return List.Count
+            End Get
+        End Property
+        Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
+            Return List.GetEnumerator()
+        End Function
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return List.GetEnumerator()
+        End Function
+    End Class
+
     Public NotInheritable Class Factory
         Private Sub New()
         End Sub
@@ -185,26 +207,15 @@ Namespace SpreadsheetGear
     End Class
 
     Public Class IWorksheets
-        Implements IEnumerable(Of IWorksheet)
+        Inherits IListOf(Of IWorksheet)
         Private ReadOnly m_Book As IWorkbook
-        Friend ReadOnly List As New List(Of IWorksheet)
         Friend Sub New(book As IWorkbook)
             m_Book = book
         End Sub
         ''' <summary>Nothing when the workbook holds no sheet of that name.</summary>
-        Default Public ReadOnly Property Item(name As String) As IWorksheet
+        Default Public Overloads ReadOnly Property Item(name As String) As IWorksheet
             Get
                 Return List.Find(Function(s) String.Equals(s.Name, name, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(index As Integer) As IWorksheet
-            Get
-                Return List(index)
-            End Get
-        End Property
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
             End Get
         End Property
         ''' <summary>Adds a sheet named SheetN and makes it the active sheet.</summary>
@@ -217,12 +228,6 @@ Namespace SpreadsheetGear
             List.Add(sheet)
             m_Book.ActiveWorksheet = sheet
             Return sheet
-        End Function
-        Public Function GetEnumerator() As IEnumerator(Of IWorksheet) Implements IEnumerable(Of IWorksheet).GetEnumerator
-            Return List.GetEnumerator()
-        End Function
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
         End Function
     End Class
 

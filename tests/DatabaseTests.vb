@@ -1,0 +1,128 @@
+Imports System.IO
+Imports FUTURE
+
+''' <summary>
+''' The database jobs: a new .ftrs database and a model saved into it and opened again, the .ftrl
+''' login file, databases whose engine is not here, and the licence read at start-up.
+''' </summary>
+Public Class DatabaseTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+    Private m_MainFormStarted As Boolean
+
+    ''' <summary>
+    ''' FutureApp as GetFUTURESApp makes it, with the Community licence a user picks in EnterPinForm.
+    ''' </summary>
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        If MyFutureUserSettings Is Nothing Then MyFutureUserSettings = FuturesUserSettings.ReadFromFile(Path.Combine(Folder, "none.xml"))
+        StartFutureApp()
+    End Sub
+
+    ' FUTUREApplication names the thread it is made on, which a thread allows once: it gets its own.
+    Private Sub StartFutureApp()
+        MyFutureUserSettings.UtilityDirectory = Path.Combine(Path.GetTempPath, "FutureTestsUtility")
+        MyFutureUserSettings.IsUsingCommunityLicence = True
+        If FutureApp Is Nothing Then
+            Dim t As New Threading.Thread(Sub() FutureApp = New FUTUREApplication())
+            t.Start()
+            t.Join()
+        End If
+        FutureApp.ReadLicenceLevelFromSettings()
+    End Sub
+
+    ' As frmMainV2 starts the program: main form and its settings, then FUTUREApplication.
+    Private Sub StartMainForm()
+        fMainForm = New frmMainV2
+        m_MainFormStarted = True
+        StartFutureApp()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If m_MainFormStarted Then
+            fMainForm.Dispose()
+            fMainForm = Nothing
+        End If
+        Try
+            IO.Directory.Delete(Folder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ModelSavedInNewFtrsDatabaseOpensAgainWithItsEntities()
+        StartMainForm()
+        Dim Address As String = Path.Combine(Folder, "Fields.ftrs")
+        FutureApp.CreateFtrsDatabase(Address)
+        Assert.Equal("SQLite format 3", Text.Encoding.ASCII.GetString(File.ReadAllBytes(Address), 0, 15))
+        Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
+        Dim Tables = Db.OpenDataTable("SELECT name FROM sqlite_master WHERE type = 'table'", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
+        Assert.Contains("Runs", Tables)
+
+        ' A new model in that database with a node and a well added as the ribbon adds them, then Save.
+        Dim Saved As Model = fMainForm.CreateNewModel("Field A", Db, "1")
+        Dim NewNode As Node = fMainForm.GUIAddNewEntity(GetType(Node), Saved, False)
+        Saved.ActiveNetwork.ActiveNode = NewNode
+        Dim NewWell As Well = fMainForm.GUIAddNewEntity(GetType(Well), Saved, False)
+        Dim NodeNames = Saved.NonBaseNodes.Select(Function(n) n.Name).ToList, WellNames = Saved.WellElements.Select(Function(w) w.Name).ToList
+        Assert.Contains(NewNode.Name, NodeNames)
+        Assert.Equal(2, WellNames.Count)
+        Assert.True(Saved.FileSaveFromGUI(False, False))
+        Assert.True(fMainForm.CloseModel(Saved, False))
+
+        fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName("Field A"), False)
+        Dim Opened As Model = FutureApp.Models.Single
+        Assert.Equal("Field A", Opened.Name)
+        Assert.Equal(NodeNames, Opened.NonBaseNodes.Select(Function(n) n.Name))
+        Assert.Equal(WellNames, Opened.WellElements.Select(Function(w) w.Name))
+        Assert.Equal(NewNode.Name, Opened.WellElements.Single(Function(w) w.Name = NewWell.Name).ParentNode.Name)
+    End Sub
+
+    <Fact>
+    Public Sub FtrlLoginReadsBackOnlyWithItsPassword()
+        Dim Address As String = Path.Combine(Folder, "Server.ftrl")
+        Dim Written As New FtrlContent With {.FileAddress = Address, .FilePassword = GenericDatabase.FtrlFilePassword,
+            .DatabaseType = DatabaseType.ftMicrosoftSQLServer, .ServerName = "127.0.0.1", .DatabaseName = "Fields",
+            .UserName = "planner", .DatabasePassword = "s3cret;x", .Port = 1433}
+        Written.WriteToFile()
+
+        Dim Read As New FtrlContent With {.FileAddress = Address, .FilePassword = GenericDatabase.FtrlFilePassword}
+        Assert.True(Read.ReadFromFile())
+        Assert.Equal({"127.0.0.1", "Fields", "planner", "s3cret;x"}, {Read.ServerName, Read.DatabaseName, Read.UserName, Read.DatabasePassword})
+        Assert.Equal(1433, Read.Port)
+        Assert.Equal(DatabaseType.ftMicrosoftSQLServer, Read.DatabaseType)
+
+        Dim WrongKey As New FtrlContent With {.FileAddress = Address, .FilePassword = "not the password"}
+        Dim Opened As Boolean = False
+        Try
+            Opened = WrongKey.ReadFromFile()
+        Catch ex As Exception
+        End Try
+        Assert.False(Opened)
+        Assert.NotEqual("planner", WrongKey.UserName)
+    End Sub
+
+    <Fact>
+    Public Sub FtrxAndOracleDatabasesSayTheyAreNotAvailable()
+        Dim Ftrx As String = Path.Combine(Folder, "Old.ftrx")
+        File.WriteAllBytes(Ftrx, {0})
+        Dim ex = Assert.ThrowsAny(Of Exception)(Function() New GenericDatabase(Ftrx).CreateADONETConnection())
+        Assert.Contains("not available", ex.Message)
+
+        Dim Ftrl As String = Path.Combine(Folder, "Oracle.ftrl")
+        Call New FtrlContent With {.FileAddress = Ftrl, .FilePassword = GenericDatabase.FtrlFilePassword,
+            .DatabaseType = DatabaseType.ftOracle, .ServerName = "127.0.0.1", .DatabaseName = "ORCL", .Port = 1521}.WriteToFile()
+        ex = Assert.ThrowsAny(Of Exception)(Function() New GenericDatabase(Ftrl).CreateADONETConnection())
+        Assert.Contains("not available", ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub MadeUpPinGrantsNoLevelWhileCommunityGrantsCommunity()
+        Assert.Equal(FUTUREApplication.LicenceLevels.None, FutureApp.GetLicenceLevelFromPIN(123456789.0))
+        MyFutureUserSettings.IsUsingCommunityLicence = True
+        FutureApp.ReadLicenceLevelFromSettings()
+        Assert.Equal(FUTUREApplication.LicenceLevels.Community, FutureApp.LicenceLevelHeld)
+    End Sub
+
+End Class

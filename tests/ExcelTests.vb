@@ -1,0 +1,144 @@
+Imports System.IO
+Imports FUTURE
+
+''' <summary>
+''' The Excel jobs: exporting profiles to a workbook, creating entities from a sheet, and a
+''' spreadsheet calculation that writes inputs and reads its formula results back.
+''' </summary>
+Public Class ExcelTests
+    Implements IDisposable
+
+    Private ReadOnly m_Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Private m_MainFormStarted As Boolean
+
+    ' FutureApp as GetFUTURESApp makes it, with the Community licence a user picks in EnterPinForm.
+    Public Sub New()
+        IO.Directory.CreateDirectory(m_Folder)
+        If MyFutureUserSettings Is Nothing Then MyFutureUserSettings = FuturesUserSettings.ReadFromFile(Path.Combine(m_Folder, "none.xml"))
+        StartFutureApp()
+    End Sub
+
+    ' FUTUREApplication names the thread it is made on, which a thread allows once: it gets its own.
+    Private Sub StartFutureApp()
+        MyFutureUserSettings.UtilityDirectory = Path.Combine(Path.GetTempPath, "FutureTestsUtility")
+        MyFutureUserSettings.IsUsingCommunityLicence = True
+        If FutureApp Is Nothing Then
+            Dim t As New Threading.Thread(Sub() FutureApp = New FUTUREApplication())
+            t.Start()
+            t.Join()
+        End If
+        FutureApp.ReadLicenceLevelFromSettings()
+    End Sub
+
+    ' As frmMainV2 starts the program: main form and its settings, then FUTUREApplication.
+    Private Sub StartMainForm()
+        fMainForm = New frmMainV2
+        StartFutureApp()
+        m_MainFormStarted = True
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If m_MainFormStarted Then
+            fMainForm.Dispose()
+            fMainForm = Nothing
+        End If
+        Try
+            IO.Directory.Delete(m_Folder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    ' The wells dialog, with the step its OK button takes after reading the range.
+    Friend Class WellsFromSheet
+        Inherits CreateWellsFromExcel
+        Friend Function Create(table As DataTable) As List(Of EntityInModel)
+            Dim data(table.Rows.Count - 1, table.Columns.Count - 1) As Object
+            For r = 0 To table.Rows.Count - 1
+                For c = 0 To table.Columns.Count - 1
+                    If Not IsDBNull(table.Rows(r)(c)) Then data(r, c) = table.Rows(r)(c)
+                Next
+            Next
+            Return CreateEntitiesFromDataArray(data)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub WellsListedInASheetAreCreatedInTheActiveModel()
+        StartMainForm()
+        Dim model = fMainForm.CreateNewModel("Import")
+        Dim file = Path.Combine(m_Folder, "wells.xlsx")
+        Using engine As New Syncfusion.XlsIO.ExcelEngine
+            Dim book = engine.Excel.Workbooks.Create({"Wells"})
+            With book.Worksheets(0)
+                .SetText(1, 1, "W-1") : .SetText(1, 2, "Reservoir 1") : .SetText(1, 3, "Pad A")
+                .SetNumber(1, 4, New Date(2031, 6, 1).ToOADate) : .SetNumber(1, 5, 0)
+                .SetText(2, 1, "W-2") : .SetText(2, 2, "Res B") : .SetText(2, 3, "Pad A") : .SetNumber(2, 5, 1)
+            End With
+            book.SaveAs(file)
+        End Using
+
+        Dim table = ExcelUtilities.GetDataTableFromXLSIORange(file, "Wells!A1:E2",
+            Syncfusion.XlsIO.ExcelExportDataTableOptions.ComputedFormulaValues Or Syncfusion.XlsIO.ExcelExportDataTableOptions.DefaultStyleColumnTypes)
+        Dim created As List(Of EntityInModel)
+        Using dialog As New WellsFromSheet
+            created = dialog.Create(table)
+            Dim fourColumns As New DataTable
+            fourColumns.Columns.AddRange({New DataColumn, New DataColumn, New DataColumn, New DataColumn})
+            fourColumns.Rows.Add("W-3", "Reservoir 1", "Pad A", 0)
+            Assert.Throws(Of ApplicationException)(Function() dialog.Create(fourColumns))
+        End Using
+
+        Assert.Same(model, FutureApp.ActiveModel)
+        Assert.Equal({"W-1", "W-2"}, created.Select(Function(e) e.Name))
+        Dim w1 = DirectCast(created(0), Well), w2 = DirectCast(created(1), Well)
+        ' An existing reservoir is reused; a missing reservoir and node are made, the node under the head node.
+        Assert.Same(model.ReservoirFoundFromName("Reservoir 1"), w1.ParentReservoir)
+        Assert.Equal("Res B", w2.ParentReservoir.Name)
+        Assert.Same(w1.ParentNode, w2.ParentNode)
+        Assert.Same(model.ActiveNetwork.HeadNode, w1.ParentNode.ParentNode)
+        Dim p1 = DirectCast(w1.ScenarioEntities(0), WellProperties), p2 = DirectCast(w2.ScenarioEntities(0), WellProperties)
+        Assert.Equal(New Date(2031, 6, 1), p1.TerminationDate)
+        Assert.Equal(New Date(1900, 1, 1), p2.TerminationDate)
+        Assert.Equal(NodeStates.Disabled, p1.Status)
+        Assert.NotEqual(NodeStates.Disabled, p2.Status)
+        Assert.Null(model.NodeFoundFromName("W-3", True))
+    End Sub
+
+    Private Shared Function NewModel() As Model
+        Dim m As New Model(False)
+        m.SetUpScenarioNetworkEtcForNewRun()
+        Return m
+    End Function
+
+    <Fact>
+    Public Sub SpreadsheetCalculationWritesInputAndReadsFormulaResult()
+        Dim file = Path.Combine(m_Folder, "calc.xlsx")
+        Dim book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
+        With book.Worksheets(0)
+            .Name = "Calc"
+            .Cells("A1").Value = New Date(2030, 1, 1).ToOADate
+            .Cells("C1").Formula = "=B1*2"
+            .Cells("M1").Formula = "=B1+1"
+        End With
+        book.SaveAs(file, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
+
+        Dim model = NewModel()
+        Dim run As New ForecastRun(model.ForecastDefinitions(0))
+        Dim calc As New SpreadsheetCalculation(run, "Calc1") With {
+            .DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange,
+            .DateRange = "Calc!A1", .UsesSuccessiveRowsOrColumns = True}
+        calc.SetFileAddress(file)
+        Dim input As New SpreadsheetInput(calc, "In1") With {.ExcelRange = "Calc!B1",
+            .InputType = SpreadsheetInputOrExport.InputTypes.Constant, .ValueForConstant = 21}
+        Dim output As New SpreadsheetOutput(calc, "Out1") With {.ExcelRange = "Calc!C1:M1"}
+        output.Initialise()
+
+        calc.WriteAndReadForAllDates()
+        calc.DisposeOfSsgWorkbook()
+
+        Assert.Equal(42.0, output.ResultsProfile.Oil(0))
+        Assert.Equal(22.0, output.ResultsProfile.ActiveWells(0))
+    End Sub
+
+End Class

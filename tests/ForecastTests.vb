@@ -1,0 +1,166 @@
+Imports System.IO
+Imports FUTURE
+
+''' <summary>
+''' The forecasting jobs: a model run through a forecast as the Calculate dialog runs it, the
+''' decline curves the well rates come from, and a node constraint on the wells' total.
+''' </summary>
+Public Class ForecastTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+    Private Const DAYS_PER_YEAR As Double = 365.25
+
+    ''' <summary>
+    ''' FutureApp made without a main form, under the Community licence that EnterPinForm stores.
+    ''' </summary>
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        If FutureApp Is Nothing Then
+            MyFutureUserSettings = FuturesUserSettings.ReadFromFile(Path.Combine(Folder, "none.xml"))
+            MyFutureUserSettings.IsUsingCommunityLicence = True
+            MyFutureUserSettings.UtilityDirectory = Path.Combine(Path.GetTempPath, "FutureTestsUtility")
+            IO.Directory.CreateDirectory(MyFutureUserSettings.UtilityDirectory)
+            FutureApp = New FUTUREApplication()
+        End If
+        MyFutureUserSettings.IsUsingCommunityLicence = True
+        FutureApp.ReadLicenceLevelFromSettings()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            IO.Directory.Delete(Folder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A new model as frmMainV2.CreateNewModel makes it: base scenario, network, reservoir and a
+    ''' well, in the database for new runs.
+    ''' </summary>
+    Private Shared Function NewModel() As Model
+        Dim M As New Model(False)
+        M.SetUpScenarioNetworkEtcForNewRun()
+        M.SetDatabase(FutureApp.DBForNewRuns)
+        M.FolderID = "1"
+        Return M
+    End Function
+
+    ''' <summary>
+    ''' A new model with a manifold node under the head node carrying two
+    ''' wells, each with an exponential oil decline typed in as EditWellForm takes it (rate at
+    ''' prediction start, nominal decline per year).
+    ''' </summary>
+    Private Function NewModelWithTwoDecliningWells(Rate1 As Double, Decline1 As Double, Rate2 As Double, Decline2 As Double) As Model
+        Dim M As Model = NewModel()
+        M.UserInputsDeclineRateNotUR = True
+        Dim Net As Network = M.Networks(0)
+        Dim Manifold As New Node(M, "Manifold", True) With {.ParentNode = Net.HeadNode}
+        Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
+        Well1.ParentNode = Manifold
+        Dim Well2 As New Well(Manifold, M.Reservoirs(0), "NewWell_2")
+        For Each W In {(Well1, Rate1, Decline1), (Well2, Rate2, Decline2)}
+            Dim Props As WellProperties = W.Item1(M.ActiveScenario)
+            With Props.ProductionModel.OilWaterDeclineModel.RateModel
+                .Equation = DeclineModel.DeclineEquation.ftExponential
+                .SetParametersFrom_D_and_dQ_dX(W.Item3 / DAYS_PER_YEAR, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
+            End With
+        Next
+        Return M
+    End Function
+
+    ''' <summary>
+    ''' What the Calculate dialog (finalform) does on OK: dates and output option, save into the
+    ''' chosen database, then Calculate. Returns the forecast run of the first forecast.
+    ''' </summary>
+    Private Function RunForecast(M As Model, Years As Integer) As ForecastRun
+        M.TimeSteps.StartDate = New Date(2030, 1, 1)
+        M.TimeSteps.EndDate = New Date(2030 + Years, 1, 1)
+        M.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
+        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Forecasts.ftrs")))
+        M.Calculate(M.DateOfLastComputation)
+        Assert.False(M.ErrorEncounteredDuringCalculation)
+        ' The database is in this test's folder, deleted afterwards: its queued writes must end first.
+        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+        Return M.ForecastDefinitions(0).ForecastRun
+    End Function
+
+    <Fact>
+    Public Sub ForecastOfWellsOnExponentialDeclinesFollowsTheDeclineEquation()
+        Dim Run As ForecastRun = RunForecast(NewModelWithTwoDecliningWells(800, 0.25, 600, 0.5), 5)
+
+        Dim Total As New List(Of Double)
+        For Each W In {("NewWell_1", 800.0, 0.25), ("NewWell_2", 600.0, 0.5)}
+            Dim P As DatabaseProductionProfile = Run.NodeFoundFromName(W.Item1, True, True).ReportingProfile
+            Assert.Equal(60, P.UpperBound)
+            Dim D As Double = W.Item3 / DAYS_PER_YEAR
+            For i = 0 To P.UpperBound - 1
+                ' Exponential decline: the rate falls linearly with the oil produced, q = qi - D.Np.
+                Dim Np As Double = P.Oil.Cumulative(i) - P.Oil.Cumulative(0)
+                Assert.Equal(W.Item2 - D * Np, P.Oil.RatePerCalendarDay(i), 6)
+                If Total.Count <= i Then Total.Add(0)
+                Total(i) += P.Oil.RatePerCalendarDay(i)
+            Next
+            ' and with time, q = qi.exp(-D.t): after five years (monthly steps, within 1%).
+            Dim Years As Double = (P.Dates(59) - P.Dates(0)).TotalDays / DAYS_PER_YEAR
+            Assert.Equal(W.Item2 * Math.Exp(-W.Item3 * Years), P.Oil.RatePerCalendarDay(59), W.Item2 * 0.01)
+        Next
+        Dim Manifold As DatabaseProductionProfile = Run.NodeFoundFromName("Manifold", False, True).ReportingProfile
+        For i = 0 To Total.Count - 1
+            Assert.Equal(Total(i), Manifold.Oil.RatePerCalendarDay(i), 6)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The Arps declines as a well's production model gives them to the charts and the reserves:
+    ''' rate two years on, cumulative to the model's end, and the UR at an abandonment rate.
+    ''' </summary>
+    <Theory>
+    <InlineData(DeclineModel.DeclineEquation.ftExponential, 0.0)>
+    <InlineData(DeclineModel.DeclineEquation.ftHyperbolic, 0.5)>
+    <InlineData(DeclineModel.DeclineEquation.ftHarmonic, 1.0)>
+    Public Sub DeclineEquationsGiveArpsRatesCumulativesAndURs(Equation As DeclineModel.DeclineEquation, b As Double)
+        Dim M As Model = NewModel()
+        M.TimeSteps.StartDate = New Date(2030, 1, 1)
+        M.TimeSteps.EndDate = New Date(2032, 1, 1)
+        Dim Props As WellProperties = M.NodeFoundFromName("NewWell_1", True, True)(M.ActiveScenario)
+        Const qi As Double = 1000, Cutoff As Double = 100
+        Dim D As Double = 0.4 / DAYS_PER_YEAR, t As Double = 730
+        With Props.ProductionModel.OilWaterDeclineModel.RateModel
+            .Equation = Equation
+            .bh = b
+            .SetParametersFrom_D_and_dQ_dX(D, 0, qi, 0)
+        End With
+        ' q(t) = qi (1 + b D t)^(-1/b), exp(-D t) for b = 0; Np(q) from the rate reached.
+        Dim q As Double = If(b = 0, qi * Math.Exp(-D * t), qi * (1 + b * D * t) ^ (-1 / b))
+        Dim Np As Func(Of Double, Double) = Function(Rate) If(b = 0, (qi - Rate) / D, If(b = 1, qi / D * Math.Log(qi / Rate), qi ^ b / ((1 - b) * D) * (qi ^ (1 - b) - Rate ^ (1 - b))))
+
+        Assert.Equal(q, Props.ProductionModel.ChartOilRateFromOADate(M.StartDate.AddDays(t).ToOADate), 6)
+        Assert.Equal(Np(q), Props.ProductionModel.CumulativeOilAtPredictionEnd(), 3)
+        Assert.Equal(Np(Cutoff), Props.ProductionModel.OilWaterDeclineModel.RateModel.URwithCutOff(Cutoff), 3)
+    End Sub
+
+    <Fact>
+    Public Sub NodeMaximumOilRateCapsTheWellsTotal()
+        Dim M As Model = NewModelWithTwoDecliningWells(800, 0.25, 600, 0.5)
+        Dim Manifold As Node = M.NodeFoundFromName("Manifold", False, True)
+        ' As EditNodeForm's maximum oil rate box stores it.
+        CType(Manifold(M.ActiveScenario), NodeProperties).OilConstraint = 1000
+        Dim Run As ForecastRun = RunForecast(M, 3)
+
+        Dim Wells = {("NewWell_1", 800.0, 0.25), ("NewWell_2", 600.0, 0.5)}
+        Dim Total As DatabaseProductionProfile = Run.NodeFoundFromName("Manifold", False, True).ReportingProfile
+        For i = 0 To Total.UpperBound - 1
+            ' The manifold takes what the wells can give (each from its decline), up to 1000.
+            Dim Potential As Double = 0
+            For Each W In Wells
+                Dim P As DatabaseProductionProfile = Run.NodeFoundFromName(W.Item1, True, True).ReportingProfile
+                Potential += W.Item2 - W.Item3 / DAYS_PER_YEAR * (P.Oil.Cumulative(i) - P.Oil.Cumulative(0))
+            Next
+            Assert.Equal(Math.Min(1000, Potential), Total.Oil.RatePerCalendarDay(i), 4)
+        Next
+        Assert.Equal(1000, Total.Oil.RatePerCalendarDay(0), 4)
+        Assert.True(Total.Oil.RatePerCalendarDay(Total.UpperBound - 1) < 1000)
+    End Sub
+
+End Class
