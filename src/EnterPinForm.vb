@@ -24,6 +24,8 @@ Friend Class EnterPinForm
     End Sub
 
     Private Sub CancelButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Cancel_Button.Click
+        ' A DialogResult ends ShowDialog as Hide does on Windows; Mono re-enables the forms ShowDialog disabled only when one is set.
+        Me.DialogResult = DialogResult.Cancel
         Me.Hide()
     End Sub
 
@@ -181,6 +183,7 @@ Friend Class EnterPinForm
                     FutureApp.ReadLicenceLevelFromSettings()
                     fMainForm.RefreshFormHeader(True)
                     ' Hidden rather than closed, so the instance and SecurityOK stay available.
+                    Me.DialogResult = DialogResult.OK
                     Me.Hide()
                 Else
                     ' The form stays open so the key can be entered again.

@@ -224,7 +224,7 @@ Module ExcelUtilities
                         .Item(colIndex + firstRow, rowIndex + firstColumn).Number = arrDouble(rowIndex, colIndex)
                     Next
                 Next
-                Return arrDouble.GetUpperBound(1) + 1
+                Return arrDouble.GetUpperBound(0) + 1
             End If
         End With
     End Function

@@ -353,7 +353,8 @@ Friend Class FtrlContent
         Dim intElementEndIndex As Integer = InStr(XmlText, "</" & ElementName & ">") - 1
 
         If intElementStartIndex > 0 And intElementEndIndex > 0 Then
-            Return XmlText.Substring(intElementStartIndex, intElementEndIndex - intElementStartIndex)
+            ' The writer escapes &, < and > in values, so the text is unescaped here.
+            Return XElement.Parse("<v>" & XmlText.Substring(intElementStartIndex, intElementEndIndex - intElementStartIndex) & "</v>").Value
         Else
             Return ""
         End If

@@ -393,7 +393,8 @@ Public Class Reservoir
         Get
             Dim Text As String = Name
             If HCField IsNot Nothing Then Text &= vbLf & "Field: " & HCField.Name
-            Text &= vbLf & m_WellSegments.Count & " Well Elements"
+            ' The model announces a new reservoir from the base constructor, before this list exists.
+            Text &= vbLf & If(m_WellSegments Is Nothing, 0, m_WellSegments.Count) & " Well Elements"
             Return Text
         End Get
     End Property

@@ -6,6 +6,7 @@ Imports FUTURE
 ''' The chart and map windows, run headless under Xvfb: a profile chart as the Results ribbon
 ''' fills it, and the network map of a model as its map tab shows it.
 ''' </summary>
+<Collection("GUI")>
 Public Class ChartMapTests
 
     ''' <summary>
@@ -29,6 +30,7 @@ Public Class ChartMapTests
                 Catch ex As Exception
                     Failure = ex
                 Finally
+                    FutureApp?.ShutDown()
                     fMainForm?.Dispose()
                     fMainForm = Nothing
                     FutureApp = Nothing
@@ -49,38 +51,58 @@ Public Class ChartMapTests
         RunInProgram(
             Sub(Folder)
                 ' A monthly oil profile over three months, as read from a database run.
-                Dim Profile As New DatabaseProductionProfile With {.EntityName = "W1", .EntityType = "Well"}
+                Dim Profile As New DatabaseProductionProfile With {.EntityName = "W1", .EntityType = "Well", .ParentRun = New DatabaseRun(FutureApp.DBForNewRuns, "History")}
                 Profile.DatesArray = {#1/1/2030#, #2/1/2030#, #3/1/2030#}
                 Profile.Oil.Cumulative = {0, 3100, 5900}
                 Profile.UptimeFraction = {1, 1, 1}
 
+                Dim Jpeg As String = Path.Combine(Folder, "chart.jpg")
+                Dim Rates As Double() = Nothing, Problem As Exception = Nothing
                 Using Chart As New frmFutureProfileChart With {.SingleTypeOfEntities = GetType(Well)}
                     Assert.True(Chart.AddProfilesForOneEntity(Profile))
-                    Dim Rates = Chart.ChartsInForm.Single(Function(c) c.Parent.Text = "Cal Day Rates")
-                    Dim Oil = Rates.Series.Cast(Of Steema.TeeChart.Styles.Series).Single(Function(s) s.Title = "Oil")
-                    Assert.Equal({100.0, 100.0, 0.0}, Enumerable.Range(0, Oil.Count).Select(Function(i) Oil.YValues(i)).ToArray)
-
-                    Dim Jpeg As String = Path.Combine(Folder, "chart.jpg")
-                    Rates.Export.Image.JPEG.Save(Jpeg)
-                    Using Img = Drawing.Image.FromFile(Jpeg)
-                        Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg, Img.RawFormat)
-                    End Using
+                    ' Once on screen, the chart's values are read and it is exported and closed.
+                    AddHandler Chart.Shown,
+                        Sub()
+                            Try
+                                Dim RatesChart = Chart.ChartsInForm.Single(Function(c) c.Parent.Text = "Cal Day Rates")
+                                Dim Oil = RatesChart.Series.Cast(Of Steema.TeeChart.Styles.Series).Single(Function(s) s.Title = "Oil")
+                                Rates = Enumerable.Range(0, Oil.Count).Select(Function(i) Oil.YValues(i)).ToArray
+                                RatesChart.Export.Image.JPEG.Save(Jpeg)
+                            Catch ex As Exception
+                                Problem = ex
+                            Finally
+                                Chart.Close()
+                            End Try
+                        End Sub
+                    Chart.ShowAsModalDialog(fMainForm)
+                End Using
+                If Problem IsNot Nothing Then Throw Problem
+                Assert.Equal({100.0, 100.0, 0.0}, Rates)
+                Using Img = Drawing.Image.FromFile(Jpeg)
+                    Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg, Img.RawFormat)
                 End Using
             End Sub)
     End Sub
 
     <Fact>
-    Public Sub NetworkMapShowsEachNodeAndWellWithItsConnection()
+    Public Sub NetworkMapShowsEachNodeLinkedToItsParent()
         RunInProgram(
             Sub(Folder)
+                ' The new model's network holds a head node and a well; a node goes under the head
+                ' node and another under that one.
                 Dim M As Model = fMainForm.CreateNewModel("MapModel")
-                M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
+                Dim Net As Network = M.ActiveNetwork
+                Net.ActiveNode = Net.HeadNode
+                Net.ActiveNode = CType(fMainForm.GUIAddNewEntity(GetType(Node), M, False), Node)
                 fMainForm.GUIAddNewEntity(GetType(Node), M, False)
-                fMainForm.GUIAddNewEntity(GetType(Well), M, False)
 
                 Dim Map As NetworkMap = fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single
-                Dim Pictograms = Map.mapGUI.MainMap.Nodes.OfType(Of NodePictogram).ToList
-                Assert.Equal(M.ActiveNetwork.Nodes.Select(Function(n) n.Name).OrderBy(Function(n) n), Pictograms.Select(Function(p) p.PrimaryEntityRepresented.Name).OrderBy(Function(n) n))
+                Dim Page = Map.mapGUI.MainMap
+                Assert.Equal(Net.NonBaseNodes.Select(Function(n) n.Name).OrderBy(Function(n) n),
+                             Page.Nodes.OfType(Of NodePictogram).Select(Function(p) p.PrimaryEntityRepresented.Name).OrderBy(Function(n) n))
+                Assert.Equal(Net.NonBaseNodes.Where(Function(n) Not n.IsHeadNode).Select(Function(n) n.Name & ">" & n.ParentNode.Name).OrderBy(Function(n) n),
+                             From L In Page.Links Let A = TryCast(L.Origin, NodePictogram), B = TryCast(L.Destination, NodePictogram)
+                             Where A IsNot Nothing And B IsNot Nothing Let Pair = A.PrimaryEntityRepresented.Name & ">" & B.PrimaryEntityRepresented.Name Order By Pair Select Pair)
             End Sub)
     End Sub
 

@@ -1,15 +1,17 @@
 Imports System.IO
 Imports FUTURE
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)> 'TEMP
 
 ''' <summary>
 ''' The database jobs: a new .ftrs database and a model saved into it and opened again, the .ftrl
 ''' login file, databases whose engine is not here, and the licence read at start-up.
 ''' </summary>
+<Collection("FutureApp")>
 Public Class DatabaseTests
     Implements IDisposable
 
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
-    Private m_MainFormStarted As Boolean
+    Private m_MainForm As frmMainV2
 
     ''' <summary>
     ''' FutureApp as GetFUTURESApp makes it, with the Community licence a user picks in EnterPinForm.
@@ -34,14 +36,14 @@ Public Class DatabaseTests
 
     ' As frmMainV2 starts the program: main form and its settings, then FUTUREApplication.
     Private Sub StartMainForm()
-        fMainForm = New frmMainV2
-        m_MainFormStarted = True
+        m_MainForm = New frmMainV2
+        fMainForm = m_MainForm
         StartFutureApp()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If m_MainFormStarted Then
-            fMainForm.Dispose()
+        If m_MainForm IsNot Nothing Then
+            m_MainForm.Dispose()
             fMainForm = Nothing
         End If
         Try
@@ -59,6 +61,7 @@ Public Class DatabaseTests
         Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
         Dim Tables = Db.OpenDataTable("SELECT name FROM sqlite_master WHERE type = 'table'", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
         Assert.Contains("Runs", Tables)
+        Assert.ThrowsAny(Of Exception)(Sub() FutureApp.CreateFtrsDatabase(Address))
 
         ' A new model in that database with a node and a well added as the ribbon adds them, then Save.
         Dim Saved As Model = fMainForm.CreateNewModel("Field A", Db, "1")
@@ -72,24 +75,29 @@ Public Class DatabaseTests
         Assert.True(fMainForm.CloseModel(Saved, False))
 
         fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName("Field A"), False)
-        Dim Opened As Model = FutureApp.Models.Single
+        Dim Opened As Model = FutureApp.Models.Single(Function(m) m.Database Is Db)
         Assert.Equal("Field A", Opened.Name)
         Assert.Equal(NodeNames, Opened.NonBaseNodes.Select(Function(n) n.Name))
         Assert.Equal(WellNames, Opened.WellElements.Select(Function(w) w.Name))
         Assert.Equal(NewNode.Name, Opened.WellElements.Single(Function(w) w.Name = NewWell.Name).ParentNode.Name)
+        ' Saved again, the opened model replaces its run without asking.
+        Assert.True(Opened.FileSaveFromGUI(False, False))
+        Assert.Equal({"Field A"}, Db.Folders("1").DbRuns.Where(Function(r) r.RunType = DatabaseRun.RunTypes.Model).Select(Function(r) r.Name))
     End Sub
 
     <Fact>
-    Public Sub FtrlLoginReadsBackOnlyWithItsPassword()
+    Public Sub FtrlLoginReadsBackOnlyWithItsPasswordAndFromItsPlace()
+        ' As DbLoginSpecificationForm's OK button writes it, restricted to its location.
         Dim Address As String = Path.Combine(Folder, "Server.ftrl")
         Dim Written As New FtrlContent With {.FileAddress = Address, .FilePassword = GenericDatabase.FtrlFilePassword,
             .DatabaseType = DatabaseType.ftMicrosoftSQLServer, .ServerName = "127.0.0.1", .DatabaseName = "Fields",
-            .UserName = "planner", .DatabasePassword = "s3cret;x", .Port = 1433}
+            .UserName = "planner", .DatabasePassword = "s3<&>t;x", .Port = 1433}
+        Written.RequiredFileUncName = Utilities.UNCPath(Address)
         Written.WriteToFile()
 
         Dim Read As New FtrlContent With {.FileAddress = Address, .FilePassword = GenericDatabase.FtrlFilePassword}
         Assert.True(Read.ReadFromFile())
-        Assert.Equal({"127.0.0.1", "Fields", "planner", "s3cret;x"}, {Read.ServerName, Read.DatabaseName, Read.UserName, Read.DatabasePassword})
+        Assert.Equal({"127.0.0.1", "Fields", "planner", "s3<&>t;x"}, {Read.ServerName, Read.DatabaseName, Read.UserName, Read.DatabasePassword})
         Assert.Equal(1433, Read.Port)
         Assert.Equal(DatabaseType.ftMicrosoftSQLServer, Read.DatabaseType)
 
@@ -97,10 +105,16 @@ Public Class DatabaseTests
         Dim Opened As Boolean = False
         Try
             Opened = WrongKey.ReadFromFile()
-        Catch ex As Exception
+        Catch ex As ApplicationException
         End Try
         Assert.False(Opened)
         Assert.NotEqual("planner", WrongKey.UserName)
+
+        Dim Moved As String = Path.Combine(Folder, "Moved.ftrl")
+        File.Copy(Address, Moved)
+        Dim ReadMoved As New FtrlContent With {.FileAddress = Moved, .FilePassword = GenericDatabase.FtrlFilePassword}
+        Assert.Throws(Of ApplicationException)(Function() ReadMoved.ReadFromFile())
+        Assert.Equal("", ReadMoved.DatabasePassword)
     End Sub
 
     <Fact>

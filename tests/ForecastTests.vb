@@ -47,9 +47,9 @@ Public Class ForecastTests
     End Function
 
     ''' <summary>
-    ''' A new model with a manifold node under the head node carrying two
-    ''' wells, each with an exponential oil decline typed in as EditWellForm takes it (rate at
-    ''' prediction start, nominal decline per year).
+    ''' A new model with a manifold node under the head node carrying two wells, each with an
+    ''' exponential oil decline typed in as EditWellForm takes it (rate at prediction start,
+    ''' nominal decline per year).
     ''' </summary>
     Private Function NewModelWithTwoDecliningWells(Rate1 As Double, Decline1 As Double, Rate2 As Double, Decline2 As Double) As Model
         Dim M As Model = NewModel()
@@ -87,26 +87,31 @@ Public Class ForecastTests
 
     <Fact>
     Public Sub ForecastOfWellsOnExponentialDeclinesFollowsTheDeclineEquation()
-        Dim Run As ForecastRun = RunForecast(NewModelWithTwoDecliningWells(800, 0.25, 600, 0.5), 5)
+        Dim M As Model = NewModelWithTwoDecliningWells(800, 0.25, 600, 0.5)
+        ' The second well is given an abandonment oil rate, as EditWellForm stores it.
+        CType(M.NodeFoundFromName("NewWell_2", True, True)(M.ActiveScenario), WellProperties).TopChoke.AbandonmentOilRate = 100
+        Dim Run As ForecastRun = RunForecast(M, 5)
 
-        Dim Total As New List(Of Double)
+        Dim Total(59) As Double
         For Each W In {("NewWell_1", 800.0, 0.25), ("NewWell_2", 600.0, 0.5)}
             Dim P As DatabaseProductionProfile = Run.NodeFoundFromName(W.Item1, True, True).ReportingProfile
             Assert.Equal(60, P.UpperBound)
-            Dim D As Double = W.Item3 / DAYS_PER_YEAR
-            For i = 0 To P.UpperBound - 1
-                ' Exponential decline: the rate falls linearly with the oil produced, q = qi - D.Np.
-                Dim Np As Double = P.Oil.Cumulative(i) - P.Oil.Cumulative(0)
-                Assert.Equal(W.Item2 - D * Np, P.Oil.RatePerCalendarDay(i), 6)
-                If Total.Count <= i Then Total.Add(0)
+            For i = 0 To 59
+                ' Exponential decline: the rate falls linearly with the oil produced, q = qi - D.Np,
+                ' until it is below the abandonment rate.
+                Dim q As Double = W.Item2 - W.Item3 / DAYS_PER_YEAR * (P.Oil.Cumulative(i) - P.Oil.Cumulative(0))
+                Assert.Equal(If(q < 100, 0, q), P.Oil.RatePerCalendarDay(i), 6)
                 Total(i) += P.Oil.RatePerCalendarDay(i)
             Next
-            ' and with time, q = qi.exp(-D.t): after five years (monthly steps, within 1%).
-            Dim Years As Double = (P.Dates(59) - P.Dates(0)).TotalDays / DAYS_PER_YEAR
-            Assert.Equal(W.Item2 * Math.Exp(-W.Item3 * Years), P.Oil.RatePerCalendarDay(59), W.Item2 * 0.01)
         Next
+        ' With time, q = qi.exp(-D.t): the first well after five years (monthly steps, within 1%);
+        ' the second is abandoned after 3.6 years, when it reaches 100.
+        Dim P1 As DatabaseProductionProfile = Run.NodeFoundFromName("NewWell_1", True, True).ReportingProfile
+        Assert.Equal(800 * Math.Exp(-0.25 * (P1.Dates(59) - P1.Dates(0)).TotalDays / DAYS_PER_YEAR), P1.Oil.RatePerCalendarDay(59), 8.0)
+        Dim P2 As DatabaseProductionProfile = Run.NodeFoundFromName("NewWell_2", True, True).ReportingProfile
+        Assert.Equal(43, Enumerable.Range(0, 60).Count(Function(i) P2.Oil.RatePerCalendarDay(i) > 0))
         Dim Manifold As DatabaseProductionProfile = Run.NodeFoundFromName("Manifold", False, True).ReportingProfile
-        For i = 0 To Total.Count - 1
+        For i = 0 To 59
             Assert.Equal(Total(i), Manifold.Oil.RatePerCalendarDay(i), 6)
         Next
     End Sub
@@ -159,7 +164,7 @@ Public Class ForecastTests
             Next
             Assert.Equal(Math.Min(1000, Potential), Total.Oil.RatePerCalendarDay(i), 4)
         Next
-        Assert.Equal(1000, Total.Oil.RatePerCalendarDay(0), 4)
+        ' The cap holds at first (1400 available) and the decline goes below it later.
         Assert.True(Total.Oil.RatePerCalendarDay(Total.UpperBound - 1) < 1000)
     End Sub
 
