@@ -1,6 +1,5 @@
 Imports System.IO
 Imports FUTURE
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)> 'TEMP
 
 ''' <summary>
 ''' The database jobs: a new .ftrs database and a model saved into it and opened again, the .ftrl
