@@ -598,7 +598,8 @@ Partial Class EditNodeForm
         dgv.AutoResizeColumns()
         dgv.AutoResizeColumnHeadersHeight()
         dgv.AutoResizeRows()
-        dgv.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
+        ' Mono sizes the row headers from the rows only and throws when there are none
+        If dgv.RowCount > 0 Then dgv.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
 
         ' Width is the row headers plus all visible columns, and height is the column headers plus
         ' all visible rows. For example, row headers 100 wide and two columns 80 wide give 260,

@@ -873,8 +873,8 @@ Public Class WellProperties
                     End With
                     Dim OptionString As String
 
-                    ' The rate model is read only when cut and rate declines are not independent.
-                    If .LiquidCalculationType <> DeclineModel_OilWater.LiquidCalculationTypes.IndependentCutAndRateDeclines Then
+                    ' The rate model is read unless the oil rate comes from the cut and the liquid trend.
+                    If .LiquidCalculationType <> DeclineModel_OilWater.LiquidCalculationTypes.CutDeclineWithLiquidTrend Then
                         With .RateModel
                             .TechnicalUR = RemoveDBNulls(RS.Fields("UR_rate").Value, 10000)
                             .OilRateOnPlateau = RemoveDBNulls(RS.Fields("OilRateOnPlateau").Value, 10000)

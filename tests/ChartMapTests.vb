@@ -30,6 +30,11 @@ Public Class ChartMapTests
                 Catch ex As Exception
                     Failure = ex
                 Finally
+                    ' Events still queued (timers, tooltips) are handled while the program still stands.
+                    For i As Integer = 1 To 20
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(25)
+                    Next
                     FutureApp?.ShutDown()
                     fMainForm?.Dispose()
                     fMainForm = Nothing
@@ -54,7 +59,6 @@ Public Class ChartMapTests
                 Dim Profile As New DatabaseProductionProfile With {.EntityName = "W1", .EntityType = "Well", .ParentRun = New DatabaseRun(FutureApp.DBForNewRuns, "History")}
                 Profile.DatesArray = {#1/1/2030#, #2/1/2030#, #3/1/2030#}
                 Profile.Oil.Cumulative = {0, 3100, 5900}
-                Profile.UptimeFraction = {1, 1, 1}
 
                 Dim Jpeg As String = Path.Combine(Folder, "chart.jpg")
                 Dim Rates As Double() = Nothing, Problem As Exception = Nothing
@@ -98,6 +102,7 @@ Public Class ChartMapTests
 
                 Dim Map As NetworkMap = fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single
                 Dim Page = Map.mapGUI.MainMap
+                Assert.Equal(3, Net.NonBaseNodes.Count)
                 Assert.Equal(Net.NonBaseNodes.Select(Function(n) n.Name).OrderBy(Function(n) n),
                              Page.Nodes.OfType(Of NodePictogram).Select(Function(p) p.PrimaryEntityRepresented.Name).OrderBy(Function(n) n))
                 Assert.Equal(Net.NonBaseNodes.Where(Function(n) Not n.IsHeadNode).Select(Function(n) n.Name & ">" & n.ParentNode.Name).OrderBy(Function(n) n),

@@ -5,7 +5,6 @@ Imports FUTURE
 ''' The database jobs: a new .ftrs database and a model saved into it and opened again, the .ftrl
 ''' login file, databases whose engine is not here, and the licence read at start-up.
 ''' </summary>
-<Collection("FutureApp")>
 Public Class DatabaseTests
     Implements IDisposable
 
@@ -82,6 +81,7 @@ Public Class DatabaseTests
         ' Saved again, the opened model replaces its run without asking.
         Assert.True(Opened.FileSaveFromGUI(False, False))
         Assert.Equal({"Field A"}, Db.Folders("1").DbRuns.Where(Function(r) r.RunType = DatabaseRun.RunTypes.Model).Select(Function(r) r.Name))
+        fMainForm.CloseModel(Opened, False)
     End Sub
 
     <Fact>

@@ -106,6 +106,12 @@ Namespace Syncfusion.Windows.Forms.Tools
                 Next
                 If value IsNot Nothing Then m_Content.Controls.Add(value.Panel)
                 m_Content.ResumeLayout()
+                ' Groups were laid out while their tab was hidden; lay their items out again at the size they have now.
+                If value IsNot Nothing Then
+                    For Each group As Control In value.Panel.Controls
+                        group.PerformLayout()
+                    Next
+                End If
             End Set
         End Property
 
@@ -345,12 +351,15 @@ Namespace Syncfusion.Windows.Forms.Tools
         Inherits ToolStrip
 
         Private Const CaptionHeight As Integer = 18
+        ' Groups are at least as tall as three stacked small buttons, so the groups of a tab line up.
+        Private Const MinItemRows As Integer = 3
 
         Public Sub New()
             MyBase.New(New ToolStripItem() {})
             GripStyle = ToolStripGripStyle.Hidden
             Dock = DockStyle.None
             AutoSize = True
+            CanOverflow = False ' a group is as wide as its items; the tab's panel scrolls instead
             Padding = New Padding(2, 2, 2, CaptionHeight)
             ThemeStyle = New ToolStripExThemeStyle(Me)
         End Sub
@@ -360,6 +369,16 @@ Namespace Syncfusion.Windows.Forms.Tools
         Public Property ShowLauncher As Boolean
 
         Public Event LauncherClick As EventHandler
+
+        ''' <summary>As tall as the tallest item (a panel item's stacked column), at least three rows, plus the caption row.</summary>
+        Public Overrides Function GetPreferredSize(proposedSize As Size) As Size
+            Dim preferred = MyBase.GetPreferredSize(proposedSize)
+            Dim itemHeight = MinItemRows * (Font.Height + 8)
+            For Each item As ToolStripItem In Items
+                If item.Available Then itemHeight = Math.Max(itemHeight, item.GetPreferredSize(Size.Empty).Height + item.Margin.Vertical)
+            Next
+            Return New Size(preferred.Width, itemHeight + Padding.Vertical)
+        End Function
 
         Private ReadOnly Property LauncherBounds As Rectangle
             Get
@@ -425,10 +444,41 @@ Namespace Syncfusion.Windows.Forms.Tools
         Inherits ToolStripControlHost
 
         Public Sub New()
-            MyBase.New(New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden, .Dock = DockStyle.None, .AutoSize = True,
-                                           .LayoutStyle = ToolStripLayoutStyle.VerticalStackWithOverflow, .BackColor = Color.Transparent,
-                                           .RenderMode = ToolStripRenderMode.System})
+            MyBase.New(New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden, .Dock = DockStyle.None, .AutoSize = False, .CanOverflow = False,
+                                           .LayoutStyle = ToolStripLayoutStyle.Flow, .Renderer = New ColumnRenderer})
+            ' A top-down flow that does not wrap: the items stay in one column and never move to an overflow menu.
+            With DirectCast(InnerStrip.LayoutSettings, FlowLayoutSettings)
+                .FlowDirection = FlowDirection.TopDown
+                .WrapContents = False
+            End With
             AddHandler InnerStrip.MouseUp, AddressOf InnerStrip_MouseUp
+        End Sub
+
+        ''' <summary>The size of the stacked items: the widest item by the sum of the item heights, with margins and padding.</summary>
+        Public Overrides Function GetPreferredSize(constrainingSize As Size) As Size
+            Dim width = 0, height = 0
+            For Each item As ToolStripItem In Items
+                If Not item.Available Then Continue For
+                Dim itemSize = item.GetPreferredSize(Size.Empty)
+                width = Math.Max(width, itemSize.Width + item.Margin.Horizontal)
+                height += itemSize.Height + item.Margin.Vertical
+            Next
+            If width = 0 Then Return Size.Empty
+            Return New Size(width + InnerStrip.Padding.Horizontal + Padding.Horizontal, height + InnerStrip.Padding.Vertical + Padding.Vertical)
+        End Function
+
+        ''' <summary>Draws the stacked column on the group's background, without a border of its own.</summary>
+        Private Class ColumnRenderer
+            Inherits ToolStripProfessionalRenderer
+
+            Protected Overrides Sub OnRenderToolStripBorder(e As ToolStripRenderEventArgs)
+            End Sub
+        End Class
+
+        ''' <summary>The stacked column fills the bounds the group gives this item.</summary>
+        Protected Overrides Sub OnBoundsChanged()
+            MyBase.OnBoundsChanged()
+            InnerStrip.Bounds = New Rectangle(Bounds.X + Padding.Left, Bounds.Y + Padding.Top, Bounds.Width - Padding.Horizontal, Bounds.Height - Padding.Vertical)
         End Sub
 
         Private ReadOnly Property InnerStrip As ToolStrip

@@ -1,0 +1,88 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' The program's start as a new user meets it: the main form starts FUTUREApplication, which asks for
+''' a licence; the user picks Community and accepts the terms; then a new .ftrs database and a model
+''' saved in it from the ribbon.
+''' </summary>
+<Collection("GUI")>
+Public Class StartPathTests
+
+    <Fact>
+    Public Sub NewUserPicksCommunityLicenceThenSavesANewModelInANewFtrsDatabase()
+        Dim Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+        Dim OldConfig As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Dim OldSettings = MyFutureUserSettings, OldApp = FutureApp, OldMain = fMainForm
+        Dim Failure As Exception = Nothing, Unexpected As New List(Of String), PinFormShown As Boolean
+        ' Mono keeps the user's application data (the settings file) under XDG_CONFIG_HOME: a new user has none.
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
+        Dim GuiThread As New Threading.Thread(
+            Sub()
+                Dim Main As frmMainV2 = Nothing
+                ' Answers EnterPinForm as the user does; any other modal dialog is closed and fails the test.
+                Dim User As New Timer With {.Interval = 100}
+                AddHandler User.Tick,
+                    Sub()
+                        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                            If TypeOf f Is EnterPinForm AndAlso f.Visible Then
+                                PinFormShown = True
+                                With DirectCast(f, EnterPinForm)
+                                    .CommunityLicenceRadioButton.Checked = True
+                                    .LicenceTermsCheckBox.Checked = True
+                                    .OkButton.PerformClick()
+                                End With
+                            ElseIf f.Modal AndAlso f.Visible Then
+                                Unexpected.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                f.Close()
+                            End If
+                        Next
+                    End Sub
+                User.Start()
+                Try
+                    Main = New frmMainV2
+                    Main.Show()
+                    Assert.True(PinFormShown)
+                    Assert.Equal(FUTUREApplication.LicenceLevels.Community, FutureApp.LicenceLevelHeld)
+                    Assert.NotEmpty(IO.Directory.GetFiles(Folder, "FuturesUserSettings.xml", SearchOption.AllDirectories))
+                    Assert.Same(Main, fMainForm)
+                    Assert.True(Main.Visible)
+                    Assert.Equal({"File", "Home", "Map Layout", "Results", "Import", "Tools", "Help"}, Main.RibbonControlAdv1.Header.MainItems.Cast(Of ToolStripItem).Select(Function(t) t.Text))
+
+                    ' New FTRS: what its handler does once its file dialog gives the address.
+                    Dim Address As String = Path.Combine(Folder, "Start.ftrs")
+                    FutureApp.CreateFtrsDatabase(Address)
+                    Main.OpenDBExplorer(Address)
+                    Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
+                    Dim Made As Model = Main.CreateNewModel("Start Model", Db, "1")
+                    Assert.Same(Made, Main.GetActiveModel(True))
+                    'X
+
+                    Assert.Equal("SQLite format 3", Text.Encoding.ASCII.GetString(File.ReadAllBytes(Address), 0, 15))
+                    Dim Runs = Db.OpenDataTable("SELECT RunName FROM Runs", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))
+                    Assert.Contains("Start Model", Runs)
+                Catch ex As Exception
+                    Failure = ex
+                Finally
+                    Main?.Close()
+                    FutureApp?.ShutDown()
+                    User.Stop()
+                    Main?.Dispose()
+                End Try
+            End Sub) With {.IsBackground = True}
+        GuiThread.SetApartmentState(Threading.ApartmentState.STA)
+        GuiThread.Start()
+        Dim Ended As Boolean = GuiThread.Join(60000)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", OldConfig)
+        MyFutureUserSettings = OldSettings : FutureApp = OldApp : fMainForm = OldMain
+        Try
+            IO.Directory.Delete(Folder, True)
+        Catch ex As IOException
+        End Try
+        Assert.True(Ended, "Still running after a minute.")
+        Assert.Empty(Unexpected)
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+    End Sub
+
+End Class
