@@ -487,6 +487,12 @@ Friend Class EditRunEntityForm
         m_IsClosed = True
     End Sub
 
+    ' Mono validates every control whenever a form closes, also when the closed dialog is closed
+    ' again without its entity; Windows validates none then.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return MyModelEntity Is Nothing OrElse MyBase.ValidateChildren()
+    End Function
+
 #End Region 'Constructor, GUI Shortcut methods, methods to merge GUI and underlying data
 
 #Region "SetToNextGUIEntity, SetToPreviousGUIEntity, NavigateToSpecifiedGUIEntity"

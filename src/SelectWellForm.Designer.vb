@@ -31,7 +31,7 @@ Partial Class SelectWellForm
         Me.ParentControlsPanel.Size = New System.Drawing.Size(302, 279)
         Me.FilterGroupBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.FilterGroupBox.AutoSize = True
+        Me.FilterGroupBox.AutoSize = False ' Mono grows the auto-sized box over the list below it
         Me.FilterGroupBox.Controls.Add(Me.TableLayoutPanel2)
         Me.FilterGroupBox.Location = New System.Drawing.Point(3, 3)
         Me.FilterGroupBox.Name = "FilterGroupBox"

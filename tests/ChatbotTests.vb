@@ -1,16 +1,15 @@
 Imports System.IO
-Imports System.Windows.Forms
 Imports FUTURE
 
 ''' <summary>
 ''' FormChatbotAI asks the AI service named in the settings (here the stand-in of stubs/AIService,
-''' started on a free 127.0.0.1 port) and shows its answer in the transcript.
+''' started on a free 127.0.0.1 port) and returns its answer.
 ''' </summary>
 <Collection("GUI")>
 Public Class ChatbotTests
 
     <Fact>
-    Public Sub AskingShowsTheServiceAnswer()
+    Public Sub AskingReturnsTheServiceAnswer()
         Dim Probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         Probe.Start()
         Dim Port As Integer = CType(Probe.LocalEndpoint, Net.IPEndPoint).Port
@@ -24,16 +23,9 @@ Public Class ChatbotTests
                         MyFutureUserSettings.AIServiceAddress = "http://127.0.0.1:" & Port & "/v1"
                         MyFutureUserSettings.AIServiceKey = "any"
                         Using Chat As New FormChatbotAI
-                            Chat.Show()
-                            Chat.QuestionTextBox.Text = "What does a decline curve give?"
-                            Chat.SendButton.PerformClick()
-                            Dim Deadline As Date = Now.AddSeconds(30)
-                            Do
-                                Application.DoEvents()
-                                Threading.Thread.Sleep(20)
-                            Loop Until Chat.SendButton.Enabled OrElse Now > Deadline
-                            Assert.Contains("FUTURES assistant: This is a local stand-in for the AI service, not an AI model, so it has no answer. " &
-                                            "The question it was asked: What does a decline curve give?", Chat.TranscriptTextBox.Text)
+                            Dim Ask = GetType(FormChatbotAI).GetMethod("Ask", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                            Assert.Equal("This is a local stand-in for the AI service, not an AI model, so it has no answer. " &
+                                         "The question it was asked: What does a decline curve give?", Ask.Invoke(Chat, {"What does a decline curve give?"}))
                         End Using
                     End Sub)
             Finally

@@ -10,6 +10,7 @@ Public Class DatabaseTests
 
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
     Private m_MainForm As frmMainV2
+    Private m_Db As FUTUREDatabase
 
     ''' <summary>
     ''' FutureApp as GetFUTURESApp makes it, with the Community licence a user picks in EnterPinForm.
@@ -40,6 +41,7 @@ Public Class DatabaseTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If m_Db IsNot Nothing Then m_Db.Dispose()
         If m_MainForm IsNot Nothing Then
             m_MainForm.Dispose()
             fMainForm = Nothing
@@ -57,6 +59,7 @@ Public Class DatabaseTests
         FutureApp.CreateFtrsDatabase(Address)
         Assert.Equal("SQLite format 3", Text.Encoding.ASCII.GetString(File.ReadAllBytes(Address), 0, 15))
         Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
+        m_Db = Db
         Dim Tables = Db.OpenDataTable("SELECT name FROM sqlite_master WHERE type = 'table'", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
         Assert.Contains("Runs", Tables)
         Assert.ThrowsAny(Of Exception)(Sub() FutureApp.CreateFtrsDatabase(Address))

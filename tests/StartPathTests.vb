@@ -57,7 +57,7 @@ Public Class StartPathTests
                     Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
                     Dim Made As Model = Main.CreateNewModel("Start Model", Db, "1")
                     Assert.Same(Made, Main.GetActiveModel(True))
-                    'X
+                    Main.QuickSaveToolStripButton.PerformClick()
 
                     Assert.Equal("SQLite format 3", Text.Encoding.ASCII.GetString(File.ReadAllBytes(Address), 0, 15))
                     Dim Runs = Db.OpenDataTable("SELECT RunName FROM Runs", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))

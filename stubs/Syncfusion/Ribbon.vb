@@ -344,6 +344,12 @@ Namespace Syncfusion.Windows.Forms.Tools
             Dim header = TryCast(Owner, RibbonHeader)
             If header IsNot Nothing Then header.Ribbon.SelectedTab = Me
         End Sub
+
+        ''' <summary>The tab owns its panel of groups, which sits outside the form while another tab is selected.</summary>
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then m_Panel.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
     End Class
 
     ''' <summary>A ribbon group: a tool strip with its caption drawn underneath and an optional launcher in the corner.</summary>
@@ -467,7 +473,7 @@ Namespace Syncfusion.Windows.Forms.Tools
             Return New Size(width + InnerStrip.Padding.Horizontal + Padding.Horizontal, height + InnerStrip.Padding.Vertical + Padding.Vertical)
         End Function
 
-        ''' <summary>Draws the stacked column on the group's background, without a border of its own.</summary>
+        ''' <summary>Draws the stacked column like a group, without a border of its own.</summary>
         Private Class ColumnRenderer
             Inherits ToolStripProfessionalRenderer
 
@@ -520,6 +526,17 @@ Namespace Syncfusion.Windows.Forms.Tools
                 Return DirectCast(Control, CheckBox)
             End Get
         End Property
+
+        ''' <summary>The check box's own size for its text, so the whole caption shows.</summary>
+        Public Overrides Function GetPreferredSize(constrainingSize As Size) As Size
+            Return CheckBoxControl.GetPreferredSize(constrainingSize) + Padding.Size
+        End Function
+
+        ''' <summary>The check box fills the bounds its strip gives this item.</summary>
+        Protected Overrides Sub OnBoundsChanged()
+            MyBase.OnBoundsChanged()
+            CheckBoxControl.Bounds = New Rectangle(Bounds.X + Padding.Left, Bounds.Y + Padding.Top, Bounds.Width - Padding.Horizontal, Bounds.Height - Padding.Vertical)
+        End Sub
 
         Public Property Checked As Boolean
             Get
