@@ -1084,6 +1084,8 @@ Public Class DatabaseProductionProfile
             Return RateArray(PerProductionDay, IsMetric, False)
         End Function
         Public Function GetCumArray(Optional ByVal IsMetric As Boolean = False) As Double()
+            ' Field units give the profile's own array: LoadProductionTable fills it through this.
+            If Not IsMetric Then Return Cumulative
             Dim Factor As Double = If(IsMetric, MetricFactor, 1.0#)
             Return Cumulative.Select(Function(v) v * Factor).ToArray
         End Function

@@ -35,6 +35,7 @@ Public Class ScenariosForm
         Try
             Dim Name As String = If(SelectedScenario IsNot Nothing AndAlso Trim(NameTextBox.Text) = SelectedScenario.ScenarioName, "", NameTextBox.Text)
             RefreshList(m_Model.AddNewScenario(Name, SelectedScenario))
+            m_Model.RaiseScenariosEdited(New FutureEventArgs)
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
@@ -45,6 +46,7 @@ Public Class ScenariosForm
             If SelectedScenario Is Nothing Then Exit Sub
             SelectedScenario.ScenarioName = NameTextBox.Text
             RefreshList(SelectedScenario)
+            m_Model.RaiseScenariosEdited(New FutureEventArgs)
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
@@ -58,6 +60,7 @@ Public Class ScenariosForm
             If EvvezoTaskDialog.EvvezoMsgBox("Delete scenario '" & SelectedScenario.ScenarioName & "' and all its settings?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Scenarios") <> MsgBoxResult.Yes Then Exit Sub
             SelectedScenario.Delete()
             RefreshList(m_Model.ActiveScenario)
+            m_Model.RaiseScenariosEdited(New FutureEventArgs)
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try

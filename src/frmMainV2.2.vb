@@ -75,6 +75,8 @@ Partial Public Class frmMainV2
                     Thread.Sleep(500)
                     ' The mutex is held only for the half-second pause, so this check catches
                     ' sessions started at nearly the same moment, not ones started later.
+                    ' Closing the last handle frees the mutex on Windows; Mono keeps it owned until released.
+                    mutex.ReleaseMutex()
                     mutex.Dispose()
                     mutex = Nothing
                 End If

@@ -39,6 +39,8 @@ Public Class ChartMapTests
                     fMainForm?.Dispose()
                     fMainForm = Nothing
                     FutureApp = Nothing
+                    GC.Collect()
+                    GC.WaitForPendingFinalizers()
                 End Try
             End Sub) With {.IsBackground = True}
         GuiThread.SetApartmentState(Threading.ApartmentState.STA)
@@ -61,17 +63,26 @@ Public Class ChartMapTests
                 Profile.Oil.Cumulative = {0, 3100, 5900}
 
                 Dim Jpeg As String = Path.Combine(Folder, "chart.jpg")
-                Dim Rates As Double()
+                Dim Rates As Double() = Nothing, Problem As Exception = Nothing
                 Using Chart As New frmFutureProfileChart With {.SingleTypeOfEntities = GetType(Well)}
                     Assert.True(Chart.AddProfilesForOneEntity(Profile))
-                    ' Docked as the Results ribbon does; with the main form off screen, its window is made here.
-                    Chart.ShowOnMainForm(fMainForm.ChartsDockPage)
-                    Chart.CreateControl()
-                    Dim RatesChart = Chart.ChartsInForm.Single(Function(c) c.Parent.Text = "Cal Day Rates")
-                    Dim Oil = RatesChart.Series.Cast(Of Steema.TeeChart.Styles.Series).Single(Function(s) s.Title = "Oil")
-                    Rates = Enumerable.Range(0, Oil.Count).Select(Function(i) Oil.YValues(i)).ToArray
-                    RatesChart.Export.Image.JPEG.Save(Jpeg)
+                    ' Once on screen, the chart's values are read and it is exported and closed.
+                    AddHandler Chart.Shown,
+                        Sub()
+                            Try
+                                Dim RatesChart = Chart.ChartsInForm.Single(Function(c) c.Parent.Text = "Cal Day Rates")
+                                Dim Oil = RatesChart.Series.Cast(Of Steema.TeeChart.Styles.Series).Single(Function(s) s.Title = "Oil")
+                                Rates = Enumerable.Range(0, Oil.Count).Select(Function(i) Oil.YValues(i)).ToArray
+                                RatesChart.Export.Image.JPEG.Save(Jpeg)
+                            Catch ex As Exception
+                                Problem = ex
+                            Finally
+                                Chart.Close()
+                            End Try
+                        End Sub
+                    Chart.ShowAsModalDialog(fMainForm)
                 End Using
+                If Problem IsNot Nothing Then Throw Problem
                 Assert.Equal({100.0, 100.0, 0.0}, Rates)
                 Using Img = Drawing.Image.FromFile(Jpeg)
                     Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg, Img.RawFormat)
