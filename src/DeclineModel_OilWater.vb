@@ -294,7 +294,9 @@ Public Class DeclineModel_OilWater
     ''' </summary>
     Friend Sub MoveOilPointsOnRateTimeChart(ByVal OADates() As Double, ByVal RateVals() As Double, ByVal IndexOfPointBeingDragged As Integer)
         MoveToPointOnCurves_Date(Date.FromOADate(OADates(IndexOfPointBeingDragged)))
-        RateModel.PassThroughPoint(m_CumOil, OperatingDayRate(RateVals(IndexOfPointBeingDragged)), DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR)
+        ' A later point keeps the initial rate and moves the UR: with the UR kept, a point held at its
+        ' date has a highest reachable rate, and dragging past it refits without end.
+        RateModel.PassThroughPoint(m_CumOil, OperatingDayRate(RateVals(IndexOfPointBeingDragged)), If(IndexOfPointBeingDragged = 0, DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR, DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainPlateauRate))
     End Sub
     ''' <summary>
     ''' The dragged water rate sets the cut at its date (oil over oil plus water).

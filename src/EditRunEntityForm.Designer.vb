@@ -67,7 +67,7 @@ Partial Class EditRunEntityForm
 		'
 		Cancel_Button.Anchor = System.Windows.Forms.AnchorStyles.Bottom
 		Cancel_Button.AutoSize = True
-		Cancel_Button.DialogResult = System.Windows.Forms.DialogResult.Cancel
+		' No DialogResult here: Mono raises FormClosing inside that setter, before the Click handler marks the cancel.
 		Cancel_Button.Location = New System.Drawing.Point(370, 14)
 		Cancel_Button.Name = "Cancel_Button"
 		Cancel_Button.Size = New System.Drawing.Size(59, 25)

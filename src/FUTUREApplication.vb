@@ -1321,7 +1321,7 @@ Public Class FUTUREApplication
     End Sub
 
     Public Sub ShutDown()
-        For Each M In Models
+        For Each M In Models.ToList
             M.Delete()
         Next
         DisposeOfAllFutureDatabasesInUse()

@@ -217,9 +217,16 @@ Friend Class InteractiveChartForm
         End Get
         Set(value As Control)
             m_HostControlWhenEmbedded = value
+            ' Mono's modal loop disables the window of every other open form, embedded ones too, so
+            ' each showing of the host form enables this one again.
+            If value IsNot Nothing AndAlso value.FindForm() IsNot Nothing Then AddHandler value.FindForm().VisibleChanged, AddressOf HostForm_VisibleChanged
             If m_Embedded Then Embedded = True
         End Set
     End Property
+
+    Private Sub HostForm_VisibleChanged(sender As Object, e As EventArgs)
+        If m_Embedded AndAlso DirectCast(sender, Form).Visible Then Enabled = False : Enabled = True
+    End Sub
 
     ''' <summary>
     ''' True puts the form, borderless, inside HostControlWhenEmbedded; False makes it a window of

@@ -58,6 +58,8 @@ Public Class ScenariosForm
             ' A model always keeps at least one scenario.
             If m_Model.Scenarios.Count = 1 Then Throw New ApplicationException("A Model must have at least one scenario.")
             If EvvezoTaskDialog.EvvezoMsgBox("Delete scenario '" & SelectedScenario.ScenarioName & "' and all its settings?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Scenarios") <> MsgBoxResult.Yes Then Exit Sub
+            ' The model's active scenario moves off the one being deleted first, so views follow.
+            If SelectedScenario Is m_Model.ActiveScenario Then m_Model.ActiveScenario = m_Model.GetEditableScenarios.FirstOrDefault(Function(s) s IsNot SelectedScenario)
             SelectedScenario.Delete()
             RefreshList(m_Model.ActiveScenario)
             m_Model.RaiseScenariosEdited(New FutureEventArgs)

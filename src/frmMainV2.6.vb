@@ -11,10 +11,11 @@ Partial Public Class frmMainV2
 #Region "Toolstrip events"
 
     ''' <summary>
-    ''' This handler is wired to the two report buttons and the two by-well buttons. The menu-item
-    ''' branches below only take effect for senders routed here from elsewhere.
+    ''' This handler is wired to the two report buttons, the two by-well buttons and the by-well,
+    ''' by-reservoir and by-field items of the two reserves report menus.
     ''' </summary>
-    Private Sub ReservesReportToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ImpactOfActivityReportToolStripButton.Click, PaymentsReportToolStripButton.Click, GasReservesByWellButton.Click, OilReservesByWellButton.Click
+    Private Sub ReservesReportToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ImpactOfActivityReportToolStripButton.Click, PaymentsReportToolStripButton.Click, GasReservesByWellButton.Click, OilReservesByWellButton.Click,
+        OilReservesByWellToolStripMenuItem.Click, OilReservesByReservoirToolStripMenuItem.Click, OilReservesByFieldToolStripMenuItem.Click, GasReservesByWellToolStripMenuItem.Click, GasReservesByReservoirToolStripMenuItem.Click, GasReservesByFieldToolStripMenuItem.Click
         Try
             'This procedure generates an Excel report on reserves
             If m_Initialising Then Exit Sub

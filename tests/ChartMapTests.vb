@@ -3,8 +3,9 @@ Imports System.Windows.Forms
 Imports FUTURE
 
 ''' <summary>
-''' The chart and map windows, run headless under Xvfb: a profile chart as the Results ribbon
-''' fills it, and the network map of a model as its map tab shows it.
+''' The chart and map windows, run headless under Xvfb: a profile chart filled as the Results
+''' ribbon fills it and shown as the well and table forms show it (the docked way needs the main
+''' form on screen), and the network map of a model as its map tab shows it.
 ''' </summary>
 <Collection("GUI")>
 Public Class ChartMapTests
@@ -30,10 +31,14 @@ Public Class ChartMapTests
                 Catch ex As Exception
                     Failure = ex
                 Finally
-                    ' Events still queued (timers, tooltips) are handled while the program still stands.
+                    ' Queued events and finalizers of the windows run on their own thread while the
+                    ' program still stands; Mono hangs or ends the test process otherwise.
                     For i As Integer = 1 To 20
                         Application.DoEvents()
                         Threading.Thread.Sleep(25)
+                    Next
+                    For Each Left As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) Not f.InvokeRequired).ToList
+                        Left.Dispose()
                     Next
                     FutureApp?.ShutDown()
                     fMainForm?.Dispose()

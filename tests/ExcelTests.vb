@@ -10,43 +10,13 @@ Public Class ExcelTests
 
     Private ReadOnly m_Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
 
-    Private m_MainFormStarted As Boolean
-
-    ' FutureApp as GetFUTURESApp makes it, with the Community licence a user picks in EnterPinForm.
     Public Sub New()
         IO.Directory.CreateDirectory(m_Folder)
-        If MyFutureUserSettings Is Nothing Then MyFutureUserSettings = FuturesUserSettings.ReadFromFile(Path.Combine(m_Folder, "none.xml"))
-        StartFutureApp()
-    End Sub
-
-    ' FUTUREApplication names the thread it is made on, which a thread allows once: it gets its own.
-    Private Sub StartFutureApp()
-        MyFutureUserSettings.UtilityDirectory = Path.Combine(Path.GetTempPath, "FutureTestsUtility")
-        MyFutureUserSettings.IsUsingCommunityLicence = True
-        If FutureApp Is Nothing Then
-            Dim t As New Threading.Thread(Sub() FutureApp = New FUTUREApplication())
-            t.Start()
-            t.Join()
-        End If
-        FutureApp.ReadLicenceLevelFromSettings()
-    End Sub
-
-    ' As frmMainV2 starts the program: main form and its settings, then FUTUREApplication.
-    Private Sub StartMainForm()
-        fMainForm = New frmMainV2
-        StartFutureApp()
-        m_MainFormStarted = True
+        TestProgram.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If m_MainFormStarted Then
-            fMainForm.Dispose()
-            fMainForm = Nothing
-        End If
-        Try
-            IO.Directory.Delete(m_Folder, True)
-        Catch ex As IOException
-        End Try
+        TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
 
     ' The wells dialog, with the step its OK button takes after reading the range.
@@ -65,44 +35,46 @@ Public Class ExcelTests
 
     <Fact>
     Public Sub WellsListedInASheetAreCreatedInTheActiveModel()
-        StartMainForm()
-        Dim model = fMainForm.CreateNewModel("Import")
-        Dim file = Path.Combine(m_Folder, "wells.xlsx")
-        Using engine As New Syncfusion.XlsIO.ExcelEngine
-            Dim book = engine.Excel.Workbooks.Create({"Wells"})
-            With book.Worksheets(0)
-                .SetText(1, 1, "W-1") : .SetText(1, 2, "Reservoir 1") : .SetText(1, 3, "Pad A")
-                .SetNumber(1, 4, New Date(2031, 6, 1).ToOADate) : .SetNumber(1, 5, 0)
-                .SetText(2, 1, "W-2") : .SetText(2, 2, "Res B") : .SetText(2, 3, "Pad A") : .SetNumber(2, 5, 1)
-            End With
-            book.SaveAs(file)
-        End Using
+        TestProgram.Run(
+            Sub()
+                Dim model = fMainForm.CreateNewModel("Import")
+                Dim file = Path.Combine(m_Folder, "wells.xlsx")
+                Using engine As New Syncfusion.XlsIO.ExcelEngine
+                    Dim book = engine.Excel.Workbooks.Create({"Wells"})
+                    With book.Worksheets(0)
+                        .SetText(1, 1, "W-1") : .SetText(1, 2, "Reservoir 1") : .SetText(1, 3, "Pad A")
+                        .SetNumber(1, 4, New Date(2031, 6, 1).ToOADate) : .SetNumber(1, 5, 0)
+                        .SetText(2, 1, "W-2") : .SetText(2, 2, "Res B") : .SetText(2, 3, "Pad A") : .SetNumber(2, 5, 1)
+                    End With
+                    book.SaveAs(file)
+                End Using
 
-        Dim table = ExcelUtilities.GetDataTableFromXLSIORange(file, "Wells!A1:E2",
-            Syncfusion.XlsIO.ExcelExportDataTableOptions.ComputedFormulaValues Or Syncfusion.XlsIO.ExcelExportDataTableOptions.DefaultStyleColumnTypes)
-        Dim created As List(Of EntityInModel)
-        Using dialog As New WellsFromSheet
-            created = dialog.Create(table)
-            Dim fourColumns As New DataTable
-            fourColumns.Columns.AddRange({New DataColumn, New DataColumn, New DataColumn, New DataColumn})
-            fourColumns.Rows.Add("W-3", "Reservoir 1", "Pad A", 0)
-            Assert.Throws(Of ApplicationException)(Function() dialog.Create(fourColumns))
-        End Using
+                Dim table = ExcelUtilities.GetDataTableFromXLSIORange(file, "Wells!A1:E2",
+                    Syncfusion.XlsIO.ExcelExportDataTableOptions.ComputedFormulaValues Or Syncfusion.XlsIO.ExcelExportDataTableOptions.DefaultStyleColumnTypes)
+                Dim created As List(Of EntityInModel)
+                Using dialog As New WellsFromSheet
+                    created = dialog.Create(table)
+                    Dim fourColumns As New DataTable
+                    fourColumns.Columns.AddRange({New DataColumn, New DataColumn, New DataColumn, New DataColumn})
+                    fourColumns.Rows.Add("W-3", "Reservoir 1", "Pad A", 0)
+                    Assert.Throws(Of ApplicationException)(Function() dialog.Create(fourColumns))
+                End Using
 
-        Assert.Same(model, FutureApp.ActiveModel)
-        Assert.Equal({"W-1", "W-2"}, created.Select(Function(e) e.Name))
-        Dim w1 = DirectCast(created(0), Well), w2 = DirectCast(created(1), Well)
-        ' An existing reservoir is reused; a missing reservoir and node are made, the node under the head node.
-        Assert.Same(model.ReservoirFoundFromName("Reservoir 1"), w1.ParentReservoir)
-        Assert.Equal("Res B", w2.ParentReservoir.Name)
-        Assert.Same(w1.ParentNode, w2.ParentNode)
-        Assert.Same(model.ActiveNetwork.HeadNode, w1.ParentNode.ParentNode)
-        Dim p1 = DirectCast(w1.ScenarioEntities(0), WellProperties), p2 = DirectCast(w2.ScenarioEntities(0), WellProperties)
-        Assert.Equal(New Date(2031, 6, 1), p1.TerminationDate)
-        Assert.Equal(New Date(1900, 1, 1), p2.TerminationDate)
-        Assert.Equal(NodeStates.Disabled, p1.Status)
-        Assert.NotEqual(NodeStates.Disabled, p2.Status)
-        Assert.Null(model.NodeFoundFromName("W-3", True))
+                Assert.Same(model, FutureApp.ActiveModel)
+                Assert.Equal({"W-1", "W-2"}, created.Select(Function(e) e.Name))
+                Dim w1 = DirectCast(created(0), Well), w2 = DirectCast(created(1), Well)
+                ' An existing reservoir is reused; a missing reservoir and node are made, the node under the head node.
+                Assert.Same(model.ReservoirFoundFromName("Reservoir 1"), w1.ParentReservoir)
+                Assert.Equal("Res B", w2.ParentReservoir.Name)
+                Assert.Same(w1.ParentNode, w2.ParentNode)
+                Assert.Same(model.ActiveNetwork.HeadNode, w1.ParentNode.ParentNode)
+                Dim p1 = DirectCast(w1.ScenarioEntities(0), WellProperties), p2 = DirectCast(w2.ScenarioEntities(0), WellProperties)
+                Assert.Equal(New Date(2031, 6, 1), p1.TerminationDate)
+                Assert.Equal(New Date(1900, 1, 1), p2.TerminationDate)
+                Assert.Equal(NodeStates.Disabled, p1.Status)
+                Assert.NotEqual(NodeStates.Disabled, p2.Status)
+                Assert.Null(model.NodeFoundFromName("W-3", True))
+            End Sub)
     End Sub
 
     Private Shared Function NewModel() As Model

@@ -11,27 +11,13 @@ Public Class ForecastTests
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
     Private Const DAYS_PER_YEAR As Double = 365.25
 
-    ''' <summary>
-    ''' FutureApp made without a main form, under the Community licence that EnterPinForm stores.
-    ''' </summary>
     Public Sub New()
         IO.Directory.CreateDirectory(Folder)
-        If FutureApp Is Nothing Then
-            MyFutureUserSettings = FuturesUserSettings.ReadFromFile(Path.Combine(Folder, "none.xml"))
-            MyFutureUserSettings.IsUsingCommunityLicence = True
-            MyFutureUserSettings.UtilityDirectory = Path.Combine(Path.GetTempPath, "FutureTestsUtility")
-            IO.Directory.CreateDirectory(MyFutureUserSettings.UtilityDirectory)
-            FutureApp = New FUTUREApplication()
-        End If
-        MyFutureUserSettings.IsUsingCommunityLicence = True
-        FutureApp.ReadLicenceLevelFromSettings()
+        TestProgram.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            IO.Directory.Delete(Folder, True)
-        Catch ex As IOException
-        End Try
+        TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
     ''' <summary>

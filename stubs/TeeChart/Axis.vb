@@ -115,6 +115,7 @@ Namespace Steema.TeeChart
 
         Private m_Range As Tuple(Of Double, Double)
         Private m_RangeKey As String
+        Private m_DrawnRange As Tuple(Of Double, Double)
 
         ''' <summary>Forgets the cached range, after the data changed.</summary>
         Friend Sub ResetRange()
@@ -173,7 +174,9 @@ Namespace Steema.TeeChart
 
         ''' <summary>Value at a pixel position.</summary>
         Public Function CalcPosPoint(pos As Integer) As Double
-            Dim r = DataRange()
+            ' A pixel means the value shown there, so the range last painted is used: data changed
+            ' during a drag must not rescale the mouse before the chart is repainted.
+            Dim r = If(m_DrawnRange, DataRange())
             Dim a = Scale(r.Item1), b = Scale(r.Item2)
             Dim len = Math.Max(EndPos - StartPos, 1)
             Dim f = If(Horizontal, (pos - StartPos) / len, (EndPos - pos) / len)
@@ -290,6 +293,7 @@ Namespace Steema.TeeChart
         End Sub
 
         Friend Sub DrawAxis(g As Graphics, f As Font)
+            m_DrawnRange = DataRange()
             If Not Visible Then Return
             Dim farSide = Position
             Using p As New Pen(Color.Black), b As New SolidBrush(Color.Black)

@@ -1,0 +1,92 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' The program as the test classes share it: started once, as frmMainV2 starts it (main form and
+''' its settings, then FUTUREApplication) with the Community licence a user picks in EnterPinForm,
+''' on one STA thread that keeps its message loop. Settings and utility files go to a temp folder.
+''' </summary>
+Friend Module TestProgram
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+    Private m_Thread As Control
+
+    ''' <summary>
+    ''' Runs Body on the program's thread; its failure fails the test, and so does a modal dialog
+    ''' left open (by the time limit).
+    ''' </summary>
+    Friend Sub Run(Body As Action)
+        Start()
+        Dim Failure As Exception = Nothing
+        Dim Done As IAsyncResult = m_Thread.BeginInvoke(New MethodInvoker(
+            Sub()
+                Try
+                    Body()
+                Catch ex As Exception
+                    Failure = ex
+                End Try
+            End Sub))
+        Assert.True(Done.AsyncWaitHandle.WaitOne(60000), "Still running after a minute: a modal dialog is open.")
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+    End Sub
+
+    ''' <summary>
+    ''' Closes the models and the databases a test opened in Folder, once their queued writes end.
+    ''' </summary>
+    Friend Sub CloseWhatWasOpened(TestFolder As String)
+        Run(Sub()
+                ' Deleted first, a model closes without asking to be saved.
+                For Each M As Model In FutureApp.Models.ToList
+                    M.Delete()
+                    fMainForm.CloseModel(M, False)
+                Next
+                For Each Db In FutureApp.FutureDatabasesInUse.Where(Function(d) d.Address.StartsWith(TestFolder)).ToList
+                    Db.PauseUntilBackgroundTransactionsExecuted("")
+                    Db.Dispose()
+                Next
+            End Sub)
+        Try
+            IO.Directory.Delete(TestFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+    Friend Sub Start()
+        If m_Thread IsNot Nothing Then Return
+        Dim Ready As New Threading.ManualResetEvent(False), Failure As Exception = Nothing
+        Dim GuiThread As New Threading.Thread(
+            Sub()
+                Try
+                    IO.Directory.CreateDirectory(Folder)
+                    ' Mono keeps the settings file under XDG_CONFIG_HOME: the tests get their own.
+                    Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
+                    fMainForm = New frmMainV2
+                    MyFutureUserSettings.UtilityDirectory = Folder
+                    MyFutureUserSettings.IsUsingCommunityLicence = True
+                    FutureApp = New FUTUREApplication()
+                    FutureApp.ReadLicenceLevelFromSettings()
+                    Dim Invoker As New Control
+                    Invoker.CreateControl()
+                    If Invoker.Handle <> IntPtr.Zero Then m_Thread = Invoker
+                Catch ex As Exception
+                    Failure = ex
+                Finally
+                    Ready.Set()
+                End Try
+                If Failure Is Nothing Then Application.Run()
+            End Sub) With {.IsBackground = True}
+        GuiThread.SetApartmentState(Threading.ApartmentState.STA)
+        GuiThread.Start()
+        Ready.WaitOne()
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+        AddHandler AppDomain.CurrentDomain.ProcessExit,
+            Sub()
+                Try
+                    IO.Directory.Delete(Folder, True)
+                Catch ex As Exception
+                End Try
+            End Sub
+    End Sub
+
+End Module
