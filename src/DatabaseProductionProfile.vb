@@ -685,6 +685,7 @@ Public Class DatabaseProductionProfile
             If Values IsNot Nothing Then m_Arrays(f).Cumulative = Values
             Values = ReadArray(RS, Name & "PerCalendarDay", Compressed, ub)
             If Values IsNot Nothing Then m_Arrays(f).Array = Values
+            If f = FluidSet(Of Double).CONDENSATE_INDEX OrElse f = FluidSet(Of Double).SOLUTIONGAS_INDEX Then Continue For
             Values = ReadArray(RS, Name & "Capacity", Compressed, ub)
             If Values IsNot Nothing Then m_Arrays(f).RateCapacity = Values
         Next

@@ -280,6 +280,135 @@ Partial Friend Class EditReservoirForm
 		Me.res_name.BackColor = commonPropertiesColor
 		HCFieldComboBox.BackColor = commonPropertiesColor
 	End Sub
+	Protected Overrides Sub ReadFormDataFromEntity_EntitySpecificPortion()
+		' Values converted as in ReservoirPresentationModel, so a value read and written back is unchanged.
+		res_name.Text = GUIReservoir.Name
+		HCFieldComboBox.Text = GetEntityNameOrDefault(GUIReservoir.HCField)
+		With DataReservoir
+			reservesPressDepText.Text = If(Double.IsNaN(.ReservesPressureDependency), "", ConvertFromFieldToGuiUnitsString(.ReservesPressureDependency * 1000.0, PhysicalQuantityList.ftOther, 14.503774389728312, 1.0))
+			Select Case .ProductionModel.ProductionModelType
+				Case ProductionModel.ProductionModelTypes.Decline : DeclineOptionButton.Checked = True
+				Case ProductionModel.ProductionModelTypes.Table : TableOptionButton.Checked = True
+				Case Else : NoneOptionButton.Checked = True
+			End Select
+			With .ProductionModel.OilWaterDeclineModel.CutModel
+				equationCombo.Text = Choose(.Equation + 1, "Exponential", "Hyperbolic", "Harmonic", "C-curve")
+				res_techres.Text = ConvertFromFieldToGuiUnitsString(If(.Equation = DeclineModel.DeclineEquation.ftCcurve, .MovableHCIIP, .TechnicalUR) / 1000000.0, PhysicalQuantityList.ftLiquidCumulative)
+				res_plateau.Text = ConvertFromFieldToGuiUnitsString(.PlateauFraction)
+				res_bsw.Text = ConvertFromFieldToGuiUnitsString(1.0 - .HydrocarbonCutOnPlateau)
+				res_a.Text = ConvertFromFieldToGuiUnitsString(.ac)
+				res_b.Text = ConvertFromFieldToGuiUnitsString(If(.Equation = DeclineModel.DeclineEquation.ftHyperbolic, .bh, .bc))
+				res_c.Text = ConvertFromFieldToGuiUnitsString(.cc)
+				res_area.Text = ConvertFromFieldToGuiUnitsString(.Area)
+			End With
+			With .ProductionModel.TableFromProfile
+				tableRunNameBox.Text = If(.Run Is Nothing, "", .Run.LongName)
+				FillEntityNameComboBox(.Run, resEntityNameCombo.Items)
+				resEntityNameCombo.Text = .EntityName
+				If .JoinOption = TableFromDbProfile.TableJoinOptions.SpecifyPoints Then TableJoinSpecifiedRadioButton.Checked = True Else TableJoinStandardRadioButton.Checked = True
+				Select Case DataReservoir.ProductionModel.Table.IndexVariable
+					Case TableIndexVariables.ftOADate
+						DateIndexVariableOption.Checked = True
+						JoinTableCumText.Text = CStr(.JoinTableCumulative)
+						JoinHistoryCumText.Text = CStr(.JoinHistoricalCumulative)
+						JoinTableDateTimePicker.Value = .JoinTableDate
+						JoinHistoryDateTimePicker.Value = .JoinHistDate
+					Case TableIndexVariables.ftProdGas
+						gasIndexVariableOption.Checked = True
+						JoinTableCumText.Text = ConvertFromFieldToGuiUnitsString(.JoinTableCumulative, PhysicalQuantityList.ftGasCumulative, 0.000000001, 0.000001)
+						JoinHistoryCumText.Text = ConvertFromFieldToGuiUnitsString(.JoinHistoricalCumulative, PhysicalQuantityList.ftGasCumulative, 0.000000001, 0.000001)
+					Case Else
+						oilIndexVariableOption.Checked = True
+						JoinTableCumText.Text = ConvertFromFieldToGuiUnitsString(.JoinTableCumulative, PhysicalQuantityList.ftLiquidCumulative, 0.000001, 0.000001)
+						JoinHistoryCumText.Text = ConvertFromFieldToGuiUnitsString(.JoinHistoricalCumulative, PhysicalQuantityList.ftLiquidCumulative, 0.000001, 0.000001)
+				End Select
+			End With
+			With .MaterialBalance
+				If .UseForReservoirPressure Then MaterialBalanceRadioButton.Checked = True Else PressuresFromTableRadioButton.Checked = True
+				matbaloil.Text = ConvertFromFieldToGuiUnitsString(.STOIIP / 1000000.0, PhysicalQuantityList.ftLiquidCumulative)
+				GIIPTextBox.Text = ConvertFromFieldToGuiUnitsString(.GIIP / 1000000.0, PhysicalQuantityList.ftGasCumulative, 0.001)
+				FGIIPTextBox.Text = ConvertFromFieldToGuiUnitsString((.GIIP - .SGIIP) / 1000000.0, PhysicalQuantityList.ftGasCumulative, 0.001)
+				SGIIPvalueLabel.Text = ConvertFromFieldToGuiUnitsString(.SGIIP / 1000000.0, PhysicalQuantityList.ftGasCumulative, 0.001)
+				matbalwater.Text = ConvertFromFieldToGuiUnitsString(.WIIP / 1000000.0, PhysicalQuantityList.ftLiquidCumulative)
+				matbalrestemp.Text = ConvertFromFieldToGuiUnitsString(.ResTemp, PhysicalQuantityList.ftTemperature)
+				matbalinitrespress.Text = ConvertFromFieldToGuiUnitsString(.InitResPress, PhysicalQuantityList.ftPressure)
+				matbaloilfvf.Text = ConvertFromFieldToGuiUnitsString(.OilFVF)
+				matbalgor.Text = ConvertFromFieldToGuiUnitsString(.InitialSolutionGOR, PhysicalQuantityList.ftGOR)
+				matBalCgr.Text = ConvertFromFieldToGuiUnitsString(.InitialCGR, PhysicalQuantityList.ftCGR, 1000.0, 1000.0)
+				matbalbubble.Text = ConvertFromFieldToGuiUnitsString(.BubblePointPressure, PhysicalQuantityList.ftPressure)
+				matbaloilcompressibility.Text = ConvertFromFieldToGuiUnitsString(.OilCompressibilityAboveBubblePt, PhysicalQuantityList.ftOther, 14.503774389728312)
+				matbalporecompressibility.Text = ConvertFromFieldToGuiUnitsString(.PoreCompressibility, PhysicalQuantityList.ftOther, 14.503774389728312)
+				matbalfreegasliqratio.Text = If(.FixedFGLR, ConvertFromFieldToGuiUnitsString(.EquilibriumFreeGasLiquidRatio, PhysicalQuantityList.ftGOR), "")
+			End With
+			resoilvalue.Text = ConvertFromFieldToGuiUnitsString(.OilValue, PhysicalQuantityList.ftOther, 6.289822438312567)
+			reswatervalue.Text = ConvertFromFieldToGuiUnitsString(.WaterValue, PhysicalQuantityList.ftOther, 6.289822438312567)
+			resgasvalue.Text = ConvertFromFieldToGuiUnitsString(.GasValue, PhysicalQuantityList.ftOther, 35.314999996525)
+			WaterInjectionValueBox.Text = ConvertFromFieldToGuiUnitsString(.WaterInjectionValue, PhysicalQuantityList.ftOther, 6.289822438312567)
+			GasInjectionValueBox.Text = ConvertFromFieldToGuiUnitsString(.GasInjectionValue, PhysicalQuantityList.ftOther, 35.314999996525)
+			resliftgascost.Text = ConvertFromFieldToGuiUnitsString(.LiftGasCost, PhysicalQuantityList.ftOther, 35.314999996525)
+			For g As Integer = 1 To 7
+				GasC_Text(g - 1).Text = CStr(.GasComposition.Ci(g))
+			Next g
+			CO2_Text.Text = CStr(.GasComposition.CO2)
+			N2_Text.Text = CStr(.GasComposition.N2)
+			H2S_Text.Text = CStr(1000000.0 * .GasComposition.H2S)
+			SpecGrav_Text.Text = CStr(.GasComposition.SpecificGravity)
+			EstimatedGasCompCheck.Checked = .GasCompBasedOnCorrelation
+			OilGravityText.Text = ConvertFromFieldToGuiUnitsString(.OilComposition.SpecificGravity, PhysicalQuantityList.ftOilDensity)
+		End With
+	End Sub
+
+	''' <summary>
+	''' Name, production model, table choices, join points and equation are written by their own
+	''' handlers as they change; this writes the remaining boxes.
+	''' </summary>
+	Friend Overrides Sub WriteFormDataToEntity()
+		GUIReservoir.HCField = GUIReservoir.ParentModel.HCFieldFoundFromName(HCFieldComboBox.Text, False)
+		With DataReservoir
+			.ReservesPressureDependency = 0.001 * ConvertFromGuiStringToFieldUnits(reservesPressDepText.Text, PhysicalQuantityList.ftOther, 0.06894757, 1.0)
+			With .ProductionModel.OilWaterDeclineModel.CutModel
+				If .Equation = DeclineModel.DeclineEquation.ftCcurve Then
+					.MovableHCIIP = ConvertFromGuiStringToFieldUnits(res_techres.Text, PhysicalQuantityList.ftLiquidCumulative, 1000000.0, 1000000.0)
+				Else
+					.TechnicalUR = ConvertFromGuiStringToFieldUnits(res_techres.Text, PhysicalQuantityList.ftLiquidCumulative, 1000000.0, 1000000.0)
+				End If
+				.PlateauFraction = ftCDbl(res_plateau.Text)
+				.HydrocarbonCutOnPlateau = 1.0 - ftCDbl(res_bsw.Text)
+				.ac = ftCDbl(res_a.Text)
+				If .Equation = DeclineModel.DeclineEquation.ftHyperbolic Then .bh = ftCDbl(res_b.Text) Else .bc = ftCDbl(res_b.Text)
+				.cc = ftCDbl(res_c.Text)
+				.Area = ftCDbl(res_area.Text)
+			End With
+			.MaterialBalance.UseForReservoirPressure = MaterialBalanceRadioButton.Checked
+			.MaterialBalance.SetupOilGasWaterModel(ConvertFromGuiStringToFieldUnits(matbaloil.Text, PhysicalQuantityList.ftLiquidCumulative, 1000000.0, 1000000.0),
+				ConvertFromGuiStringToFieldUnits(GIIPTextBox.Text, PhysicalQuantityList.ftGasCumulative, 1000000000.0, 1000000.0),
+				ConvertFromGuiStringToFieldUnits(matbalwater.Text, PhysicalQuantityList.ftLiquidCumulative, 1000000.0, 1000000.0),
+				ConvertFromGuiStringToFieldUnits(matbalrestemp.Text, PhysicalQuantityList.ftTemperature),
+				ConvertFromGuiStringToFieldUnits(matbalinitrespress.Text, PhysicalQuantityList.ftPressure),
+				ftCDbl(matbaloilfvf.Text),
+				ConvertFromGuiStringToFieldUnits(matbalgor.Text, PhysicalQuantityList.ftGOR),
+				ConvertFromGuiStringToFieldUnits(matBalCgr.Text, PhysicalQuantityList.ftCGR, 0.001, 0.001),
+				ConvertFromGuiStringToFieldUnits(matbalbubble.Text, PhysicalQuantityList.ftPressure),
+				ConvertFromGuiStringToFieldUnits(matbaloilcompressibility.Text, PhysicalQuantityList.ftOther, 0.06894757),
+				ConvertFromGuiStringToFieldUnits(matbalporecompressibility.Text, PhysicalQuantityList.ftOther, 0.06894757),
+				ConvertFromGuiStringToFieldUnits(matbalfreegasliqratio.Text, PhysicalQuantityList.ftGOR))
+			.OilValue = ConvertFromGuiStringToFieldUnits(resoilvalue.Text, PhysicalQuantityList.ftOther, 0.158987)
+			.WaterValue = ConvertFromGuiStringToFieldUnits(reswatervalue.Text, PhysicalQuantityList.ftOther, 0.158987)
+			.GasValue = ConvertFromGuiStringToFieldUnits(resgasvalue.Text, PhysicalQuantityList.ftOther, 0.02831657936)
+			.WaterInjectionValue = ConvertFromGuiStringToFieldUnits(WaterInjectionValueBox.Text, PhysicalQuantityList.ftOther, 0.158987)
+			.GasInjectionValue = ConvertFromGuiStringToFieldUnits(GasInjectionValueBox.Text, PhysicalQuantityList.ftOther, 0.02831657936)
+			.LiftGasCost = ConvertFromGuiStringToFieldUnits(resliftgascost.Text, PhysicalQuantityList.ftOther, 0.02831657936)
+			For g As Integer = 1 To 7
+				.GasComposition.Ci(g) = ftCDbl(GasC_Text(g - 1).Text)
+			Next g
+			.GasComposition.CO2 = ftCDbl(CO2_Text.Text)
+			.GasComposition.N2 = ftCDbl(N2_Text.Text)
+			.GasComposition.H2S = ftCDbl(H2S_Text.Text) / 1000000.0
+			.GasComposition.SpecificGravity = ftCDbl(SpecGrav_Text.Text)
+			.GasCompBasedOnCorrelation = EstimatedGasCompCheck.Checked
+			.OilComposition.SpecificGravity = ConvertFromGuiStringToFieldUnits(OilGravityText.Text, PhysicalQuantityList.ftOilDensity)
+		End With
+	End Sub
 	Private Sub SetupHCFieldsComboBox()
 		With HCFieldComboBox
 			.BeginUpdate()

@@ -31,8 +31,9 @@ Public Class ChartMapTests
                 Catch ex As Exception
                     Failure = ex
                 Finally
-                    ' Queued events and finalizers of the windows run on their own thread while the
-                    ' program still stands; Mono hangs or ends the test process otherwise.
+                    ' Queued events, windows left open (tooltips) and finalizers are dealt with on this
+                    ' thread while the program still stands; Mono hangs or ends the test process, or
+                    ' later tests wait on these windows, otherwise.
                     For i As Integer = 1 To 20
                         Application.DoEvents()
                         Threading.Thread.Sleep(25)

@@ -32,10 +32,14 @@ Friend Module TestProgram
     End Sub
 
     ''' <summary>
-    ''' Closes the models and the databases a test opened in Folder, once their queued writes end.
+    ''' Closes the windows a test left open (tooltips), its models and the databases it opened in
+    ''' TestFolder once their queued writes end, then deletes TestFolder.
     ''' </summary>
     Friend Sub CloseWhatWasOpened(TestFolder As String)
         Run(Sub()
+                For Each Left As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot fMainForm AndAlso Not f.InvokeRequired).ToList
+                    Left.Dispose()
+                Next
                 ' Deleted first, a model closes without asking to be saved.
                 For Each M As Model In FutureApp.Models.ToList
                     M.Delete()
