@@ -11,52 +11,17 @@ Imports FUTURE
 Public Class ChartMapTests
 
     ''' <summary>
-    ''' Runs Body on a new GUI thread, the program started there as frmMainV2 does (main form, its
-    ''' settings, then FUTUREApplication) with the Community licence the user picks in EnterPinForm;
-    ''' new models go to a temp folder. A modal dialog left open fails the test by the time limit.
+    ''' Runs Body in the program the tests share (TestProgram), with a temp folder for its files;
+    ''' the windows, models and databases it left open are closed afterwards.
     ''' </summary>
     Friend Shared Sub RunInProgram(Body As Action(Of String))
         Dim Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
-        Dim Failure As Exception = Nothing
-        Dim GuiThread As New Threading.Thread(
-            Sub()
-                Try
-                    System.IO.Directory.CreateDirectory(Folder)
-                    fMainForm = New frmMainV2
-                    MyFutureUserSettings.UtilityDirectory = Folder
-                    MyFutureUserSettings.IsUsingCommunityLicence = True
-                    FutureApp = New FUTUREApplication()
-                    FutureApp.ReadLicenceLevelFromSettings()
-                    Body(Folder)
-                Catch ex As Exception
-                    Failure = ex
-                Finally
-                    ' Queued events, windows left open (tooltips) and finalizers are dealt with on this
-                    ' thread while the program still stands; Mono hangs or ends the test process, or
-                    ' later tests wait on these windows, otherwise.
-                    For i As Integer = 1 To 20
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(25)
-                    Next
-                    For Each Left As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) Not f.InvokeRequired).ToList
-                        Left.Dispose()
-                    Next
-                    FutureApp?.ShutDown()
-                    fMainForm?.Dispose()
-                    fMainForm = Nothing
-                    FutureApp = Nothing
-                    GC.Collect()
-                    GC.WaitForPendingFinalizers()
-                End Try
-            End Sub) With {.IsBackground = True}
-        GuiThread.SetApartmentState(Threading.ApartmentState.STA)
-        GuiThread.Start()
-        Assert.True(GuiThread.Join(60000), "Still running after a minute: a modal dialog is open.")
+        System.IO.Directory.CreateDirectory(Folder)
         Try
-            System.IO.Directory.Delete(Folder, True)
-        Catch ex As IOException
+            TestProgram.Run(Sub() Body(Folder))
+        Finally
+            TestProgram.CloseWhatWasOpened(Folder)
         End Try
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
     End Sub
 
     <Fact>

@@ -9,7 +9,9 @@ Imports FUTURE
 ''' </summary>
 Friend Module TestProgram
 
-    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+    ' One folder per test process, deleted by the next start once that process has ended (the test
+    ' host is stopped, not closed, so it cannot delete its own).
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, "FUTURE.Tests", CStr(Process.GetCurrentProcess.Id))
     Private m_Thread As Control
 
     ''' <summary>
@@ -58,6 +60,10 @@ Friend Module TestProgram
 
     Friend Sub Start()
         If m_Thread IsNot Nothing Then Return
+        Dim Running = Process.GetProcesses.Select(Function(p) CStr(p.Id)).ToList
+        For Each Old In If(IO.Directory.Exists(Path.GetDirectoryName(Folder)), IO.Directory.GetDirectories(Path.GetDirectoryName(Folder)), {})
+            If Old = Folder OrElse Not Running.Contains(Path.GetFileName(Old)) Then IO.Directory.Delete(Old, True)
+        Next
         Dim Ready As New Threading.ManualResetEvent(False), Failure As Exception = Nothing
         Dim GuiThread As New Threading.Thread(
             Sub()
@@ -84,13 +90,6 @@ Friend Module TestProgram
         GuiThread.Start()
         Ready.WaitOne()
         If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-        AddHandler AppDomain.CurrentDomain.ProcessExit,
-            Sub()
-                Try
-                    IO.Directory.Delete(Folder, True)
-                Catch ex As Exception
-                End Try
-            End Sub
     End Sub
 
 End Module
