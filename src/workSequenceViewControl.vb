@@ -71,7 +71,7 @@ Public Class workSequenceViewControl
 #Region "Events"
 
     Private Sub m_Model_EntityAdded(e As FutureEventArgs) Handles m_Model.EntityAdded
-        If TypeOf e.Item Is WorkSequence Then RefreshWorkSequences()
+        If TypeOf e.Item Is WorkSequence Then m_RefreshPending = True
     End Sub
 
     Private Sub m_Model_EntityRemoved(e As FutureEventArgs) Handles m_Model.EntityRemoved
