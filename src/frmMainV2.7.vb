@@ -328,6 +328,8 @@ Partial Public Class frmMainV2
                 .SetModelEntity(.GUIEntities(0))
                 Try
                     If Not .IsDisposed Then
+                        ' Mono's ShowDialog keeps the result a reused form last closed with; .NET clears it.
+                        .DialogResult = DialogResult.None
                         DlgResult = .ShowDialog(Me)
                         ' Cancel closes the cached form, while any other result hides it for
                         ' reuse. GetEditEntityForm creates a new one once IsDisposed is true.
