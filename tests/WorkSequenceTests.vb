@@ -52,7 +52,7 @@ Public Class WorkSequenceTests
                             ElseIf TypeOf f Is EditWorkSequenceForm AndAlso Pressed.Contains("OK in dialog") Then
                                 User.Stop()
                                 f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f, EditWorkSequenceForm).OK_Button.PerformClick))
-                            ElseIf Not TypeOf f Is EditWorkSequenceForm Then
+                            ElseIf Not (TypeOf f Is EditWorkSequenceForm OrElse TypeOf f Is LoadWorkSequenceFromExcel) Then
                                 Unexpected.Add(f.Text)
                                 f.Close()
                             End If
