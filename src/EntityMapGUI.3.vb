@@ -365,21 +365,21 @@ Partial Public Class EntityMapGUI
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub ZoomInToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ZoomInToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ZoomInToolStripMenuItem.Click
         Try
             TabbedDiagramView1.ZoomIn()
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub ZoomOutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ZoomOutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ZoomOutToolStripMenuItem.Click
         Try
             TabbedDiagramView1.ZoomOut()
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub ZoomToFitWindowToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ZoomToFitWindowToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ZoomToFitWindowToolStripMenuItem.Click
         Try
             ZoomToFit(False)
         Catch ex As Exception
@@ -400,7 +400,7 @@ Partial Public Class EntityMapGUI
             End If
         End If
     End Sub
-    Private Sub ZoomTo100ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ZoomTo100ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ZoomTo100ToolStripMenuItem.Click
         Try
             TabbedDiagramView1.ZoomFactor = 100
         Catch ex As Exception

@@ -487,7 +487,7 @@ Partial Public Class EntityMapGUI
 #End Region
 
 #Region "QuickView"
-    Private Sub AddViewToolStripButton_Click(sender As Object, e As EventArgs)
+    Private Sub AddViewToolStripButton_Click(sender As Object, e As EventArgs) Handles AddViewToolStripButton.Click
         Try
             AddNewQVButton()
         Catch ex As Exception
@@ -626,7 +626,7 @@ Partial Public Class EntityMapGUI
         End If
     End Function
 
-    Private Sub TraceNodePathToolStripMenuItem_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub TraceNodePathToolStripMenuItem_DropDownOpening(sender As Object, e As EventArgs) Handles TraceNodePathToolStripMenuItem.DropDownOpening
         Try
             UpdateFlowDirectionLabels()
             PopulatePrimaryCascadingMenu()

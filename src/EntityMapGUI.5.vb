@@ -610,7 +610,7 @@ Partial Public Class EntityMapGUI
         End If
     End Function
 
-    Private Sub DisplayBranchSeparatelyToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub DisplayBranchSeparatelyToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DisplayBranchSeparatelyToolStripMenuItem.Click
 
         Try
             Dim selectedNode = TryCast(ActivePrimaryEntityOnMap, Node)
@@ -633,7 +633,7 @@ Partial Public Class EntityMapGUI
 
 #End Region
 
-    Private Sub DrawOptions_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub DrawOptions_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SelectOption.CheckedChanged, DrawGroupOption.CheckedChanged, DrawLabelOption.CheckedChanged
         Try
             If DesignMode Then
                 Return

@@ -179,7 +179,7 @@ Partial Public Class EntityMapGUI
             End If
         End With
     End Sub
-    Private Sub HighlightOption_CheckedChanged(sender As Object, e As EventArgs) Handles IncludeStepChildrenCheckBox.CheckedChanged, IncludeStepParentsCheckBox.CheckedChanged, UpperNodesCheckBox.CheckedChanged, LowerNodesCheckBox.CheckedChanged, CategorisationListBox.SelectedIndexChanged, HighlightSameHCFieldOption.CheckedChanged
+    Private Sub HighlightOption_CheckedChanged(sender As Object, e As EventArgs) Handles IncludeStepChildrenCheckBox.CheckedChanged, IncludeStepParentsCheckBox.CheckedChanged, UpperNodesCheckBox.CheckedChanged, LowerNodesCheckBox.CheckedChanged, CategorisationListBox.SelectedIndexChanged, HighlightSameHCFieldOption.CheckedChanged, NoHighlightOption.CheckedChanged, HighlightSelectionOption.CheckedChanged, HighlightPathOption.CheckedChanged, HighlightCategorisationOption.CheckedChanged
         Try
             If sender Is HighlightPathOption Then
                 FlowPathsGroupBox.Visible = HighlightPathOption.Checked
@@ -203,7 +203,7 @@ Partial Public Class EntityMapGUI
             Utilities.ErrorsFromGUI(True, ex)
         End Try
     End Sub
-    Private Sub HighlightLevelTrackBar_ValueChanged(sender As Object, e As EventArgs)
+    Private Sub HighlightLevelTrackBar_ValueChanged(sender As Object, e As EventArgs) Handles HighlightLevelTrackBar.ValueChanged
         Try
             ' Maps the track bar to the alpha used for non-highlighted items. Example: Value 40
             ' gives 255 - 102 = 153, 0 gives 255 (opaque) and 100 gives 0.

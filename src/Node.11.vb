@@ -803,6 +803,11 @@ Partial Public Class Node
         End Get
     End Property
 
+    ''' <summary>A change of shape, colour, rotation or place is the node's change, so its map redraws it.</summary>
+    Private Sub m_PictogramProps_PictogramPropertyChanged(propertyName As String) Handles m_PictogramProps.PictogramPropertyChanged
+        NotifyPropertyChanged(propertyName)
+    End Sub
+
     ''' <summary>
     ''' This is private under another name because IEntityWithPrimaryDiagram.Name needs its own
     ''' implementation of the same value.

@@ -371,6 +371,11 @@ Public Class Reservoir
         End Get
     End Property
 
+    ''' <summary>A change of shape, colour, rotation or place is the reservoir's change, so its map redraws it.</summary>
+    Private Sub m_PictogramProps_PictogramPropertyChanged(propertyName As String) Handles m_PictogramProps.PictogramPropertyChanged
+        NotifyPropertyChanged(propertyName)
+    End Sub
+
     Private ReadOnly Property IEntityWithPrimaryDiagram_Name As String Implements IEntityWithPrimaryDiagram.Name
         Get
             Return Name

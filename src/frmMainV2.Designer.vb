@@ -354,7 +354,7 @@ Partial Class frmMainV2
         BackgroundImageToolStripDropDownButton = New ToolStripDropDownButton With {.Name = "BackgroundImageToolStripDropDownButton", .Text = "Background Image"}
         SelectImageFromFileToolStripMenuItem = New ToolStripMenuItem With {.Name = "SelectImageFromFileToolStripMenuItem", .Text = "Select Image from File"}
         RemoveBackgroundToolStripMenuItem = New ToolStripMenuItem With {.Name = "RemoveBackgroundToolStripMenuItem", .Text = "Remove Background"}
-        LockBackgroundImageToolStripMenuItem = New ToolStripMenuItem With {.Name = "LockBackgroundImageToolStripMenuItem", .Text = "Lock Background Image"}
+        LockBackgroundImageToolStripMenuItem = New ToolStripMenuItem With {.Name = "LockBackgroundImageToolStripMenuItem", .Text = "Lock Background Image", .CheckOnClick = True}
         ToolStripPanelItem19 = New Syncfusion.Windows.Forms.Tools.ToolStripPanelItem With {.Name = "ToolStripPanelItem19"}
         ShowGridlinesToolStripCheckBox = New Syncfusion.Windows.Forms.Tools.ToolStripCheckBox With {.Name = "ShowGridlinesToolStripCheckBox", .Text = "Show Gridlines"}
         SnapToGridToolStripCheckBox = New Syncfusion.Windows.Forms.Tools.ToolStripCheckBox With {.Name = "SnapToGridToolStripCheckBox", .Text = "Snap to Grid"}

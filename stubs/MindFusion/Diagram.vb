@@ -220,8 +220,10 @@ Namespace MindFusion.Diagramming
                 Return m_ActiveItem
             End Get
             Set(value As DiagramItem)
-                If value IsNot Nothing AndAlso Not Selection.Contains(value) Then Selection.AddItem(value)
-                If value Is m_ActiveItem Then Return
+                ' Selected once active (below), so the selection's change is told with the item already active.
+                Dim toSelect As Boolean = value IsNot Nothing AndAlso Not Selection.Contains(value)
+                If Not toSelect AndAlso value Is m_ActiveItem Then Return
+                If toSelect AndAlso Not Selection.AllowMultipleSelection Then Selection.Clear()
                 m_ActiveItem = value
                 If TypeOf value Is DiagramNode Then
                     Raise("NodeActivated", New NodeEventArgs(CType(value, DiagramNode)))
@@ -229,6 +231,7 @@ Namespace MindFusion.Diagramming
                     Raise("LinkActivated", New LinkEventArgs(CType(value, DiagramLink)))
                 End If
                 Invalidate()
+                If toSelect Then Selection.AddItem(value)
             End Set
         End Property
 

@@ -312,7 +312,7 @@ Namespace MindFusion.Diagramming.WinForms
                 If target.Selected Then m_Diagram.Selection.RemoveItem(target) Else m_Diagram.Selection.AddItem(target)
             ElseIf Not target.Selected Then
                 m_Diagram.Selection.Clear()
-                m_Diagram.Selection.AddItem(target)
+                m_Diagram.ActiveItem = target
             End If
             If target.Selected Then m_Diagram.ActiveItem = target
             m_DragItem = target

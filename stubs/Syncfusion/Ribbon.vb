@@ -519,6 +519,8 @@ Namespace Syncfusion.Windows.Forms.Tools
         Public Sub New()
             MyBase.New(New CheckBox With {.AutoSize = True, .BackColor = Color.Transparent})
             AddHandler CheckBoxControl.CheckedChanged, Sub(s, e) RaiseEvent CheckedChanged(Me, e)
+            ' Mono's host doesn't pass on its control's Click: a click on the box (which ticks it) is this item's Click.
+            AddHandler CheckBoxControl.Click, Sub(s, e) OnClick(e)
         End Sub
 
         Private ReadOnly Property CheckBoxControl As CheckBox
