@@ -286,6 +286,11 @@ Namespace MindFusion.Diagramming.WinForms
             End If
             If e.Button <> MouseButtons.Left Then Return
             Dim hit As DiagramItem = m_DragItem
+            ' A selected link's end handle takes the mouse before what lies under it (its node, the node's caption).
+            Dim handleTol As Single = 5 / ZoomScale
+            Dim handleLink As DiagramLink = m_Diagram.Selection.Items.OfType(Of DiagramLink).FirstOrDefault(
+                Function(l) (l.AllowMoveStart AndAlso Distance(l.GetPoints().First(), m_DownDoc) <= handleTol) OrElse (l.AllowMoveEnd AndAlso Distance(l.GetPoints().Last(), m_DownDoc) <= handleTol))
+            If handleLink IsNot Nothing Then hit = handleLink
             ' A click on a locked item acts on the item it is attached to.
             Dim target As DiagramItem = hit
             If target IsNot Nothing AndAlso target.Locked Then target = target.MasterGroup?.MainItem
