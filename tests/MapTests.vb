@@ -1,0 +1,123 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' A model's network map worked as a user works it: its option buttons and the mouse on its view,
+''' the ribbon's Map Layout check boxes, and the map items' shape.
+''' </summary>
+<Collection("GUI")>
+Public Class MapTests
+
+    ''' <summary>The map of the model's network, as its map tab shows it.</summary>
+    Private Shared Function MapOf(M As Model) As EntityMapGUI
+        Return fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single.mapGUI
+    End Function
+
+    ''' <summary>The left button pressed at From (a point of the page), dragged and let go at [To].</summary>
+    Private Shared Sub Drag(Map As EntityMapGUI, From As Drawing.PointF, [To] As Drawing.PointF)
+        Dim View = Map.TabbedDiagramView1
+        For Each Mouse In {("OnMouseDown", From), ("OnMouseMove", [To]), ("OnMouseUp", [To])}
+            Dim At As Drawing.Point = View.DocToClient(Mouse.Item2)
+            GetType(Control).GetMethod(Mouse.Item1, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(MouseEventArgs)}, Nothing).
+                Invoke(View, {New MouseEventArgs(MouseButtons.Left, 1, At.X, At.Y, 0)})
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub LabelIsDrawnThroughTheMapsOptionButtons()
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("MapLabel")
+                Dim Map As EntityMapGUI = MapOf(M)
+                ' The label's form opens once the box is drawn: the user names the label and presses OK.
+                Dim User As New Timer With {.Interval = 100}
+                AddHandler User.Tick,
+                    Sub()
+                        For Each LabelForm In Application.OpenForms.OfType(Of EditMapLabelOrContainerForm).Where(Function(f) f.Visible).ToList
+                            LabelForm.LabelTextBox.Text = "Gathering"
+                            LabelForm.ValidateChildren()
+                            LabelForm.OK_Button.PerformClick()
+                        Next
+                    End Sub
+                User.Start()
+                Try
+                    Map.DrawLabelOption.Checked = True
+                    Drag(Map, New Drawing.PointF(300, 300), New Drawing.PointF(400, 340))
+                Finally
+                    User.Stop()
+                End Try
+
+                Dim Label As MapLabel = M.ActiveNetwork.MapModel.MapLabels.Single
+                Assert.Equal("Gathering", Label.Name)
+                Dim Drawn = Map.DisplayedMap.Nodes.OfType(Of MapLabelPictogram).Single
+                Assert.Same(Label, Drawn.EntityRepresented)
+                Assert.Equal(New Drawing.RectangleF(300, 300, 100, 40), Drawn.Bounds)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RibbonCheckBoxReachesTheMap()
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("MapGrid")
+                fMainForm.GetModelGUI(M).DisplayMapView(M.ActiveNetwork)
+                Dim Map As EntityMapGUI = MapOf(M)
+                Assert.False(Map.DisplayedMap.ShowGrid)
+                ' The user's click on the box in Map Layout: the check box ticks itself and is clicked.
+                Dim Box As CheckBox = CType(fMainForm.ShowGridlinesToolStripCheckBox.Control, CheckBox)
+                GetType(CheckBox).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Box, {EventArgs.Empty})
+                Assert.True(fMainForm.ShowGridlinesToolStripCheckBox.Checked)
+                Assert.True(Map.DisplayedMap.ShowGrid)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ShapeChangeReachesTheDrawnNode()
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("MapShape")
+                M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
+                Dim N As Node = CType(fMainForm.GUIAddNewEntity(GetType(Node), M, False), Node)
+                Dim Map As EntityMapGUI = MapOf(M)
+                Dim Drawn = Map.DisplayedMap.Nodes.OfType(Of NodePictogram).Single(Function(p) p.NodeRepresented Is N)
+                Map.DisplayedMap.Selection.Clear()
+                Map.DisplayedMap.Selection.AddItem(Drawn)
+
+                Map.ApplyShapeToSelectedItems("Ellipse")
+                Assert.Equal("Ellipse", N.PictogramProps.ShapeID)
+                Assert.Equal("Ellipse", Drawn.Shape.Id)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DraggingALinksEndOntoAnotherNodeReparentsTheNode()
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                ' NodeA and NodeB under the head node; NodeB is drawn above the head node, so its
+                ' line to its parent ends on the head node's top edge, inside the head node.
+                Dim M As Model = fMainForm.CreateNewModel("MapLink")
+                Dim Net As Network = M.ActiveNetwork
+                Net.ActiveNode = Net.HeadNode
+                Dim A As Node = CType(fMainForm.GUIAddNewEntity(GetType(Node), M, False), Node)
+                Net.ActiveNode = Net.HeadNode
+                Dim B As Node = CType(fMainForm.GUIAddNewEntity(GetType(Node), M, False), Node)
+                Dim Map As EntityMapGUI = MapOf(M)
+                Dim Drawn = Function(N As Node) Map.DisplayedMap.Nodes.OfType(Of NodePictogram).Single(Function(p) p.NodeRepresented Is N)
+                Drawn(Net.HeadNode).Move(200, 300)
+                Drawn(A).Move(400, 300)
+                Drawn(B).Move(200, 150)
+                Dim Head As Drawing.RectangleF = Drawn(Net.HeadNode).Bounds
+                Dim LinkEnd As New Drawing.PointF(Head.X + Head.Width / 2, Head.Top)
+
+                ' A click on the line selects it; its end is then dragged from the head node onto NodeA.
+                Drag(Map, New Drawing.PointF(LinkEnd.X, LinkEnd.Y - 40), New Drawing.PointF(LinkEnd.X, LinkEnd.Y - 40))
+                Assert.True(Drawn(B).LineToParent.Selected)
+                Drag(Map, LinkEnd, Drawn(A).GetCenter)
+
+                Assert.Same(A, B.ParentNode)
+                Assert.Same(Drawn(A), Drawn(B).LineToParent.Destination)
+            End Sub)
+    End Sub
+
+End Class
