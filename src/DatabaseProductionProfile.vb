@@ -2,11 +2,14 @@
 ''' Production profile of one entity in a database run: dates, and for each fluid (in FluidSet
 ''' order) cumulatives, rates per calendar day and rate capacities, with operating days, well
 ''' counts and pressures. Rates and uptime at index i are for the period from date i to date i + 1. Read from and
-''' written to the ProfileArrays table, one record per entity with one array per column.
+''' written to the table the run's flag names: ProfileArrays, one record per entity with one array per column, or
+''' CumulativesandPressures, one row per date.
 ''' </summary>
 Public Class DatabaseProductionProfile
 
     Private Shared ReadOnly FluidColumnNames() As String = {"Oil", "TotalGas", "LiftGas", "ProducedGas", "Water", "InjectionGas", "InjectionWater", "Condensate", "SolutionGas", "UserFluid", "Liquid", "PowerSupplied", "PowerUsed", "PowerGenerated", "GHG", "LiftGasUsed", "Voidage", "Replacement"}
+    ' The same fluids as CumulativesandPressures names them; it has no liquid column.
+    Private Shared ReadOnly RowColumnNames() As String = {"Oil", "Gas", "LiftGas", "ProducedGas", "Water", "InjectionGas", "InjectionWater", "Condensate", "SolutionGas", "UserFluid", Nothing, "PowerSupplied", "PowerUsed", "PowerGenerated", "GHG", "LiftGasUsed", "Voidage", "Replacement"}
     Private Const LIQUID_TO_METRIC As Double = 0.158987294928
     Private Const KSCF_TO_KM3 As Double = 0.028316846592
 
@@ -627,7 +630,7 @@ Public Class DatabaseProductionProfile
 
 #Region "Database"
     ''' <summary>
-    ''' Reads the record of EntityName in the parent run's ProfileArrays.
+    ''' Reads the record of EntityName in the parent run's ProfileArrays, or its rows in CumulativesandPressures.
     ''' </summary>
     Public Sub PopulateFromEntityName(ByVal Name As String)
         EntityName = Trim(Name)
@@ -636,7 +639,7 @@ Public Class DatabaseProductionProfile
         Dim Db As FUTUREDatabase = ParentRun.Database
         Dim Table As New DataTable
         Using cmd As IDbCommand = Db.CreateIDbCommand()
-            cmd.CommandText = "SELECT * FROM ProfileArrays WHERE Run = " & Db.FormattedParameterName("Run") & " AND Name = " & Db.FormattedParameterName("Name")
+            cmd.CommandText = "SELECT * FROM " & ParentRun.NameOfTableContainingProfiles & " WHERE Run = " & Db.FormattedParameterName("Run") & " AND Name = " & Db.FormattedParameterName("Name") & If(ParentRun.UseCompressedProfiles, "", " ORDER BY DatePoint")
             Dim RunParameter As IDbDataParameter = Db.CreateIDbDataParameter(FutureDataType.ftString)
             RunParameter.ParameterName = Db.FormattedParameterName("Run")
             RunParameter.Value = ParentRun.ID
@@ -653,7 +656,7 @@ Public Class DatabaseProductionProfile
         Dim RS As New FutureRecordSet(Table)
         If Not RS.EOF Then
             m_EntityNameCaseMismatch = Not String.Equals(CStr(RS.Fields("Name").Value), EntityName, StringComparison.Ordinal)
-            ReadFromRecord(RS)
+            If ParentRun.UseCompressedProfiles Then ReadFromRecord(RS) Else ReadFromRows(Table.Rows)
         End If
         RS.Close()
     End Sub
@@ -705,6 +708,28 @@ Public Class DatabaseProductionProfile
             If Values IsNot Nothing Then Composition.CompositionArrays(c) = Values
         Next
         m_NoDataFound = ub < 0
+        UpdateDatesOfFirstAndLastData()
+    End Sub
+    ''' <summary>
+    ''' Reads rows of CumulativesandPressures in date order, as CreateDataTableOfRows makes them.
+    ''' </summary>
+    Private Sub ReadFromRows(ByVal Rows As DataRowCollection)
+        ReDimArrays(Rows.Count - 1, False)
+        For i As Integer = 0 To UpperBound
+            Dim Row As DataRow = Rows(i), PeriodEnd As DataRow = Rows(Math.Min(i + 1, UpperBound))
+            m_Dates(i) = RemoveDBNullsFromDate(Row("DatePoint"))
+            CumulativeOperatingDays(i) = RemoveDBNulls(Row("OperatingDays"))
+            UptimeFraction(i) = RemoveDBNulls(PeriodEnd("UptimeFraction"))
+            LocalReservoirPressure(i) = RemoveDBNulls(PeriodEnd("LocalReservoirPressure"))
+            ReservoirOrInPressure(i) = RemoveDBNulls(PeriodEnd("ReservoirOrInPressure"))
+            OutPressure(i) = RemoveDBNulls(PeriodEnd("OutPressure"))
+            For f As Integer = 0 To m_Arrays.Length - 1
+                If RowColumnNames(f) Is Nothing Then Continue For
+                m_Arrays(f).Cumulative(i) = RemoveDBNulls(Row(RowColumnNames(f)))
+                m_Arrays(f).Array(i) = RemoveDBNulls(PeriodEnd(RowColumnNames(f) & "PerCalendarDay"))
+            Next
+        Next
+        m_NoDataFound = UpperBound < 0
         UpdateDatesOfFirstAndLastData()
     End Sub
     ''' <summary>
@@ -811,6 +836,10 @@ Public Class DatabaseProductionProfile
     ''' </summary>
     Public Function WriteToDatabaseRunWithTimeStepMerging(ByVal Run As DatabaseRun, ByVal MinimumDaysInTimeStep As Double) As Integer
         Dim ToWrite As DatabaseProductionProfile = If(MinimumDaysInTimeStep > 0, MergedProfile(MinimumDaysInTimeStep), Me)
+        If Not Run.UseCompressedProfiles Then
+            ToWrite.WriteToCumulativesAndPressuresTableWithTimestepMerging(Run.Database, Run.ID, 0)
+            Return ToWrite.UpperBound + 1
+        End If
         Dim Insert As New SqlInsertStringForProfileArray(Run.Database)
         ToWrite.WriteArraysToDatabase(Run.ID, Insert)
         Insert.SubmitGroup()
@@ -818,10 +847,49 @@ Public Class DatabaseProductionProfile
     End Function
     Public Sub WriteToCumulativesAndPressuresTableWithTimestepMerging(ByVal Database As FUTUREDatabase, ByVal RunId As String, ByVal MinimumDaysInTimeStep As Double)
         Dim ToWrite As DatabaseProductionProfile = If(MinimumDaysInTimeStep > 0, MergedProfile(MinimumDaysInTimeStep), Me)
-        Dim Insert As New SqlInsertStringForProfileArray(Database)
-        ToWrite.WriteArraysToDatabase(RunId, Insert)
+        Dim Insert As New SqlInsertStringForProductionProfile(Database)
+        For Each Row As DataRow In ToWrite.CreateDataTableOfRows().Rows
+            Insert.ChangeValue("Run", RunId)
+            Insert.ChangeValue("Name", ToWrite.EntityName)
+            Insert.ChangeValue("EntityId", If(TypeOf ToWrite.Entity Is EntityInModel, CType(ToWrite.Entity, EntityInModel).Id, Nothing))
+            For Each Column As DataColumn In Row.Table.Columns
+                Insert.ChangeValue(Column.ColumnName, Row(Column))
+            Next
+            Insert.SubmitCurrentValuesToGroup()
+        Next
         Insert.SubmitGroup()
     End Sub
+    ''' <summary>
+    ''' One row per date as CumulativesandPressures holds it: the cumulatives at the date, and the
+    ''' rates, uptime and pressures over the period that ends at it (none on the first row), as a
+    ''' forecast writes them.
+    ''' </summary>
+    Friend Function CreateDataTableOfRows() As DataTable
+        Dim Table As New DataTable(EntityName)
+        Table.Columns.Add("DatePoint", GetType(Date))
+        For Each Name As String In RowColumnNames.Where(Function(n) n IsNot Nothing).SelectMany(Function(n) {n, n & "PerCalendarDay"}).Concat({"OperatingDays", "CalendarDaysInPeriod", "UptimeFraction", "LocalReservoirPressure", "ReservoirOrInPressure", "OutPressure"})
+            Table.Columns.Add(Name, GetType(Double))
+        Next
+        For i As Integer = 0 To UpperBound
+            Dim Row As DataRow = Table.NewRow
+            Row("DatePoint") = m_Dates(i)
+            Row("OperatingDays") = CumulativeOperatingDays(i)
+            For f As Integer = 0 To m_Arrays.Length - 1
+                If RowColumnNames(f) Is Nothing Then Continue For
+                Row(RowColumnNames(f)) = m_Arrays(f).Cumulative(i)
+                If i > 0 Then Row(RowColumnNames(f) & "PerCalendarDay") = m_Arrays(f).RatePerCalendarDay(i - 1)
+            Next
+            If i > 0 Then
+                Row("CalendarDaysInPeriod") = (m_Dates(i) - m_Dates(i - 1)).TotalDays
+                Row("UptimeFraction") = UptimeFractionAt(i - 1)
+                Row("LocalReservoirPressure") = LocalReservoirPressure(i - 1)
+                Row("ReservoirOrInPressure") = ReservoirOrInPressure(i - 1)
+                Row("OutPressure") = OutPressure(i - 1)
+            End If
+            Table.Rows.Add(Row)
+        Next
+        Return Table
+    End Function
     ''' <summary>
     ''' One row per date with the cumulatives, rates, operating days, well counts and pressures.
     ''' </summary>

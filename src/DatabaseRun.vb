@@ -896,6 +896,17 @@ Public Class DatabaseRun
         Database.Execute("UPDATE CumulativesandPressures SET Run = '" & Replace(NewGuid, "'", "''") _
                      & "' WHERE Run = '" & Replace(ID, "'", "''") & "'", True)
 
+        Using Command As IDbCommand = Database.CreateIDbCommand()
+            Command.CommandText = "UPDATE ProfileArrays SET Run = " & Database.FormattedParameterName("NewRun") & " WHERE Run = " & Database.FormattedParameterName("Run")
+            For Each NameAndValue In {New KeyValuePair(Of String, String)("NewRun", NewGuid), New KeyValuePair(Of String, String)("Run", ID)}
+                Dim Parameter As IDbDataParameter = Database.CreateIDbDataParameter(FutureDataType.ftString)
+                Parameter.ParameterName = Database.FormattedParameterName(NameAndValue.Key)
+                Parameter.Value = NameAndValue.Value
+                Command.Parameters.Add(Parameter)
+            Next
+            Command.ExecuteNonQuery()
+        End Using
+
         m_ID = NewGuid
 
     End Sub

@@ -180,7 +180,7 @@ Private Sub okButton_Click(ByVal eventSender As System.Object, ByVal eventArgs A
 
         ' The well list comes only from the first case. In difference mode, a well that exists
         ' only in case 2 gets no rows.
-        Dim ssql As String = "SELECT DISTINCT Name FROM CumulativesandPressures WHERE Run = '" & Replace(CStr(run.ID), "'", "''") & "'  ORDER BY Name"
+        Dim ssql As String = "SELECT DISTINCT Name FROM " & run.NameOfTableContainingProfiles & " WHERE Run = '" & Replace(CStr(run.ID), "'", "''") & "'  ORDER BY Name"
 
         Dim nameRS As FutureRecordSet = future_db.OpenReadOnlyRecordSet(ssql)
 
@@ -237,7 +237,7 @@ Private Sub okButton_Click(ByVal eventSender As System.Object, ByVal eventArgs A
                 prod_plot_sql = "SELECT * FROM CumulativesandPressures WHERE Name = '" & Replace(entityName, "'", "''") & "' AND Run = '" & Replace(CStr(run.ID), "'", "''") & "' ORDER BY DatePoint"
                 ' ORDER BY DatePoint makes MoveFirst and MoveLast give the earliest and latest
                 ' dates for the well.
-                prod_plot_record_set = future_db.OpenReadOnlyRecordSet(prod_plot_sql)
+                prod_plot_record_set = If(run.UseCompressedProfiles, New FutureRecordSet(run.GetDatabaseProfile(entityName).CreateDataTableOfRows()), future_db.OpenReadOnlyRecordSet(prod_plot_sql))
 
                 Dim oilFunction1 As xyFunction
                 Dim gasFunction1 As xyFunction
@@ -329,7 +329,7 @@ Private Sub okButton_Click(ByVal eventSender As System.Object, ByVal eventArgs A
                 If differenceOption.Checked Then
                     prod_plot_sql = "SELECT * FROM CumulativesandPressures WHERE Name = '" & Replace(entityName, "'", "''") & "' AND Run = '" & Replace(CStr(run2.ID), "'", "''") & "' ORDER BY DatePoint"
 
-                    prod_plot_record_set = future_db.OpenReadOnlyRecordSet(prod_plot_sql)
+                    prod_plot_record_set = If(run2.UseCompressedProfiles, New FutureRecordSet(run2.GetDatabaseProfile(entityName).CreateDataTableOfRows()), future_db.OpenReadOnlyRecordSet(prod_plot_sql))
 
                     If prod_plot_record_set.EOF Then
                         bValidOil2 = False

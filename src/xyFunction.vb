@@ -66,7 +66,7 @@ Public Class xyFunction
         Do While Not RS.EOF
             Dim xv As Object = RS.Fields(xFieldName).Value, yv As Object = RS.Fields(yFieldName).Value
             If Not IsDBNull(xv) AndAlso xv IsNot Nothing AndAlso Not IsDBNull(yv) AndAlso yv IsNot Nothing Then
-                If TypeOf xv Is Date Then x.Add(CDate(xv).ToOADate * xm) Else x.Add(CDbl(xv) * xm)
+                If TypeOf xv Is Date OrElse TypeOf xv Is String Then x.Add(RemoveDBNullsFromDate(xv).ToOADate * xm) Else x.Add(CDbl(xv) * xm)
                 y.Add(CDbl(yv) * ym)
             End If
             RS.MoveNext()
