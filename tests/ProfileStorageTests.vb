@@ -1,0 +1,136 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' Profiles kept in the table the run's flag names (ProfileArrays compressed, CumulativesandPressures
+''' uncompressed): an uncompressed forecast read back and exported to VOLTS, and a spectre keeping
+''' its profiles when its GUID is changed.
+''' </summary>
+Public Class ProfileStorageTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>
+    ''' Two wells on exponential declines (500 and 800 stb/d), the profile format as Model Settings
+    ''' sets it, saved in a new .ftrs and calculated as the Calculate dialog does: the forecast run.
+    ''' </summary>
+    Private Function CalculatedForecast(Compressed As Boolean) As DatabaseRun
+        Dim M As New Model(False)
+        M.SetUpScenarioNetworkEtcForNewRun()
+        M.SetDatabase(FutureApp.DBForNewRuns)
+        M.FolderID = "1"
+        M.UseCompressedProfiles = Compressed
+        Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
+        Dim Well2 As New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2")
+        For Each W In {(Well1, 500.0), (Well2, 800.0)}
+            Dim Props As WellProperties = W.Item1(M.ActiveScenario)
+            Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
+        Next
+        M.TimeSteps.StartDate = New Date(2030, 1, 1)
+        M.TimeSteps.EndDate = New Date(2032, 1, 1)
+        M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
+        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Profiles.ftrs")))
+        M.Calculate(M.DateOfLastComputation)
+        Assert.False(M.ErrorEncounteredDuringCalculation)
+        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+        Return M.Database.DatabaseRunFromId(M.ForecastDefinitions(0).ForecastRun.ID)
+    End Function
+
+    ''' <summary>
+    ''' Runs Body as the user at its dialogs: Answer fills in and presses each dialog once; a message
+    ''' box is answered No where it asks, otherwise with its first button.
+    ''' </summary>
+    Private Shared Sub AsUser(Body As Action, Answer As Action(Of Form))
+        Dim Answered As New HashSet(Of Form)
+        Dim User As New Timer With {.Interval = 100}
+        AddHandler User.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Answered.Add(x)).ToList
+                    If f.GetType.Name <> "MessageBoxForm" Then
+                        Answer(f)
+                    Else
+                        Dim Buttons = f.Controls.OfType(Of Button).ToList
+                        f.BeginInvoke(New MethodInvoker(AddressOf If(Buttons.FirstOrDefault(Function(b) b.Text = "No"), Buttons(0)).PerformClick))
+                    End If
+                Next
+            End Sub
+        User.Start()
+        Try
+            Body()
+        Finally
+            User.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UncompressedForecastIsReadBackAndExportedToVOLTS()
+        TestProgram.Run(
+            Sub()
+                Dim Forecast As DatabaseRun = CalculatedForecast(False)
+                Assert.False(Forecast.UseCompressedProfiles)
+                ' Read back from its rows, dates as dates: January 2030 at 500 stb/d.
+                Dim W1 As DatabaseProductionProfile = Forecast.GetDatabaseProfile("NewWell_1")
+                Assert.Equal(25, W1.Dates.Length)
+                Assert.Equal({New Date(2030, 1, 1), New Date(2030, 2, 1)}, W1.Dates.Take(2))
+                Assert.Equal(500.0, W1.Oil.RatePerCalendarDay(0), 6)
+
+                ' Export > VOLTS: the database, the forecast and the VOLTS run name, then OK.
+                AsUser(Sub() fMainForm.VOLTSToolStripMenuItem.PerformClick(),
+                       Sub(f)
+                           With DirectCast(f, ExportForVOLTS)
+                               .dbBox.Text = Forecast.Database.Address
+                               .futureRunBox.Text = Forecast.LongName
+                               .voltsRunBox.Text = "Base"
+                               .BeginInvoke(New MethodInvoker(AddressOf .okbutton.PerformClick))
+                           End With
+                       End Sub)
+                Dim Rows = Forecast.Database.OpenDataTable("SELECT * FROM ExportForVOLTS ORDER BY EntityName, DateAtStartOfMonth", Nothing).Rows.Cast(Of DataRow)
+                ' A row a month for each well, January's oil being its rate times 31 days.
+                For Each W In {("NewWell_1", 500.0), ("NewWell_2", 800.0)}
+                    Dim OfWell = Rows.Where(Function(r) CStr(r("EntityName")) = W.Item1).ToList
+                    Assert.Equal(24, OfWell.Count)
+                    Assert.Equal("Base", CStr(OfWell(0)("RunNameForVOLTS")))
+                    Assert.Equal(W.Item2 * 31, CDbl(OfWell(0)("Oil")), 6)
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SpectreKeepsItsProfilesAfterAGuidChange()
+        TestProgram.Run(
+            Sub()
+                ' A compressed spectre of the forecast's profiles, as Merge Spectre Time Steps makes one.
+                Dim Spectre As DatabaseRun = CalculatedForecast(True).SaveProfilesAsNewSpectreWithTimeStepsMergedAsRequired("DB:\Declines", 0)
+                Spectre.Database.PauseUntilBackgroundTransactionsExecuted("")
+                Dim OldGuid As String = Spectre.ID
+
+                ' Tools > Change Spectre GUID: the database and the spectre, the GUID offered, OK.
+                AsUser(Sub() fMainForm.ChangeSpectreGUIDToolStripButton.PerformClick(),
+                       Sub(f)
+                           With DirectCast(f, ChangeDbItemGUID)
+                               .DatabaseComboBox.SelectedItem = Spectre.Database
+                               .SpectreTextBox.Text = Spectre.LongName
+                               .BeginInvoke(New MethodInvoker(AddressOf .OK_Button.PerformClick))
+                           End With
+                       End Sub)
+                Assert.NotEqual(OldGuid, Spectre.ID)
+                ' The viewer lists its entities, and their profiles read back under the new GUID.
+                Using Viewer As New SpectreViewer(Spectre)
+                    Assert.Contains("NewWell_2", Viewer.EntitiesListBox.Items.Cast(Of Object).Select(Function(i) CStr(i)))
+                End Using
+                Assert.Equal(800.0, Spectre.GetDatabaseProfile("NewWell_2").Oil.RatePerCalendarDay(0), 6)
+            End Sub)
+    End Sub
+
+End Class
