@@ -11,7 +11,11 @@ Partial Friend Class EditNodeForm
     ''' control name, so every control that reaches it needs a distinct Name. Whatever is stored
     ''' goes to DataNode, after which the model is notified.
     ''' </summary>
-    Private Sub Constraints_Validating(sender As Object, e As CancelEventArgs) Handles H2SFractionTextBox.Validating, LiftGasUsedTextBox.Validating, CO2FractionTextBox.Validating, MaxWellCountTextBox.Validating, GasLiftTargetTGLRbox.Validating
+    Private Sub Constraints_Validating(sender As Object, e As CancelEventArgs) Handles H2SFractionTextBox.Validating, LiftGasUsedTextBox.Validating, CO2FractionTextBox.Validating, MaxWellCountTextBox.Validating, GasLiftTargetTGLRbox.Validating,
+        _pf1_maxrates_1.Validating, _pf1_maxrates_2.Validating, _pf1_maxrates_3.Validating, _pf1_maxrates_4.Validating, _pf1_maxrates_5.Validating, _pf1_maxrates_6.Validating, UdfConstraintTextBox.Validating,
+        BHPconstantTextBox.Validating, dBHP_dTHPTextBox.Validating, dBHP_dOilRateTextBox.Validating, dBHP_dWaterRateTextBox.Validating, dBHP_dGasRateTextBox.Validating,
+        injWaterConstraintTextBox.Validating, injGasConstraintTextBox.Validating, powerConstraintTextBox.Validating, GHGConstraintTextBox.Validating, GHGfromOilTextBox.Validating, GHGfromGasTextBox.Validating,
+        powerBaseLoadTextBox.Validating, powerForOilTextBox.Validating, PowerForWaterTextBox.Validating, powerForTotalGasTextBox.Validating, powerForLiftGasTextBox.Validating, powerForInjWaterTextBox.Validating, powerForInjGasTextBox.Validating
         Try 'constraint fields can accept only numerical data. 
             Dim valueAsString As String
             With CType(sender, TextBox)

@@ -195,6 +195,7 @@ Partial Class EditNodeForm
         DesignerLayout.Row(ConversionTabPage, lablMassBalancePrmpt, "Gas mass out / mass in", lblMassBalanceField, Nothing)
         DesignerLayout.Row(PCalcSelectionFlowLayoutPanel, PCalcVFPTableOption, "VFP table", PCalcLinearOption, "Linear coefficients", PCalcHeadTableOption, "Liquid head table", PCalcRatioTableOption, "Compression ratio table")
         PCalcSelectionFlowLayoutPanel.AutoSize = True : PCalcSelectionFlowLayoutPanel.Size = PCalcSelectionFlowLayoutPanel.PreferredSize
+        PCalcLinearOption.Checked = True
         tubingNameTextBox.Width = 260
         DesignerLayout.Row(VFPInputGroupBox, PipelineNameLabel, "Pipeline", tubingNameTextBox, Nothing, tubingNameBrowseButton, "Browse...")
         DesignerLayout.Row(VFPInputGroupBox, FprDataCheckBox, "Report flow-pressure data", Label2, "VFP table gives inlet pressure from outlet pressure and rates")

@@ -239,6 +239,7 @@ Partial Friend Class EditReservoirForm
 			' This marks the composition as estimated because the values just came from the
 			' correlation.
 			EstimatedGasCompCheck.CheckState = CheckState.Checked
+			WriteGasCompositionToEntity()
 		Catch ex As Exception
 			ErrorsFromGUI(True, ex, "", Nothing)
 
@@ -398,6 +399,25 @@ Partial Friend Class EditReservoirForm
 			.WaterInjectionValue = ConvertFromGuiStringToFieldUnits(WaterInjectionValueBox.Text, PhysicalQuantityList.ftOther, 0.158987)
 			.GasInjectionValue = ConvertFromGuiStringToFieldUnits(GasInjectionValueBox.Text, PhysicalQuantityList.ftOther, 0.02831657936)
 			.LiftGasCost = ConvertFromGuiStringToFieldUnits(resliftgascost.Text, PhysicalQuantityList.ftOther, 0.02831657936)
+			.OilComposition.SpecificGravity = ConvertFromGuiStringToFieldUnits(OilGravityText.Text, PhysicalQuantityList.ftOilDensity)
+		End With
+		WriteGasCompositionToEntity()
+	End Sub
+	''' <summary>
+	''' The gas composition is also written as each of its boxes is left, as the other boxes of the
+	''' program's forms are, so that the form read again after another control's change keeps it.
+	''' </summary>
+	Private Sub GasComposition_Validating(ByVal sender As Object, ByVal e As System.EventArgs) Handles SpecGrav_Text.Validating, CO2_Text.Validating, N2_Text.Validating, H2S_Text.Validating,
+		_GasC_Text_0.Validating, _GasC_Text_1.Validating, _GasC_Text_2.Validating, _GasC_Text_3.Validating, _GasC_Text_4.Validating, _GasC_Text_5.Validating, _GasC_Text_6.Validating, EstimatedGasCompCheck.CheckedChanged
+		Try
+			If m_initialising Or m_ReadingFormDataFromEntity Then Exit Sub
+			WriteGasCompositionToEntity()
+		Catch ex As Exception
+			ErrorsFromGUI(True, ex, "", Nothing)
+		End Try
+	End Sub
+	Private Sub WriteGasCompositionToEntity()
+		With DataReservoir
 			For g As Integer = 1 To 7
 				.GasComposition.Ci(g) = ftCDbl(GasC_Text(g - 1).Text)
 			Next g
@@ -406,7 +426,6 @@ Partial Friend Class EditReservoirForm
 			.GasComposition.H2S = ftCDbl(H2S_Text.Text) / 1000000.0
 			.GasComposition.SpecificGravity = ftCDbl(SpecGrav_Text.Text)
 			.GasCompBasedOnCorrelation = EstimatedGasCompCheck.Checked
-			.OilComposition.SpecificGravity = ConvertFromGuiStringToFieldUnits(OilGravityText.Text, PhysicalQuantityList.ftOilDensity)
 		End With
 	End Sub
 	Private Sub SetupHCFieldsComboBox()

@@ -1,0 +1,174 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' EditNodeForm and EditReservoirForm as a user fills them: the node's constraint and power boxes
+''' kept through save and reopen and used by the forecast, pressures calculated on a new node and
+''' its flow-pressure data listed for the FPR chart, and a reservoir's gas composition kept when
+''' the form is read again before OK.
+''' </summary>
+<Collection("GUI")>
+Public Class NodeReservoirFormTests
+
+    ''' <summary>
+    ''' As frmMainV2.GUIEditEntities opens an edit form: the entity set on it and the form shown
+    ''' modal; once shown, Edit fills it and OK is pressed.
+    ''' </summary>
+    Private Shared Sub EditInForm(Of F As EditRunEntityForm)(Form As F, Entity As EntityInModel, Edit As Action(Of F))
+        Dim Problem As Exception = Nothing
+        Form.GUIEntities.Add(Entity)
+        Form.SetModelEntity(Entity)
+        AddHandler Form.Shown,
+            Sub()
+                Try
+                    Edit(Form)
+                Catch ex As Exception
+                    Problem = ex
+                End Try
+                Form.OK_Button.PerformClick()
+            End Sub
+        Form.ShowDialog(fMainForm)
+        Form.Dispose()
+        If Problem IsNot Nothing Then Throw Problem
+    End Sub
+
+    ''' <summary>
+    ''' As a user types into a box and tabs on: its tab page is chosen, the box focused and typed
+    ''' into, and the focus moved on.
+    ''' </summary>
+    Private Shared Sub TypeIn(Box As Control, Text As String)
+        Dim Page As Control = Box.Parent
+        Do Until Page Is Nothing OrElse TypeOf Page Is TabPage
+            Page = Page.Parent
+        Loop
+        If Page IsNot Nothing Then CType(Page.Parent, TabControl).SelectedTab = Page
+        Box.Focus()
+        Box.Text = Text
+        Box.FindForm.SelectNextControl(Box, True, True, True, True)
+    End Sub
+
+    ''' <summary>
+    ''' A model in a new .ftrs database with a node under the head node and a new well under the
+    ''' node, added as the ribbon adds them.
+    ''' </summary>
+    Private Shared Function NewModelWithNodeAndWell(Folder As String, ByRef NewNode As Node) As Model
+        Dim Address As String = Path.Combine(Folder, "Nodes.ftrs")
+        FutureApp.CreateFtrsDatabase(Address)
+        Dim M As Model = fMainForm.CreateNewModel("Field N", FutureApp.FutureDatabaseFromAddress(Address), "1")
+        NewNode = fMainForm.GUIAddNewEntity(GetType(Node), M, False)
+        M.ActiveNetwork.ActiveNode = NewNode
+        fMainForm.GUIAddNewEntity(GetType(Well), M, False)
+        Return M
+    End Function
+
+    ''' <summary>
+    ''' A year's calculation as Save with Calculation runs it, its closing message answered.
+    ''' </summary>
+    Private Shared Sub Calculate(M As Model)
+        Dim User As New Timer With {.Interval = 100}
+        AddHandler User.Tick,
+            Sub()
+                For Each Shown In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso f.Visible).ToList
+                    Shown.Close()
+                Next
+            End Sub
+        M.TimeSteps.StartDate = New Date(2030, 1, 1)
+        M.TimeSteps.EndDate = New Date(2031, 1, 1)
+        User.Start()
+        Try
+            M.Calculate(M.DateOfLastComputation)
+        Finally
+            User.Dispose()
+        End Try
+        Assert.False(M.ErrorEncounteredDuringCalculation)
+        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+    End Sub
+
+    <Fact>
+    Public Sub NodeConstraintsAreKeptThroughSaveAndCapTheWells()
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim Manifold As Node = Nothing
+                Dim M As Model = NewModelWithNodeAndWell(Folder, Manifold)
+                EditInForm(New EditNodeForm, Manifold,
+                           Sub(Form)
+                               TypeIn(Form._pf1_maxrates_1, "5000")
+                               TypeIn(Form._pf1_maxrates_3, "600")
+                               TypeIn(Form.powerBaseLoadTextBox, "100")
+                           End Sub)
+                Assert.True(M.FileSaveFromGUI(False, False))
+                Assert.True(fMainForm.CloseModel(M, False))
+
+                fMainForm.OpenDatabaseRun(M.Database.Folders("1").DatabaseRunFromName("Field N"), False)
+                Dim Opened As Model = FutureApp.Models.Single(Function(x) x.Database Is M.Database)
+                Dim Shown As String() = Nothing
+                EditInForm(New EditNodeForm, Opened.NodeFoundFromName(Manifold.Name, False, True),
+                           Sub(Form) Shown = {Form._pf1_maxrates_1.Text, Form._pf1_maxrates_3.Text, Form.powerBaseLoadTextBox.Text})
+                Assert.Equal({"5000", "600", "100"}, Shown)
+
+                ' The new well could give 1000 stb/day of liquid; the node takes 600 of it, and uses
+                ' its base load of power.
+                Opened.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
+                Calculate(Opened)
+                Dim Profile As DatabaseProductionProfile = Opened.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(Manifold.Name, False, True).ReportingProfile
+                Assert.Equal(600, Profile.Liquid.RatePerCalendarDay(0), 6)
+                Assert.Equal(100, Profile.PowerUsed.RatePerCalendarDay(0), 6)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NewNodeCalculatesPressuresAndGivesFlowPressureData()
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim NewNode As Node = Nothing
+                Dim M As Model = NewModelWithNodeAndWell(Folder, NewNode)
+                Dim Enabled As Boolean
+                EditInForm(New EditNodeForm, NewNode,
+                           Sub(Form)
+                               Form.TabControl1.SelectedTab = Form.PressureTabPage
+                               Form.CalculatePressuresCheckBox.Checked = True
+                               Enabled = Form.PCalcGroupBox.Enabled
+                               TypeIn(Form.BHPconstantTextBox, "50")
+                           End Sub)
+                Assert.True(Enabled)
+                Dim Props As NodeProperties = NewNode(M.ActiveScenario)
+                Assert.Equal(NodeProperties.PressureCalcTypes.Linear, Props.PressureCalcType)
+                Assert.Equal(50, Props.BhpConstant_Fixed)
+
+                ' Calculated into the database, the node is listed for Results > View FPR Chart.
+                Assert.True(M.FileSaveFromGUI(False, False))
+                Calculate(M)
+                Using Fpr As New FPRSelectionForm
+                    Dim Listed = Fpr.EntitiesSelection.Controls.OfType(Of DataGridView).Single.Rows.Cast(Of DataGridViewRow)
+                    Assert.Contains(NewNode.Name, Listed.Select(Function(r) CStr(r.Cells(2).Value)))
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ReservoirGasCompositionIsKeptWhenTheFormIsReadAgain()
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("Field R")
+                Dim R As Reservoir = M.Reservoirs(0)
+                EditInForm(New EditReservoirForm, R,
+                           Sub(Form)
+                               TypeIn(Form.SpecGrav_Text, "0.7")
+                               Form.CorrelationButton.PerformClick()
+                               TypeIn(Form.N2_Text, "0.02")
+                               TypeIn(Form._GasC_Text_0, "0.8")
+                               Form.EstimatedGasCompCheck.Checked = False
+                               ' Choosing the production model afterwards has the form read the reservoir again.
+                               Form.SSTab1.SelectedIndex = 0
+                               Form.DeclineOptionButton.Checked = True
+                           End Sub)
+                Dim Props As ReservoirProperties = R(M.ActiveScenario)
+                Assert.Equal(ProductionModel.ProductionModelTypes.Decline, Props.ProductionModel.ProductionModelType)
+                Assert.Equal({0.7, 0.02, 0.8}, {Props.GasComposition.SpecificGravity, Props.GasComposition.N2, Props.GasComposition.C1})
+                Assert.True(Props.GasComposition.C2 > 0)
+                Assert.False(Props.GasCompBasedOnCorrelation)
+            End Sub)
+    End Sub
+
+End Class
