@@ -134,7 +134,7 @@ Public Class NodeReservoirFormTests
                 Assert.True(Enabled)
                 Dim Props As NodeProperties = NewNode(M.ActiveScenario)
                 Assert.Equal(NodeProperties.PressureCalcTypes.Linear, Props.PressureCalcType)
-                Assert.Equal(50, Props.BhpConstant_Fixed)
+                Assert.Equal(50.0, Props.BhpConstant_Fixed)
 
                 ' Calculated into the database, the node is listed for Results > View FPR Chart.
                 Assert.True(M.FileSaveFromGUI(False, False))
