@@ -273,7 +273,10 @@ Public MustInherit Class DeclineModel
         If m_Equation = DeclineEquation.ftCcurve Then
             Dim f As Double = If(MovableHCIIP > 0, Q / MovableHCIIP, 0)
             Dim Exponent As Double = Math.Min(700, ac + bc * f + cc * f * f)
-            Return 1 / (1 + Math.Exp(Exponent))
+            If Not TypeOf Me Is DeclineModel_Rate Then Return 1 / (1 + Math.Exp(Exponent))
+            ' A rate on a C-curve follows the cut, scaled to the plateau value at the plateau end.
+            f = If(MovableHCIIP > 0, m_CumAtPlateauEnd / MovableHCIIP, 0)
+            If Q > m_CumAtPlateauEnd OrElse Not m_UsePlateau Then Return m_dQ_dX_OnPlateau * (1 + Math.Exp(Math.Min(700, ac + bc * f + cc * f * f))) / (1 + Math.Exp(Exponent))
         End If
         If Q <= m_CumAtPlateauEnd AndAlso m_UsePlateau Then Return m_dQ_dX_OnPlateau
         Dim u As Double = (Q - m_CumAtPlateauEnd) / DeclineSpan
@@ -725,9 +728,17 @@ Public MustInherit Class DeclineModel
     End Sub
     ''' <summary>
     ''' Sets the plateau value and TechnicalUR so that the curve passes through (Q1, Rate1) and
-    ''' (Q2, Rate2), by bisection on TechnicalUR.
+    ''' (Q2, Rate2), by bisection on TechnicalUR. A rate on a C-curve takes Q2 as MovableHCIIP and
+    ''' passes through (Q1, Rate1).
     ''' </summary>
     Public Sub Set_Plateau_dQ_dXandTechURFromTwoPointsIn_Q_and_dQ_dX(ByVal Q1 As Double, ByVal Rate1 As Double, ByVal Q2 As Double, ByVal Rate2 As Double)
+        If m_Equation = DeclineEquation.ftCcurve AndAlso TypeOf Me Is DeclineModel_Rate AndAlso Rate1 > 0 AndAlso Q2 > 0 Then
+            MovableHCIIP = Q2
+            m_dQ_dX_OnPlateau = 1
+            m_dQ_dX_OnPlateau = Rate1 / dQ_dXAtCum(Q1)
+            OnParametersChanged()
+            Exit Sub
+        End If
         If m_Equation = DeclineEquation.ftCcurve OrElse Q1 = Q2 OrElse Rate1 <= 0 Then Exit Sub
         If Q2 < Q1 Then
             Dim t As Double = Q1 : Q1 = Q2 : Q2 = t

@@ -12,7 +12,7 @@ Partial Friend Class EditWellForm
                 Dim urGivenGor As Double
                 Dim gorAtEnd As Double
                 Dim subsidiaryTrendActionOnNegativeValues As DeclineModel.SubsidiaryTrendActionOnNegativeValues
-                If DataWellSegment.ProductionModel.OilWaterDeclineModel(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.FittedToHistoricData Then
+                If DataWellSegment.ProductionModel.OilWaterDeclineModel(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.UserSpecified Then
                     If MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then
                         cumAtStart = .PrimaryDeclineModel.CumHydrocarbonAtPlateauEnd
                     Else
@@ -53,7 +53,7 @@ Partial Friend Class EditWellForm
                 Dim urGivenCgr As Double
                 Dim cgrAtEnd As Double
                 Dim subsidiaryTrendActionOnNegativeValues As DeclineModel.SubsidiaryTrendActionOnNegativeValues
-                If DataWellSegment.ProductionModel.GasDeclineModel(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.FittedToHistoricData Then
+                If DataWellSegment.ProductionModel.GasDeclineModel(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.UserSpecified Then
                     If MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then
                         cumAtStart = .CumHydrocarbonAtPlateauEnd
                     Else
@@ -93,7 +93,7 @@ Partial Friend Class EditWellForm
                 Dim urGivenCgr As Double
                 Dim wgrAtEnd As Double
                 Dim subsidiaryTrendActionOnNegativeValues As DeclineModel.SubsidiaryTrendActionOnNegativeValues
-                If DataWellSegment.ProductionModel.GasDeclineModel(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.FittedToHistoricData Then
+                If DataWellSegment.ProductionModel.GasDeclineModel(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.UserSpecified Then
                     If MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then
                         cumAtStart = .CumHydrocarbonAtPlateauEnd
                     Else

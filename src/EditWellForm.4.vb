@@ -192,6 +192,8 @@ Partial Class EditWellForm
                     gorTrendFrame.Visible = False
                     gasRateDeclineFrame.Visible = True
             End Select
+            ' A gas well's rate comes from its gas-rate decline whatever the gas option.
+            If .ProductionModel.ProductionModelType = ProductionModel.ProductionModelTypes.GasOnly Then gasRateDeclineFrame.Visible = True
 
             wf1_uptime.Text = ConvertFromFieldToGuiUnitsString(DataWellSegment.UptimeFactor, PhysicalQuantityList.ftOther)
         End With

@@ -930,8 +930,10 @@ Friend Class InteractiveRateTimeChartForm
                     ' Decline oil line points are built only on the first pass, as three points:
                     ' plateau start, plateau end, and the end of the last time step. Later passes
                     ' only move points 0 and 1 and re-show point 2. The indexes 0 to 2 below rely
-                    ' on exactly those three points existing.
-                    If MyAdjustableLine.AdjustablePoints.Count = 0 Then
+                    ' on exactly those three points existing, so points left by another model type
+                    ' (two from a gas well) are built again.
+                    If MyAdjustableLine.AdjustablePoints.Count <> 3 Then
+                        MyAdjustableLine.ClearAllAdjustablePoints()
                         MyAdjustableLine.Xminimum = EarliestDateForDeclineStart.ToOADate
                         MyAdjustableLine.Xmaximum = MyEntityInScenario.ParentScenario.ParentModel.TimeSteps.Specifications.Last.EndDate.ToOADate
 
@@ -1036,8 +1038,10 @@ Friend Class InteractiveRateTimeChartForm
                     With MyProductionModelEntity.ProductionModel.GasDeclineModel
                         ' The first build makes three points: plateau start, plateau end, and the
                         ' end of the last time step. Each of the first two is held between the
-                        ' earliest decline start and the end of the last time step.
-                        If MyAdjustableLine.AdjustablePoints.Count = 0 Then
+                        ' earliest decline start and the end of the last time step. Points left by
+                        ' another gas option (two from a GOR trend) are built again.
+                        If MyAdjustableLine.AdjustablePoints.Count <> 3 Then
+                            MyAdjustableLine.ClearAllAdjustablePoints()
                             Dim PointOnLineDefiningFunction As AdjustablePoint.SubroutineToSetFunctionXandY = AddressOf .MovePointsOnRateTimeChart
                             .MoveToPointOnCurves_CumHC(.CumHydrocarbonAtPlateauStart)
                             Dim MinimumX As Date = .DateOfCurrentPointOnCurve

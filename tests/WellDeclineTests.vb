@@ -1,0 +1,144 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' A well's declines as a user enters them: Add New > Well Element opens EditWellForm, values are
+''' typed into its boxes (each taken when the box is left) and its options clicked, then OK; the
+''' well's production model then gives the profile and the forecast.
+''' </summary>
+Public Class WellDeclineTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>
+    ''' Adds a well to a new model as the ribbon's Add New > Well Element does; Edit runs in the
+    ''' open EditWellForm, then OK is pressed. Returns the new well's properties.
+    ''' </summary>
+    Private Function AddWellThroughForm(M As Model, Edit As Action(Of EditWellForm)) As WellProperties
+        Dim Failure As Exception = Nothing
+        Dim Timer As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler Timer.Tick,
+            Sub()
+                Dim F As EditWellForm = Application.OpenForms.OfType(Of EditWellForm).FirstOrDefault(Function(x) x.Visible)
+                If F Is Nothing Then Return
+                Timer.Stop()
+                Try
+                    Edit(F)
+                Catch ex As Exception
+                    Failure = ex
+                End Try
+                F.OK_Button.PerformClick()
+            End Sub
+        Timer.Start()
+        Dim NewWell As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, True)
+        Timer.Dispose()
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+        Return NewWell(M.ActiveScenario)
+    End Function
+
+    ''' <summary>
+    ''' Types Value into Box and leaves it for NextBox, as a user does.
+    ''' </summary>
+    Private Shared Sub TypeInto(Box As TextBox, Value As String, NextBox As Control)
+        Assert.True(Box.Focus(), Box.Name & " can't be typed in")
+        Box.Text = Value
+        NextBox.Focus()
+    End Sub
+
+    ''' <summary>
+    ''' What the Calculate dialog does on OK, for five years monthly; returns the well's profile.
+    ''' </summary>
+    Private Function Forecast(M As Model, WellName As String) As DatabaseProductionProfile
+        M.TimeSteps.StartDate = New Date(2030, 1, 1)
+        M.TimeSteps.EndDate = New Date(2035, 1, 1)
+        M.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
+        ' Run as without the GUI, so no message box reports the end of the calculation.
+        M.UseGUIs = False
+        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Wells.ftrs")))
+        M.Calculate(M.DateOfLastComputation)
+        Assert.False(M.ErrorEncounteredDuringCalculation)
+        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+        Return M.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(WellName, True, True).ReportingProfile
+    End Function
+
+    <Fact>
+    Public Sub OilRateOnCcurveKeepsItsStartRateAndFollowsTheCurve()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Ccurve")
+                Dim Props As WellProperties = AddWellThroughForm(M,
+                    Sub(F)
+                        F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
+                        TypeInto(F.OilRateAtDeclineStartTextBox, "2000", F.urOrDeclineRateTextBox)
+                        TypeInto(F.urOrDeclineRateTextBox, "3", F.OilRateAtDeclineStartTextBox)
+                        F.optionCcurveRate.PerformClick()
+                        Assert.Equal("2000", F.OilRateAtDeclineStartTextBox.Text)
+                    End Sub)
+                ' The rate is the C-curve's oil cut 1/(1 + exp(f)), f = Np/3 MM stb, scaled to 2000 at the start.
+                For Each Np In {0, 1000000.0, 2000000.0, 3000000.0}
+                    Assert.Equal(2000 * 2 / (1 + Math.Exp(Np / 3000000.0)), Props.ProductionModel.ChartOilRateFromCumulative(Np), 6)
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UserSpecifiedGorIsUsedInTheForecast()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Gor")
+                Dim Props As WellProperties = AddWellThroughForm(M,
+                    Sub(F)
+                        F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
+                        TypeInto(F.gorAtStartTextBox, "0.8", F.gorAtEndTextBox)
+                        TypeInto(F.gorAtEndTextBox, "0.8", F.gorAtStartTextBox)
+                    End Sub)
+                Dim P As DatabaseProductionProfile = Forecast(M, Props.Name)
+                For i = 0 To 59
+                    Assert.True(P.Oil.RatePerCalendarDay(i) > 0)
+                    Assert.Equal(0.8 * P.Oil.RatePerCalendarDay(i), P.ProdGas.RatePerCalendarDay(i), 6)
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GasWellForecastFollowsItsGasRateDecline()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("GasWell")
+                Dim Props As WellProperties = AddWellThroughForm(M,
+                    Sub(F)
+                        ' Gas well, decline curves and gas well again: the rate-time chart redraws each time.
+                        F.wf2_opt_gas.PerformClick()
+                        F.wf2_opt_decline.PerformClick()
+                        F.wf2_opt_gas.PerformClick()
+                        F.SSTab1.SelectedTab = F._SSTab1_GasTabPage
+                        TypeInto(F.GasRateAtDeclineStartTextBox, "5000", F.urOrDeclineGasRateTextBox)
+                        TypeInto(F.urOrDeclineGasRateTextBox, "10", F.GasRateAtDeclineStartTextBox)
+                        TypeInto(F.CgrAtStartTextBox, "20", F.CgrAtEndTextBox)
+                        TypeInto(F.CgrAtEndTextBox, "20", F.WgrAtStartTextBox)
+                        TypeInto(F.WgrAtStartTextBox, "5", F.WgrAtEndTextBox)
+                        TypeInto(F.WgrAtEndTextBox, "5", F.CgrAtStartTextBox)
+                    End Sub)
+                Dim P As DatabaseProductionProfile = Forecast(M, Props.Name)
+                For i = 0 To 59
+                    ' Exponential: the rate falls linearly with the gas produced, from 5000 kscf/d to 0 at 10 Bscf.
+                    Assert.Equal(5000 * (1 - P.ProdGas.Cumulative(i) / 10000000.0), P.ProdGas.RatePerCalendarDay(i), 6)
+                    ' 20 stb of condensate and 5 stb of water per MMscf.
+                    Assert.Equal(0.02 * P.ProdGas.RatePerCalendarDay(i), P.Oil.RatePerCalendarDay(i), 6)
+                    Assert.Equal(0.005 * P.ProdGas.RatePerCalendarDay(i), P.Water.RatePerCalendarDay(i), 6)
+                Next
+            End Sub)
+    End Sub
+
+End Class
