@@ -234,7 +234,7 @@ Partial Friend Class EditWellForm
                 Dim urGivenLiquidRate As Double
                 Dim liquidRateAtEnd As Double
                 Dim subsidiaryTrendActionOnNegativeValues As DeclineModel.SubsidiaryTrendActionOnNegativeValues
-                If .LiquidRateStartOption(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.FittedToHistoricData Then
+                If .LiquidRateStartOption(DeclineModel.OptionsWhenSettingRatesToHonourPredStartOption.MaintainTechUR) = ParameterSpecification.UserSpecified Then
                     If MyFutureUserSettings.InputForDeclinesIsOnPlateauNotPredictionStart Then
                         cumAtStart = .PrimaryDeclineModel.CumHydrocarbonAtPlateauEnd
                     Else
