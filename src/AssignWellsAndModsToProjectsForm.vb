@@ -27,7 +27,10 @@ Public Class AssignWellsAndModsToProjectsForm
             For i As Integer = 0 To m_Activities.Count - 1
                 Dim ProjectName As String = CStr(AssignmentsGrid.Rows(i).Cells(ProjectColumn.Index).Value)
                 m_Activities(i).Project = m_Model.ProjectFoundFromName(ProjectName, False)
+                m_Activities(i).NotifyPropertyChanged("Project")
             Next
+            m_Model.ChangesMadeButNotSaved = True
+            m_Model.RaiseUserActionCompletedEvent(Me)
             Me.DialogResult = DialogResult.OK
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)

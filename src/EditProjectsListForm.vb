@@ -37,6 +37,8 @@ Public Class EditProjectsListForm
             Dim xProject As New Project(m_Model, NameTextBox.Text)
             xProject.Description = DescriptionTextBox.Text
             RefreshList(xProject)
+            m_Model.ChangesMadeButNotSaved = True
+            m_Model.RaiseUserActionCompletedEvent(Me)
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
@@ -48,6 +50,8 @@ Public Class EditProjectsListForm
             SelectedProject.Name = NameTextBox.Text
             SelectedProject.Description = DescriptionTextBox.Text
             RefreshList(SelectedProject)
+            m_Model.ChangesMadeButNotSaved = True
+            m_Model.RaiseUserActionCompletedEvent(Me)
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
@@ -62,6 +66,8 @@ Public Class EditProjectsListForm
             Next
             SelectedProject.Delete()
             RefreshList(Nothing)
+            m_Model.ChangesMadeButNotSaved = True
+            m_Model.RaiseUserActionCompletedEvent(Me)
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
