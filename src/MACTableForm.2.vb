@@ -195,6 +195,8 @@ Partial Friend Class MACTableForm
                 For iCurRow = 0 To remainder.Count - 1
                     addedEntity = remainder(iCurRow)
                     .Item(firstNewRow + iCurRow).Tag = addedEntity
+                    ' Mono's copies share row 0's style, so each gets its own for its approval colour.
+                    .Item(firstNewRow + iCurRow).DefaultCellStyle = New DataGridViewCellStyle(.Item(0).DefaultCellStyle)
                 Next
             End With
 
@@ -290,6 +292,8 @@ Partial Friend Class MACTableForm
             Case ModificationsDGV.Name
                 RefreshModificationRowDetails(iRow)
         End Select
+        ' Mono does not repaint a row when its default style changes, so the row's new colour and font are painted here.
+        dGVToRefresh.InvalidateRow(iRow)
 
     End Sub
 

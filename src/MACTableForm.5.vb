@@ -359,7 +359,7 @@ Partial Friend Class MACTableForm
             m_CategorisationMenuItemsToClear.Clear()
         End If
     End Sub
-    Friend ReadOnly Property ViewSpecificContextMenu As ContextMenuStrip
+    Friend Overrides ReadOnly Property ViewSpecificContextMenu As ContextMenuStrip
         Get
             Return ApprovalManagerContextMenuStrip
         End Get
