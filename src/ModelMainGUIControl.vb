@@ -725,7 +725,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
         CopySelectionAsTextToWindowsClipboard()
     End Sub
 
-    Private Sub CopySelectionAsTextToWindowsClipboard()
+    Friend Sub CopySelectionAsTextToWindowsClipboard()
 
         If ActiveView IsNot Nothing Then
             Dim textToCopy As DataObject = ActiveView.GetDataForWindowsClipboard()

@@ -131,6 +131,8 @@ Partial Public Class frmMainV2
 
             ' Starts as an empty list rather than Nothing.
             EntitiesInClipboard = New List(Of EntityInModel)
+            NodesMissingStepParentAfterPaste = New List(Of Node.StepParentMissingDuringPaste)
+            PlannedChangesMissingNewParentOrStepAfterPaste = New List(Of PlannedChangeProperties.NewParentOrStepParentMissingDuringPaste)
 
             ' HTML Help only needs to be accessed once here
             ' to 'set up' help. Then give help provider

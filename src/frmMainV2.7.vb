@@ -444,7 +444,7 @@ Partial Public Class frmMainV2
     ''' With no active docked control nothing is cut, but the status bar still returns to
     ''' "Ready". Copy, paste and paste-without-children follow the same pattern.
     ''' </summary>
-    Friend Sub CutSelected(sender As Object, e As EventArgs)
+    Friend Sub CutSelected(sender As Object, e As EventArgs) Handles CutToolStripButton.Click
         Dim mouseCursor As Cursor
         Try
             mouseCursor = Cursors.WaitCursor
@@ -460,7 +460,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Friend Sub CopySelected(sender As Object, e As EventArgs)
+    Friend Sub CopySelected(sender As Object, e As EventArgs) Handles CopyToolStripSplitButton.ButtonClick, CopyToolStripMenuItem.Click
         Dim mouseCursor As Cursor
         Try
             mouseCursor = Cursors.WaitCursor
@@ -476,7 +476,7 @@ Partial Public Class frmMainV2
         End Try
     End Sub
 
-    Friend Sub PasteToSelected(sender As Object, e As EventArgs)
+    Friend Sub PasteToSelected(sender As Object, e As EventArgs) Handles PasteToolStripSplitButton.ButtonClick, PasteToolStripMenuItem.Click
         Dim mouseCursor As Cursor
         Try
             mouseCursor = Cursors.WaitCursor
@@ -506,6 +506,22 @@ Partial Public Class frmMainV2
             UpdateStatusBarText("Ready")
             mouseCursor = Cursors.Default
             SetMicePointers(mouseCursor)
+        End Try
+    End Sub
+
+    Private Sub CopyAsTextToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CopyAsTextToolStripMenuItem.Click
+        Try
+            TryCast(ActiveDockedControl, ModelMainGUIControl)?.CopySelectionAsTextToWindowsClipboard()
+        Catch ex As Exception
+            ErrorsFromGUI(True, ex, "", Nothing)
+        End Try
+    End Sub
+
+    Private Sub PasteFormatToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PasteFormatToolStripMenuItem.Click
+        Try
+            TryCast(ActiveDockedControl, ModelMainGUIControl)?.PasteEntityFormat()
+        Catch ex As Exception
+            ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
 

@@ -512,14 +512,12 @@ Partial Public Class frmMainV2
   Private m_CutCopyStatus As DatabaseItem.CutCopyStates
 
   ''' <summary>
-  ''' This list is Nothing until one is created. Calling Add before that throws
-  ''' NullReferenceException.
+  ''' Created empty when the main form starts; a paste lists here the nodes whose step-parent is still to be found.
   ''' </summary>
   Friend NodesMissingStepParentAfterPaste As List(Of Node.StepParentMissingDuringPaste)
 
   ''' <summary>
-  ''' This list is also Nothing until created, so it must be assigned before entries are added to
-  ''' it.
+  ''' Created empty when the main form starts; a paste lists here the planned changes whose new parent or step-parent is still to be found.
   ''' </summary>
   Friend PlannedChangesMissingNewParentOrStepAfterPaste As List(Of PlannedChangeProperties.NewParentOrStepParentMissingDuringPaste)
   ''' <summary>
