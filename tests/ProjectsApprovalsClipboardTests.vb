@@ -1,0 +1,176 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' The Projects and Assign to Project forms, the approvals table's menu and the ribbon's clipboard
+''' items, each as the user presses them.
+''' </summary>
+Public Class ProjectsApprovalsClipboardTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the dialog and, once on screen, runs Press in it as the user's clicks.
+    ''' </summary>
+    Private Shared Sub ShowAndPress(Dialog As Form, Press As Action)
+        AddHandler Dialog.Shown, Sub() Press()
+        Dialog.ShowDialog(fMainForm)
+    End Sub
+
+    ''' <summary>
+    ''' Closes the model as the ribbon's Close does, answering Save when asked to save the
+    ''' changes, and opens it again from its database.
+    ''' </summary>
+    Private Shared Function CloseSavingAndReopen(M As Model) As Model
+        Dim Db As FUTUREDatabase = M.Database
+        Dim User As New Timer With {.Interval = 100, .Enabled = True}
+        AddHandler User.Tick,
+            Sub()
+                For Each Asking As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList
+                    User.Stop()
+                    ButtonIn(Asking, "Save").PerformClick()
+                Next
+            End Sub
+        Assert.True(fMainForm.CloseModel(M, False))
+        User.Dispose()
+        fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName(M.Name), False)
+        Return FutureApp.Models.Single(Function(x) x.Database Is Db)
+    End Function
+
+    Private Shared Function ButtonIn(Parent As Control, Text As String) As Button
+        For Each Child As Control In Parent.Controls
+            Dim Found As Button = If(TypeOf Child Is Button AndAlso Child.Text = Text, CType(Child, Button), ButtonIn(Child, Text))
+            If Found IsNot Nothing Then Return Found
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub ProjectsAddedAndAssignedAreSavedOnCloseAndReadOnReopen()
+        TestProgram.Run(
+            Sub()
+                Dim Address As String = Path.Combine(Folder, "Projects.ftrs")
+                FutureApp.CreateFtrsDatabase(Address)
+                Dim M As Model = fMainForm.CreateNewModel("Projects", FutureApp.FutureDatabaseFromAddress(Address), "1")
+                Assert.True(M.FileSaveFromGUI(False, False))
+
+                Using Projects As New EditProjectsListForm(M)
+                    ShowAndPress(Projects,
+                        Sub()
+                            For Each Name In {"Infill", "Gas lift"}
+                                Projects.NameTextBox.Text = Name
+                                Projects.AddButton.PerformClick()
+                            Next
+                            Projects.Close_Button.PerformClick()
+                        End Sub)
+                End Using
+                M = CloseSavingAndReopen(M)
+                Assert.Equal({"Infill", "Gas lift"}, M.Projects.Select(Function(p) p.Name))
+
+                Using Assign As New AssignWellsAndModsToProjectsForm(M)
+                    ShowAndPress(Assign,
+                        Sub()
+                            Assign.AssignmentsGrid.Rows(0).Cells(Assign.ProjectColumn.Index).Value = "Gas lift"
+                            Assign.OK_Button.PerformClick()
+                        End Sub)
+                End Using
+                Assert.Equal("Gas lift", fMainForm.GetModelGUI(M).GetModelViews.OfType(Of MACTableForm).Single.WellsDGV.Rows(0).Cells("Project").Value)
+                M = CloseSavingAndReopen(M)
+                Assert.Equal("Gas lift", M.WellElements.First.Project.Name)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ApprovalStateSetFromTheTableMenuChangesTheWellAndOnlyItsRowColour()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Approvals")
+                M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
+                fMainForm.GUIAddNewEntity(GetType(Well), M, False)
+                ' As the well's edit form does on OK.
+                M.RaiseUserActionCompletedEvent(Nothing)
+                Dim GUI As ModelMainGUIControl = fMainForm.GetModelGUI(M)
+                Dim Grid As EvvezoDataGridView = GUI.GetModelViews.OfType(Of MACTableForm).Single.WellsDGV
+                Assert.Equal(2, Grid.RowCount)
+
+                ' The model's window, floated on screen, where the first well is right-clicked:
+                ' the grid's menu offers the table's approval items, and Set to Submitted is pressed.
+                Dim Problem As Exception = Nothing
+                Dim User As New Timer With {.Interval = 100, .Enabled = True}
+                AddHandler User.Tick,
+                    Sub()
+                        User.Stop()
+                        Try
+                            Grid.CurrentCell = Grid.Rows(0).Cells("Well Element")
+                            GUI.BaseModelContextMenuStrip.Show(Grid, New Drawing.Point(5, 5))
+                            GUI.BaseModelContextMenuStrip.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Set to Submitted").PerformClick()
+                            GUI.BaseModelContextMenuStrip.Close()
+                            Assert.Equal(EntityInModel.ApprovalStates.Submitted, CType(Grid.Rows(0).Tag, Well).ApprovalStatus)
+                            Assert.Equal(EntityInModel.ApprovalStates.Working, CType(Grid.Rows(1).Tag, Well).ApprovalStatus)
+                            Assert.Equal({EntityInModel.ApprovalColors.Submitted, EntityInModel.ApprovalColors.Working}, {Grid.Rows(0).DefaultCellStyle.BackColor, Grid.Rows(1).DefaultCellStyle.BackColor})
+                        Catch ex As Exception
+                            Problem = ex
+                        Finally
+                            GUI.DialogResult = DialogResult.OK
+                        End Try
+                    End Sub
+                GUI.DisplayDockedFormAsModalFloat()
+                User.Dispose()
+                If Problem IsNot Nothing Then Throw Problem
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RibbonCopyAndPasteTakeANodeWithItsWellIntoASecondModel()
+        TestProgram.Run(
+            Sub()
+                Dim Source As Model = fMainForm.CreateNewModel("Source")
+                Source.ActiveNetwork.ActiveNode = Source.ActiveNetwork.HeadNode
+                Dim Manifold As Node = fMainForm.GUIAddNewEntity(GetType(Node), Source, False)
+                Manifold.Name = "Manifold"
+                Source.ActiveNetwork.ActiveNode = Manifold
+                Dim Producer As Well = fMainForm.GUIAddNewEntity(GetType(Well), Source, False)
+                Producer.Name = "Producer"
+                ' As their edit forms do on OK.
+                Source.RaiseUserActionCompletedEvent(Nothing)
+                Dim Target As Model = fMainForm.CreateNewModel("Target")
+
+                ' In the source's approvals table the node is selected and the ribbon's Copy pressed.
+                SelectNodeRow(Source, "Manifold")
+                fMainForm.CopyToolStripMenuItem.PerformClick()
+                ' In the target's, the head node is selected and the ribbon's Paste pressed.
+                SelectNodeRow(Target, "Head Node")
+                fMainForm.PasteToolStripMenuItem.PerformClick()
+
+                Dim Pasted As Node = Target.NodeFoundFromName("Manifold", False, False)
+                Assert.NotNull(Pasted)
+                Assert.Same(Target.ActiveNetwork.HeadNode, Pasted.ParentNode)
+                Assert.Equal("Manifold", Target.WellElements.Single(Function(w) w.Name = "Producer").ParentNode.Name)
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Makes the model's window the active one and selects the node's row on the approvals
+    ''' table's Nodes tab, as the user's clicks do.
+    ''' </summary>
+    Private Shared Sub SelectNodeRow(M As Model, NodeName As String)
+        Dim GUI As ModelMainGUIControl = fMainForm.GetModelGUI(M)
+        fMainForm.ActiveDockedControl = GUI
+        Dim Table As MACTableForm = GUI.GetModelViews.OfType(Of MACTableForm).Single
+        Table.TabControl1.SelectedTab = Table.NodesTabPage
+        Dim Row As DataGridViewRow = Table.NodesDGV.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.Tag, Node).Name = NodeName)
+        Table.NodesDGV.CurrentCell = Row.Cells("Node")
+    End Sub
+
+End Class
