@@ -93,6 +93,7 @@ Public Class TableEditFormDataBound
 
         With Me.DGVEditTable
             .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+            .DefaultCellStyle.Font = .Font ' the designer's style has no font, and Mono does not fall back to the grid's
 
             .AutoGenerateColumns = False
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None

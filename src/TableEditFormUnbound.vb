@@ -76,6 +76,7 @@ Public Class TableEditFormUnbound
         Dim xDGVTable As EvvezoDataGridView
         xDGVTable = Me.DGVEditTable
         xDGVTable.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+        xDGVTable.DefaultCellStyle.Font = xDGVTable.Font ' the designer's style has no font, and Mono does not fall back to the grid's
         xDGVTable.DoubleBuffered(True)
 
         'this allows you to click on combobox and toggelby just one click
