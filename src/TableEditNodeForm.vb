@@ -356,6 +356,203 @@ Public Class TableEditNodeForm
 	End Sub
 
 	''' <summary>
+	''' Fills the row's cells from the node's properties, as WriteRowDataToEntity reads them
+	''' back, after the base class has set the Tag and its own cells.
+	''' </summary>
+	Protected Overrides Sub ReadRowDataFromEntity(ByVal xRow As DataGridViewRow, ByVal xEntity As EntityInScenario)
+		MyBase.ReadRowDataFromEntity(xRow, xEntity)
+		With DirectCast(xEntity, NodeProperties)
+			xRow.Cells("Scenario").Value = .ParentScenario.ScenarioName
+			xRow.Cells("Node Name").Value = .Node.Name
+			xRow.Cells("Network").Value = .Node.ParentNetwork.Name
+			For Each xCat As Categorisation In ParentModel(GetType(Node))
+				Dim FoundCat As Category = .Node.GetCategory(xCat)
+				If FoundCat IsNot Nothing Then xRow.Cells(xCat.TextForTableEditColumn).Value = FoundCat.Name
+			Next
+			If Not .Node.IsHeadNode Then
+				xRow.Cells("Parent Node").Value = .Node.ParentNode.Name
+				xRow.Cells("Reversible Parent Flow").Value = .ReversibleParentFlow
+				If .Node.StepParentNode Is Nothing Then
+					xRow.Cells("Step-Parent").Value = ""
+				Else
+					xRow.Cells("Step-Parent").Value = .Node.StepParentNode.Name
+				End If
+				xRow.Cells("Reversible Step-Parent Flow").Value = .ReversibleStepParentFlow
+			End If
+			xRow.Cells("Enabled").Value = (.Status <> NodeStates.Disabled)
+			xRow.Cells("Well-count").Value = ConvertFromFieldToGuiUnitsString(.TotalWellCount, PhysicalQuantityList.ftOther)
+			xRow.Cells("Max. Active Well Count").Value = ConvertFromFieldToGuiUnitsString(CDbl(.MaxWellCount), PhysicalQuantityList.ftOther)
+			xRow.Cells("KeyNode").Value = .Node.KeyNode
+			xRow.Cells("Sales Point").Value = .Node.IsSalesPoint
+			xRow.Cells("Sales Allocation Method").Value = .Node.SalesAllocationMethod.ToString
+			If .Node.CategoryForSalesAllocation Is Nothing Then
+				xRow.Cells("Sales Allocation Category").Value = ""
+			Else
+				xRow.Cells("Sales Allocation Category").Value = .Node.CategoryForSalesAllocation.Name
+			End If
+
+			xRow.Cells("Uptime Factor").Value = .UptimeFactor
+			If .IsIndependentUptime Then
+				xRow.Cells("Uptime Calculation").Value = "Uptime = Factor"
+			Else
+				xRow.Cells("Uptime Calculation").Value = "Parent Uptime x Factor"
+			End If
+			xRow.Cells("Two-Parent Uptime Option").Value = .TwoParentUptimeOption.ToString
+			xRow.Cells("Pressure Calculation").Value = .PressureCalcType.ToString
+			xRow.Cells("Maximum Pressure Convergence Error").Value = ConvertFromFieldToGuiUnitsString(.MaxPressureResidual, PhysicalQuantityList.ftPressure)
+			If .TopPipeline IsNot Nothing Then xRow.Cells("Pipeline Name").Value = .TopPipeline.DatabaseLongName
+
+			xRow.Cells("Pressure Constraint at Manifold").Value = ConvertFromFieldToGuiUnitsString(.ManifoldPressureLimit, PhysicalQuantityList.ftPressure)
+			xRow.Cells("Manifold Pressure Constraint Type").Value = ConstraintTypeText(.ManifoldPressureConstraintType)
+			xRow.Cells("Pressure Constraint at Line-end").Value = ConvertFromFieldToGuiUnitsString(.ThpLimit, PhysicalQuantityList.ftPressure)
+			xRow.Cells("Line-end Pressure Constraint Type").Value = ConstraintTypeText(.ThpLimitType)
+			xRow.Cells("Report Flow-Pressure Relation").Value = .Node.ReportFlowPressureRelationFlag
+
+			xRow.Cells("Controllable Pressure Drop").Value = .TopChoke.ControllablePressureDrop
+			xRow.Cells("Bhp Constant").Value = ConvertFromFieldToGuiUnitsString(.BhpConstant_Fixed, PhysicalQuantityList.ftPressure)
+			xRow.Cells("dBhp/dThp").Value = ConvertFromFieldToGuiUnitsString(.dBhp_dThp_Fixed, PhysicalQuantityList.ftOther)
+			xRow.Cells("dBhp/dOil").Value = ConvertFromFieldToGuiUnitsString(.dBhp_dOil_Fixed, PhysicalQuantityList.ftPressurePerLiquidRate)
+			xRow.Cells("dBhp/dWater").Value = ConvertFromFieldToGuiUnitsString(.dBhp_dWater_Fixed, PhysicalQuantityList.ftPressurePerLiquidRate)
+			xRow.Cells("dBhp/dGas").Value = ConvertFromFieldToGuiUnitsString(.dBhp_dGas_Fixed, PhysicalQuantityList.ftPressurePerGasRate)
+			xRow.Cells("Scale rate constraints to pressure").Value = .TopChoke.IsProportionalToPressure
+			xRow.Cells("Scaling Reference Pressure").Value = ConvertFromFieldToGuiUnitsString(.TopChoke.ReferencePressure, PhysicalQuantityList.ftPressure)
+			xRow.Cells("Scaling Fraction at Zero Pressure").Value = ConvertFromFieldToGuiUnitsString(.TopChoke.FractionAtZeroPressure, PhysicalQuantityList.ftOther)
+
+			' A NaN coordinate means no position has been set, so the cell is left blank.
+			If Not Double.IsNaN(.Node.XCoordinate) Then xRow.Cells("X-coordinate").Value = CStr(.Node.XCoordinate)
+			If Not Double.IsNaN(.Node.YCoordinate) Then xRow.Cells("Y-coordinate").Value = CStr(.Node.YCoordinate)
+			With .Node.PictogramProps
+				xRow.Cells("Diagram Left").Value = .PictureBoxLeft
+				xRow.Cells("Diagram Top").Value = .PictureBoxTop
+				xRow.Cells("Text Color").Value = .TextColorName
+				xRow.Cells("Shape").Value = .ShapeID
+				xRow.Cells("Fill Color").Value = .FillColorName
+				xRow.Cells("Size").Value = .PictogramSizeAsString
+				xRow.Cells("Line to Parent - Color").Value = .ParentLineColourName
+				xRow.Cells("Line to Parent - Width").Value = .ParentLineWidthAsString
+				xRow.Cells("Line to Step-Parent - Color").Value = .StepParentLineColourName
+				xRow.Cells("Line to Step-Parent - Width").Value = .StepParentLineWidthAsString
+			End With
+
+			xRow.Cells("Type of Rate Constraint").Value = ConstraintTypeText(.TopChoke.ConstraintType)
+			If .IsCalendarDayConstraint Then
+				xRow.Cells("Applies to Operating or Calendar Day").Value = "Rate per Calendar Day"
+			Else
+				xRow.Cells("Applies to Operating or Calendar Day").Value = "Rate per Operating Day"
+			End If
+			' The 0.001 is the inverse of the 1000 the gas rates are written back with.
+			xRow.Cells("Oil Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.OilConstraint, PhysicalQuantityList.ftLiquidRate)
+			xRow.Cells("Water Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.WaterConstraint, PhysicalQuantityList.ftLiquidRate)
+			xRow.Cells("Liquid Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.LiquidConstraint, PhysicalQuantityList.ftLiquidRate)
+			xRow.Cells("Total Gas Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.TotalGasConstraint, PhysicalQuantityList.ftGasRate, 0.001, 1)
+			xRow.Cells("Lift Gas Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.LiftGasConstraint, PhysicalQuantityList.ftGasRate, 0.001, 1)
+			xRow.Cells("Lift Gas Used Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.LiftGasUsedConstraint, PhysicalQuantityList.ftGasRate, 0.001, 1)
+			xRow.Cells("Minimum TGLR").Value = ConvertFromFieldToGuiUnitsString(.TGLRConstraint, PhysicalQuantityList.ftGOR)
+			xRow.Cells("Produced Gas Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.ProdGasConstraint, PhysicalQuantityList.ftGasRate, 0.001, 1)
+			xRow.Cells(UdfRateConstraintColumnName).Value = ConvertFromFieldToGuiUnitsString(.UdfConstraint, ParentModel.UdfRatePhysicalQuantity, ParentModel.UdfRateFieldToMetricConversionMultiplier, 1)
+			xRow.Cells("Water-cut Constraint").Value = ConvertFromFieldToGuiUnitsString(.WaterCutConstraint, PhysicalQuantityList.ftOther)
+			xRow.Cells("TGOR Constraint").Value = ConvertFromFieldToGuiUnitsString(.TGORConstraint, PhysicalQuantityList.ftGOR)
+			xRow.Cells("PGOR Constraint").Value = ConvertFromFieldToGuiUnitsString(.PGORConstraint, PhysicalQuantityList.ftGOR)
+			xRow.Cells("Injection Water Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.InjectionWaterConstraint, PhysicalQuantityList.ftLiquidRate)
+			xRow.Cells("Injection Gas Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.InjectionGasConstraint, PhysicalQuantityList.ftGasRate, 0.001, 1)
+			xRow.Cells("Power Supplied Constraint").Value = ConvertFromFieldToGuiUnitsString(.PowerSuppliedConstraint, PhysicalQuantityList.ftOther)
+			xRow.Cells("Greenhouse Gases Rate Constraint").Value = ConvertFromFieldToGuiUnitsString(.GhgConstraint, PhysicalQuantityList.ftOther)
+			xRow.Cells("CO2 Fraction Constraint").Value = ConvertFromFieldToGuiUnitsString(.CO2FractionConstraint, PhysicalQuantityList.ftOther)
+			xRow.Cells("H2S Fraction Constraint").Value = ConvertFromFieldToGuiUnitsString(.H2SFractionConstraint, PhysicalQuantityList.ftOther)
+
+			xRow.Cells("Power used base load").Value = ConvertFromFieldToGuiUnitsString(.PowerUsedConstant, PhysicalQuantityList.ftOther)
+			xRow.Cells("Power used for Oil").Value = ConvertFromFieldToGuiUnitsString(.PowerUsedPerFluid.Oil, PhysicalQuantityList.ftInverseLiquid)
+			xRow.Cells("Power used for Water").Value = ConvertFromFieldToGuiUnitsString(.PowerUsedPerFluid.Water, PhysicalQuantityList.ftInverseLiquid)
+			xRow.Cells("Power used for Total Gas").Value = ConvertFromFieldToGuiUnitsString(.PowerUsedPerFluid.TotalGas, PhysicalQuantityList.ftInverseGas)
+			xRow.Cells("Power used for Lift Gas").Value = ConvertFromFieldToGuiUnitsString(.PowerUsedPerFluid.LiftGas, PhysicalQuantityList.ftInverseGas)
+			xRow.Cells("Power used for Injection Water").Value = ConvertFromFieldToGuiUnitsString(.PowerUsedPerFluid.InjectionWater, PhysicalQuantityList.ftInverseLiquid)
+			xRow.Cells("Power used for Injection Gas").Value = ConvertFromFieldToGuiUnitsString(.PowerUsedPerFluid.InjectionGas, PhysicalQuantityList.ftInverseGas)
+
+			With .TopChoke
+				xRow.Cells("Abandonment Oil Rate").Value = ConvertFromFieldToGuiUnitsString(.AbandonmentOilRate, PhysicalQuantityList.ftLiquidRate)
+				xRow.Cells("Abandonment Gas Rate").Value = ConvertFromFieldToGuiUnitsString(.AbandonmentGasRate, PhysicalQuantityList.ftGasRate, 0.001, 1)
+				xRow.Cells("Abandonment Water-cut").Value = ConvertFromFieldToGuiUnitsString(.AbandonmentWaterCut, PhysicalQuantityList.ftOther)
+				xRow.Cells("Abandonment PGOR").Value = ConvertFromFieldToGuiUnitsString(.AbandonmentPGOR, PhysicalQuantityList.ftGOR)
+				If .FractionToStepParent = Choke.FractionToStepParentOptions.Fixed Then
+					' Fixed mode shows the share sent to the step-parent, the complement of the
+					' stored carry-through factor.
+					xRow.Cells("Step-Parent Calculation").Value = "Fixed Fractions"
+					xRow.Cells("OilToStepParent Fraction/Value").Value = ConvertFromFieldToGuiUnitsString(1.0# - .OilCarryThroughFactor, PhysicalQuantityList.ftOther)
+					xRow.Cells("WaterToStepParent Fraction/Value").Value = ConvertFromFieldToGuiUnitsString(1.0# - .WaterCarryThroughFactor, PhysicalQuantityList.ftOther)
+					xRow.Cells("GasToStepParent Fraction/Value").Value = ConvertFromFieldToGuiUnitsString(1.0# - .GasCarryThroughFactor, PhysicalQuantityList.ftOther)
+					xRow.Cells(UdfFractionToStepParentColumnName).Value = ConvertFromFieldToGuiUnitsString(1.0# - .UdfCarryThroughFactor, PhysicalQuantityList.ftOther)
+				Else
+					If .FractionToStepParent = Choke.FractionToStepParentOptions.VariableFractions Then
+						xRow.Cells("Step-Parent Calculation").Value = "Variable Fractions"
+					Else
+						xRow.Cells("Step-Parent Calculation").Value = "Single Variable Fraction"
+					End If
+					xRow.Cells("OilToStepParent Fraction/Value").Value = ConvertFromFieldToGuiUnitsString(DirectCast(xEntity, NodeProperties).ValueOfOilToStepParent, PhysicalQuantityList.ftInverseLiquid)
+					xRow.Cells("WaterToStepParent Fraction/Value").Value = ConvertFromFieldToGuiUnitsString(DirectCast(xEntity, NodeProperties).ValueOfWaterToStepParent, PhysicalQuantityList.ftInverseLiquid)
+					xRow.Cells("GasToStepParent Fraction/Value").Value = ConvertFromFieldToGuiUnitsString(DirectCast(xEntity, NodeProperties).ValueOfGasToStepParent, PhysicalQuantityList.ftInverseGas)
+				End If
+			End With
+
+			' As in the node form, objective values are shown only for sales points, the only
+			' nodes they are written back for.
+			If .Node.IsSalesPoint Then
+				xRow.Cells("Oil Value").Value = ConvertFromFieldToGuiUnitsString(.OilValue, PhysicalQuantityList.ftInverseLiquid)
+				xRow.Cells("Gas Production Value").Value = ConvertFromFieldToGuiUnitsString(.GasValue, PhysicalQuantityList.ftInverseGas)
+				xRow.Cells("Water Production Value").Value = ConvertFromFieldToGuiUnitsString(.WaterValue, PhysicalQuantityList.ftInverseLiquid)
+				xRow.Cells(UdfObjectiveValueColumnName).Value = ConvertFromFieldToGuiUnitsString(.UdfValue, ParentModel.UdfInverseRatePhysicalQuantity)
+				xRow.Cells("Power Cost").Value = ConvertFromFieldToGuiUnitsString(.PowerCost, PhysicalQuantityList.ftOther)
+				xRow.Cells("Greenhose Gas Cost").Value = ConvertFromFieldToGuiUnitsString(.GhgCost, PhysicalQuantityList.ftOther)
+			End If
+
+			xRow.Cells("Supplies lift-gas from production").Value = .IsLiftGasSupply
+			If .IsLiftGasCompressor Then
+				xRow.Cells("Lift-gas supply method").Value = "Lift-gas compressor"
+			Else
+				xRow.Cells("Lift-gas supply method").Value = "High-pressure wells"
+			End If
+
+			xRow.Cells("Generates power").Value = .IsPowerGenerator
+			xRow.Cells("Fuel gas consumption").Value = ConvertFromFieldToGuiUnitsString(.FuelGas_Per_kW, PhysicalQuantityList.ftGasRate, 0.001, 1)
+			xRow.Cells("Fuel oil consumption").Value = ConvertFromFieldToGuiUnitsString(.FuelOil_Per_kW, PhysicalQuantityList.ftLiquidRate)
+
+			xRow.Cells("Source of Greenhouse Gases (GHG)").Value = .IsGhgSource
+			xRow.Cells("Calculate from composition").Value = .CalculateGhgFromCompositionFlag
+			xRow.Cells("GHG from Oil").Value = ConvertFromFieldToGuiUnitsString(.CO2_Per_Stb, PhysicalQuantityList.ftInverseLiquid)
+			xRow.Cells("GHG from Gas").Value = ConvertFromFieldToGuiUnitsString(.CO2_Per_Kscf, PhysicalQuantityList.ftInverseGas)
+
+			' Each conversion is the inverse of the one it is written back with.
+			xRow.Cells("Apply Fluid Conversion").Value = .UseTransformationFactors
+			xRow.Cells("Gas to Gas").Value = .GasToGasTransFactor
+			xRow.Cells("Gas to Oil").Value = ConvertFromFieldToGuiUnitsString(.GasToOilTransFactor, PhysicalQuantityList.ftCGR, 1000, 1000)
+			xRow.Cells("Gas to Water").Value = ConvertFromFieldToGuiUnitsString(.GasToWaterTransFactor, PhysicalQuantityList.ftCGR, 1000, 1000)
+			xRow.Cells(TransFactorColumnName("Gas", "Udf")).Value = ConvertFromFieldToGuiUnitsString(.GasToUdfTransFactor, ParentModel.UdfGasWeightPhysicalQuantity, ParentModel.UdfGasWeightFieldToMetricConversionMultiplier, 1)
+			xRow.Cells("Oil to Gas").Value = ConvertFromFieldToGuiUnitsString(.OilToGasTransFactor, PhysicalQuantityList.ftGOR)
+			xRow.Cells("Oil to Oil").Value = .OilToOilTransFactor
+			xRow.Cells("Oil to Water").Value = .OilToWaterTransFactor
+			xRow.Cells(TransFactorColumnName("Oil", "Udf")).Value = ConvertFromFieldToGuiUnitsString(.OilToUdfTransFactor, ParentModel.UdfLiquidWeightPhysicalQuantity)
+			xRow.Cells("Water to Gas").Value = ConvertFromFieldToGuiUnitsString(.WaterToGasTransFactor, PhysicalQuantityList.ftGOR)
+			xRow.Cells("Water to Oil").Value = .WaterToOilTransFactor
+			xRow.Cells("Water to Water").Value = .WaterToWaterTransFactor
+			xRow.Cells(TransFactorColumnName("Water", "Udf")).Value = ConvertFromFieldToGuiUnitsString(.WaterToUdfTransFactor, ParentModel.UdfLiquidWeightPhysicalQuantity)
+			xRow.Cells(TransFactorColumnName("Udf", "Gas")).Value = ConvertFromFieldToGuiUnitsString(.UdfToGasTransFactor, ParentModel.UdfTransformationToGasPhysicalQuantity)
+			xRow.Cells(TransFactorColumnName("Udf", "Oil")).Value = ConvertFromFieldToGuiUnitsString(.UdfToOilTransFactor, ParentModel.UdfTransformationToLiquidPhysicalQuantity, ParentModel.UdfTransformationToLiquidFieldToMetricConversionMultiplier, 1)
+			xRow.Cells(TransFactorColumnName("Udf", "Water")).Value = ConvertFromFieldToGuiUnitsString(.UdfToWaterTransFactor, ParentModel.UdfTransformationToLiquidPhysicalQuantity, ParentModel.UdfTransformationToLiquidFieldToMetricConversionMultiplier, 1)
+			xRow.Cells(TransFactorColumnName("Udf", "Udf")).Value = .UdfToUdfTransFactor
+		End With
+	End Sub
+
+	''' <summary>
+	''' The combo text for a constraint type, as the write back parses it.
+	''' </summary>
+	Private Shared Function ConstraintTypeText(ByVal ConstraintType As Constraint.ConstraintTypes) As String
+		Select Case ConstraintType
+			Case Constraint.ConstraintTypes.MoreThanOrEquals : Return "Minimum"
+			Case Constraint.ConstraintTypes.Equality : Return "Equals"
+			Case Else : Return "Maximum"
+		End Select
+	End Function
+
+	''' <summary>
 	''' Writes the row's cells onto the node's properties after the base class has written its
 	''' own part. Assignments happen one by one and are not rolled back. A throw from an
 	''' Enum.Parse or from an unexpected constraint type leaves the earlier fields changed and
