@@ -116,7 +116,6 @@ Partial Public Class TableEditFormDataBound
         'BtnOK
         '
         Me.BtnOK.AutoSize = True
-        Me.BtnOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.BtnOK.Dock = System.Windows.Forms.DockStyle.Right
         Me.BtnOK.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.BtnOK.Location = New System.Drawing.Point(196, 3)
@@ -129,7 +128,6 @@ Partial Public Class TableEditFormDataBound
         'BtnCancel
         '
         Me.BtnCancel.AutoSize = True
-        Me.BtnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.BtnCancel.Dock = System.Windows.Forms.DockStyle.Left
         Me.BtnCancel.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.BtnCancel.Location = New System.Drawing.Point(283, 3)

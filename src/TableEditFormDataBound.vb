@@ -317,7 +317,7 @@ Public Class TableEditFormDataBound
         Try
             Call AcceptAllChangesAndSendNotifications()
             m_IsClosingFromButton = True
-            Me.Close()
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Catch ex As Exception
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
             m_IsClosingFromButton = False
