@@ -1,0 +1,112 @@
+''' <summary>
+''' The Table Edit jobs as the ribbon runs them (frmMainV2.GUIEditEntities with the table view):
+''' the table opens modally, a user types into it and presses OK.
+''' </summary>
+Public Class TableEditTests
+    Implements IDisposable
+
+    Private ReadOnly m_Folder As String = IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(m_Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(m_Folder)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the table of the entities as the ribbon does and, once the table of type T is shown,
+    ''' lets User work in it (User presses OK). Returns the table's result; a failure of User
+    ''' closes the table and fails the test.
+    ''' </summary>
+    Private Shared Function EditInTable(Of T As Windows.Forms.Form)(entities As List(Of EntityInModel), User As Action(Of T)) As Windows.Forms.DialogResult
+        Dim Failure As Exception = Nothing
+        Using Ticker As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler Ticker.Tick,
+                Sub()
+                    Dim Table = Windows.Forms.Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
+                    If Table Is Nothing Then Return
+                    Ticker.Stop()
+                    Try
+                        User(Table)
+                    Catch ex As Exception
+                        Failure = ex
+                        Table.Close()
+                    End Try
+                End Sub
+            Ticker.Start()
+            Dim Result = fMainForm.GUIEditEntities(entities, True, False)
+            If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+            Return Result
+        End Using
+    End Function
+
+    ''' <summary>Types Text into the grid's cell as a user does: select it, edit, leave it.</summary>
+    Private Shared Sub TypeInto(Cell As Windows.Forms.DataGridViewCell, Text As String)
+        Dim Grid = Cell.DataGridView
+        Grid.CurrentCell = Cell
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = Text
+        Grid.EndEdit()
+    End Sub
+
+    <Fact>
+    Public Sub AValueTypedInTheWellsTableIsKeptAfterOK()
+        TestProgram.Run(
+            Sub()
+                Dim M = fMainForm.CreateNewModel("Wells table")
+                Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
+                Dim Well2 = DirectCast(fMainForm.GUIAddNewEntity(GetType(Well), M, False), Well)
+                Dim Names As New List(Of String)
+                Dim Result = EditInTable(Of TableEditWellSegmentForm)(New List(Of EntityInModel) From {Well2, Well1},
+                    Sub(Table)
+                        For Each Row As Windows.Forms.DataGridViewRow In Table.DGVEditTable.Rows
+                            Names.Add(CStr(Row.Cells("Well Name").Value))
+                        Next
+                        TypeInto(Table.DGVEditTable.Rows(Names.IndexOf(Well2.Name)).Cells("Well Uptime"), "0.9")
+                        Table.btnOK.PerformClick()
+                    End Sub)
+
+                Assert.Equal(Windows.Forms.DialogResult.OK, Result)
+                Assert.Equal({Well1.Name, Well2.Name}, Names)
+                Assert.Equal(0.9, DirectCast(Well2(M.ActiveScenario), WellProperties).UptimeFactor)
+                Assert.Equal(1.0, DirectCast(Well1(M.ActiveScenario), WellProperties).UptimeFactor)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheNodesTableShowsEachNodeAndOKWithNoChangeChangesNothing()
+        TestProgram.Run(
+            Sub()
+                Dim M = fMainForm.CreateNewModel("Nodes table")
+                Dim Head As Node = M.ActiveNetwork.HeadNode
+                Dim Manifold = DirectCast(fMainForm.GUIAddNewEntity(GetType(Node), M, False), Node)
+                Dim ManifoldProps = DirectCast(Manifold(M.ActiveScenario), NodeProperties)
+                ' A constraint as the node form takes it: 5000 stb/day of oil.
+                ManifoldProps.OilConstraint = 5000
+                Dim Shown As New Dictionary(Of String, String)
+                Dim Result = EditInTable(Of TableEditNodeForm)(New List(Of EntityInModel) From {Head, Manifold},
+                    Sub(Table)
+                        Dim Row = Table.DGVEditTable.Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) CStr(r.Cells("Node Name").Value) = Manifold.Name)
+                        For Each Column In {"Parent Node", "Enabled", "Oil Rate Constraint", "Type of Rate Constraint", "Pressure Calculation"}
+                            Shown(Column) = CStr(Row.Cells(Column).Value)
+                        Next
+                        Table.btnOK.PerformClick()
+                    End Sub)
+
+                Assert.Equal(Windows.Forms.DialogResult.OK, Result)
+                Assert.Equal("Head Node", Shown("Parent Node"))
+                Assert.Equal("True", Shown("Enabled"))
+                Assert.Equal("5000", Shown("Oil Rate Constraint"))
+                Assert.Equal("Maximum", Shown("Type of Rate Constraint"))
+                Assert.Equal("None", Shown("Pressure Calculation"))
+                Assert.Same(Head, Manifold.ParentNode)
+                Assert.Equal(NodeStates.Enabled, DirectCast(Head(M.ActiveScenario), NodeProperties).Status)
+                Assert.Equal(NodeStates.Enabled, ManifoldProps.Status)
+                Assert.Equal(5000.0, ManifoldProps.OilConstraint)
+            End Sub)
+    End Sub
+
+End Class
