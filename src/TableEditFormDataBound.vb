@@ -93,6 +93,7 @@ Public Class TableEditFormDataBound
 
         With Me.DGVEditTable
             .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+            .DefaultCellStyle.Font = .Font ' the designer's style has no font, and Mono does not fall back to the grid's
 
             .AutoGenerateColumns = False
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
@@ -316,7 +317,7 @@ Public Class TableEditFormDataBound
         Try
             Call AcceptAllChangesAndSendNotifications()
             m_IsClosingFromButton = True
-            Me.Close()
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Catch ex As Exception
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
             m_IsClosingFromButton = False
