@@ -298,7 +298,7 @@ Partial Public Class EntityMapGUI
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub MapContextMenuStrip_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub MapContextMenuStrip_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MapContextMenuStrip.Opening
         Try
             ' The right button also pans. A right drag of more than 5 pixels must not open the
             ' menu when it ends.
@@ -324,7 +324,7 @@ Partial Public Class EntityMapGUI
                     End If
                     Me.AddNewReservoirToolStripMenuItem.Visible = True
                     Me.AddNewInterTankFlowToolStripMenuItem.Visible = True
-                Case DiagramUtilities.DiagramMapTypes.PipeNetwork, DiagramUtilities.DiagramMapTypes.Towers, DiagramUtilities.DiagramMapTypes.WaterSystem
+                Case DiagramUtilities.DiagramMapTypes.ProductionNetwork, DiagramUtilities.DiagramMapTypes.GasInjectionNetwork, DiagramUtilities.DiagramMapTypes.WaterInjectionNetwork, DiagramUtilities.DiagramMapTypes.PipeNetwork, DiagramUtilities.DiagramMapTypes.Towers, DiagramUtilities.DiagramMapTypes.WaterSystem
                     Me.PasteToolStripMenuItem.Visible = False
                     Me.ToolStripSeparator2.Visible = False
                     Me.AddNewReservoirToolStripMenuItem.Visible = False
@@ -337,7 +337,7 @@ Partial Public Class EntityMapGUI
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub EditMapEntityToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub EditMapEntityToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EditMapEntityToolStripMenuItem.Click
         ShowEditEntityRepresented()
     End Sub
     Private Sub ShowEditEntityRepresented()
@@ -351,14 +351,14 @@ Partial Public Class EntityMapGUI
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub AddNewReservoirToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub AddNewReservoirToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AddNewReservoirToolStripMenuItem.Click
         Try
             fMainForm.GUIAddNewEntity(GetType(Reservoir), m_parentModel, True)
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub AddNewInterTankFlowToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub AddNewInterTankFlowToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AddNewInterTankFlowToolStripMenuItem.Click
         Try
             fMainForm.GUIAddNewEntity(GetType(InterTankFlow), m_parentModel, True)
         Catch ex As Exception
@@ -407,7 +407,7 @@ Partial Public Class EntityMapGUI
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub DiagramView1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub DiagramView1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TabbedDiagramView1.MouseDown
         Try
             m_MouseDownPt = e.Location
             ' The panning flag is reset on every press, so it only describes the current drag.
@@ -416,7 +416,7 @@ Partial Public Class EntityMapGUI
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub DiagramView1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub DiagramView1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TabbedDiagramView1.MouseMove
         Try
             If Not m_IsPanning Then
                 If e.Button = MouseButtons.Right Then
@@ -433,7 +433,7 @@ Partial Public Class EntityMapGUI
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub DiagramView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub DiagramView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TabbedDiagramView1.MouseUp
         Try
             If e.Button = MouseButtons.Left Then
                 If My.Computer.Keyboard.CtrlKeyDown Then
@@ -468,7 +468,7 @@ Partial Public Class EntityMapGUI
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
-    Private Sub diagramView1_MouseWheel(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub diagramView1_MouseWheel(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TabbedDiagramView1.MouseWheel
         Try
             ' The cursor position is read directly instead of from e.Location, so both readings
             ' use the same screen-to-client conversion.

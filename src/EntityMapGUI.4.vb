@@ -466,7 +466,7 @@ Partial Public Class EntityMapGUI
     End Sub
 
 
-    Private Sub SearchEntityComboBox_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub SearchEntityComboBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles SearchEntityComboBox.SelectedIndexChanged
         Try
             ' -1 means no item is selected, for example after the text is cleared.
             If SearchEntityComboBox.SelectedIndex = -1 Then Exit Sub
@@ -478,7 +478,7 @@ Partial Public Class EntityMapGUI
 
     End Sub
 
-    Private Sub SearchEntityComboBox_Leave(sender As Object, e As EventArgs)
+    Private Sub SearchEntityComboBox_Leave(sender As Object, e As EventArgs) Handles SearchEntityComboBox.Leave
         ' Free text that does not match an EntityInModel item is cleared when focus leaves.
         If SearchEntityComboBox.SelectedItem Is Nothing OrElse Not TypeOf SearchEntityComboBox.SelectedItem Is EntityInModel Then
             SearchEntityComboBox.Text = ""

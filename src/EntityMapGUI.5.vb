@@ -722,7 +722,7 @@ Partial Public Class EntityMapGUI
         End Try
     End Sub
 
-    Private Sub PasteToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub PasteToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PasteToolStripMenuItem.Click
         Try
             fMainForm.PasteToSelected(sender, e)
         Catch ex As Exception

@@ -537,7 +537,7 @@ Partial Public Class EntityMapGUI
         End Try
     End Sub
 
-    Private Sub QuickViewToolStrip_SizeChanged(sender As Object, e As EventArgs)
+    Private Sub QuickViewToolStrip_SizeChanged(sender As Object, e As EventArgs) Handles QuickViewToolStrip.SizeChanged
         Try
             ' Keeps Panel2 at least the toolbar width plus 70, capped so Panel1 keeps its minimum.
             ' Example: width 800, splitter 4, Panel1MinSize 200 gives a cap of 596. A 300-wide

@@ -120,4 +120,35 @@ Public Class MapTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub MapMenuEditsTheNetworkItShows()
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("MapMenu")
+                Dim Map As EntityMapGUI = MapOf(M)
+                ' The right click on the map: the menu opens for this network map.
+                GetType(ToolStripDropDown).GetMethod("OnOpening", BindingFlags.Instance Or BindingFlags.NonPublic).
+                    Invoke(Map.MapContextMenuStrip, {New System.ComponentModel.CancelEventArgs})
+                Assert.Equal($"Edit '{M.ActiveNetwork.Name}'", Map.EditMapEntityToolStripMenuItem.Text)
+                Assert.False(Map.AddNewReservoirToolStripMenuItem.Available)
+                ' The network's form opens: the user renames it and presses OK.
+                Dim User As New Timer With {.Interval = 100}
+                AddHandler User.Tick,
+                    Sub()
+                        For Each NetworkForm In Application.OpenForms.OfType(Of EditNetworkForm).Where(Function(f) f.Visible).ToList
+                            NetworkForm.NetworkNameTextBox.Text = "Gathering"
+                            NetworkForm.ValidateChildren()
+                            NetworkForm.OK_Button.PerformClick()
+                        Next
+                    End Sub
+                User.Start()
+                Try
+                    Map.EditMapEntityToolStripMenuItem.PerformClick()
+                Finally
+                    User.Stop()
+                End Try
+                Assert.Equal("Gathering", M.ActiveNetwork.Name)
+            End Sub)
+    End Sub
+
 End Class
