@@ -1693,12 +1693,13 @@ Friend Module Utilities
 
 
     ''' <summary>
-    ''' "C:\a\b.txt" gives "C:\a". A path without a backslash passes -1 to Left, which throws.
+    ''' "C:\a\b.txt" gives "C:\a", and "/tmp/a/b.txt" gives "/tmp/a". A path with neither a
+    ''' backslash nor a slash passes -1 to Left, which throws.
     ''' </summary>
     Public Function Directory(ByRef FileAddress As String) As String
         Dim i As Integer
 
-        i = InStrRev(FileAddress, "\")
+        i = Math.Max(InStrRev(FileAddress, "\"), InStrRev(FileAddress, "/"))
 
         Directory = Left(FileAddress, i - 1)
 
