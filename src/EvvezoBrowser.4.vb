@@ -215,6 +215,8 @@ Partial Public Class EvvezoBrowser
             Dim Item As DatabaseItem = TryCast(ListView.Items(e.Item).Tag, DatabaseItem)
             If Item Is Nothing Then Exit Sub
             Item.Rename(e.Label, True)
+            ' As after Properties: the folder reads its items again, so renamed sub-runs show too.
+            Item.ParentFolder.RequireRefreshOfContents()
             ' Reload after the edit has finished, so the rows are not rebuilt under it
             BeginInvoke(Sub() Database.RaiseGuiNeedsUpdatingEvent(Me))
         Catch ex As Exception

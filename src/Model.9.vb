@@ -580,8 +580,10 @@ Partial Public Class Model
             DbScenario.DateOfLastComputation = Now
 
             ' A failed scenario write is counted and reported; the save goes on.
+            ' Like the forecast runs, the scenario run is named from the model ("Alpha_Base"), as
+            ' DatabaseRun.Rename expects.
             Try
-                DbScenario.WritePropertiesToDatabase(DbScenario.ID, DbScenario.Name_ReadOnly, Folder, Nothing)
+                DbScenario.WritePropertiesToDatabase(DbScenario.ID, Name & "_" & DbScenario.Name_ReadOnly, Folder, Nothing)
             Catch ex As Exception
                 ErrorsFromGUI(False, ex, "", Nothing)
                 NumberOfProblems += 1
