@@ -14,6 +14,8 @@ Public Class SearchRunForm
             If Wanted = "" Then Exit Sub
             ResultsListView.Items.Clear()
             For Each Db As FUTUREDatabase In FutureApp.FutureDatabasesInUse.ToList
+                ' The program's own undo and session-log database holds copies of runs, not the user's.
+                If Db Is FutureApp.DBForUndoChanges Then Continue For
                 Db.CheckIfFoldersAndRunsNeedRefreshing(False)
                 For Each Run As DatabaseRun In Db.DatabaseRuns.Values
                     If Run.Name.IndexOf(Wanted, StringComparison.OrdinalIgnoreCase) >= 0 OrElse String.Equals(Run.ID, Wanted, StringComparison.OrdinalIgnoreCase) Then
