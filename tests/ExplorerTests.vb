@@ -1,0 +1,134 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' The database explorer jobs: a saved model renamed in its Properties window, Tools > Search for
+''' Model, and a reserves report saved to Excel at the path the file dialog gives.
+''' </summary>
+Public Class ExplorerTests
+    Implements IDisposable
+
+    Private ReadOnly m_Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(m_Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(m_Folder)
+    End Sub
+
+    ''' <summary>A new model in a new .ftrs of this test's folder, as New FTRS and New Model make them.</summary>
+    Private Function NewModelInNewFtrs(Name As String) As Model
+        Dim Address As String = Path.Combine(m_Folder, Name & ".ftrs")
+        FutureApp.CreateFtrsDatabase(Address)
+        Return fMainForm.CreateNewModel(Name, FutureApp.FutureDatabaseFromAddress(Address), "1")
+    End Function
+
+    <Fact>
+    Public Sub ModelRenamedInItsPropertiesNamesItsScenarioRunsFromTheNewName()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = NewModelInNewFtrs("Alpha")
+                M.AddNewScenario("High", M.ActiveScenario)
+                Assert.True(M.FileSaveFromGUI(False, False))
+                Dim Run As DatabaseRun = M.Database.Folders("1").DatabaseRunFromName("Alpha")
+
+                Using Props As New DBItemPropertiesWindow(Run)
+                    Props.Show()
+                    Props.NameTextBox.Text = "Delta"
+                    Props.OK_Button.PerformClick()
+                    Assert.Equal(DialogResult.OK, Props.DialogResult)
+                End Using
+
+                Dim Rows = M.Database.OpenDataTable("SELECT RunName, RunType, ScenarioName FROM Runs ORDER BY RunName", Nothing).Rows.Cast(Of DataRow)
+                Assert.Equal({"Delta|Model|", "Delta_Base|Scenario|Base", "Delta_High|Scenario|High"},
+                             Rows.Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) If(IsDBNull(v), "", CStr(v))))))
+                Assert.Equal("Delta", Run.Name)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SearchFindsTheModelInTheUsersDatabaseAndNothingInTheUndoDatabase()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = NewModelInNewFtrs("Searched Field")
+                Assert.True(M.FileSaveFromGUI(False, False))
+                ' The undo database keeps its own copy of the run's row, read as after its refresh interval.
+                FutureApp.DBForUndoChanges.RequireFoldersAndRunsRefresh()
+                FutureApp.DBForUndoChanges.CheckIfFoldersAndRunsNeedRefreshing(False)
+                Assert.Contains("Searched Field", FutureApp.DBForUndoChanges.DatabaseRuns.Values.Select(Function(r) r.Name))
+
+                Using Search As New SearchRunForm
+                    Search.Show()
+                    Search.SearchTextBox.Text = "searched"
+                    Search.SearchButton.PerformClick()
+                    Dim Found = Search.ResultsListView.Items.Cast(Of ListViewItem).Where(Function(i) i.Text.EndsWith("\Searched Field"))
+                    Assert.Equal({M.Database.Address}, Found.Select(Function(i) i.SubItems(3).Text))
+                    Assert.DoesNotContain(FutureApp.DBForUndoChanges.Address, Search.ResultsListView.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(3).Text))
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ReservesReportSavedToExcelAtAForwardSlashPathReadsBack()
+        TestProgram.Run(
+            Sub()
+                ' Without its window, so the calculation ends without a message.
+                Dim Address As String = Path.Combine(m_Folder, "Reserves.ftrs")
+                FutureApp.CreateFtrsDatabase(Address)
+                Dim M As New Model(False)
+                M.SetUpScenarioNetworkEtcForNewRun()
+                M.SetDatabase(FutureApp.FutureDatabaseFromAddress(Address))
+                M.FolderID = "1"
+                Dim W2 As New Well(M.Networks(0).HeadNode, M.Reservoirs(0), "NewWell_2")
+                M.TimeSteps.StartDate = New Date(2030, 1, 1)
+                M.TimeSteps.EndDate = New Date(2040, 1, 1)
+                Assert.True(M.FileSaveFromGUI(False, False))
+                M.Calculate(M.DateOfLastComputation)
+                M.Database.PauseUntilBackgroundTransactionsExecuted("")
+                Dim File As String = m_Folder & "/reports/wells.xlsx"
+                IO.Directory.CreateDirectory(Path.GetDirectoryName(File))
+
+                ' The user: the file name typed in the Save As dialog, Save; then OK to the message.
+                Dim Messages As New List(Of String)
+                Dim User As New Timer With {.Interval = 100}
+                AddHandler User.Tick,
+                    Sub()
+                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal).ToList
+                            Dim Name = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+                            If Name IsNot Nothing Then
+                                Name.Text = File
+                                f.Controls.OfType(Of Button).Single(Function(b) b.Text = "Save").PerformClick()
+                            Else
+                                Messages.Add(f.Text)
+                                f.Close()
+                            End If
+                        Next
+                    End Sub
+                Using Viewer As New ReportViewer(M(False), ReportViewer.DisplayFluids.Oil, ReportViewer.ReportTypes.ByWell)
+                    Viewer.UpdateDisplayedReport()
+                    Viewer.ShowOnMainForm(fMainForm.ReportsDockPage)
+                    Dim Grid = CType(Viewer.ReportDataGridView.DataSource, DataTable).Rows.Cast(Of DataRow).ToList
+                    Assert.Equal(2, Grid.Count)
+                    User.Start()
+                    Try
+                        ' Clicked as a user clicks it; the viewer's dock is not on screen in the tests.
+                        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.ExportButton, {EventArgs.Empty})
+                    Finally
+                        User.Stop()
+                    End Try
+
+                    Assert.Equal({"Evvezo FUTURES"}, Messages)
+                    Assert.Equal(m_Folder & "/reports", FutureApp.ExportDirectory)
+                    Dim Sheet = ExcelUtilities.GetDataTableFromXLSIORange(File, "FUTURE_Well_Reserves!A12:F13", Syncfusion.XlsIO.ExcelExportDataTableOptions.DefaultStyleColumnTypes).Rows.Cast(Of DataRow).ToList
+                    Assert.Equal(Grid.Select(Function(r) CStr(r(0))), Sheet.Select(Function(r) CStr(r(1))))
+                    Assert.Equal(Grid.Select(Function(r) CDbl(r(4))), Sheet.Select(Function(r) CDbl(r(5))))
+                    Assert.All(Sheet, Sub(r) Assert.True(CDbl(r(5)) > 0))
+                End Using
+            End Sub)
+    End Sub
+
+End Class
