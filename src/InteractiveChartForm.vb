@@ -116,7 +116,7 @@ Friend Class InteractiveChartForm
 
     ''' <summary>Refreshes the adjustable lines, the prediction markers and the sub-header.</summary>
     Friend Sub UpdateCurveSetUp()
-        If MyModelEntity Is Nothing Then Exit Sub
+        If MyModelEntity Is Nothing OrElse MyModelEntity.IsDeleted Then Exit Sub
         UpdateCurveSetUp_DerivedClassSpecific()
         UpdatePredictionStartAndEndPoints()
         Chart1.SubHeader.Text = If(DataProductionSource Is Nothing, "", GetSubHeaderText())

@@ -838,6 +838,30 @@ Partial Public Class Node
     End Sub
 
     ''' <summary>
+    ''' The sub-nodes and wells go with the node, and its step-children lose it as step-parent.
+    ''' The node then leaves its step-parent, its parent and its network. A closing model, whose
+    ''' scenarios are already gone, drops its nodes with their networks.
+    ''' </summary>
+    Protected Overrides Sub Delete_EntitySpecific()
+        MyBase.Delete_EntitySpecific()
+        If ParentModel.IsClosing Then Exit Sub
+        For Each ChildNode As Node In ChildNodes.ToList
+            ChildNode.Delete(m_UserEditSpecificallyForDeletingThisEntity)
+        Next
+        m_RemoveMeAsStepParent(m_UserEditSpecificallyForDeletingThisEntity IsNot Nothing)
+        If m_StepParent IsNot Nothing Then StepParentNode = Nothing
+        ' The parent is left as the ParentNode setter leaves it, without its uptime update, which
+        ' needs a parent.
+        If m_Parent IsNot Nothing Then
+            m_Parent.ChildNodes.Remove(Me)
+            m_Parent.RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
+            m_Parent.ResetNodesCollectionsBecauseDescendentChanged()
+            m_Parent.NotifyPropertyChanged("ChildNodes")
+        End If
+        RemoveMeFromCollectionOfParentEntityWithMap()
+    End Sub
+
+    ''' <summary>
     ''' Walks up through both the parent and the step-parent. It stops at the head node, and while
     ''' the model is closing only this node's caches are cleared.
     ''' </summary>

@@ -1,0 +1,116 @@
+''' <summary>
+''' Deleting wells and nodes as a user does: from the approval table's context menu, and with Home >
+''' Delete Empty Entities, answering Yes to each question the program asks.
+''' </summary>
+<Collection("GUI")>
+Public Class DeleteEntityTests
+
+    ''' <summary>
+    ''' Runs Body in the shared program while the user answers Yes to each message box and OK to
+    ''' each edit form; returns the captions of the other message boxes (errors), which are closed.
+    ''' </summary>
+    Private Shared Function RunAnsweringYes(Body As Action) As List(Of String)
+        Dim Unexpected As New List(Of String)
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim User As New Windows.Forms.Timer With {.Interval = 100}
+                AddHandler User.Tick,
+                    Sub()
+                        For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Modal AndAlso x.Visible).ToList
+                            Dim Yes = f.Controls.OfType(Of Windows.Forms.Button).FirstOrDefault(Function(b) b.Text = "Yes")
+                            If TypeOf f Is EditRunEntityForm Then
+                                DirectCast(f, EditRunEntityForm).OK_Button.PerformClick()
+                            ElseIf Yes IsNot Nothing Then
+                                Yes.PerformClick()
+                            Else
+                                Unexpected.Add(f.Text)
+                                f.Close()
+                            End If
+                        Next
+                    End Sub
+                User.Start()
+                Try
+                    Body()
+                Finally
+                    User.Stop()
+                End Try
+            End Sub)
+        Return Unexpected
+    End Function
+
+    ''' <summary>
+    ''' Node B under node A, holding node D, step-parent of node C and step-child of the head node,
+    ''' and a well under node A (added through its edit form, which keeps the well's charts) are
+    ''' deleted from the approval table's context menu. D goes with B; B and the well leave A, C,
+    ''' the head node and the network; A's delete prompt counts nothing below it, its edit form
+    ''' opens, and the table and the charts refresh without an error.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedWellAndNodeLeaveTheirParentStepParentAndNetwork()
+        Dim Errors = RunAnsweringYes(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("DeleteModel")
+                Dim Net As Network = M.ActiveNetwork
+                Net.ActiveNode = Net.HeadNode
+                Dim NodeA = CType(fMainForm.GUIAddNewEntity(GetType(Node), M), Node)
+                Net.ActiveNode = NodeA
+                Dim NodeB = CType(fMainForm.GUIAddNewEntity(GetType(Node), M), Node)
+                Net.ActiveNode = NodeB
+                Dim NodeD = CType(fMainForm.GUIAddNewEntity(GetType(Node), M), Node)
+                Net.ActiveNode = NodeA
+                Dim W = CType(fMainForm.GUIAddNewEntity(GetType(Well), M), Well)
+                Net.ActiveNode = Net.HeadNode
+                Dim NodeC = CType(fMainForm.GUIAddNewEntity(GetType(Node), M), Node)
+                NodeC.StepParentNode = NodeB
+                NodeB.StepParentNode = Net.HeadNode
+
+                Dim ModelGUI As ModelMainGUIControl = fMainForm.GetModelGUI(M)
+                ModelGUI.DisplayApprovalsView()
+                Dim Table = CType(ModelGUI.ActiveView, MACTableForm)
+                For Each Item In {(Table.NodesTabPage, Table.NodesDGV, NodeB), (Table.WellsTabPage, Table.WellsDGV, W)}
+                    Table.TabControl1.SelectedTab = Item.Item1
+                    Item.Item2.ClearSelection()
+                    Dim Row = Item.Item2.Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) r.Tag Is Item.Item3)
+                    Row.Cells.Cast(Of Windows.Forms.DataGridViewCell).First(Function(c) CStr(c.Value) = Item.Item3.Name).Selected = True
+                    ModelGUI.DeleteMenuItem.PerformClick()
+                Next
+
+                Assert.True(NodeB.IsDeleted And NodeD.IsDeleted And W.IsDeleted)
+                Assert.Empty(NodeA.ChildNodes)
+                Assert.Null(NodeC.StepParentNode)
+                Assert.Empty(Net.HeadNode.StepChildNodes)
+                Assert.Equal({Net.HeadNode.Name, "NewWell_1", NodeA.Name, NodeC.Name}, Net.Nodes.Select(Function(n) n.Name))
+                Assert.Equal(0, Utilities.GetSubEntitiesCount(New List(Of EntityInModel) From {NodeA}))
+                Assert.Equal(Windows.Forms.DialogResult.OK, fMainForm.GUIEditSpecificEntity(NodeA, False))
+                Assert.DoesNotContain(W, Table.WellsDGV.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) r.Tag))
+            End Sub)
+        Assert.Empty(Errors)
+    End Sub
+
+    ''' <summary>
+    ''' Delete Empty Entities on a model with an empty reservoir and an empty node holding another:
+    ''' the reservoir goes, then both nodes, over passes that each read the network again.
+    ''' </summary>
+    <Fact>
+    Public Sub DeleteEmptyEntitiesDeletesTheEmptyReservoirAndNodes()
+        Dim Errors = RunAnsweringYes(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("EmptyModel")
+                Dim Net As Network = M.ActiveNetwork
+                fMainForm.GUIAddNewEntity(GetType(Reservoir), M)
+                Net.ActiveNode = Net.HeadNode
+                Dim Empty = CType(fMainForm.GUIAddNewEntity(GetType(Node), M), Node)
+                Net.ActiveNode = Empty
+                fMainForm.GUIAddNewEntity(GetType(Node), M)
+
+                fMainForm.DeleteEmptyEntitiesToolStripButton.PerformClick()
+
+                Assert.Equal({"Reservoir 1"}, M.Reservoirs.Select(Function(r) r.Name))
+                Assert.Equal({Net.HeadNode.Name, "NewWell_1"}, Net.Nodes.Select(Function(n) n.Name))
+                Assert.Equal({"NewWell_1"}, Net.HeadNode.ChildNodes.Select(Function(n) n.Name))
+                Assert.True(Empty.IsDeleted)
+            End Sub)
+        Assert.Empty(Errors)
+    End Sub
+
+End Class
