@@ -607,6 +607,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
 
         ' The group is submitted only after every Delete has run.
         mUserEdit.SubmitGroupToDbForUndoChanges()
+        ModelRepresented.ChangesMadeButNotSaved = True
         ModelRepresented.RaiseUserActionCompletedEvent(Me)
 
     End Sub
@@ -1021,7 +1022,8 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         End Try
 
-        ' The model is notified once per paste, even when some entities failed.
+        ' The model is marked changed and notified once per paste, even when some entities failed.
+        ModelRepresented.ChangesMadeButNotSaved = True
         ModelRepresented.RaiseUserActionCompletedEvent(Me)
 
         ' A cut can only be pasted once. The status is reset afterwards, so a later Paste Without
@@ -1030,7 +1032,7 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
             fMainForm.CutCopyStatus = DatabaseItem.CutCopyStates.ftNothing
 
             ' if cut from another model, then aggregate results (to avoid duplicates)
-            If sourceModel IsNot ModelRepresented Then sourceModel.RaiseUserActionCompletedEvent(Me)
+            If sourceModel IsNot ModelRepresented Then sourceModel.ChangesMadeButNotSaved = True : sourceModel.RaiseUserActionCompletedEvent(Me)
 
         End If
 

@@ -145,6 +145,7 @@ Public Class ProjectsApprovalsClipboardTests
                 ' As their edit forms do on OK.
                 Source.RaiseUserActionCompletedEvent(Nothing)
                 Dim Target As Model = fMainForm.CreateNewModel("Target")
+                Assert.False(Target.ChangesMadeButNotSaved)
 
                 ' In the source's approvals table the node is selected and the ribbon's Copy pressed.
                 SelectNodeRow(Source, "Manifold")
@@ -157,6 +158,8 @@ Public Class ProjectsApprovalsClipboardTests
                 Assert.NotNull(Pasted)
                 Assert.Same(Target.ActiveNetwork.HeadNode, Pasted.ParentNode)
                 Assert.Equal("Manifold", Target.WellElements.Single(Function(w) w.Name = "Producer").ParentNode.Name)
+                ' Pasted into, the model asks to be saved when it is closed.
+                Assert.True(Target.ChangesMadeButNotSaved)
             End Sub)
     End Sub
 
