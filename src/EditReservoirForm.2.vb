@@ -404,14 +404,18 @@ Partial Friend Class EditReservoirForm
 		WriteGasCompositionToEntity()
 	End Sub
 	''' <summary>
-	''' The gas composition is also written as each of its boxes is left, as the other boxes of the
-	''' program's forms are, so that the form read again after another control's change keeps it.
+	''' The boxes are also written as each is left, as the other boxes of the program's forms are,
+	''' so that the form read again after another control's change keeps them.
 	''' </summary>
-	Private Sub GasComposition_Validating(ByVal sender As Object, ByVal e As System.EventArgs) Handles SpecGrav_Text.Validating, CO2_Text.Validating, N2_Text.Validating, H2S_Text.Validating,
-		_GasC_Text_0.Validating, _GasC_Text_1.Validating, _GasC_Text_2.Validating, _GasC_Text_3.Validating, _GasC_Text_4.Validating, _GasC_Text_5.Validating, _GasC_Text_6.Validating, EstimatedGasCompCheck.CheckedChanged
+	Private Sub FormBoxes_Validating(ByVal sender As Object, ByVal e As System.EventArgs) Handles SpecGrav_Text.Validating, CO2_Text.Validating, N2_Text.Validating, H2S_Text.Validating,
+		_GasC_Text_0.Validating, _GasC_Text_1.Validating, _GasC_Text_2.Validating, _GasC_Text_3.Validating, _GasC_Text_4.Validating, _GasC_Text_5.Validating, _GasC_Text_6.Validating, EstimatedGasCompCheck.CheckedChanged,
+		HCFieldComboBox.Validating, reservesPressDepText.Validating, res_techres.Validating, res_plateau.Validating, res_bsw.Validating, res_a.Validating, res_b.Validating, res_c.Validating, res_area.Validating,
+		MaterialBalanceRadioButton.CheckedChanged, matbaloil.Validating, GIIPTextBox.Validating, matbalwater.Validating, matbalrestemp.Validating, matbalinitrespress.Validating, matbaloilfvf.Validating,
+		matbalgor.Validating, matBalCgr.Validating, matbalbubble.Validating, matbaloilcompressibility.Validating, matbalporecompressibility.Validating, matbalfreegasliqratio.Validating,
+		resoilvalue.Validating, reswatervalue.Validating, resgasvalue.Validating, WaterInjectionValueBox.Validating, GasInjectionValueBox.Validating, resliftgascost.Validating, OilGravityText.Validating
 		Try
 			If m_initialising Or m_ReadingFormDataFromEntity Then Exit Sub
-			WriteGasCompositionToEntity()
+			WriteFormDataToEntity()
 		Catch ex As Exception
 			ErrorsFromGUI(True, ex, "", Nothing)
 		End Try

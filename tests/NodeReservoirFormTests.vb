@@ -147,7 +147,7 @@ Public Class NodeReservoirFormTests
     End Sub
 
     <Fact>
-    Public Sub ReservoirGasCompositionIsKeptWhenTheFormIsReadAgain()
+    Public Sub ReservoirGasCompositionAndVolumesAreKeptWhenTheFormIsReadAgain()
         ChartMapTests.RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Field R")
@@ -159,6 +159,7 @@ Public Class NodeReservoirFormTests
                                TypeIn(Form.N2_Text, "0.02")
                                TypeIn(Form._GasC_Text_0, "0.8")
                                Form.EstimatedGasCompCheck.Checked = False
+                               TypeIn(Form.matbaloil, "12")
                                ' Choosing the production model afterwards has the form read the reservoir again.
                                Form.SSTab1.SelectedIndex = 0
                                Form.DeclineOptionButton.Checked = True
@@ -168,6 +169,7 @@ Public Class NodeReservoirFormTests
                 Assert.Equal({0.7, 0.02, 0.8}, {Props.GasComposition.SpecificGravity, Props.GasComposition.N2, Props.GasComposition.C1})
                 Assert.True(Props.GasComposition.C2 > 0)
                 Assert.False(Props.GasCompBasedOnCorrelation)
+                Assert.Equal(12000000.0, Props.MaterialBalance.STOIIP, 3)
             End Sub)
     End Sub
 
