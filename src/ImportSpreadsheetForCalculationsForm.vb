@@ -12,7 +12,7 @@ Partial Friend Class ImportSpreadsheetForCalculationsForm
         InitializeComponent()
         FUTURE.FormTools.ApplyOSFont(Me)
 
-        ExcelFileBrowseControl.Initialize("ExcelFiles", ftrBrowserMode.Open, "")
+        ExcelFileBrowseControl.Initialize("ExcelImportFiles", ftrBrowserMode.Open, "")
         DatabaseBrowseControl.Initialize("Databases", ftrBrowserMode.Open, "")
         DBItemBrowseControl.Initialize(ftrBrowserMode.SaveAs, "", FUTUREDatabase.RecentFolderTypes.SaveTemplate, EvvezoBrowser.TypesToOpen.Spreadsheets, False)
     End Sub
@@ -29,7 +29,7 @@ Partial Friend Class ImportSpreadsheetForCalculationsForm
     Private Sub ExcelFileBrowseControl_EntryChanged(sender As Object, e As EventArgs) Handles ExcelFileBrowseControl.EntryChanged
         Try
             ' The file name (without extension) is offered as the spreadsheet name, unless a name was typed.
-            If String.IsNullOrWhiteSpace(DBItemBrowseControl.Text) Then
+            If String.IsNullOrWhiteSpace(DBItemBrowseControl.Text) AndAlso ExcelFileBrowseControl.Text <> "" Then
                 DBItemBrowseControl.Text = IO.Path.GetFileNameWithoutExtension(ExcelFileBrowseControl.Text)
             End If
         Catch ex As Exception
@@ -64,7 +64,6 @@ Partial Friend Class ImportSpreadsheetForCalculationsForm
             DBItemBrowseControl.Text = ""
             DescriptionTextBox.Text = ""
         Catch ex As Exception
-            SetMicePointers(Cursors.Default)
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
