@@ -1,0 +1,191 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' Spreadsheets for calculations: a workbook stored with Import > Spreadsheet for calculations, and
+''' a spreadsheet calculation linked to the stored workbook in its edit form, used by a forecast.
+''' </summary>
+Public Class SpreadsheetCalculationTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>A new .ftrs database, and a workbook: dates in A1:A3 of sheet Calc, C = B * 2.</summary>
+    Private Function NewDatabaseAndWorkbook(ByRef Workbook As String) As FUTUREDatabase
+        Dim Address As String = Path.Combine(Folder, "Calculations.ftrs")
+        FutureApp.CreateFtrsDatabase(Address)
+        Workbook = Path.Combine(Folder, "Prices.xlsx")
+        Dim Book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
+        With Book.Worksheets(0)
+            .Name = "Calc"
+            For i = 0 To 2
+                .Cells("A" & (i + 1)).Value = New Date(2030, i + 1, 1).ToOADate
+            Next
+            .Cells("C1:C4").Formula = "=B1*2"
+        End With
+        Book.SaveAs(Workbook, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
+        Return FutureApp.FutureDatabaseFromAddress(Address)
+    End Function
+
+    ''' <summary>
+    ''' Runs Body while a user acts at the topmost dialog each 100 ms: Act gets it and returns whether
+    ''' it acted; a message box it leaves (or its failure) is read into Messages and closed.
+    ''' </summary>
+    Private Shared Function AsUser(Body As Action, Act As Func(Of Form, Boolean)) As List(Of String)
+        Dim Messages As New List(Of String), Answered As New HashSet(Of Form)
+        Dim User As New Timer With {.Interval = 100}
+        AddHandler User.Tick,
+            Sub()
+                Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
+                If f Is Nothing Then Return
+                Try
+                    If Act(f) Then Return
+                Catch ex As Exception
+                    Messages.Add(ex.Message)
+                End Try
+                If Not Answered.Add(f) Then Return
+                ' Mono's message box paints its text; the program's task dialogs hold theirs in labels.
+                Dim Painted = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Dim Labels As New List(Of String)
+                Dim Collect As Action(Of Control) = Sub(c)
+                                                        If TypeOf c Is Label Then Labels.Add(c.Text)
+                                                        For Each Child As Control In c.Controls
+                                                            Collect(Child)
+                                                        Next
+                                                    End Sub
+                Collect(f)
+                Messages.Add(If(Painted Is Nothing, String.Join(" ", Labels), CStr(Painted.GetValue(f))))
+                f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
+            End Sub
+        User.Start()
+        Try
+            Body()
+        Finally
+            User.Stop()
+        End Try
+        Return Messages
+    End Function
+
+    <Fact>
+    Public Sub WorkbookIsStoredThroughTheImportForm()
+        TestProgram.Run(
+            Sub()
+                Dim Workbook As String = Nothing
+                Dim Db As FUTUREDatabase = NewDatabaseAndWorkbook(Workbook)
+
+                ' The user: Import with the database only (a mistake), then with the workbook typed
+                ' in, then Close.
+                Dim Pressed As New List(Of String)
+                Dim Messages = AsUser(Sub() fMainForm.ImportSpreadsheetToolStripButton.PerformClick(),
+                    Function(f)
+                        Dim Import = TryCast(f, ImportSpreadsheetForCalculationsForm)
+                        If Import Is Nothing Then Return False
+                        If Pressed.Count = 3 Then Return True
+                        If Pressed.Count = 0 Then
+                            Import.DatabaseBrowseControl.Text = Db.Address
+                        ElseIf Pressed.Count = 1 Then
+                            Import.ExcelFileBrowseControl.Text = Workbook
+                            Import.DescriptionTextBox.Text = "Price deck"
+                        End If
+                        Dim Button As Button = If(Pressed.Count < 2, Import.OKButton, Import.CancelButton_Renamed)
+                        Pressed.Add(Button.Text)
+                        Import.BeginInvoke(New MethodInvoker(AddressOf Button.PerformClick))
+                        Return True
+                    End Function)
+
+                Assert.Equal({"Import", "Import", "Close"}, Pressed)
+                Assert.Equal(2, Messages.Count)
+                Assert.StartsWith("'' does not exist.", Messages(0))
+                Assert.Equal($"'{Workbook}' successfully imported to 'Prices'.", Messages(1))
+                Dim Row As DataRow = Db.OpenDataTable("SELECT SpreadsheetID, Name, Description, LoadedFromAddress FROM Spreadsheets", Nothing).Rows.Cast(Of DataRow).Single
+                Assert.Equal({"Prices", "Price deck", "Prices.xlsx"}, {Row("Name"), Row("Description"), Row("LoadedFromAddress")})
+                Dim Stored As DatabaseSpreadsheet = Db.DatabaseSpreadsheetFromId(CStr(Row("SpreadsheetID")))
+                Assert.Equal(File.ReadAllBytes(Workbook), File.ReadAllBytes(Stored.LocationOfTemporaryFile))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CalculationLinkedToTheStoredWorkbookIsUsedByTheForecast()
+        TestProgram.Run(
+            Sub()
+                Dim Workbook As String = Nothing
+                Dim Db As FUTUREDatabase = NewDatabaseAndWorkbook(Workbook)
+                ' Stored as the import form stores it.
+                Dim Stored As New DatabaseSpreadsheet(Db, "Prices")
+                Stored.SetExcelFile(New FileInfo(Workbook))
+                Stored.WritePropertiesToDatabase()
+                Db.AddOrUpdateDatabaseSpreadsheetsDictionary(Stored)
+                Dim M As Model = fMainForm.CreateNewModel("Linked", Db, "1")
+
+                ' The user, in the new calculation's form: Browse, the stored workbook; dates from the
+                ' spreadsheet, Browse, A1:A3; successive rows; an input of 21 in B1, an output from C1; OK.
+                Dim Pressed As New List(Of String)
+                Dim Messages = AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(SpreadsheetCalculation), M, True),
+                    Function(f)
+                        Dim Button As Button = Nothing
+                        If TypeOf f Is OpenRunExplorer Then
+                            With DirectCast(f, OpenRunExplorer)
+                                .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "Prices").Selected = True
+                                Button = .OK_Button
+                            End With
+                        ElseIf TypeOf f Is ExcelViewer Then
+                            With DirectCast(f, ExcelViewer)
+                                Dim Cells = DirectCast(.SheetsTabControl.SelectedTab.Controls(0), DataGridView)
+                                Cells.ClearSelection()
+                                For r = 0 To 2
+                                    Cells(0, r).Selected = True
+                                Next
+                                Button = .OKButton
+                            End With
+                        ElseIf TypeOf f Is EditSpreadsheetCalculationForm Then
+                            With DirectCast(f, EditSpreadsheetCalculationForm)
+                                If Pressed.Count = 0 Then
+                                    Button = .ExcelBrowseButton
+                                ElseIf Pressed.Count = 2 Then
+                                    .DatesFromSpreadsheetOption.Checked = True
+                                    Button = .DatesRangeBrowseButton
+                                ElseIf Pressed.Count < 5 Then
+                                    .SuccessiveRowsRadioButton.Checked = True
+                                    .SdgvWriteInput.Rows.Add("Price", "'Calc'!B1", "Constant", "", 21, "")
+                                    .SdgvReadOutput.Rows.Add("Revenue", "'Calc'!C1:M1", "ProfileRatesPerCalendarDay", "")
+                                    Button = .OK_Button
+                                End If
+                            End With
+                        End If
+                        If Button Is Nothing Then Return TypeOf f Is EditSpreadsheetCalculationForm
+                        Pressed.Add(Button.Name)
+                        f.BeginInvoke(New MethodInvoker(AddressOf Button.PerformClick))
+                        Return True
+                    End Function)
+
+                Assert.Empty(Messages)
+                Assert.Equal({"ExcelBrowseButton", "OK_Button", "DatesRangeBrowseButton", "OKButton", "OK_Button"}, Pressed)
+                Dim Calc As SpreadsheetCalculation = M.SpreadsheetCalculations.Single
+                Assert.Equal(Stored.ID, Calc.DbSpreadsheet.ID)
+                Assert.Equal("'Calc'!A1:A3", Calc.DateRange)
+
+                ' Calculated as the Calculate dialog does, over three months.
+                M.TimeSteps.StartDate = New Date(2030, 1, 1)
+                M.TimeSteps.EndDate = New Date(2030, 4, 1)
+                M.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
+                Assert.True(M.FileSaveFromGUI(False, False))
+                Dim Ended = AsUser(Sub() M.Calculate(M.DateOfLastComputation), Function(f) False)
+                Assert.StartsWith("Model calculations completed. ", Ended.Single)
+                M.Database.PauseUntilBackgroundTransactionsExecuted("")
+                ' Each step wrote 21 into the next row of the stored workbook's copy and read C = 42 back.
+                Dim Revenue As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.SpreadsheetCalculations.Single.SpreadsheetOutputs.Single.ResultsProfile
+                Assert.Equal({42.0, 42.0}, {Revenue.Oil.RatePerCalendarDay(1), Revenue.Oil.RatePerCalendarDay(2)})
+            End Sub)
+    End Sub
+
+End Class
