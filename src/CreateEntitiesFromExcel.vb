@@ -71,7 +71,6 @@ Public Class CreateEntitiesFromExcel
             DialogResult = DialogResult.OK
             Close()
         Catch ex As Exception
-            Utilities.SetToDefaultCursor()
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub

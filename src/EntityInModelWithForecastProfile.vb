@@ -536,7 +536,7 @@ Public MustInherit Class EntityInModelWithForecastProfile
         For Each NodeAndWeight As KeyValuePair(Of Node, DoubleFluidSet) In WeightedNodesForHistoricals.InternalDictionary
             Members.Add(New ItemWeightPair(Of String)(NodeAndWeight.Key.Name, NodeAndWeight.Value))
         Next
-        m_HistoricalProductionProfile = New DatabaseProductionProfile(ParentModel.HistoricalSpectre, Members)
+        m_HistoricalProductionProfile = New DatabaseProductionProfile(ParentModel.HistoricalSpectre, Members) With {.EntityName = Name}
         If m_HistoricalProductionProfile.NoDataFound Then SetDateOfFirstHistoricals(Date.MaxValue)
     End Sub
 

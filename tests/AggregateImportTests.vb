@@ -1,0 +1,143 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' The import jobs: wells created from an Excel list (and the message a wrong column count gives),
+''' and Import > Aggregate Profiles summing the wells' history into named reservoir and node
+''' profiles of a new historical spectre.
+''' </summary>
+Public Class AggregateImportTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>
+    ''' Runs Body as the user at its dialogs: Answer fills in and presses each dialog once; a message
+    ''' box is answered No where it asks, otherwise with its first button.
+    ''' </summary>
+    Private Shared Sub AsUser(Body As Action, Answer As Action(Of Form))
+        Dim Answered As New HashSet(Of Form)
+        Dim User As New Timer With {.Interval = 100}
+        AddHandler User.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Answered.Add(x)).ToList
+                    If f.GetType.Name <> "MessageBoxForm" Then
+                        Answer(f)
+                    Else
+                        Dim Buttons = f.Controls.OfType(Of Button).ToList
+                        f.BeginInvoke(New MethodInvoker(AddressOf If(Buttons.FirstOrDefault(Function(b) b.Text = "No"), Buttons(0)).PerformClick))
+                    End If
+                Next
+            End Sub
+        User.Start()
+        Try
+            Body()
+        Finally
+            User.Stop()
+        End Try
+    End Sub
+
+    ''' <summary>Import > Create from Excel > Wells on the range, as the user gives it and presses OK.</summary>
+    Private Shared Sub CreateWellsFromRange(Workbook As String, Range As String)
+        Using Dialog As New CreateWellsFromExcel
+            AsUser(Sub() Dialog.ShowDialog(fMainForm),
+                   Sub(f)
+                       Dialog.TextWorkbook.Text = Workbook
+                       Dialog.DataBox.Text = Range
+                       ' A refused list leaves the dialog open: the user then cancels it.
+                       f.BeginInvoke(New MethodInvoker(Sub()
+                                                           Dialog.OKButton.PerformClick()
+                                                           If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
+                                                       End Sub))
+                   End Sub)
+        End Using
+    End Sub
+
+    Private Function Workbook(Name As String, ParamArray Rows As Object()()) As String
+        Dim File = Path.Combine(Folder, Name)
+        Using Engine As New Syncfusion.XlsIO.ExcelEngine
+            Dim Book = Engine.Excel.Workbooks.Create({"Sheet1"})
+            For r = 0 To Rows.Length - 1
+                For c = 0 To Rows(r).Length - 1
+                    If TypeOf Rows(r)(c) Is String Then Book.Worksheets(0).SetText(r + 1, c + 1, CStr(Rows(r)(c))) Else Book.Worksheets(0).SetNumber(r + 1, c + 1, CDbl(Rows(r)(c)))
+                Next
+            Next
+            Book.SaveAs(File)
+        End Using
+        Return File
+    End Function
+
+    <Fact>
+    Public Sub WellsSheetWithThreeColumnsShowsTheFormsOwnMessage()
+        TestProgram.Run(
+            Sub()
+                Dim Model = fMainForm.CreateNewModel("Wells")
+                Dim Wells = Model.WellElements.Count
+                CreateWellsFromRange(Workbook("wells.xlsx", {"W-1", "Res A", "Pad A"}, {"W-2", "Res A", "Pad A"}), "Sheet1!A1:C2")
+
+                ' The message the box showed, as ErrorsFromGUI logs it.
+                FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
+                Dim Logged = FutureApp.DBForUndoChanges.OpenDataTable("SELECT TextOfEntry FROM LogEntries ORDER BY DateTimeOfEntry DESC LIMIT 1", Nothing)
+                Assert.StartsWith("Invalid input - Description - You need to select five columns of data in Excel", CStr(Logged.Rows(0)(0)))
+                Assert.Equal(Wells, Model.WellElements.Count)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AggregatesOfTwoWellsInTwoReservoirsUnderOneNodeAreTheirNamedSums()
+        TestProgram.Run(
+            Sub()
+                Dim Address = Path.Combine(Folder, "Aggregates.ftrs")
+                FutureApp.CreateFtrsDatabase(Address)
+                Dim Db = FutureApp.FutureDatabaseFromAddress(Address)
+                Dim Model = fMainForm.CreateNewModel("Field", Db, "1")
+                CreateWellsFromRange(Workbook("wells.xlsx", {"WELL_A", "Res_A", "Pad_1", 0, 0}, {"WELL_B", "Res_B", "Pad_1", 0, 0}), "Sheet1!A1:E2")
+
+                ' Import > Prod Data from Excel: two months of each well into the historical spectre History.
+                Dim Production = Workbook("production.xlsx",
+                    {"WELL_A", New Date(2029, 1, 1).ToOADate, 100, 50, 10, 0, 0, 0, 31}, {"WELL_A", New Date(2029, 2, 1).ToOADate, 90, 45, 12, 0, 0, 0, 28},
+                    {"WELL_B", New Date(2029, 1, 1).ToOADate, 200, 80, 20, 0, 0, 0, 31}, {"WELL_B", New Date(2029, 2, 1).ToOADate, 180, 70, 25, 0, 0, 0, 28})
+                Using Import As New LoadProductionTableFromExcel
+                    AsUser(Sub() Import.ShowDialog(fMainForm),
+                           Sub(f)
+                               Import.DatabaseTextBox.Text = Address
+                               Import.RunNameTextBox.Text = "History"
+                               Import.HistoricalCheckBox.Checked = True
+                               Import.ExcelFileTextBox.Text = Production
+                               Import.ExcelRangeTextBox.Text = "Sheet1!A1:I4"
+                               Import.optionTimePeriod.Checked = True
+                               f.BeginInvoke(New MethodInvoker(AddressOf Import.ImportButton.PerformClick))
+                           End Sub)
+                End Using
+                Dim History = Db.Folders("1").DatabaseRunFromName("History")
+                Model.HistoricalSpectreID = History.ID
+
+                ' Import > Aggregate Profiles, saved under the name offered.
+                AsUser(Sub() fMainForm.AggregateProfilesToolStripButton.PerformClick(),
+                       Sub(f) f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f, frmSaveAsExplorer).OK_Button.PerformClick)))
+                Db.PauseUntilBackgroundTransactionsExecuted("")
+                Dim Aggregates = Db.Folders("1").DatabaseRunFromName("History_Aggregate")
+                Assert.Equal(DatabaseRun.RunTypes.HistoricalSpectre, Aggregates.RunType)
+
+                ' The stored profiles, by name: each reservoir the sum of its well, the node of both.
+                Dim A = History.GetDatabaseProfile("WELL_A").Oil.Cumulative, B = History.GetDatabaseProfile("WELL_B").Oil.Cumulative
+                Assert.Equal({0.0, 100, 190}, A)
+                Dim Stored = Aggregates.GetAllDatabaseProductionProfiles()
+                Assert.DoesNotContain("", Stored.Keys)
+                Assert.Equal(A, Stored("Res_A").Oil.Cumulative)
+                Assert.Equal(B, Stored("Res_B").Oil.Cumulative)
+                Assert.Equal(A.Zip(B, Function(x, y) x + y), Stored("Pad_1").Oil.Cumulative)
+            End Sub)
+    End Sub
+
+End Class
