@@ -110,6 +110,9 @@ Public Class GenericDatabase
                 If Login.fileIsDSN Then
                     conn = New System.Data.Odbc.OdbcConnection(Login.ADONETLoginString)
                 Else
+                    ' Mono has no OleDb: its connection throws from the constructor, and the half-built object
+                    ' throws again from its finalizer, which ends the whole program. So it is not tried there.
+                    If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotSupportedException("Access (.mdb) and .udl databases are not available on this machine: Mono has no OleDb.")
                     conn = New System.Data.OleDb.OleDbConnection(Login.ADONETLoginString)
                 End If
         End Select

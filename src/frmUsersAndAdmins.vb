@@ -188,13 +188,13 @@ Friend Class frmUsersAndAdmins
                 If CStr(.Fields("FutureUser").Value) <> prevUser Then
                     rowIndex = dgvUsers.Rows.Add()
                     dgvUsers("clmUserName", rowIndex).Value = .Fields("FutureUser").Value
-                    dgvUsers("clmAdministrator", rowIndex).Value = .Fields("Administrator").Value
-                    dgvUsers("clmApprover", rowIndex).Value = .Fields("Approver").Value
-                    dgvUsers("clmEndorser", rowIndex).Value = .Fields("Endorser").Value
-                    dgvUsers("clmSubmitWells", rowIndex).Value = .Fields("SubmitWells").Value
-                    dgvUsers("clmSubmitNodes", rowIndex).Value = .Fields("SubmitNodes").Value
-                    dgvUsers("clmSubmitMods", rowIndex).Value = .Fields("SubmitModifications").Value
-                    dgvUsers("clmCalculate", rowIndex).Value = .Fields("Calculate").Value
+                    dgvUsers("clmAdministrator", rowIndex).Value = RemoveDBNullsFromBoolean(.Fields("Administrator").Value, False)
+                    dgvUsers("clmApprover", rowIndex).Value = RemoveDBNullsFromBoolean(.Fields("Approver").Value, False)
+                    dgvUsers("clmEndorser", rowIndex).Value = RemoveDBNullsFromBoolean(.Fields("Endorser").Value, False)
+                    dgvUsers("clmSubmitWells", rowIndex).Value = RemoveDBNullsFromBoolean(.Fields("SubmitWells").Value, False)
+                    dgvUsers("clmSubmitNodes", rowIndex).Value = RemoveDBNullsFromBoolean(.Fields("SubmitNodes").Value, False)
+                    dgvUsers("clmSubmitMods", rowIndex).Value = RemoveDBNullsFromBoolean(.Fields("SubmitModifications").Value, False)
+                    dgvUsers("clmCalculate", rowIndex).Value = RemoveDBNullsFromBoolean(.Fields("Calculate").Value, False)
                     prevUser = .Fields("FutureUser").Value
                 End If
                 .MoveNext()

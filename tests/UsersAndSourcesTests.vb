@@ -1,0 +1,120 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' Tools > Users and Admins writing and reading back the privileges of a .ftrs database, and
+''' sources that can't be opened here (a SQL Server .ftrl, an Access .mdb) leaving the program
+''' running.
+''' </summary>
+Public Class UsersAndSourcesTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ' The grid's privilege columns, in the order of the table's columns.
+    Private Shared ReadOnly Columns As String() = {"clmAdministrator", "clmApprover", "clmEndorser", "clmSubmitWells", "clmSubmitNodes", "clmSubmitMods", "clmCalculate"}
+
+    ''' <summary>Tools > Users and Admins on the database: the check boxes each user's row shows.</summary>
+    Private Shared Function Shown(Form As frmUsersAndAdmins, Address As String) As Dictionary(Of String, Object())
+        Form.Show()
+        Form.dbBox.Text = Address
+        Return Form.dgvUsers.Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CStr(r.Cells("clmUserName").Value),
+                                                                       Function(r) Columns.Select(Function(c) r.Cells(c).FormattedValue).ToArray)
+    End Function
+
+    <Fact>
+    Public Sub PrivilegesWrittenAreReadBackAsStored()
+        TestProgram.Run(
+            Sub()
+                Dim Address = Path.Combine(Folder, "Users.ftrs")
+                FutureApp.CreateFtrsDatabase(Address)
+                Using Form As New frmUsersAndAdmins
+                    Shown(Form, Address)
+                    ' The user's own row made administrator; alice and bob added as New user... adds them, with ticks.
+                    With Form.dgvUsers
+                        .Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("clmUserName").Value) = FutureApp.UserName).Cells("clmAdministrator").Value = True
+                        For Each U In {("alice", "clmApprover", "clmSubmitWells"), ("bob", "clmEndorser", "clmCalculate")}
+                            Dim Row = .Rows.Add()
+                            .Item("clmUserName", Row).Value = U.Item1
+                            .Item(U.Item2, Row).Value = True
+                            .Item(U.Item3, Row).Value = True
+                        Next
+                    End With
+                    Form.okButton.PerformClick()
+                End Using
+                Dim Db = FutureApp.FutureDatabaseFromAddress(Address)
+                Dim Stored = Db.OpenDataTable("SELECT * FROM UserWindowsIDs ORDER BY FutureUser", Nothing).Rows.Cast(Of DataRow).ToDictionary(Function(r) CStr(r("FutureUser")))
+                Assert.Equal(-1L, CLng(Stored("alice")("Approver")))
+
+                ' Opened again, the form shows them ticked; bob's Calculate unticked keeps the rest.
+                Using Form As New frmUsersAndAdmins
+                    Dim Ticks = Shown(Form, Address)
+                    Assert.Equal(New Object() {False, True, False, True, False, False, False}, Ticks("alice"))
+                    Assert.Equal(New Object() {False, False, True, False, False, False, True}, Ticks("bob"))
+                    Assert.Equal(True, Ticks(FutureApp.UserName)(0))
+                    Form.dgvUsers.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("clmUserName").Value) = "bob").Cells("clmCalculate").Value = False
+                    Form.okButton.PerformClick()
+                End Using
+                Using Form As New frmUsersAndAdmins
+                    Dim Ticks = Shown(Form, Address)
+                    Assert.Equal(New Object() {False, True, False, True, False, False, False}, Ticks("alice"))
+                    Assert.Equal(New Object() {False, False, True, False, False, False, False}, Ticks("bob"))
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FailedFtrlAndMdbOpensLeaveTheProgramRunningThroughAGarbageCollection()
+        TestProgram.Run(
+            Sub()
+                Dim Model = fMainForm.CreateNewModel("Kept")
+                Dim Ftrl = Path.Combine(Folder, "Server.ftrl"), Mdb = Path.Combine(Folder, "Production.mdb")
+                Call New FtrlContent With {.FileAddress = Ftrl, .FilePassword = GenericDatabase.FtrlFilePassword,
+                    .DatabaseType = DatabaseType.ftMicrosoftSQLServer, .ServerName = "127.0.0.1", .DatabaseName = "Fields",
+                    .UserName = "planner", .DatabasePassword = "x", .Port = 1}.WriteToFile()
+                File.WriteAllText(Mdb, "")
+
+                ' Opened as File > Open Database and Prod Data from Database open them; their messages answered.
+                Dim User As New Timer With {.Interval = 100}
+                AddHandler User.Tick,
+                    Sub()
+                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal).ToList
+                            f.Close()
+                        Next
+                    End Sub
+                User.Start()
+                ' The message logged says plainly the source can't be opened here: no connection was tried
+                ' (the test host outlives a finalizer's exception, which would end the program).
+                Dim LastLogged = Function()
+                                     FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
+                                     Return CStr(FutureApp.DBForUndoChanges.OpenDataTable("SELECT TextOfEntry FROM LogEntries ORDER BY DateTimeOfEntry DESC LIMIT 1", Nothing).Rows(0)(0))
+                                 End Function
+                Try
+                    Assert.Null(FutureApp.FutureDatabaseFromAddress(Ftrl))
+                    Assert.Contains("SQL Server databases are not available on this machine", LastLogged())
+                    Assert.Null(FutureApp.GenericDatabaseFromAddress(Mdb))
+                    Assert.Contains(".udl databases are not available on this machine", LastLogged())
+                Finally
+                    User.Stop()
+                End Try
+                GC.Collect()
+                GC.WaitForPendingFinalizers()
+                GC.Collect()
+
+                Assert.Contains(Model, FutureApp.Models)
+                Dim Added As Well = fMainForm.GUIAddNewEntity(GetType(Well), Model, False)
+                Assert.Contains(Added, Model.WellElements)
+            End Sub)
+    End Sub
+
+End Class
