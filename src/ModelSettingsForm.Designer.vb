@@ -236,7 +236,6 @@ Partial Class ModelSettingsForm
         'start_cancel
         '
         Me.start_cancel.AutoSize = True
-        Me.start_cancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.start_cancel.Location = New System.Drawing.Point(90, 3)
         Me.start_cancel.Name = "start_cancel"
         Me.start_cancel.RightToLeft = System.Windows.Forms.RightToLeft.No
@@ -247,7 +246,6 @@ Partial Class ModelSettingsForm
         'start_ok
         '
         Me.start_ok.AutoSize = True
-        Me.start_ok.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.start_ok.Location = New System.Drawing.Point(3, 3)
         Me.start_ok.Name = "start_ok"
         Me.start_ok.RightToLeft = System.Windows.Forms.RightToLeft.No
@@ -729,6 +727,8 @@ Partial Class ModelSettingsForm
         Me.AcceptButton = Me.start_ok
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.CancelButton = Me.start_cancel
+        ' CancelButton gives the button DialogResult Cancel; start_cancel_Click closes the form itself.
+        Me.start_cancel.DialogResult = System.Windows.Forms.DialogResult.None
         Me.ClientSize = New System.Drawing.Size(502, 695)
         Me.Controls.Add(Me.TableLayoutPanel1)
         Me.Controls.Add(Me.TabControl1)
