@@ -603,6 +603,7 @@ Partial Public Class Model
     ''' new one keeps its defaults.
     ''' </summary>
     Public Function AddNewScenario(nameToApply As String, Optional ScenarioUsedAsBase As Scenario = Nothing) As Scenario
+        If ScenarioFoundFromName(nameToApply) IsNot Nothing Then Throw New ApplicationException("A scenario named '" & Trim(nameToApply) & "' already exists in " & Name & ".")
         Dim newScenario As New Scenario(Me)
         If Not String.IsNullOrWhiteSpace(nameToApply) Then
             newScenario.ScenarioName = nameToApply
