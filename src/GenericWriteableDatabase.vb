@@ -612,6 +612,11 @@ Partial Public Class GenericWriteableDatabase
       Threading.Interlocked.Decrement(m_NumberOfBackgroundWritingTasksRunning)
 
     End Try
+    ' An item queued after the loop above ended, while this worker still held its slot, was left
+    ' to it: a worker is started for it now.
+    If Not m_QueueOfTransactionsForBackgroundWriting.IsEmpty Then
+      If Threading.Interlocked.Increment(m_NumberOfBackgroundWritingTasksRunning) > NumberOfBackgroundThreadsToBeUsed Then Threading.Interlocked.Decrement(m_NumberOfBackgroundWritingTasksRunning) Else Task.Run(AddressOf ProcessBackgroundWritingQueue)
+    End If
   End Sub
 
   Public ReadOnly Property BackgroundSqlThreadsToBeUsed As Boolean

@@ -71,8 +71,9 @@ Partial Public Class Model
 
         Dim HCFieldName As String = "Field_1"
         For Each HCF As HCField In HCFields
-            NameCheck(HCFieldName, Nothing, True)
+            NameCheck(HCFieldName, HCF, True)
             HCF.Name = HCFieldName
+            HCFieldName = NameIncrementedByOne(HCFieldName)
         Next
         Dim ReservoirName As String = "Reservoir_1"
         Dim WellName As String = "Well_1"
@@ -83,8 +84,9 @@ Partial Public Class Model
         OverallDateOfFirstWellTestData = Date.MaxValue
         OverallDateOfLastWellTestData = Date.MinValue
         For Each Res As Reservoir In Reservoirs
-            NameCheck(ReservoirName, Nothing, True)
+            NameCheck(ReservoirName, Res, True)
             Res.Name = ReservoirName
+            ReservoirName = NameIncrementedByOne(ReservoirName)
             ' Each reservoir gets its own factor: the model factor times 2 ^ (r - 0.5), which adds
             ' a spread of about [0.71, 1.41). Overall this gives a range of about [0.35, 2.83).
             ScaleWellVolumesByThisFactorForHistoricalSpectre = ScaleOilInitsFactor * 2 ^ (RGen.NextDouble - 0.5)
@@ -116,7 +118,7 @@ Partial Public Class Model
                 ScaleWellVolumesByThisFactorForWellTestSpectre = ScaleWellVolumesByThisFactorForHistoricalSpectre * 2 ^ (2 * (RGen.NextDouble - 0.5))
                 ' The name is settled here, before both scaled profiles take it as EntityName, so
                 ' the written profiles match the renamed well.
-                NameCheck(WellName, Nothing, True)
+                NameCheck(WellName, Wll, True)
                 If Wll.HistoricalProductionProfile IsNot Nothing Then
                     If Not Wll.HistoricalProductionProfile.NoDataFound Then
                         Dim ScaledHistoricalProductionProfile = New DatabaseProductionProfile
@@ -162,6 +164,7 @@ Partial Public Class Model
                 ' The well is renamed only after both profiles have been written under the new
                 ' name.
                 Wll.Name = WellName
+                WellName = NameIncrementedByOne(WellName)
                 'now scale the scenario entities data for this well
                 For Each WllProps As WellProperties In Wll.ScenarioEntities
                     WllProps.ProductionModel.Annonymize(ScaleWellVolumesByThisFactorForWellTestSpectre)
@@ -194,27 +197,31 @@ Partial Public Class Model
         NetworkName = "Network_1"
         NodeName = "Node_1"
         For Each Netwk As Network In Networks
-            NameCheck(NetworkName, Nothing, True)
+            NameCheck(NetworkName, Netwk, True)
             Netwk.Name = NetworkName
+            NetworkName = NameIncrementedByOne(NetworkName)
             For Each Nd As Node In Netwk.Nodes
                 ' The base node keeps its name.
                 If Not Nd.NodeTypeIsBase Then
-                    NameCheck(NodeName, Nothing, True)
+                    NameCheck(NodeName, Nd, True)
                     Nd.Name = NodeName
+                    NodeName = NameIncrementedByOne(NodeName)
                 End If
             Next
         Next
 
         GroupName = "ProjectGroup_1"
         For Each PrjGrp As ProjectGroup In ProjectGroups
-            NameCheck(GroupName, Nothing, True)
+            NameCheck(GroupName, PrjGrp, True)
             PrjGrp.Name = GroupName
+            GroupName = NameIncrementedByOne(GroupName)
         Next
 
         GroupName = "Project_1"
         For Each Prj As Project In Projects
-            NameCheck(GroupName, Nothing, True)
+            NameCheck(GroupName, Prj, True)
             Prj.Name = GroupName
+            GroupName = NameIncrementedByOne(GroupName)
         Next
 
         ' The loop runs over a copy, so it is not disturbed if Delete removes the item from Curbs.

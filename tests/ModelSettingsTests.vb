@@ -1,0 +1,120 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' Home > Model Settings applied on one OK and left as they were on Cancel; Tools > Anonymize of a
+''' saved two-well model with a historical spectre.
+''' </summary>
+Public Class ModelSettingsTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>
+    ''' Runs Body as the user at its dialogs: Answer fills in and presses each dialog once; a message
+    ''' box is noted in Boxes and answered with its first button.
+    ''' </summary>
+    Private Shared Sub AsUser(Body As Action, Answer As Action(Of Form), Boxes As List(Of String))
+        Dim Answered As New HashSet(Of Form)
+        Dim User As New Timer With {.Interval = 100}
+        AddHandler User.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Answered.Add(x)).ToList
+                    If f.GetType.Name <> "MessageBoxForm" Then
+                        Answer(f)
+                    Else
+                        Boxes.Add(String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                        f.BeginInvoke(New MethodInvoker(AddressOf f.Controls.OfType(Of Button).First.PerformClick))
+                    End If
+                Next
+            End Sub
+        User.Start()
+        Try
+            Body()
+        Finally
+            User.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ModelSettingsApplyOnOkAndNotOnCancel()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Settings")
+                Dim Boxes As New List(Of String)
+                ' Name, currency and gas-to-BOE typed in, then OK; then another name, then Cancel.
+                For Each Press In {"OK", "Cancel"}
+                    AsUser(Sub() fMainForm.ModelSettingsToolStripButton.PerformClick(),
+                           Sub(f)
+                               With DirectCast(f, ModelSettingsForm)
+                                   .start_name.Text = "Renamed by " & Press
+                                   .CurrencyUnitsComboBox.SelectedItem = "GBP"
+                                   .GasToOilEquivalentTextBox.Text = "5.5"
+                                   .BeginInvoke(New MethodInvoker(AddressOf If(Press = "OK", .start_ok, .start_cancel).PerformClick))
+                               End With
+                           End Sub, Boxes)
+                    Assert.Empty(Boxes)
+                    Assert.Equal("Renamed by OK", M.Name)
+                    Assert.Equal("GBP", M.CurrencyString)
+                    Assert.Equal(5.5, M.KscfGasPerBoe, 6)
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnonymizeSavesARenamedScaledCopyOfATwoWellModel()
+        TestProgram.Run(
+            Sub()
+                ' A saved model of two wells, and a historical spectre of 1000 and 2000 stb a month.
+                Dim M As Model = fMainForm.CreateNewModel("Source")
+                Dim Well1 As Well = M.WellElements.Single
+                Dim Well2 As New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2")
+                Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Anonymize.ftrs")))
+                Dim History As New DatabaseRun(M.Database, "History")
+                History.SetRunTypetoHistoricalSpectre()
+                For Each W In {(Well1, 1000.0), (Well2, 2000.0)}
+                    Dim Profile As New DatabaseProductionProfile With {.EntityName = W.Item1.Name, .EntityType = "Well", .ParentRun = History}
+                    Profile.DatesArray = {#1/1/2020#, #2/1/2020#, #3/1/2020#, #4/1/2020#}
+                    Profile.Oil.Cumulative = {0, W.Item2, 2 * W.Item2, 3 * W.Item2}
+                    Profile.UpdateDatesOfFirstAndLastData()
+                    Profile.WriteToDatabaseRunWithTimeStepMerging(History, 0)
+                Next
+                History.SetStartDate(#1/1/2020#)
+                History.SetEndDate(#4/1/2020#)
+                History.WriteSpectrePropertiesToDB("Two wells", "Test")
+                History.SubmitProfilesWriteCompleteCommand()
+                M.HistoricalSpectreID = History.ID
+
+                ' Tools > Anonymize Model, Yes.
+                Dim Boxes As New List(Of String)
+                AsUser(Sub() fMainForm.AnonymizeModelToolStripButton.PerformClick(), Sub(f) Boxes.Add(f.Text), Boxes)
+                Assert.Single(Boxes)
+                Assert.StartsWith("Anonymized Model ", M.Name)
+                Assert.False(M.ChangesMadeButNotSaved)
+                Assert.NotNull(M.Database.DatabaseRunFromLongName(M.LongName))
+                Assert.Equal({"Well_1", "Well_2"}, M.WellElements.Select(Function(w) w.Name).OrderBy(Function(n) n))
+
+                ' The new spectre holds each well under its new name, scaled by one factor a well.
+                Assert.NotEqual(History.ID, M.HistoricalSpectreID)
+                For Each W In {(Well1, 1000.0), (Well2, 2000.0)}
+                    Dim Scaled As DatabaseProductionProfile = M.HistoricalSpectre.GetDatabaseProfile(W.Item1.Name)
+                    Dim Factor As Double = Scaled.Oil.Cumulative(1) / W.Item2
+                    Assert.InRange(Factor, 0.17, 5.7)
+                    For i = 0 To 3
+                        Assert.Equal(i * W.Item2 * Factor, Scaled.Oil.Cumulative(i), 6)
+                    Next
+                Next
+            End Sub)
+    End Sub
+
+End Class
