@@ -164,7 +164,13 @@ Public Class Reservoir
         For Each ReservoirWell As Well In m_WellSegments
             RatesCD = RatesCD + ReservoirWell.RatesCD
         Next
-        If ParentModel.MeAsForecastRun.Forecast.IsVariantForecast Then Exit Sub
+        If ParentModel.MeAsForecastRun.Forecast.IsVariantForecast Then
+            ' A variant keeps the step's rates, as Node does, and no cumulatives.
+            For f As Integer = 0 To FluidSet(Of Double).UpperBound
+                ResultsProfile.RateAndCumulativeArrays(f).Array(TimeIndex - 1) = RatesCD(f)
+            Next
+            Exit Sub
+        End If
         Dim DaysIn As Double = ParentModel.TotalDaysInCurrentTimeStep
         With ResultsProfile
             If TimeIndex = 1 Then
