@@ -310,7 +310,8 @@ Friend Class EditStochasticDataForm
 
                     ' Blank cells stay blank and are not turned into 0.
                     If String.IsNullOrWhiteSpace(CStr(sdgv.Item(e.ColumnIndex, e.RowIndex).Value)) Then Exit Sub
-                    sdgv.Item(e.ColumnIndex, e.RowIndex).Value = Val(sdgv.Item(e.ColumnIndex, e.RowIndex).Value)
+                    ' Setting the value raises this event again: a Double already set is left alone.
+                    If TypeOf sdgv.Item(e.ColumnIndex, e.RowIndex).Value IsNot Double Then sdgv.Item(e.ColumnIndex, e.RowIndex).Value = Val(sdgv.Item(e.ColumnIndex, e.RowIndex).Value)
 
                 Case Else
                     ' Do nothing 
