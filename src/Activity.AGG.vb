@@ -431,7 +431,7 @@ End Class
         ' distribute the probabilities that the well will start on the respective CDFs
         Dim NewDist As New RandomVariable
         With Me
-            Dim ScenarioList As List(Of Scenario) = .ParentModel.MeAsForecastRun.ParentModel.ScenariosInOrderOfIncreasingDurationsProbability
+            Dim ScenarioList As List(Of Scenario) = If(.ParentModel.MeAsForecastRun Is Nothing, .ParentModel, .ParentModel.MeAsForecastRun.ParentModel).ScenariosInOrderOfIncreasingDurationsProbability
             Dim count As Integer = ScenarioList.Count
             Dim Starts(count - 1) As Double
             Dim Cums(count - 1) As Double

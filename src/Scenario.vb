@@ -10,9 +10,9 @@ Public Class Scenario
     Private m_ScenarioName As String
     Private m_IsEditable As Boolean = True
     Private m_DateCreated As Date = Now
-    Public DurationsProbability As Double = Double.NaN
-    Public RatesProbability As Double = Double.NaN
-    Public ReservesProbability As Double = Double.NaN
+    Public Property DurationsProbability As Double = Double.NaN
+    Public Property RatesProbability As Double = Double.NaN
+    Public Property ReservesProbability As Double = Double.NaN
     ''' <summary>
     ''' Names of scenarios in another model that this scenario's settings are copied to.
     ''' </summary>

@@ -4250,7 +4250,7 @@ Partial Public Class Well
     Friend Function SetUpReservesDistribution() As Boolean Implements IEntityWithProbabilityDistribution.SetUpReservesDistribution
         m_ReservesDistribution = Nothing
         Dim NewDistribution As New RandomVariable
-        Dim Scenarios As List(Of Scenario) = ParentModel.MeAsForecastRun.ParentModel.ScenariosInOrderOfIncreasingReservesProbability
+        Dim Scenarios As List(Of Scenario) = If(ParentModel.MeAsForecastRun Is Nothing, ParentModel, ParentModel.MeAsForecastRun.ParentModel).ScenariosInOrderOfIncreasingReservesProbability
 
         Dim Values(Scenarios.Count - 1) As Double
         Dim Weights(Scenarios.Count - 1) As Double
@@ -4303,7 +4303,7 @@ Partial Public Class Well
     Friend Function SetUpRatesDistribution() As Boolean Implements IEntityWithProbabilityDistribution.SetUpRatesDistribution
         m_RatesDistribution = Nothing
         Dim NewDistribution As New RandomVariable
-        Dim Scenarios As List(Of Scenario) = ParentModel.MeAsForecastRun.ParentModel.ScenariosInOrderOfIncreasingRatesProbability
+        Dim Scenarios As List(Of Scenario) = If(ParentModel.MeAsForecastRun Is Nothing, ParentModel, ParentModel.MeAsForecastRun.ParentModel).ScenariosInOrderOfIncreasingRatesProbability
 
         Dim Values(Scenarios.Count - 1) As Double
         Dim Weights(Scenarios.Count - 1) As Double
