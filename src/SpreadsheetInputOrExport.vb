@@ -82,7 +82,7 @@ Public MustInherit Class SpreadsheetInputOrExport
                 cells(0, 0).Value = ParentCalculation.CurrentDate
             Case Else
                 If SourceEntity Is Nothing Then Throw New ApplicationException("'" & Name & "' needs a source entity for input type " & InputType.ToString & ".")
-                Dim values() As Double = ProfileValues(SourceEntity.ResultsProfile)
+                Dim values() As Double = ProfileValues(SourceEntity.ReportingProfile)
                 For i As Integer = 0 To values.GetUpperBound(0)
                     If ParentCalculation.Uses_A_RowOfDates Then cells(i, 0).Value = values(i) Else cells(0, i).Value = values(i)
                 Next
