@@ -1903,7 +1903,7 @@ Public Class DatabaseRun
         ' Returns a list containing all DatabaseRuns flagged as having ImpactsReported
 
         For I = GetProfileRunsWithImpactsReported.Count - 1 To 0 Step -1
-            If Not GetProfileRunsWithImpactsReported(I).ImpactsReported Then
+            If Not GetProfileRunsWithImpactsReported.Item(I).ImpactsReported Then
                 GetProfileRunsWithImpactsReported.RemoveAt(I)
             End If
         Next I
