@@ -257,18 +257,20 @@ Public Class GenericDatabase
     End Function
 
     ''' <summary>
-    ''' Runs the query on the given connection, or on the main connection when Nothing, after any
-    ''' background writes of this database have finished.
+    ''' Runs the query on the main connection, after any background writes of this database have
+    ''' finished. The rows fill TemplateTable when one is given (its columns named as the query's,
+    ''' each value converted to its column's type), or else a new table.
     ''' </summary>
-    Public Function OpenDataTable(Sql As String, ConnectionToUse As IDbConnection) As DataTable
+    Public Function OpenDataTable(Sql As String, TemplateTable As DataTable) As DataTable
         Dim Writeable = TryCast(Me, GenericWriteableDatabase)
         If Writeable IsNot Nothing Then Writeable.PauseUntilBackgroundTransactionsExecuted("")
-        If ConnectionToUse Is Nothing Then ConnectionToUse = MainConnection
-        Using cmd As IDbCommand = ConnectionToUse.CreateCommand()
+        Using cmd As IDbCommand = MainConnection.CreateCommand()
             cmd.CommandText = Sql
             If MyFutureUserSettings.StandardDatabaseTimeOut > 0 Then cmd.CommandTimeout = MyFutureUserSettings.StandardDatabaseTimeOut
             Using Reader As IDataReader = cmd.ExecuteReader()
-                Return TableFromReader(Reader)
+                If TemplateTable Is Nothing Then Return TableFromReader(Reader)
+                TemplateTable.Load(Reader)
+                Return TemplateTable
             End Using
         End Using
     End Function
