@@ -54,6 +54,10 @@ Public Class FutureGUIDock
             m_DockedControls.Add(controlToDock)
             m_TabControl.Visible = True
             m_TabControl.BringToFront()
+            ' Its tab and this dock are shown first: the control loads as it is shown, and a
+            ' chart's legend filter shows its series only when it loads visible.
+            m_TabControl.SelectedTab = page
+            fMainForm.ActiveDock = Me
             DockingManager1.DockControl(controlToDock, page, Syncfusion.Windows.Forms.Tools.DockingStyle.Fill, 0)
         End If
         ActiveDockedControl = controlToDock
