@@ -1,0 +1,166 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' The Results jobs on a calculated model of two wells and a planned change: a second chart
+''' opened in the Charts tab, the session log, the reserves difference of two runs and the
+''' impact-of-activities report.
+''' </summary>
+Public Class ResultsTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>
+    ''' Two wells on exponential declines (500 and 800 stb/d) under the head node, whose uptime a
+    ''' planned change sets to Uptime from 2031; saved in the test's .ftrs and calculated as the
+    ''' Calculate dialog does, to the database and memory.
+    ''' </summary>
+    Private Function CalculatedModel(Name As String, Uptime As Double) As Model
+        Dim M As New Model(False) With {.Name = Name}
+        M.SetUpScenarioNetworkEtcForNewRun()
+        M.SetDatabase(FutureApp.DBForNewRuns)
+        M.FolderID = "1"
+        Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
+        Dim Well2 As New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2")
+        For Each W In {(Well1, 500.0), (Well2, 800.0)}
+            Dim Props As WellProperties = W.Item1(M.ActiveScenario)
+            Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
+        Next
+        ' As EditModificationForm's grid sets them.
+        Dim Change As New PlannedChange(M, "Facilities mod 1") With {.EntityForModification = Well1.ParentNode}
+        With CType(Change(M.ActiveScenario), PlannedChangeProperties)
+            .TerminationDate = New Date(2031, 1, 1)
+            .NewUptimeFactor = Uptime
+        End With
+        M.TimeSteps.StartDate = New Date(2030, 1, 1)
+        M.TimeSteps.EndDate = New Date(2033, 1, 1)
+        M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
+        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Results.ftrs")))
+        M.Calculate(M.DateOfLastComputation)
+        Assert.False(M.ErrorEncounteredDuringCalculation)
+        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+        Return M
+    End Function
+
+    ''' <summary>
+    ''' Charts opened as View Profiles' OK opens them, each while the Models tab is in front: a chart
+    ''' loads as the dock shows it, and its legend filter shows its series only if it is on screen
+    ''' then, so its own tab of the Charts tab must be in front by then. (The main form is not on
+    ''' screen in the tests, so what is read is which control is in front as the dock shows it.)
+    ''' </summary>
+    <Fact>
+    Public Sub SecondChartIsInFrontOnItsOwnTabWhenShown()
+        TestProgram.Run(
+            Sub()
+                Dim Run As DatabaseRun = CalculatedModel("Charted", 0.5).DatabaseRunOpenedFrom
+                Dim InFrontWhenShown As New List(Of Boolean)
+                For Each Entity In {"NewWell_1", "NewWell_2"}
+                    fMainForm.ActiveDock = fMainForm.ModelsDockPage
+                    Dim Chart As New frmFutureProfileChart
+                    Assert.True(Chart.AddProfilesForOneEntity(Run, Entity))
+                    ' The dock puts the chart in its tab page and shows it there at once.
+                    AddHandler Chart.ParentChanged, Sub() If Chart.Parent IsNot Nothing Then InFrontWhenShown.Add(fMainForm.ActiveDockedControl Is Chart)
+                    Chart.ShowOnMainForm(fMainForm.ChartsDockPage)
+                Next
+                Assert.Equal({True, True}, InFrontWhenShown)
+                Assert.Equal(2, fMainForm.ChartsDockPage.GetDockedControls.Count)
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Tools > View Session Log > Session Log after a calculation: the log dialog as the ribbon's
+    ''' handler opens it, read once on screen.
+    ''' </summary>
+    <Fact>
+    Public Sub SessionLogListsTheEntriesOfACalculation()
+        TestProgram.Run(
+            Sub()
+                CalculatedModel("Logged", 0.5)
+                Dim Entries As List(Of (Text As String, Run As Object, Logged As Object, TimeStep As Object)) = Nothing
+                Using Log As New LogOfCurrentSession
+                    Log.ReadLog(False)
+                    AddHandler Log.Shown, Sub()
+                                              Entries = Log.LogDataGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) (CStr(r.Cells("TextOfEntry").Value), r.Cells("RunName").Value, r.Cells("DateTimeOfEntry").Value, r.Cells("TimeStepStart").Value)).ToList
+                                              Log.Close()
+                                          End Sub
+                    Log.ShowDialog(fMainForm)
+                End Using
+                Dim Ended = Entries.Single(Function(e) e.Text = "Forecast 'Logged_BaseCase' calculation completed.")
+                Assert.Equal("Logged_BaseCase", Ended.Run)
+                ' Typed as the log's table gives them, so the grid's date formats apply.
+                Assert.IsType(Of Date)(Ended.Logged)
+                Assert.Equal(New Date(2032, 12, 1), Ended.TimeStep)
+                Assert.Contains(Entries, Function(e) e.Text = "START Of CALCULATION For Forecast 'Logged_BaseCase'")
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Results > Oil Reserves > Selection with a second run picked with Base...: the difference of
+    ''' the two runs' reserves for the chosen wells, in the reports dock.
+    ''' </summary>
+    <Fact>
+    Public Sub ReservesDifferenceOfTwoRunsIsReportedForASelection()
+        TestProgram.Run(
+            Sub()
+                Dim Base As Model = CalculatedModel("Base", 0.5), Head As Model = CalculatedModel("Head", 0.8)
+                Using Form As New ReservesReportSelectionForm
+                    AddHandler Form.Shown,
+                        Sub()
+                            ' The runs the Model... and Base... buttons hand on once picked.
+                            For Each Pick In {("SetRun", Head), ("SetBaseRun", Base)}
+                                GetType(ReservesReportSelectionForm).GetMethod(Pick.Item1, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form, {Pick.Item2.DatabaseRunOpenedFrom})
+                            Next
+                            Form.EntitiesSelection.ChooseListedItems({"NewWell_1", "NewWell_2"})
+                            Form.OK_Button.PerformClick()
+                        End Sub
+                    Form.ShowDialog(fMainForm)
+                End Using
+                Dim Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
+                Dim Table = CType(Viewer.ReportDataGridView.DataSource, DataTable)
+                Assert.Equal({"NewWell_1", "NewWell_2"}, Table.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+                For Each Row As DataRow In Table.Rows
+                    Dim UR = Function(M As Model) M.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(CStr(Row(0)), True, True).ReportingProfile.Oil.Cumulative.Last
+                    ' Δ Oil UR to the end, Δ cum at the start and Δ reserves, in MM stb.
+                    Assert.Equal((UR(Head) - UR(Base)) / 1000000.0, CDbl(Row(2)), 9)
+                    Assert.Equal(0.0, CDbl(Row(3)), 9)
+                    Assert.Equal(CDbl(Row(2)), CDbl(Row(4)), 9)
+                Next
+                Assert.True(CDbl(Table.Rows(0)(2)) > 0)
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Results > Impact of Activity Report, as the ribbon's handler builds it for the model's run:
+    ''' the planned change halving the head node's uptime takes off what the wells then give.
+    ''' </summary>
+    <Fact>
+    Public Sub ImpactReportShowsTheInitialImpactOfAnActivity()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = CalculatedModel("Impacts", 0.5)
+                Dim Viewer As New ReportViewer(M.DatabaseRunOpenedFrom, ReportViewer.DisplayFluids.Oil, ReportViewer.ReportTypes.ActivityImpacts)
+                Assert.True(Viewer.IsDataPresent)
+                Viewer.UpdateDisplayedReport()
+                Dim Impact As DataRow = CType(Viewer.ReportDataGridView.DataSource, DataTable).Rows.Cast(Of DataRow).Single
+                Assert.Equal({"Head Node", "Facilities mod 1", "PlannedChange"}, {Impact(0), Impact(1), Impact(2)})
+                Assert.Equal(New Date(2031, 1, 1), Impact("Start Date"))
+                ' At half uptime the head node gives half of what the wells could: the other half is lost.
+                Dim Head As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.NodeFoundFromName("Head Node", False, True).ReportingProfile
+                Dim Step2031 As Integer = Array.IndexOf(Head.Dates, New Date(2031, 1, 1))
+                Assert.Equal(-Head.Oil.RatePerCalendarDay(Step2031), CDbl(Impact(7)), 6)
+                Viewer.Dispose()
+            End Sub)
+    End Sub
+
+End Class
