@@ -1,0 +1,591 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' The Import tab's jobs, each through its form as the ribbon opens it, read back from the database
+''' or the model they wrote.
+''' </summary>
+Public Class ImportJobTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>A new .ftrs database in the test folder.</summary>
+    Private Function NewDatabase(Name As String) As FUTUREDatabase
+        Dim Address As String = Path.Combine(Folder, Name & ".ftrs")
+        FutureApp.CreateFtrsDatabase(Address)
+        Return FutureApp.FutureDatabaseFromAddress(Address)
+    End Function
+
+    ''' <summary>A workbook of one sheet "Data" holding Rows from A1: text, numbers, dates as numbers.</summary>
+    Private Function NewWorkbook(Name As String, ParamArray Rows As Object()()) As String
+        Dim File As String = Path.Combine(Folder, Name & ".xlsx")
+        Using Engine As New Syncfusion.XlsIO.ExcelEngine
+            Dim Book = Engine.Excel.Workbooks.Create({"Data"})
+            For r = 0 To Rows.Length - 1
+                For c = 0 To Rows(r).Length - 1
+                    Dim Value As Object = Rows(r)(c)
+                    If TypeOf Value Is String Then
+                        Book.Worksheets(0).SetText(r + 1, c + 1, CStr(Value))
+                    ElseIf TypeOf Value Is Date Then
+                        Book.Worksheets(0).SetNumber(r + 1, c + 1, CDate(Value).ToOADate)
+                    ElseIf Value IsNot Nothing Then
+                        Book.Worksheets(0).SetNumber(r + 1, c + 1, CDbl(Value))
+                    End If
+                Next
+            Next
+            Book.SaveAs(File)
+        End Using
+        Return File
+    End Function
+
+    ''' <summary>
+    ''' Runs Body while a user works at the topmost dialog each 100 ms: the next of Steps that takes
+    ''' it acts there (posting its clicks, as a user's are); a message box no step takes is read into
+    ''' the list returned and answered No where it asks, otherwise with its first button.
+    ''' </summary>
+    Private Shared Function AsUser(Body As Action, ParamArray Steps As Func(Of Form, Integer, Boolean)()) As List(Of String)
+        Dim Messages As New List(Of String), Answered As New HashSet(Of Form), StepIndex As Integer = 0, Idle As Integer = 0, Failure As Exception = Nothing
+        Dim User As New Timer With {.Interval = 100}
+        AddHandler User.Tick,
+            Sub()
+                Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
+                If f Is Nothing Then Return
+                Try
+                    If StepIndex < Steps.Length AndAlso Steps(StepIndex)(f, Messages.Count) Then
+                        StepIndex += 1
+                        Idle = 0
+                        Return
+                    End If
+                Catch ex As Exception
+                    ' A failed check ends the dialog; the test fails with it.
+                    If Failure Is Nothing Then Failure = ex
+                    f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
+                    Return
+                End Try
+                If f.GetType.Assembly Is GetType(Model).Assembly Then
+                    ' A form that no step takes for three seconds is closed, to fail the test.
+                    Idle += 1
+                    If Idle = 30 Then f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
+                    Return
+                End If
+                If Not Answered.Add(f) Then Return
+                ' Mono's message box paints its text; the program's task dialogs hold theirs in labels.
+                Dim Labels As New List(Of String), Buttons As New List(Of Button)
+                Dim Collect As Action(Of Control) = Sub(c)
+                                                        If TypeOf c Is Label Then Labels.Add(c.Text)
+                                                        If TypeOf c Is Button Then Buttons.Add(DirectCast(c, Button))
+                                                        For Each Child As Control In c.Controls
+                                                            Collect(Child)
+                                                        Next
+                                                    End Sub
+                Collect(f)
+                Dim Painted = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Messages.Add(If(Painted Is Nothing, String.Join(" ", Labels), CStr(Painted.GetValue(f))))
+                Dim Answer As Button = If(Buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No"), Buttons.FirstOrDefault)
+                If Answer Is Nothing Then f.BeginInvoke(New MethodInvoker(AddressOf f.Close)) Else f.BeginInvoke(New MethodInvoker(AddressOf Answer.PerformClick))
+            End Sub
+        User.Start()
+        Try
+            Body()
+        Finally
+            User.Stop()
+        End Try
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+        Assert.True(StepIndex = Steps.Length, $"The user took {StepIndex} of {Steps.Length} steps; messages: {String.Join(" | ", Messages)}")
+        Return Messages
+    End Function
+
+    ''' <summary>
+    ''' A step at a form of type T once AfterMessages messages were shown: Act fills it in and
+    ''' returns the button to press.
+    ''' </summary>
+    Private Shared Function At(Of T As Form)(Act As Func(Of T, Button), Optional AfterMessages As Integer = 0) As Func(Of Form, Integer, Boolean)
+        Return Function(f, MessagesShown)
+                   If Not TypeOf f Is T OrElse MessagesShown < AfterMessages Then Return False
+                   Dim Pressed As Button = Act(DirectCast(f, T))
+                   f.BeginInvoke(New MethodInvoker(AddressOf Pressed.PerformClick))
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>
+    ''' Another .ftrs database holding Table with Rows under the comma-separated Columns (each typed
+    ''' as the first row's value), as a production database holds a query for FUTURES.
+    ''' </summary>
+    Private Function SourceDatabase(Table As String, Columns As String, ParamArray Rows As Object()()) As String
+        Dim Source As FUTUREDatabase = NewDatabase("Source")
+        Dim Names As String() = Columns.Split(","c)
+        Using Connection = Source.CreateADONETConnection(), Command = Connection.CreateCommand
+            Dim Types = Rows(0).Select(Function(v) If(TypeOf v Is String, " TEXT", If(TypeOf v Is Date, " DATETIME", " DOUBLE")))
+            Command.CommandText = $"CREATE TABLE {Table} ({String.Join(", ", Names.Zip(Types, Function(n, t) n & t))})"
+            Command.ExecuteNonQuery()
+            Command.CommandText = $"INSERT INTO {Table} VALUES ({String.Join(", ", Names.Select(Function(n) "@" & n))})"
+            For Each Row In Rows
+                Command.Parameters.Clear()
+                For i = 0 To Names.Length - 1
+                    Dim Parameter = Command.CreateParameter
+                    Parameter.ParameterName = "@" & Names(i)
+                    Parameter.Value = Row(i)
+                    Command.Parameters.Add(Parameter)
+                Next
+                Command.ExecuteNonQuery()
+            Next
+        End Using
+        Return Source.Address
+    End Function
+
+    Private Shared ReadOnly Jan As New Date(2030, 1, 1), Feb As New Date(2030, 2, 1), Mar As New Date(2030, 3, 1)
+
+    ''' <summary>
+    ''' Import > Production from Excel into spectre DB:\Production: cumulatives (the form's default) on
+    ''' the first of three months, W1 at 100 stb/d of oil and 10 of water, W2 at 200 stb/d, producing
+    ''' every day (the last column); Import, then No to loading more, which closes the form.
+    ''' </summary>
+    Private Function ImportProductionFromExcel(Db As FUTUREDatabase, Historical As Boolean) As List(Of String)
+        Dim Book As String = NewWorkbook("Production",
+            {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31}, {"W1", Mar, 5900, 590, 590, 0, 0, 0, 59},
+            {"W2", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W2", Feb, 6200, 620, 0, 0, 0, 0, 31}, {"W2", Mar, 11800, 1180, 0, 0, 0, 0, 59})
+        Return AsUser(Sub() fMainForm.ProdDataFromExcelToolStripButton.PerformClick(),
+            At(Of LoadProductionTableFromExcel)(
+                Function(f)
+                    f.DatabaseTextBox.Text = Db.Address
+                    f.RunNameTextBox.Text = "DB:\Production"
+                    f.ExcelFileTextBox.Text = Book
+                    f.ExcelRangeTextBox.Text = "Data!A1:I6"
+                    f.HistoricalCheckBox.Checked = Historical
+                    Return f.ImportButton
+                End Function))
+    End Function
+
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub ProductionFromExcelIsStoredAsASpectre(Historical As Boolean)
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                Assert.Equal({"Data successfully imported. Would you like to load more data?"}, ImportProductionFromExcel(Db, Historical))
+                Db.PauseUntilBackgroundTransactionsExecuted("")
+                Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\Production")
+                Assert.Equal(If(Historical, DatabaseRun.RunTypes.HistoricalSpectre, DatabaseRun.RunTypes.Spectre), Spectre.RunType)
+                For Each W In {("W1", 100.0), ("W2", 200.0)}
+                    Dim Profile As DatabaseProductionProfile = Spectre.GetDatabaseProfile(W.Item1)
+                    Assert.Equal({Jan, Feb, Mar}, Profile.Dates)
+                    Assert.Equal({0, 31 * W.Item2, 59 * W.Item2}, Profile.Oil.Cumulative)
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ProductionFromAnotherDatabaseIsStoredAsAHistoricalSpectre()
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                ' The query the form offers, of monthly volumes (the form's choice for a database).
+                Dim Source As String = SourceDatabase("EVVEZOFUTUREDOWNLOAD", "Well,OFMdate,Oil,TotalGas,Water,GasLift,GasInj,WaterInj,Days",
+                    {"W1", Jan, 3100.0, 310.0, 0.0, 0.0, 0.0, 0.0, 31.0}, {"W1", Feb, 2800.0, 280.0, 0.0, 0.0, 0.0, 0.0, 28.0},
+                    {"W2", Jan, 1550.0, 0.0, 155.0, 0.0, 0.0, 0.0, 31.0})
+
+                Dim Messages = AsUser(Sub() fMainForm.ProdDataFromDatabaseToolStripButton.PerformClick(),
+                    At(Of LoadProductionTableFromDatabase)(
+                        Function(f)
+                            Assert.Equal("EVVEZOFUTUREDOWNLOAD", f.SourceDBQueryTextBox.Text)
+                            f.SourceDBTextBox.Text = Source
+                            f.DatabaseTextBox.Text = Db.Address
+                            f.RunNameTextBox.Text = "DB:\History"
+                            Return f.ImportButton
+                        End Function))
+
+                Assert.Equal({"Data successfully imported. Would you like to load more data?"}, Messages)
+                Db.PauseUntilBackgroundTransactionsExecuted("")
+                Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\History")
+                Assert.Equal(DatabaseRun.RunTypes.HistoricalSpectre, Spectre.RunType)
+                ' Each month's volume lands at its start; the last closes a month later.
+                Dim W1 As DatabaseProductionProfile = Spectre.GetDatabaseProfile("W1")
+                Assert.Equal({Jan, Feb, Mar}, W1.Dates)
+                Assert.Equal({0.0, 3100, 5900}, W1.Oil.Cumulative)
+                Dim W2 As DatabaseProductionProfile = Spectre.GetDatabaseProfile("W2")
+                Assert.Equal({Jan, Feb}, W2.Dates)
+                Assert.Equal({0.0, 155}, W2.Water.Cumulative)
+            End Sub)
+    End Sub
+
+    ''' <summary>A fixed-width line of an Eclipse RSM file: 13 characters a column.</summary>
+    Private Shared Function RsmLine(ParamArray Fields As String()) As String
+        Return " " & String.Join(" ", Fields.Select(Function(f) f.PadRight(12)))
+    End Function
+
+    ''' <summary>An RSM page: the header, a column of dates, then a column a (keyword, well) pair.</summary>
+    Private Shared Function RsmPage(Keywords As String(), Wells As String(), Values As Double(,)) As IEnumerable(Of String)
+        Dim Dashes As String = New String("-"c, 13 * (Keywords.Length + 1))
+        Dim Page As New List(Of String) From {"1", Dashes, RsmLine("SUMMARY", "OF", "RUN", "BASE"), Dashes,
+            RsmLine({"DATE"}.Concat(Keywords).ToArray), RsmLine({""}.Concat(Keywords.Select(Function(k) "STB")).ToArray),
+            RsmLine({""}.Concat(Keywords.Select(Function(k) "")).ToArray), RsmLine({""}.Concat(Wells).ToArray), Dashes}
+        For r = 0 To Values.GetUpperBound(0)
+            Dim Row As Integer = r
+            Page.Add(RsmLine({Jan.AddMonths(r).ToString("d-MMM-yyyy", Globalization.CultureInfo.InvariantCulture).ToUpper}.Concat(
+                Enumerable.Range(0, Wells.Length).Select(Function(c) Values(Row, c).ToString(Globalization.CultureInfo.InvariantCulture))).ToArray))
+        Next
+        Return Page
+    End Function
+
+    <Fact>
+    Public Sub EclipseRsmFileOfTwoPagesIsStoredAsASpectre()
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                ' Six monthly dates; page 1 holds the oil of W1 (100 stb/d) and W2 (200), page 2 the water of W1 (10).
+                Dim Oil(5, 1), Water(5, 1) As Double
+                For r = 1 To 5
+                    Dim Days As Double = (Jan.AddMonths(r) - Jan).TotalDays
+                    Oil(r, 0) = 100 * Days : Oil(r, 1) = 200 * Days : Water(r, 0) = 10 * Days
+                Next
+                Dim File As String = Path.Combine(Folder, "Base.RSM")
+                IO.File.WriteAllLines(File, RsmPage({"WOPT", "WOPT"}, {"W1", "W2"}, Oil).Concat(RsmPage({"WWPT", "WWPT"}, {"W1", "W2"}, Water)))
+
+                ' The file given and left, which lists its wells and names the spectre; Select All, Import.
+                Dim Messages = AsUser(Sub() fMainForm.ProdDataFromRSMToolStripButton.PerformClick(),
+                    At(Of LoadRSMData)(
+                        Function(f)
+                            f.DatabaseTextBox.Text = Db.Address
+                            f.ValidateChildren()
+                            f.RSMTextBox.Text = File
+                            f.ValidateChildren()
+                            Assert.Equal({"W1", "W2"}, f.EntitiesListBox.Items.Cast(Of String))
+                            Assert.Equal("DB:\Base", f.RunNameTextBox.Text)
+                            f.SelectAllButton.PerformClick()
+                            Return f.ImportButton
+                        End Function))
+
+                Assert.Equal({"Data successfully imported. Would you like to load more data?"}, Messages)
+                Db.PauseUntilBackgroundTransactionsExecuted("")
+                Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\Base")
+                Dim W1 As DatabaseProductionProfile = Spectre.GetDatabaseProfile("W1")
+                Assert.Equal(Enumerable.Range(0, 6).Select(Function(m) Jan.AddMonths(m)), W1.Dates)
+                Assert.Equal(Enumerable.Range(0, 6).Select(Function(r) Oil(r, 0)), W1.Oil.Cumulative)
+                Assert.Equal(Enumerable.Range(0, 6).Select(Function(r) Water(r, 0)), W1.Water.Cumulative)
+                Assert.Equal(Oil(5, 1), Spectre.GetDatabaseProfile("W2").Oil.Cumulative(5))
+            End Sub)
+    End Sub
+
+    ' Well tests: W1 on Jan 15 and Feb 15, W3 (which has no history) on Jan 20; rates of oil, water,
+    ' gas and lift gas, then FBHP, FTHP and choke.
+    Private Shared ReadOnly WellTests As Object()() = {
+        New Object() {"W1", Jan.AddDays(14), 95.0, 9.0, 900.0, 0.0, 1500.0, 300.0, 32.0},
+        New Object() {"W1", Feb.AddDays(14), 90.0, 9.0, 850.0, 0.0, 1450.0, 290.0, 32.0},
+        New Object() {"W3", Jan.AddDays(19), 50.0, 5.0, 400.0, 0.0, 1200.0, 250.0, 24.0}}
+
+    ''' <summary>
+    ''' Checks the well-test spectre DB:\Tests: a row a test, the oil rate and FBHP as given, W1's
+    ''' cumulative oil interpolated in its history at the test date (100 stb/d from Jan 1) and W3's 0.
+    ''' </summary>
+    Private Shared Sub AssertWellTestsStored(Db As FUTUREDatabase, Messages As List(Of String))
+        Assert.Contains("Well 'W3' has test data, but no loaded historical data. ", Messages)
+        Db.PauseUntilBackgroundTransactionsExecuted("")
+        Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\Tests")
+        Assert.Equal(DatabaseRun.RunTypes.WellTestSpectre, Spectre.RunType)
+        Dim Rows = Db.OpenDataTable("SELECT Run, Name, DatePoint, Oil, OilPerCalendarDay, ReservoirOrInPressure FROM CumulativesandPressures ORDER BY Name, DatePoint", Nothing).Rows.Cast(Of DataRow).ToList
+        Assert.All(Rows, Sub(r) Assert.Equal(Spectre.ID, CStr(r("Run"))))
+        Assert.Equal(WellTests.Select(Function(t) (CStr(t(0)), CDate(t(1)), CDbl(t(2)), CDbl(t(6)))),
+                     Rows.Select(Function(r) (CStr(r("Name")), CDate(r("DatePoint")), CDbl(r("OilPerCalendarDay")), CDbl(r("ReservoirOrInPressure")))))
+        Assert.Equal({1400.0, 4500, 0}, Rows.Select(Function(r) Math.Round(CDbl(r("Oil")), 6)))
+    End Sub
+
+    <Fact>
+    Public Sub WellTestsFromADatabaseAreStoredWithCumulativesFromHistory()
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                ImportProductionFromExcel(Db, True)
+                Dim Source As String = SourceDatabase("EVVEZOFUTUREWELLTESTDOWNLOAD", "Well,DateOfTest,OilRate,WaterRate,TotalGasRate,LiftGasRate,FBHP,FTHP,Choke", WellTests)
+
+                Dim Messages = AsUser(Sub() fMainForm.WellTestFromDatabaseToolStripButton.PerformClick(),
+                    At(Of LoadWellTestData)(
+                        Function(f)
+                            Assert.Equal("EVVEZOFUTUREWELLTESTDOWNLOAD", f.QueryNameTextBox.Text)
+                            f.OFMDatabaseBrowseControl.Text = Source
+                            f.FuturesDBBrowseControl.Text = Db.Address
+                            f.WelltestSpectreBrowseControl.Text = "DB:\Tests"
+                            f.HistoricalSpectreBrowseControl.Text = "DB:\Production"
+                            Return f.CommandButtonOK
+                        End Function))
+                AssertWellTestsStored(Db, Messages)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WellTestsFromExcelAreStoredWithCumulativesFromHistory()
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                ImportProductionFromExcel(Db, True)
+                Dim Book As String = NewWorkbook("Tests", WellTests)
+
+                Dim Messages = AsUser(Sub() fMainForm.WelltestFromExcelToolStripButton.PerformClick(),
+                    At(Of LoadWellTestFromExcelForm)(
+                        Function(f)
+                            f.ExcelBrowseControl.Text = Book
+                            f.ExcelRangeTextBox.Text = "Data!A1:I3"
+                            f.DatabaseBrowseControl.Text = Db.Address
+                            f.WelltestBrowseControl.Text = "DB:\Tests"
+                            f.HistoricalSpectreBrowseControl.Text = "DB:\Production"
+                            Return f.OK_Button
+                        End Function))
+                Assert.Equal("WellTest data successfully loaded.", Messages.Last)
+                AssertWellTestsStored(Db, Messages)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub VfpProdTableIsStoredAsAPipeline()
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("Pipelines")
+                ' Three liquid rates, two THPs, two water cuts, one GOR and ALQ; a BHP record each
+                ' THP and water cut (their indexes first).
+                Dim File As String = Path.Combine(Folder, "Well.VFP")
+                IO.File.WriteAllText(File, String.Join(vbLf, "-- from a well model", "VFPPROD",
+                    "  1  2000.0  'LIQ'  'WCT'  'GOR'  'THP'  ' '  'FIELD'  'BHP' /", " 100 500 1000 /", " 100 200 /", " 0 0.5 /", " 1000 /", " 0 /",
+                    " 1 1 1 1  1000 1100 1200 /", " 2 1 1 1  1500 1600 1700 /", " 1 2 1 1  1200 1300 1400 /", " 2 2 1 1  1700 1800 1900 /"))
+
+                ' OK, then Cancel once it has said so.
+                Dim Messages = AsUser(Sub() fMainForm.ImportVFPTableToolStripButton.PerformClick(),
+                    At(Of LoadVFPTables)(
+                        Function(f)
+                            f.DatabaseBrowseControl.Text = Db.Address
+                            f.VFPFileNameTextBox.Text = File
+                            f.PipelineBrowseControl.Text = "DB:\Tubing"
+                            Return f.OKButton
+                        End Function),
+                    At(Of LoadVFPTables)(Function(f) f.CancelButton_Renamed, 1))
+
+                Assert.Equal({$"'{File}' successfully imported to 'DB:\Tubing'."}, Messages)
+                Dim Pipeline As DatabasePipeline = Db.DatabasePipelineFromLongName("DB:\Tubing")
+                Pipeline.BHP_values = Nothing
+                Pipeline.ReadArraysFromDatabase()
+                Assert.Equal({100.0, 500, 1000}, Pipeline.FLO_values)
+                Assert.Equal({0, 0.5}, Pipeline.WFR_values)
+                Assert.Equal({1000.0, 1100, 1200, 1500, 1600, 1700, 1200, 1300, 1400, 1700, 1800, 1900}, Pipeline.BHP_values)
+                Assert.Equal({"LIQ", "WCT", "GOR"}, {Pipeline.FLO_defn, Pipeline.WFR_defn, Pipeline.GFR_defn})
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ImageIsStoredInTheDatabase()
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("Images")
+                Dim File As String = Path.Combine(Folder, "logo.png")
+                Using Picture As New Drawing.Bitmap(30, 20)
+                    Picture.SetPixel(3, 4, Drawing.Color.Red)
+                    Picture.Save(File, Drawing.Imaging.ImageFormat.Png)
+                End Using
+
+                ' The database, then the file, which names the image; OK, then Cancel once it has said so.
+                Dim Messages = AsUser(Sub() fMainForm.ImportImageToolStripButton.PerformClick(),
+                    At(Of LoadImage)(
+                        Function(f)
+                            f.DatabaseBrowseControl.Text = Db.Address
+                            f.ImageFileBrowseControl.Text = File
+                            Assert.Equal("DB:\logo.png", f.DBItemBrowseControl.Text)
+                            Return f.OKButton
+                        End Function),
+                    At(Of LoadImage)(Function(f) f.CancelButton_Renamed, 1))
+
+                Assert.Equal({$"'{File}' successfully imported to 'DB:\logo.png'."}, Messages)
+                Dim Stored As DatabaseImage = Db.DatabaseImageFromLongName("DB:\logo.png")
+                Stored.ImageFile = Nothing
+                Assert.Equal(IO.File.ReadAllBytes(File), Stored.ImageFile)
+                Using Read As Drawing.Bitmap = Stored.GetImage()
+                    Assert.Equal(Drawing.Color.Red.ToArgb, Read.GetPixel(3, 4).ToArgb)
+                End Using
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A Create from Excel job on a new model (NewWell_1 under its head node): the ribbon's Item,
+    ''' the workbook of Rows and their range given, OK.
+    ''' </summary>
+    Private Function CreateFromExcel(Item As ToolStripItem, ParamArray Rows As Object()()) As List(Of String)
+        Dim Book As String = NewWorkbook("List", Rows)
+        Return AsUser(Sub() Item.PerformClick(),
+            At(Of CreateEntitiesFromExcel)(
+                Function(f)
+                    f.TextWorkbook.Text = Book
+                    f.DataBox.Text = $"Data!A1:{ChrW(AscW("A"c) + Rows(0).Length - 1)}{Rows.Length}"
+                    Return f.OKButton
+                End Function))
+    End Function
+
+    <Theory>
+    <InlineData("Reservoir")>
+    <InlineData("Node")>
+    Public Sub EntitiesListedInExcelAreCreated(Kind As String)
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Import")
+                ' A name in use is refused, and said so.
+                Dim Messages = CreateFromExcel(If(Kind = "Node", fMainForm.CreateFromExcelNodesToolStripMenuItem, fMainForm.CreateFromExcelReservoirsToolStripMenuItem), {"North"}, {"NewWell_1"}, {"South"})
+                Assert.StartsWith($"Successful creation of 2 {Kind}s, but the following could not be created", Messages(0))
+                Assert.Equal("2 entities created or updated.", Messages(1))
+                Assert.Equal({Kind, Kind}, {"North", "South"}.Select(Function(n) M.EntityFoundFromName(n).GetType.Name))
+                Assert.IsType(Of Well)(M.EntityFoundFromName("NewWell_1"))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CurbsListedInExcelAreCreated()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Import")
+                Dim Messages = CreateFromExcel(fMainForm.CreateFromExcelCurbsToolStripMenuItem, {"Cap 1", "NewWell_1", Jan, Mar, "Export limit"})
+                Assert.Equal({"1 entities created or updated."}, Messages)
+                Dim Curb As Curb = M.CurbFoundFromName("Cap 1")
+                Assert.Same(M.NodeFoundFromName("NewWell_1", True), Curb.EntityForModification)
+                Assert.Equal("Export limit", Curb.Remarks.ToString)
+                Assert.All(Curb.ScenarioEntities.Cast(Of CurbProperties), Sub(p) Assert.Equal((Jan, Mar), (p.ImplementationDate, p.TerminationDate)))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PlannedChangesListedInExcelAreCreated()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Import")
+                Dim Messages = CreateFromExcel(fMainForm.CreateFromExcelPlannedChangesToolStripMenuItem, {"Workover", "NewWell_1", Feb, "Pump change"})
+                Assert.Equal({"1 entities created or updated."}, Messages)
+                Dim Change As PlannedChange = M.PlannedChangeFoundFromName("Workover")
+                Assert.Same(M.NodeFoundFromName("NewWell_1", True), Change.EntityForModification)
+                Assert.Equal("Pump change", Change.Remarks.ToString)
+                Assert.All(Change.ScenarioEntities.Cast(Of PlannedChangeProperties), Sub(p) Assert.Equal(Feb, p.TerminationDate))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ActivityGroupsListedInExcelAreCreated()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Import")
+                ' The well ends 30 days after its group (drilling), to which it is linked.
+                Dim Messages = CreateFromExcel(fMainForm.CreateFromExcelActivityGroupsToolStripMenuItem, {"Rig A", "NewWell_1", 30})
+                Assert.Equal({"1 entities created or updated."}, Messages)
+                Dim Well As Well = M.NodeFoundFromName("NewWell_1", True)
+                Assert.Same(M.ActivityGroupFoundFromName("Rig A"), Well.ActivityGroup)
+                Assert.All(Well.ScenarioEntities.Cast(Of ActivityProperties),
+                           Sub(p) Assert.Equal((ActivityProperties.LinkageToGroup.ToGroupEnd, 30.0), (p.CompletionLinkage, p.CompletionLag)))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CategoryMembershipListedInExcelIsSet()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Import")
+                Dim Area As New Categorisation(M, "Area")
+                Dim Messages = CreateFromExcel(fMainForm.CreateFromExcelCategoryMembershipToolStripMenuItem, {"NewWell_1", "East"}, {"Reservoir 1", "West"})
+                Assert.Equal({"2 entities created or updated."}, Messages)
+                ' Both categories were made in the categorisation the form offered.
+                Assert.Equal("East", M.NodeFoundFromName("NewWell_1", True).GetCategory(Area).Name)
+                Assert.Equal("West", M.ReservoirFoundFromName("Reservoir 1").GetCategory(Area).Name)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UncompressWritesTheForecastsProfilesAsRows()
+        TestProgram.Run(
+            Sub()
+                ' A saved model, its well declining from 500 stb/d, calculated for a year into the
+                ' database (compressed, the model's default).
+                Dim M As Model = fMainForm.CreateNewModel("Declines", NewDatabase("Forecasts"), "1")
+                Dim Props As WellProperties = M.NodeFoundFromName("NewWell_1", True)(M.ActiveScenario)
+                Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, 500, Props.CumOilAtPredStart)
+                M.TimeSteps.StartDate = Jan
+                M.TimeSteps.EndDate = Jan.AddYears(1)
+                M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
+                Assert.True(M.FileSaveFromGUI(False, False))
+                AsUser(Sub() M.Calculate(M.DateOfLastComputation))
+                M.Database.PauseUntilBackgroundTransactionsExecuted("")
+                Dim Forecast As DatabaseRun = M.Database.DatabaseRunFromId(M.ForecastDefinitions(0).ForecastRun.ID)
+                Assert.True(Forecast.UseCompressedProfiles)
+
+                ' The form offers the active model: OK.
+                Dim Messages = AsUser(Sub() fMainForm.UncompressProfileToolStripButton.PerformClick(),
+                    At(Of UncompressProfilesForm)(Function(f) f.OK_Button))
+
+                M.Database.PauseUntilBackgroundTransactionsExecuted("")
+                Dim Rows = M.Database.OpenDataTable("SELECT Run, Name, DatePoint, OilPerCalendarDay FROM CumulativesandPressures ORDER BY Name, DatePoint", Nothing).Rows.Cast(Of DataRow).ToList
+                Dim Names = Rows.Select(Function(r) CStr(r("Name"))).Distinct.ToList
+                Assert.Equal({$"{Names.Count} profiles written uncompressed."}, Messages)
+                Assert.All(Rows, Sub(r) Assert.Equal(Forecast.ID, CStr(r("Run"))))
+                Dim Well = Rows.Where(Function(r) CStr(r("Name")) = "NewWell_1").ToList
+                Assert.Equal(Forecast.GetDatabaseProfile("NewWell_1").Dates, Well.Select(Function(r) CDate(r("DatePoint"))))
+                Assert.Equal({Jan, Feb}, Well.Take(2).Select(Function(r) CDate(r("DatePoint"))))
+                Assert.Equal(500.0, CDbl(Well(0)("OilPerCalendarDay")), 6)
+            End Sub)
+    End Sub
+
+    ''' <summary>A step at a file dialog (Mono's is a form): the file named, then Save or Open.</summary>
+    Private Shared Function InFileDialog(File As String) As Func(Of Form, Integer, Boolean)
+        Return Function(f, MessagesShown)
+                   If f.GetType.DeclaringType IsNot GetType(CommonDialog) Then Return False
+                   f.Controls.OfType(Of ComboBox).Single(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = File
+                   f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f.AcceptButton, Button).PerformClick))
+                   Return True
+               End Function
+    End Function
+
+    <Fact>
+    Public Sub EntityPropertiesFromExcelFollowASavedTemplate()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Import")
+                Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True)
+                Dim Well2 As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, False)
+                Dim Book As String = NewWorkbook("Remarks", {"Well", "Note"}, {Well1.Name, "Sand control"}, {Well2.Name, "ESP"})
+                Dim Template As String = Path.Combine(Folder, "Remarks.xml")
+
+                ' The workbook and range with headers, wells, the columns assigned to the well's name and
+                ' its remarks (the headers name neither); Save Template, Cancel.
+                Dim Messages = AsUser(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
+                    At(Of LoadEntityPropsFromExcel)(
+                        Function(f)
+                            f.ExcelFileTextBox.Text = Book
+                            f.ExcelRangeTextBox.Text = "Data!A1:B3"
+                            f.HeadersCheckBox.Checked = True
+                            f.ValidateChildren()
+                            f.EntityTypeComboBox.SelectedItem = GetType(Well)
+                            Dim Properties = DirectCast(f.PropertyColumn.DataSource, IEnumerable).Cast(Of EntityPropertyInformation)
+                            For Each Assigned In {"Well Name", "Remarks"}.Select(Function(p, i) (Properties.Single(Function(x) x.DisplayName = p), i))
+                                f.MappingsDataGridView.Rows(Assigned.i).Cells(f.PropertyColumn.Index).Value = Assigned.Item1
+                            Next
+                            Return f.SaveTemplateButton
+                        End Function),
+                    InFileDialog(Template),
+                    At(Of LoadEntityPropsFromExcel)(Function(f) f.CancelButton_Renamed))
+                Assert.Empty(Messages)
+                Assert.True(File.Exists(Template))
+                Assert.Equal("", Well1.Remarks.ToString)
+
+                ' Again: Load Template, OK, and OK in the table of wells it fills in.
+                Messages = AsUser(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
+                    At(Of LoadEntityPropsFromExcel)(Function(f) f.LoadTemplateButton),
+                    InFileDialog(Template),
+                    At(Of LoadEntityPropsFromExcel)(Function(f) f.OKButton),
+                    At(Of TableEditWellSegmentForm)(Function(f) f.btnOK))
+                Assert.Empty(Messages)
+                Assert.Equal({"Sand control", "ESP"}, {Well1.Remarks.ToString, Well2.Remarks.ToString})
+            End Sub)
+    End Sub
+
+End Class
