@@ -1,0 +1,287 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' The model jobs of the ribbon: Save As into another database, undo, scenarios and settings
+''' copied into one, reset approvals, comparing and reconciling open models, and well names
+''' checked against historicals.
+''' </summary>
+Public Class ModelJobTests
+    Implements IDisposable
+
+    Private ReadOnly m_Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(m_Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(m_Folder)
+    End Sub
+
+    Private Function NewDatabase(Name As String) As FUTUREDatabase
+        Dim Address As String = Path.Combine(m_Folder, Name & ".ftrs")
+        FutureApp.CreateFtrsDatabase(Address)
+        Return FutureApp.FutureDatabaseFromAddress(Address)
+    End Function
+
+    ''' <summary>
+    ''' Runs Act while the user answers each dialog it opens with Answer, posted as a click is; a
+    ''' failure of Answer closes its dialog and fails the test.
+    ''' </summary>
+    Private Shared Sub AsUser(Act As Action, Answer As Action(Of Form))
+        Dim Answered As New List(Of Form), Failure As Exception = Nothing
+        Dim User As New Timer With {.Interval = 100}
+        AddHandler User.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not Answered.Contains(x)).ToList
+                    Answered.Add(f)
+                    f.BeginInvoke(New MethodInvoker(
+                        Sub()
+                            Try
+                                Answer(f)
+                            Catch ex As Exception
+                                Failure = If(Failure, ex)
+                                f.Close()
+                            End Try
+                        End Sub))
+                Next
+            End Sub
+        User.Start()
+        Try
+            Act()
+        Finally
+            User.Dispose()
+        End Try
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+    End Sub
+
+    ''' <summary>Clicks the button of that text in the dialog.</summary>
+    Private Shared Sub Press(Parent As Control, Text As String)
+        For Each Child As Control In Parent.Controls
+            If TypeOf Child Is Button AndAlso Child.Text = Text Then CType(Child, Button).PerformClick() : Return
+            Press(Child, Text)
+        Next
+    End Sub
+
+    ''' <summary>Renames the well in its edit form as a double-click opens it: the name typed, the box left, OK.</summary>
+    Private Shared Sub RenameInForm(W As Well, NewName As String)
+        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {W}, False, False),
+               Sub(f)
+                   With CType(f, EditWellForm)
+                       .wf1_name.Focus()
+                       .wf1_name.Text = NewName
+                       .wf1_uptime.Focus()
+                       .OK_Button.PerformClick()
+                   End With
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SavedAsIntoAnotherDatabaseTheModelReopensFromIt()
+        TestProgram.Run(
+            Sub()
+                Dim First As FUTUREDatabase = NewDatabase("First"), Second As FUTUREDatabase = NewDatabase("Second")
+                Dim M As Model = fMainForm.CreateNewModel("Plan", First, "1")
+                M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
+                Dim Added As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, False)
+                Assert.True(M.FileSaveFromGUI(False, False))
+
+                ' Save As > Browse: the second database's file given in its dialog, Save; then
+                ' the name typed in the Save As window, OK.
+                AsUser(AddressOf fMainForm.SaveAsBrowseToolStripMenuItem.PerformClick,
+                       Sub(f)
+                           If TypeOf f Is frmSaveAsExplorer Then
+                               CType(f, frmSaveAsExplorer).NameTextBox.Text = "Plan B"
+                               CType(f, frmSaveAsExplorer).OK_Button.PerformClick()
+                           Else
+                               f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Second.Address
+                               Press(f, "Save")
+                           End If
+                       End Sub)
+                Assert.True(fMainForm.CloseModel(M, False))
+
+                fMainForm.OpenDatabaseRun(Second.Folders("1").DatabaseRunFromName("Plan B"), False)
+                Dim Reopened As Model = FutureApp.Models.Single
+                Assert.Same(Second, Reopened.Database)
+                Assert.Equal({"NewWell_1", Added.Name}, Reopened.WellElements.Select(Function(w) w.Name))
+                Assert.NotNull(First.Folders("1").DatabaseRunFromName("Plan"))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UndoTakesBackTheLastRenameAndTheUndoListTheTwoBefore()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Edits")
+                Dim W As Well = M.WellElements.Single
+                For Each NewName In {"A-1", "A-2", "A-3"}
+                    RenameInForm(W, NewName)
+                Next
+                Assert.Equal("A-3", W.Name)
+                fMainForm.UndoToolStripButton.PerformClick()
+                Assert.Equal("A-2", W.Name)
+
+                ' Undo list: the older of the two edits left chosen, OK.
+                Dim Listed As Integer
+                AsUser(AddressOf fMainForm.UndoListToolStripButton.PerformClick,
+                       Sub(f)
+                           Dim List As ListBox = CType(f, undo).List1
+                           Listed = List.Items.Count
+                           List.SetSelected(1, True)
+                           CType(f, undo).okButton.PerformClick()
+                       End Sub)
+                Assert.Equal(2, Listed)
+                Assert.Equal("NewWell_1", W.Name)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ScenarioAddedAndRenamedIsSavedAndItsSettingsCopiedIntoAnotherModel()
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("Scenarios")
+                Dim Saved As Model = fMainForm.CreateNewModel("Plan", Db, "1")
+                ' Scenarios: a copy of Base added, then renamed, Close.
+                AsUser(AddressOf fMainForm.ScenariosToolStripButton.PerformClick,
+                       Sub(f)
+                           With CType(f, ScenariosForm)
+                               .NameTextBox.Text = "High"
+                               .AddButton.PerformClick()
+                               .NameTextBox.Text = "Upside"
+                               .RenameButton.PerformClick()
+                               .Close_Button.PerformClick()
+                           End With
+                       End Sub)
+                Assert.Equal({"Base", "Upside"}, Saved.Scenarios.Cast(Of Scenario).Select(Function(s) s.ScenarioName))
+                Dim Upside As Scenario = Saved.Scenarios.Cast(Of Scenario).Last
+                CType(Saved.WellElements.Single()(Upside), WellProperties).UptimeFactor = 0.8
+                Assert.True(Saved.FileSaveFromGUI(False, False))
+                Assert.NotNull(Db.Folders("1").DatabaseRunFromName("Plan_Upside"))
+
+                ' In a new model, Read Scenario Settings from the saved scenario, Copy, OK, Close.
+                Dim Target As Model = fMainForm.CreateNewModel("Target")
+                AsUser(AddressOf fMainForm.ReadScenarioSettingsToolStripButton.PerformClick,
+                       Sub(f)
+                           If TypeOf f Is CopyRunToScenario Then
+                               With CType(f, CopyRunToScenario)
+                                   .DatabaseBrowseControl.Text = Db.Address
+                                   .DBItemBrowseControl.Text = "DB:\Plan_Upside"
+                                   .Copy_Button.PerformClick()
+                                   .Close_Button.PerformClick()
+                               End With
+                           Else
+                               Press(f, "OK")
+                           End If
+                       End Sub)
+                Assert.Equal(0.8, CType(Target.WellElements.Single()(Target.ActiveScenario), WellProperties).UptimeFactor)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ResetApprovalsAnsweredYesSetsEveryWellBackToWorking()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Approvals")
+                M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
+                fMainForm.GUIAddNewEntity(GetType(Well), M, False)
+                M.WellElements(0).ApprovalStatus = EntityInModel.ApprovalStates.Submitted
+                M.WellElements(1).ApprovalStatus = EntityInModel.ApprovalStates.Approved
+                Assert.Equal(1, M.WellCountByApprovalStatus(EntityInModel.ApprovalStates.Approved))
+                AsUser(AddressOf fMainForm.ResetApprovalsToolStripButton.PerformClick, Sub(f) Press(f, "Yes"))
+                Assert.All(M.WellElements, Sub(w) Assert.Equal(EntityInModel.ApprovalStates.Working, w.ApprovalStatus))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CompareListsAWellInOneModelOnlyAndAnUptimeThatDiffers()
+        TestProgram.Run(
+            Sub()
+                Dim A As Model = fMainForm.CreateNewModel("A"), B As Model = fMainForm.CreateNewModel("B")
+                B.ActiveNetwork.ActiveNode = B.ActiveNetwork.HeadNode
+                Dim Extra As Well = fMainForm.GUIAddNewEntity(GetType(Well), B, False)
+                CType(B.WellElements(0)(B.ActiveScenario), WellProperties).UptimeFactor = 0.5
+                Dim Rows As New List(Of String)
+                AsUser(AddressOf fMainForm.CompareModelsToolStripButton.PerformClick,
+                       Sub(f)
+                           With CType(f, CompareModelsForm)
+                               .ModelAComboBox.SelectedItem = A
+                               .ModelBComboBox.SelectedItem = B
+                               .CompareButton.PerformClick()
+                               Rows.AddRange(.DifferencesListView.Items.Cast(Of ListViewItem).Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))))
+                               .Close_Button.PerformClick()
+                           End With
+                       End Sub)
+                Assert.Contains(Extra.Name & "|Well|missing|present", Rows)
+                Assert.Contains("NewWell_1|Base: UptimeFactor|1|0.5", Rows)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WellRenamedInOneOpenModelIsReconciledByRenamingItBack()
+        TestProgram.Run(
+            Sub()
+                Dim A As Model = fMainForm.CreateNewModel("A"), B As Model = fMainForm.CreateNewModel("B")
+                B.WellElements(0).Name = "P-1"
+                Dim Shown As New List(Of String)
+                ' Compare Names: P-1's cell in B chosen, Rename, the old name typed, OK; then OK.
+                AsUser(AddressOf fMainForm.CompareNamesInOpenModelsToolStripButton.PerformClick,
+                       Sub(f)
+                           If TypeOf f Is ReconcileWells Then
+                               Dim Grid As DataGridView = CType(f, ReconcileWells).dgvReconcileEntities
+                               Grid.CurrentCell = Grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = "P-1").Cells("clmB")
+                               CType(f, ReconcileWells).RenameToolStripMenuItem.PerformClick()
+                               Shown.AddRange(Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))))
+                               CType(f, ReconcileWells).OKButton.PerformClick()
+                           Else
+                               f.Controls.OfType(Of TextBox).Single.Text = "NewWell_1"
+                               Press(f, "OK")
+                           End If
+                       End Sub)
+                Assert.Equal("NewWell_1", B.WellElements.Single.Name)
+                Assert.Equal({"NewWell_1|True|True"}, Shown)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WellRenamedInTheHistoricalsCheckMatchesTheHistoricalName()
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("History")
+                Dim Historicals As New DatabaseRun(Db, "DB:\History")
+                Historicals.SetRunTypetoHistoricalSpectre()
+                For Each Name In {"NewWell_1", "P-2"}
+                    Dim Profile As New DatabaseProductionProfile With {.EntityName = Name, .EntityType = "Well", .DatesArray = {#1/1/2030#, #2/1/2030#}}
+                    Profile.Oil.Cumulative = {0, 310}
+                    Profile.WriteToDatabaseRunWithTimeStepMerging(Historicals, 0)
+                Next
+                Historicals.WriteSpectrePropertiesToDB("history", "test")
+                Historicals.SubmitProfilesWriteCompleteCommand()
+                Dim M As Model = fMainForm.CreateNewModel("Checked", Db, "1")
+                M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
+                Dim Renamed As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, False)
+                M.HistoricalSpectreID = Historicals.ID
+
+                ' Compare to Historicals: the model's name of the unmatched well typed over, OK.
+                Dim Before As New List(Of String), After As New List(Of String)
+                AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
+                       Sub(f)
+                           Dim Grid As DataGridView = CType(f, CheckAgainstHistoricals).sdgvMergedData
+                           Dim Rows = Function() Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) Convert.ToString(r.Cells("NamesFromModel").Value) & "|" & Convert.ToString(r.Cells("NamesFromHist").Value)).ToList
+                           Before.AddRange(Rows())
+                           Grid.CurrentCell = Grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) Convert.ToString(r.Cells("NamesFromModel").Value) = "NewWell_2").Cells("NamesFromModel")
+                           Grid.BeginEdit(True)
+                           Grid.EditingControl.Text = "P-2"
+                           Grid.EndEdit()
+                           After.AddRange(Rows())
+                           CType(f, CheckAgainstHistoricals).OKButton.PerformClick()
+                       End Sub)
+                Assert.Equal({"NewWell_1|NewWell_1", "NewWell_2|", "|P-2"}, Before)
+                Assert.Equal({"NewWell_1|NewWell_1", "P-2|P-2"}, After)
+                Assert.Equal("P-2", Renamed.Name)
+            End Sub)
+    End Sub
+
+End Class
