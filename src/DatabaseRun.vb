@@ -3085,7 +3085,9 @@ Public Class DatabaseRun
                     'do nothing - avoid copying forecast
                 Else
 
-                    SubDbRun.CreateCopy(DestinationFolder, AlsoCopySpectresIfRequired, NewDbRun.ID)
+                    Dim SubRunCopy As DatabaseRun = CType(SubDbRun.CreateCopy(DestinationFolder, AlsoCopySpectresIfRequired, NewDbRun.ID), DatabaseRun)
+                    ' Named from the copy ("Alpha - Copy_Base"), as Rename expects of a model's sub-runs.
+                    If SubDbRun.Name.StartsWith(Name) AndAlso SubRunCopy IsNot Nothing Then SubRunCopy.Rename(NewDbRun.Name & SubDbRun.Name.Substring(Name.Length), False)
 
                     If CutCopyStatus = CutCopyStates.ftCut Then
                         SubDbRun.DeleteFromDatabase()
@@ -3122,7 +3124,9 @@ Public Class DatabaseRun
                 If AlsoCopySpectresIfRequired = False And run1.RunType = RunTypes.Forecast Then
                     'do nothing - avoid copying forecast
                 Else
-                    run1.CreateCopy(DestinationFolder, AlsoCopySpectresIfRequired, NewDbRun.ID)
+                    Dim SubRunCopy As DatabaseRun = CType(run1.CreateCopy(DestinationFolder, AlsoCopySpectresIfRequired, NewDbRun.ID), DatabaseRun)
+                    ' Named from the copy ("Alpha - Copy_Base"), as Rename expects of a model's sub-runs.
+                    If run1.Name.StartsWith(Name) AndAlso SubRunCopy IsNot Nothing Then SubRunCopy.Rename(NewDbRun.Name & run1.Name.Substring(Name.Length), False)
 
                 End If
             Next

@@ -133,7 +133,7 @@ Public Class DatabaseJobTests
                 Browser.CopyRunSpectreToolStripMenuItem.PerformClick()
                 Browser.PasteRunSpectreToolStripMenuItem.PerformClick()
                 Other.PasteLVToolStripMenuItem.PerformClick()
-                Assert.Equal({"Archive", "Field A", "Field A - Copy", "Field A_Base", "Field A_Base - Copy"}, ListNames(Browser))
+                Assert.Equal({"Archive", "Field A", "Field A - Copy", "Field A - Copy_Base", "Field A_Base"}, ListNames(Browser))
                 Assert.Equal({"Field A", "Field A_Base"}, ListNames(Other))
                 Assert.Equal({"Field A"}, Column(Other.Database, "SELECT RunName FROM Runs WHERE RunType = 'Model'"))
 
@@ -141,7 +141,7 @@ Public Class DatabaseJobTests
                 Browser.CutRunSpectreToolStripMenuItem.PerformClick()
                 Browser.TreeView.SelectedNode = Browser.TreeView.Nodes.Find(Sub1.ID, True).Single
                 Browser.PasteLVToolStripMenuItem.PerformClick()
-                Assert.Equal({"Field A - Copy", "Field A_Base - Copy"}, ListNames(Browser))
+                Assert.Equal({"Field A - Copy", "Field A - Copy_Base"}, ListNames(Browser))
                 Assert.Equal({Sub1.ID}, Column(Browser.Database, "SELECT FolderID FROM Runs WHERE RunName = 'Field A - Copy' AND RunType = 'Model'"))
             End Sub)
     End Sub
