@@ -351,6 +351,7 @@ Partial Friend Class EditWellForm
                 Case Else
                     DataWellSegment.ProductionModel.DeclineFitOption = ProductionModel.DeclineFitOptions.ManualFit
             End Select
+            DataWellSegment.ProductionModel.AutoFitWouldNeedRefreshing = True
             MyModelEntity.RaiseUserActionCompletionEvents(Me)
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)

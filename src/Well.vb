@@ -411,8 +411,12 @@ Partial Public Class Well
         Set(value As String)
             Dim OldName = Name
             MyBase.Name = value
-            ' Well-test data are keyed by name, so a rename reloads them.
-            If Name <> OldName Then RequireRefreshOfWellTestProfile()
+            ' Well-test data and history are keyed by name, so a rename reloads them.
+            If Name <> OldName Then
+                m_HistoricalProductionProfile = Nothing
+                SetDateOfFirstHistoricals(Date.MinValue)
+                RequireRefreshOfWellTestProfile()
+            End If
         End Set
     End Property
 
