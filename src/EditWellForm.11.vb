@@ -153,7 +153,7 @@ Partial Friend Class EditWellForm
             If m_Initialising Or m_ReadingFormDataFromEntity Then Return
             Dim dtp As DateTimePicker = DirectCast(sender, DateTimePicker)
             With DataWellSegment.ProductionModel
-                If .ProductionModelType = ProductionModel.ProductionModelTypes.TableBased Then
+                If .ProductionModelType = ProductionModel.ProductionModelTypes.Table Then
                     If Not .TableIsAdjustable Then
                         With .TableFromProfile
                             If .JoinOption = TableFromDbProfile.TableJoinOptions.SpecifyPoints Then

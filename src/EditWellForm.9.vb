@@ -171,7 +171,7 @@ Partial Friend Class EditWellForm
                 Then Exit Sub
             ' Only a table-based model with a non-adjustable table takes a profile name; for other
             ' models the combo selection is not stored.
-            If DataWellSegment.ProductionModel.ProductionModelType <> ProductionModel.ProductionModelTypes.TableBased Or DataWellSegment.ProductionModel.TableIsAdjustable Then Exit Sub
+            If DataWellSegment.ProductionModel.ProductionModelType <> ProductionModel.ProductionModelTypes.Table Or DataWellSegment.ProductionModel.TableIsAdjustable Then Exit Sub
             DataWellSegment.ProductionModel.TableFromProfile.EntityName = tableEntityNameCombo.Text
 
             MyModelEntity.RaiseUserActionCompletionEvents(Me)

@@ -248,6 +248,7 @@ Partial Class EditWellForm
         DesignerLayout.Stack(SpectreTablePanel, TableLookupGroupBox1, "Table look-up done on", tableJoinFrame, "Join of table to history")
         dgvAdjTable.Columns.AddRange({DateColumn, Xvals, MainFluidRate, LiquidRate, GOR, WC})
         DateColumn.HeaderText = "Date" : Xvals.HeaderText = "Cumulative" : MainFluidRate.HeaderText = "Oil rate" : LiquidRate.HeaderText = "Liquid rate" : GOR.HeaderText = "GOR" : WC.HeaderText = "Water cut"
+        dgvAdjTable.AllowUserToAddRows = False
         Panel1.Size = New Size(560, 300) : DesignerLayout.DockIn(Panel1, DockStyle.Fill, dgvAdjTable)
         DesignerLayout.Row(AdjustableTablePanel, Label10, "Number of points", AdjustableTablePointsBox, Nothing, AdjustableTableBehaviorButton, "Behaviour...")
         DesignerLayout.Row(AdjustableTablePanel, Panel1, Nothing)
