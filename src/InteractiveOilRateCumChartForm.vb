@@ -553,7 +553,7 @@ Friend Class InteractiveOilRateCumChartForm
                     End If
                 ElseIf .ProductionModelType = ProductionModel.ProductionModelTypes.Decline Then
 
-                    ' This order matters. Automatic fit enables dragging first, then the check on
+                    ' This order matters. A fit by hand enables dragging first, then the check on
                     ' the liquid calculation type below can still switch it off.
                     If .DeclineFitOption = ProductionModel.DeclineFitOptions.Automatic Then
                         AdjLine.AdjustablePointsEnabled = True

@@ -19,8 +19,9 @@ Public Class ProductionModel
         UserSpecified = 0
         AutoFitHistoricalData = 1
         AutoFitWellTestData = 2
-        Automatic = 3
-        ftAllParameters = 4
+        ' The names the interactive charts test: their lines drag only when the declines are fitted by hand.
+        Automatic = 0
+        ftAllParameters = 0
     End Enum
     ''' <summary>
     ''' Older names of the fit options: no fit is a manual fit.
