@@ -39,7 +39,8 @@ Friend Module TestProgram
     ''' </summary>
     Friend Sub CloseWhatWasOpened(TestFolder As String)
         Run(Sub()
-                For Each Left As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot fMainForm AndAlso Not f.InvokeRequired).ToList
+                ' Forms embedded in another (a well form's charts) stay with it.
+                For Each Left As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot fMainForm AndAlso Not f.InvokeRequired AndAlso f.TopLevel).ToList
                     Left.Dispose()
                 Next
                 ' Deleted first, a model closes without asking to be saved.

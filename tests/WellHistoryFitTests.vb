@@ -1,0 +1,213 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' A well's declines fitted to history and a well's table from a spectre, as a user sets them in
+''' EditWellForm: two years of monthly history for WF_1 and WF_2 (oil falling 10%/yr from 1000 and
+''' 600 stb/d, oil fraction falling 0.5 per MM stb) imported from Excel as the model's historical
+''' spectre; and a point of the oil-rate-vs-cum chart dragged with the mouse.
+''' </summary>
+Public Class WellHistoryFitTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>
+    ''' A new model starting 1 Dec 2026, saved, with the history imported through the ribbon's
+    ''' Prod Data from Excel (rates per calendar day, historical, answering No to loading more) and
+    ''' set as its historical spectre, as Model Settings' OK does.
+    ''' </summary>
+    Private Function ModelWithHistory() As Model
+        Dim M As Model = fMainForm.CreateNewModel("Fit")
+        M.TimeSteps.StartDate = New Date(2026, 12, 1)
+        M.TimeSteps.EndDate = New Date(2031, 12, 1)
+        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Fit.ftrs")))
+        Dim File = Path.Combine(Folder, "hist.xlsx")
+        Using Engine As New Syncfusion.XlsIO.ExcelEngine
+            Dim Book = Engine.Excel.Workbooks.Create({"Hist"})
+            Dim Row As Integer = 0
+            For Each W In {("WF_1", 1000.0), ("WF_2", 600.0)}
+                For i = 0 To 23
+                    Row += 1
+                    With Book.Worksheets(0)
+                        .SetText(Row, 1, W.Item1) : .SetNumber(Row, 2, New Date(2024, 12, 1).AddMonths(i).ToOADate)
+                        ' Oil, gas, water, lift gas, injected gas and water (rates), uptime.
+                        Dim Oil = W.Item2 * Math.Exp(-0.1 * i / 12), Fo = 1 - 0.5 * Cum(W.Item2, i) / 1000000.0
+                        For Each C In {(3, Oil), (4, 0.0), (5, Oil * (1 - Fo) / Fo), (6, 0.0), (7, 0.0), (8, 0.0), (9, 1.0)}
+                            .SetNumber(Row, C.Item1, C.Item2)
+                        Next
+                    End With
+                Next
+            Next
+            Book.SaveAs(File)
+        End Using
+        Dim Answered As New HashSet(Of Form)
+        Dim User As New Timer With {.Interval = 100}
+        AddHandler User.Tick,
+            Sub()
+                For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Answered.Add(x)).ToList
+                    Dim Load = TryCast(f, LoadProductionTableFromExcel)
+                    If Load Is Nothing Then
+                        Dim Buttons = f.Controls.OfType(Of Button).ToList
+                        f.BeginInvoke(New MethodInvoker(AddressOf If(Buttons.FirstOrDefault(Function(b) b.Text = "No"), Buttons(0)).PerformClick))
+                    Else
+                        Load.ExcelFileTextBox.Text = File
+                        Load.ExcelRangeTextBox.Text = "Hist!A1:I48"
+                        Load.optionRate.Checked = True
+                        Load.HistoricalCheckBox.Checked = True
+                        Load.RunNameTextBox.Text = "WFHist"
+                        Load.BeginInvoke(New MethodInvoker(AddressOf Load.ImportButton.PerformClick))
+                    End If
+                Next
+            End Sub
+        User.Start()
+        fMainForm.ProdDataFromExcelToolStripButton.PerformClick()
+        User.Dispose()
+        M.HistoricalSpectreID = M.Database.DatabaseRunFromLongName("WFHist", True).ID
+        Return M
+    End Function
+
+    ''' <summary>
+    ''' Cumulative oil at the start of month i of a well starting at Q0 stb/d.
+    ''' </summary>
+    Private Shared Function Cum(Q0 As Double, i As Integer) As Double
+        Return Enumerable.Range(0, i).Sum(Function(m) Q0 * Math.Exp(-0.1 * m / 12) * Date.DaysInMonth(New Date(2024, 12, 1).AddMonths(m).Year, New Date(2024, 12, 1).AddMonths(m).Month))
+    End Function
+
+    ''' <summary>
+    ''' Adds a well to M as the ribbon's Add New > Well Element does, types Name into its name box
+    ''' and leaves it; Edit runs in the open EditWellForm, then OK is pressed.
+    ''' </summary>
+    Private Function AddWellThroughForm(M As Model, Name As String, Edit As Action(Of EditWellForm)) As WellProperties
+        Dim Failure As Exception = Nothing
+        Dim Timer As New Timer With {.Interval = 200}
+        AddHandler Timer.Tick,
+            Sub()
+                Dim F As EditWellForm = Application.OpenForms.OfType(Of EditWellForm).FirstOrDefault(Function(x) x.Visible)
+                If F Is Nothing Then Return
+                Timer.Stop()
+                Try
+                    Assert.True(F.wf1_name.Focus())
+                    F.wf1_name.Text = Name
+                    F.wf1_uptime.Focus()
+                    Edit(F)
+                Catch ex As Exception
+                    Failure = ex
+                End Try
+                F.OK_Button.PerformClick()
+            End Sub
+        Timer.Start()
+        Dim NewWell As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, True)
+        Timer.Dispose()
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+        Assert.Equal(Name, NewWell.Name)
+        Return NewWell(M.ActiveScenario)
+    End Function
+
+    <Fact>
+    Public Sub AutofitOfAWellToAnImportedTwoYearHistory()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = ModelWithHistory()
+                Dim CumAtStart As Double = Cum(1000, 24)
+                Dim Props As WellProperties = AddWellThroughForm(M, "WF_1",
+                    Sub(F)
+                        F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
+                        ' Chosen, then a rate typed by hand and chosen again: each time the form
+                        ' shows the fit at once, the rate at the end of the history.
+                        For Each Typed In {"", "2000"}
+                            If Typed <> "" Then
+                                F.DeclineFitComboBox.SelectedItem = "Manually fit declines"
+                                Assert.True(F.OilRateAtDeclineStartTextBox.Focus())
+                                F.OilRateAtDeclineStartTextBox.Text = Typed
+                                F.urOrDeclineRateTextBox.Focus()
+                                Assert.Equal(2000.0, CDbl(F.OilRateAtDeclineStartTextBox.Text), 6)
+                            End If
+                            F.DeclineFitComboBox.SelectedItem = "Autofit declines to historical data"
+                            Assert.InRange(CDbl(F.OilRateAtDeclineStartTextBox.Text), 818.0, 819.5)
+                        Next
+                    End Sub)
+                ' The renamed well's cumulatives at start are read from its history...
+                Assert.Equal(CumAtStart, Props.CumOilAtPredStart, 3)
+                ' ...and the fit is at them: exponential at 1000 exp(-0.2), oil fraction falling 0.5 per MM stb.
+                Assert.InRange(Props.ProductionModel.ChartOilRateFromCumulative(CumAtStart), 818.0, 819.5)
+                Assert.Equal(0.5 * CumAtStart / 1000000.0, Props.ProductionModel.WaterCutFromCumulative(CumAtStart), 4)
+                Assert.False(Props.ProductionModel.AutoFitFailed)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TableModelFromASpectreJoinedToHistory()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = ModelWithHistory()
+                Dim Props As WellProperties = AddWellThroughForm(M, "WF_2",
+                    Sub(F)
+                        F.wf2_opt_table.PerformClick()
+                        F.SSTab1.SelectedTab = F.TableTabPage
+                        Assert.True(F.TableTabPage.Enabled)
+                        F.tableRunNameBox.Text = "DB:\WFHist"
+                        Assert.Equal({"WF_1", "WF_2"}, F.tableEntityNameCombo.Items.Cast(Of String))
+                        Assert.Equal("WF_2", F.tableEntityNameCombo.Text)
+                        F.TableJoinSpecifiedRadioButton.PerformClick()
+                        F.SetJoinHistToPredStartButton.PerformClick()
+                    End Sub)
+                With Props.ProductionModel
+                    Assert.Equal(ProductionModel.ProductionModelTypes.Table, .ProductionModelType)
+                    Assert.Equal("WF_2", .TableFromProfile.EntityName)
+                    ' The table's start joins the history at prediction start, so the forecast starts at 600 stb/d.
+                    Assert.Equal(Cum(600, 24), .TableFromProfile.JoinHistoricalCumulative, 3)
+                    Assert.Equal(600.0, .ChartOilRateFromCumulative(Props.CumOilAtPredStart), 6)
+                End With
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DragOnTheOilRateCumChartChangesTheDecline()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Drag")
+                Dim Cum, Rate As Double
+                Dim Props As WellProperties = AddWellThroughForm(M, "W_1",
+                    Sub(F)
+                        F.SSTab1.SelectedTab = F.ChartsTabPage
+                        F.EnlargeButton2.PerformClick()
+                        Dim Chart = Descendants(F).OfType(Of InteractiveOilRateCumChartForm).Single
+                        Chart.Chart1.Refresh()
+                        ' The decline point (800,000 stb at 200 stb/d) dragged 20 pixels left and up.
+                        Dim Points = Chart.AdjustableLines(0).AdjustablePointsSeries
+                        Dim X = CInt(Points.GetHorizAxis.CalcPosValue(Points.XValues(2))), Y = CInt(Points.GetVertAxis.CalcPosValue(Points.YValues(2)))
+                        Cum = Points.GetHorizAxis.CalcPosPoint(X - 20)
+                        Rate = Points.GetVertAxis.CalcPosPoint(Y - 20)
+                        For Each E In {("OnMouseDown", X, Y), ("OnMouseMove", X - 10, Y - 10), ("OnMouseMove", X - 20, Y - 20), ("OnMouseUp", X - 20, Y - 20)}
+                            GetType(Control).GetMethod(E.Item1, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Chart.Chart1, {New MouseEventArgs(MouseButtons.Left, 1, E.Item2, E.Item3, 0)})
+                        Next
+                        ' The decline now runs through the dropped point, and the form shows its new start rate.
+                        Assert.NotEqual(1000.0, CDbl(F.OilRateAtDeclineStartTextBox.Text))
+                    End Sub)
+                Assert.Equal(Rate, Props.ProductionModel.ChartOilRateFromCumulative(Cum), 6)
+                Assert.NotEqual(1000.0, Props.ProductionModel.ChartOilRateFromCumulative(0))
+            End Sub)
+    End Sub
+
+    Private Shared Iterator Function Descendants(C As Control) As IEnumerable(Of Control)
+        For Each Child As Control In C.Controls
+            Yield Child
+            For Each D In Descendants(Child)
+                Yield D
+            Next
+        Next
+    End Function
+
+End Class
