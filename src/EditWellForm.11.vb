@@ -153,7 +153,7 @@ Partial Friend Class EditWellForm
             If m_Initialising Or m_ReadingFormDataFromEntity Then Return
             Dim dtp As DateTimePicker = DirectCast(sender, DateTimePicker)
             With DataWellSegment.ProductionModel
-                If .ProductionModelType = ProductionModel.ProductionModelTypes.TableBased Then
+                If .ProductionModelType = ProductionModel.ProductionModelTypes.Table Then
                     If Not .TableIsAdjustable Then
                         With .TableFromProfile
                             If .JoinOption = TableFromDbProfile.TableJoinOptions.SpecifyPoints Then
@@ -351,6 +351,7 @@ Partial Friend Class EditWellForm
                 Case Else
                     DataWellSegment.ProductionModel.DeclineFitOption = ProductionModel.DeclineFitOptions.ManualFit
             End Select
+            DataWellSegment.ProductionModel.AutoFitWouldNeedRefreshing = True
             MyModelEntity.RaiseUserActionCompletionEvents(Me)
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
