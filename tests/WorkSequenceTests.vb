@@ -36,23 +36,25 @@ Public Class WorkSequenceTests
                 End Using
 
                 ' The user: Import in the edit form, the workbook given in its dialog, OK there, then OK.
-                ' Clicks are posted, as a user's are, so the timer ticks on inside the dialogs they open.
-                Dim Pressed As New List(Of String), Unexpected As New List(Of String)
+                ' Clicks are posted, as a user's are, so the timer ticks on inside the dialogs they open;
+                ' a click lost while a form is still being shown is given again a second later.
+                Dim Pressed As New List(Of String), Unexpected As New List(Of String), Ticks As Integer
                 Dim User As New Timer With {.Interval = 100}
                 AddHandler User.Tick,
                     Sub()
+                        Ticks += 1
                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal).ToList
-                            If TypeOf f Is LoadWorkSequenceFromExcel AndAlso Not Pressed.Contains("OK in dialog") Then
+                            If TypeOf f Is LoadWorkSequenceFromExcel Then
+                                If Ticks Mod 10 <> 1 Then Continue For
                                 DirectCast(f, LoadWorkSequenceFromExcel).WorkbookTextBox.Text = file
-                                Pressed.Add("OK in dialog")
+                                If Not Pressed.Contains("OK in dialog") Then Pressed.Add("OK in dialog")
                                 f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f, LoadWorkSequenceFromExcel).OKButton.PerformClick))
-                            ElseIf TypeOf f Is EditWorkSequenceForm AndAlso Not Pressed.Contains("Import") Then
-                                Pressed.Add("Import")
-                                f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f, EditWorkSequenceForm).ImportButton.PerformClick))
-                            ElseIf TypeOf f Is EditWorkSequenceForm AndAlso Pressed.Contains("OK in dialog") Then
-                                User.Stop()
-                                f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f, EditWorkSequenceForm).OK_Button.PerformClick))
-                            ElseIf Not (TypeOf f Is EditWorkSequenceForm OrElse TypeOf f Is LoadWorkSequenceFromExcel) Then
+                            ElseIf TypeOf f Is EditWorkSequenceForm Then
+                                If Ticks Mod 10 <> 1 OrElse Application.OpenForms.OfType(Of LoadWorkSequenceFromExcel).Any Then Continue For
+                                If Not Pressed.Contains("Import") Then Pressed.Add("Import")
+                                Dim Form = DirectCast(f, EditWorkSequenceForm)
+                                f.BeginInvoke(New MethodInvoker(AddressOf If(Pressed.Contains("OK in dialog"), Form.OK_Button, Form.ImportButton).PerformClick))
+                            Else
                                 Unexpected.Add(f.Text)
                                 f.Close()
                             End If
