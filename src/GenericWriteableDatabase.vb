@@ -686,6 +686,10 @@ Partial Public Class GenericWriteableDatabase
     Finally
       Threading.Interlocked.Decrement(m_NumberOfBackgroundDeleteTasksRunning)
     End Try
+    ' As for the writing queue: an item queued while this worker still held its slot gets a worker.
+    If Not m_QueueOfInfoForBackgroundDeletion.IsEmpty Then
+      If Threading.Interlocked.Increment(m_NumberOfBackgroundDeleteTasksRunning) > NumberOfBackgroundThreadsToBeUsed Then Threading.Interlocked.Decrement(m_NumberOfBackgroundDeleteTasksRunning) Else Task.Run(AddressOf ProcessBackgroundDeletionQueue)
+    End If
   End Sub
   ''' <summary>
   ''' Returns the total number of rows deleted across all passes.
