@@ -493,6 +493,42 @@ Public Class EvvezoDataGridView
         If m_ColumnGroups.Count > 0 AndAlso e.ScrollOrientation = ScrollOrientation.HorizontalScroll Then Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' Mono's grid keeps this value without scrolling: there the horizontal scroll bar is moved past
+    ''' the columns before this one and the grid lays itself out from the bar, as on a resize.
+    ''' </summary>
+    Public Shadows Property FirstDisplayedScrollingColumnIndex As Integer
+        Get
+            Return MyBase.FirstDisplayedScrollingColumnIndex
+        End Get
+        Set(value As Integer)
+            MyBase.FirstDisplayedScrollingColumnIndex = value
+            If Type.GetType("Mono.Runtime") Is Nothing Then Return
+            HorizontalScrollBar.Value = Math.Min(Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Index < value).Sum(Function(c) c.Width), HorizontalScrollBar.Maximum)
+            OnResize(EventArgs.Empty)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Mono's grid never marks its current cell dirty: there an edit whose control's value changed is.
+    ''' </summary>
+    Public Shadows ReadOnly Property IsCurrentCellDirty As Boolean
+        Get
+            Return MyBase.IsCurrentCellDirty OrElse (IsCurrentCellInEditMode AndAlso TypeOf EditingControl Is IDataGridViewEditingControl AndAlso DirectCast(EditingControl, IDataGridViewEditingControl).EditingControlValueChanged)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Mono parses an edited value before it raises CellValidating, so a value that does not parse
+    ''' (text in a number column) came here unchecked: it is validated now, as Windows does first.
+    ''' </summary>
+    Protected Overrides Sub OnDataError(displayErrorDialogIfNoHandler As Boolean, e As DataGridViewDataErrorEventArgs)
+        If e.Context = DataGridViewDataErrorContexts.Commit AndAlso IsCurrentCellInEditMode AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then
+            OnCellValidating(CType(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.ColumnIndex, e.RowIndex, CurrentCell.EditedFormattedValue}, Nothing), DataGridViewCellValidatingEventArgs))
+        End If
+        MyBase.OnDataError(displayErrorDialogIfNoHandler, e)
+    End Sub
+
     Protected Overrides Sub OnColumnWidthChanged(e As DataGridViewColumnEventArgs)
         MyBase.OnColumnWidthChanged(e)
         If m_ColumnGroups.Count > 0 Then Invalidate()
