@@ -34,11 +34,23 @@ Public Class LoadEntityPropsFromExcel
         PreviewDataGridView.DataSource = m_PM.DataPreviewBindingSource
 
         MappingsDataGridView.AutoGenerateColumns = False
+        PropertyColumn.CellTemplate = New PropertyComboBoxCell
         PropertyColumn.DataSource = m_PM.EntityPropertiesList
         PropertyColumn.DisplayMember = "DisplayText"
         PropertyColumn.ValueType = GetType(EntityPropertyInformation)
         MappingsDataGridView.DataSource = m_PM.ColumnMappingsList
     End Sub
+
+    ''' <summary>
+    ''' A property cell that turns the text chosen in its list back into the listed property, as
+    ''' Windows does; Mono's combo cell converts the text to the value type and fails.
+    ''' </summary>
+    Private Class PropertyComboBoxCell
+        Inherits DataGridViewComboBoxCell
+        Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As ComponentModel.TypeConverter, valueTypeConverter As ComponentModel.TypeConverter) As Object
+            Return DirectCast(DataSource, IEnumerable(Of EntityPropertyInformation)).First(Function(p) p.DisplayText = CStr(formattedValue))
+        End Function
+    End Class
 
     Private Sub SingleScenarioRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles SingleScenarioRadioButton.CheckedChanged
         ' The scenario is chosen only when the data go to a single scenario.

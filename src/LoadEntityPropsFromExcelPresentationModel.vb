@@ -117,10 +117,10 @@ Public Class LoadEntityPropsFromExcelPresentationModel
             If m_SelectedEntityType IsNot value Then
                 If EntityTypes.Contains(value) Then
                     m_SelectedEntityType = value
-                    ResetColumnMappings(True)
                     ' EntityNamePropInfo is a shared instance, so the new display name, such as
                     ' "Well Name", shows everywhere it is used.
                     EntityPropertyInformation.EntityNamePropInfo.DisplayName = m_SelectedEntityType.Name & " Name"
+                    ResetColumnMappings(True)
                     NotifyPropertyChanged("SelectedEntityTypeIndex")
                 Else
                     Throw New NotImplementedException("The specified Type is not yet implemented.")
