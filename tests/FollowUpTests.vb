@@ -1,0 +1,153 @@
+''' <summary>
+''' Follow-up jobs: Table Edit's jump buttons and its check of a typed number, and Import >
+''' Properties from Excel into the wells, as a user runs them from the program's own handlers.
+''' </summary>
+Public Class FollowUpTests
+    Implements IDisposable
+
+    Private ReadOnly m_Folder As String = IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(m_Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(m_Folder)
+    End Sub
+
+    ''' <summary>
+    ''' Runs Open; once its dialog of type T shows, User works in it (and closes it). Any other
+    ''' dialog (message box, task dialog, table) is noted by its caption and answered with OK.
+    ''' Returns the captions noted; a failure of User closes T and fails the test.
+    ''' </summary>
+    Private Shared Function AsUser(Of T As Windows.Forms.Form)(Open As Action, User As Action(Of T)) As List(Of String)
+        Dim Boxes As New List(Of String), Seen As New HashSet(Of Windows.Forms.Form), Failure As Exception = Nothing
+        Using Ticker As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler Ticker.Tick,
+                Sub()
+                    For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Seen.Add(x)).ToList
+                        If TypeOf f Is T Then
+                            f.BeginInvoke(New Windows.Forms.MethodInvoker(
+                                Sub()
+                                    Try
+                                        User(DirectCast(f, T))
+                                    Catch ex As Exception
+                                        Failure = ex
+                                        f.Close()
+                                    End Try
+                                End Sub))
+                        Else
+                            Boxes.Add(f.Text)
+                            Dim Ok = GetControls(f, GetType(Windows.Forms.Button)).First(Function(b) b.Text = "OK")
+                            f.BeginInvoke(New Windows.Forms.MethodInvoker(AddressOf DirectCast(Ok, Windows.Forms.Button).PerformClick))
+                        End If
+                    Next
+                End Sub
+            Ticker.Start()
+            Open()
+        End Using
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+        Return Boxes
+    End Function
+
+    ''' <summary>Types Text into the grid's cell as a user does; returns whether it was taken.</summary>
+    Private Shared Function TypeInto(Cell As Windows.Forms.DataGridViewCell, Text As String) As Boolean
+        Dim Grid = Cell.DataGridView
+        Grid.CurrentCell = Cell
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = Text
+        TypeInto = Grid.EndEdit()
+        Grid.CancelEdit()
+    End Function
+
+    <Fact>
+    Public Sub TheWellsTableJumpsToAColumnGroupAndRefusesTextInAFractionCellWithAMessage()
+        TestProgram.Run(
+            Sub()
+                Dim M = fMainForm.CreateNewModel("Jump")
+                Dim Wells As New List(Of EntityInModel)(M.WellElements)
+                Dim FirstColumn As Integer, ShownAt As Integer = -1, RowHeaders As Integer, Taken As Boolean = True
+                Dim Boxes = AsUser(Of TableEditWellSegmentForm)(Sub() fMainForm.GUIEditEntities(Wells, True, False),
+                    Sub(Table)
+                        Dim Grid = Table.DGVEditTable
+                        FirstColumn = Grid.ColumnGroupByName("Cumulatives")(0).Index
+                        Table.ToolStrip1.Items("CumulativesButton").PerformClick()
+                        ShownAt = Grid.GetColumnDisplayRectangle(FirstColumn, False).X
+                        RowHeaders = Grid.RowHeadersWidth
+                        Taken = TypeInto(Grid(Grid.Columns("Well Uptime").Index, 0), "abc")
+                        Table.btnCancel.PerformClick()
+                    End Sub)
+                Assert.True(FirstColumn > 5)
+                ' The group's first column is now the first shown, just right of the row headers.
+                Assert.InRange(ShownAt, RowHeaders, RowHeaders + 1)
+                Assert.False(Taken)
+                Assert.Equal({"Evvezo FUTURES"}, Boxes)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TextTypedInANumberCellOfTheReservoirsTableIsRefusedWithAMessage()
+        TestProgram.Run(
+            Sub()
+                Dim M = fMainForm.CreateNewModel("Typed text")
+                Dim Reservoirs As New List(Of EntityInModel)(M.Reservoirs)
+                Dim Taken As Boolean = True
+                Dim Boxes = AsUser(Of TableEditReservoirForm)(Sub() fMainForm.GUIEditEntities(Reservoirs, True, False),
+                    Sub(Table)
+                        Taken = TypeInto(Table.DGVEditTable(Table.DGVEditTable.Columns("MatBalSTOIIP").Index, 0), "abc")
+                        Table.BtnCancel.PerformClick()
+                    End Sub)
+                Assert.False(Taken)
+                Assert.Equal({"Evvezo FUTURES"}, Boxes)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PropertiesFromExcelAreLoadedIntoTheWellsNamedInTheSheet()
+        TestProgram.Run(
+            Sub()
+                Dim M = fMainForm.CreateNewModel("Properties")
+                fMainForm.GUIAddNewEntity(GetType(Well), M, False)
+                ' Well names in a column headed as the wells table heads them; uptimes under a
+                ' heading the user assigns; a third well that the model doesn't have yet.
+                Dim File = IO.Path.Combine(m_Folder, "uptimes.xlsx")
+                Using Engine As New Syncfusion.XlsIO.ExcelEngine
+                    Dim Book = Engine.Excel.Workbooks.Create({"Wells"})
+                    With Book.Worksheets(0)
+                        .SetText(1, 1, "Well Name") : .SetText(1, 2, "Uptime")
+                        .SetText(2, 1, "NewWell_1") : .SetNumber(2, 2, 0.8)
+                        .SetText(3, 1, "NewWell_2") : .SetNumber(3, 2, 0.7)
+                        .SetText(4, 1, "NewWell_3") : .SetNumber(4, 2, 0.6)
+                    End With
+                    Book.SaveAs(File)
+                End Using
+
+                Dim Mapped As String = ""
+                Dim Boxes = AsUser(Of LoadEntityPropsFromExcel)(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
+                    Sub(Dialog)
+                        Dialog.ExcelFileTextBox.Text = File
+                        Dialog.ExcelFileTextBox.DataBindings(0).WriteValue()
+                        Dialog.ExcelRangeTextBox.Text = "Wells!A1:B4"
+                        Dialog.ExcelRangeTextBox.DataBindings(0).WriteValue()
+                        Dialog.HeadersCheckBox.Checked = True
+                        Dialog.EntityTypeComboBox.SelectedIndex = Dialog.EntityTypeComboBox.Items.IndexOf(GetType(Well))
+                        Dim Grid = Dialog.MappingsDataGridView
+                        Mapped = Grid(1, 0).FormattedValue.ToString
+                        ' Uptime is picked for the second column from the cell's list.
+                        Grid.CurrentCell = Grid(1, 1)
+                        Grid.BeginEdit(True)
+                        Dim List = DirectCast(Grid.EditingControl, Windows.Forms.ComboBox)
+                        List.SelectedIndex = List.FindStringExact("Well Uptime")
+                        Grid.EndEdit()
+                        Dialog.OKButton.PerformClick()
+                        If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
+                    End Sub)
+
+                Assert.Equal("Well Name", Mapped)
+                Assert.Equal({"Evvezo FUTURES", "Wells Table"}, Boxes)
+                Assert.Equal({0.8, 0.7, 0.6}, {"NewWell_1", "NewWell_2", "NewWell_3"}.Select(Function(n) DirectCast(M.NodeFoundFromName(n, True, True)(M.ActiveScenario), WellProperties).UptimeFactor))
+            End Sub)
+    End Sub
+
+End Class
