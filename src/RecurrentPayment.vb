@@ -7,6 +7,7 @@ Public Class RecurrentPayment
     Inherits EntityInModel
 
     Private m_ParentNode As Node
+    Private m_StepsWritten As Integer
 
     Public Sub New()
         MyBase.New()
@@ -69,9 +70,10 @@ Public Class RecurrentPayment
     End Sub
 
     ''' <summary>
-    ''' For each completed step of the forecast within the payment's dates: the per-day term times
-    ''' the days, plus for each flow-rate term its payment per unit times the part of the node's
-    ''' mean rate within the term's band, times the days.
+    ''' For each step completed since the last call (made at each report step and at the end),
+    ''' within the payment's dates: the per-day term times the days, plus for each flow-rate term
+    ''' its payment per unit times the part of the node's mean rate within the term's band, times
+    ''' the days.
     ''' </summary>
     Friend Sub WritePaymentsToDatabase()
         Dim Run As ForecastRun = ParentModel.MeAsForecastRun
@@ -79,7 +81,8 @@ Public Class RecurrentPayment
         Dim Props As RecurrentPaymentProperties = ForecastProperties
         Dim Dates() As Date = Run.TimeStepArray
         Dim Results As DatabaseProductionProfile = ParentNode.ResultsProfile
-        For i As Integer = 1 To Math.Min(Run.LastCompletedTimeStepIndex, Dates.GetUpperBound(0))
+        For i As Integer = m_StepsWritten + 1 To Math.Min(Run.LastCompletedTimeStepIndex, Dates.GetUpperBound(0))
+            m_StepsWritten = i
             If Dates(i) <= Props.StartDate OrElse Dates(i - 1) >= Props.EndDate Then Continue For
             Dim Days As Double = (Dates(i) - Dates(i - 1)).TotalDays
             If Days <= 0 Then Continue For
