@@ -93,7 +93,7 @@ Partial Public Class EvvezoBrowser
 
     End Sub
 
-    Private Sub FolderLVToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FolderLVToolStripMenuItem.Click
+    Private Sub FolderLVToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FolderLVToolStripMenuItem.Click, FolderNewToolStripMenuItem.Click
         ' Routine to create new folder.
         ' Change to respective label in edit mode after it is created.
 
@@ -125,7 +125,7 @@ Partial Public Class EvvezoBrowser
 
     End Sub
 
-    Private Sub RunLVToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RunLVToolStripMenuItem.Click
+    Private Sub RunLVToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RunLVToolStripMenuItem.Click, RunNewToolStripMenuItem.Click
         ' Routine to create new model.
         ' Call frmexplorernewitemname to enter the name for the new run and create and save a model run
 

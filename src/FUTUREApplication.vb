@@ -339,7 +339,7 @@ Public Class FUTUREApplication
 
             'look for the required database in the list FutureDatabasesInUse()
             For Each DbInUse As FUTUREDatabase In FutureDatabasesInUse
-                If DbInUse.Address = DBAddress Then
+                If DbInUse.Address.Replace("\", IO.Path.DirectorySeparatorChar) = DBAddress.Replace("\", IO.Path.DirectorySeparatorChar) Then
                     FutureDb = DbInUse
                     Exit For
                 End If
@@ -383,7 +383,7 @@ Public Class FUTUREApplication
 
         'look for the required database in the list FutureDatabasesInUse()
         For Each DbInUse As FUTUREDatabase In FutureDatabasesInUse
-            If DbInUse.Address = DBAddress Then
+            If DbInUse.Address.Replace("\", IO.Path.DirectorySeparatorChar) = DBAddress.Replace("\", IO.Path.DirectorySeparatorChar) Then
                 Return DbInUse
             End If
         Next
@@ -395,7 +395,7 @@ Public Class FUTUREApplication
 
             'look for the required database in the list GenericDatabasesInUse()
             For Each DbInUse As GenericDatabase In GenericDatabasesInUse
-                If DbInUse.Address = DBAddress Then
+                If DbInUse.Address.Replace("\", IO.Path.DirectorySeparatorChar) = DBAddress.Replace("\", IO.Path.DirectorySeparatorChar) Then
                     GenericDb = DbInUse
                     Exit For
                 End If
