@@ -766,8 +766,22 @@ Partial Public Class EvvezoBrowser
 
     End Sub
 
-    Private Sub FromExcelToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FromExcelToolStripMenuItem.Click
-
+    ' Create new Spectre from Excel, as from an RSM file.
+    Private Sub FromExcelToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FromExcelToolStripMenuItem.Click, FromExcelToolStripMenuItem1.Click
+        Try
+            Dim frmNewItem As New frmExplorerNewItemName
+            frmNewItem.Text = "Enter New Spectre name"
+            If frmNewItem.ShowDialog(fMainForm) = Windows.Forms.DialogResult.Cancel Then Exit Sub
+            Using LoadingForm As New LoadProductionTableFromExcel
+                LoadingForm.DatabaseTextBox.Text = DatabaseAddress
+                LoadingForm.RunNameTextBox.Text = FolderPath() & "\" & frmNewItem.NewItemNameTextBox.Text
+                LoadingForm.ShowDialog(fMainForm)
+            End Using
+            Database.RequireFoldersAndRunsRefresh()
+            ReloadData()
+        Catch ex As Exception
+            ErrorsFromGUI(True, ex, "", Nothing)
+        End Try
     End Sub
 
 #End Region

@@ -188,6 +188,33 @@ Public Class ImportJobTests
     End Sub
 
     <Fact>
+    Public Sub SpectreFromExcelOnTheExplorersMenuIsStoredInItsDatabase()
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase("Explored")
+                Dim Book As String = NewWorkbook("Rates", {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31})
+                Dim Browser As EvvezoBrowser = fMainForm.FindExplorerInMDI(Db.Address).ExplorerEvvezoBrowser
+                Assert.NotEqual(IntPtr.Zero, Browser.Handle)
+                ' Spectre > From Excel on the list's menu: a name, then the import form given the database and the name.
+                AsUser(Sub() Browser.FromExcelToolStripMenuItem1.PerformClick(),
+                    At(Of frmExplorerNewItemName)(
+                        Function(f)
+                            f.NewItemNameTextBox.Text = "Rates"
+                            Return f.OK_Button
+                        End Function),
+                    At(Of LoadProductionTableFromExcel)(
+                        Function(f)
+                            Assert.Equal(Db.Address, f.DatabaseTextBox.Text)
+                            f.ExcelFileTextBox.Text = Book
+                            f.ExcelRangeTextBox.Text = "Data!A1:I2"
+                            Return f.ImportButton
+                        End Function))
+                Db.PauseUntilBackgroundTransactionsExecuted("")
+                Assert.Equal({0.0, 3100.0}, Db.DatabaseRunFromLongName("DB:\Rates").GetDatabaseProfile("W1").Oil.Cumulative)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ProductionFromAnotherDatabaseIsStoredAsAHistoricalSpectre()
         TestProgram.Run(
             Sub()
