@@ -117,6 +117,7 @@ Public MustInherit Class EntityInModelWithForecastProfile
 
     Friend Overridable Sub RequireRefreshOfHistoricalProfileAndWeightedNodesList(ByVal AlsoRefreshDependentProfiles As Boolean)
         m_HistoricalProductionProfile = Nothing
+        m_DateOfFirstHistoricals = Date.MinValue
         If m_WeightedNodes IsNot Nothing Then
             m_WeightedNodes.Delete()
             m_WeightedNodes = Nothing

@@ -411,10 +411,10 @@ Partial Public Class Well
         Set(value As String)
             Dim OldName = Name
             MyBase.Name = value
-            ' Well-test data and history are keyed by name, so a rename reloads them.
+            ' Well-test data and history are keyed by name, so a rename reloads them, and the sums of
+            ' history that hold the well (its reservoir's).
             If Name <> OldName Then
-                m_HistoricalProductionProfile = Nothing
-                SetDateOfFirstHistoricals(Date.MinValue)
+                RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
                 RequireRefreshOfWellTestProfile()
             End If
         End Set

@@ -1,0 +1,116 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' A model's history reaching the wells it already has: a historical spectre chosen in Model
+''' Settings, and a well renamed to another well of the spectre in its edit form.
+''' </summary>
+Public Class FollowUpHistoryTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Folder)
+        TestProgram.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestProgram.CloseWhatWasOpened(Folder)
+    End Sub
+
+    ''' <summary>
+    ''' A saved model starting 1 Jun 2020 with its well named WF_1, and a historical spectre
+    ''' "History" of WF_1 and WF_2 producing 1000 and 600 stb a month from January 2020.
+    ''' </summary>
+    Private Function ModelAndHistory() As (Model, DatabaseRun)
+        Dim M As Model = fMainForm.CreateNewModel("Hist")
+        M.TimeSteps.StartDate = #6/1/2020#
+        M.TimeSteps.EndDate = #6/1/2025#
+        M.WellElements.Single.Name = "WF_1"
+        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Hist.ftrs")))
+        Dim History As New DatabaseRun(M.Database, "History")
+        History.SetRunTypetoHistoricalSpectre()
+        For Each W In {("WF_1", 1000.0), ("WF_2", 600.0)}
+            Dim Profile As New DatabaseProductionProfile With {.EntityName = W.Item1, .EntityType = "Well", .ParentRun = History}
+            Profile.DatesArray = {#1/1/2020#, #2/1/2020#, #3/1/2020#, #4/1/2020#}
+            Profile.Oil.Cumulative = {0, W.Item2, 2 * W.Item2, 3 * W.Item2}
+            Profile.UpdateDatesOfFirstAndLastData()
+            Profile.WriteToDatabaseRunWithTimeStepMerging(History, 0)
+        Next
+        History.SetStartDate(#1/1/2020#)
+        History.SetEndDate(#4/1/2020#)
+        History.WriteSpectrePropertiesToDB("Two wells", "Test")
+        History.SubmitProfilesWriteCompleteCommand()
+        Return (M, History)
+    End Function
+
+    ''' <summary>
+    ''' Runs Body with Answer pressing the buttons of the one modal form it opens.
+    ''' </summary>
+    Private Shared Sub AsUser(Body As Action, Answer As Action(Of Form))
+        Dim Timer As New Timer With {.Interval = 200}
+        AddHandler Timer.Tick,
+            Sub()
+                Dim F = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.Modal)
+                If F Is Nothing Then Return
+                Timer.Stop()
+                Answer(F)
+            End Sub
+        Timer.Start()
+        Body()
+        Timer.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub HistoricalSpectreChosenInModelSettingsReachesAnExistingWell()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = ModelAndHistory().Item1
+                Dim W As Well = M.WellElements.Single
+                ' Without history the well starts at its own date.
+                Assert.False(W.HistoricalProductionExistsAtRunStart)
+                AsUser(Sub() fMainForm.ModelSettingsToolStripButton.PerformClick(),
+                       Sub(f)
+                           With DirectCast(f, ModelSettingsForm)
+                               .HistSpectreNameTextBox.Text = "DB:\History"
+                               .BeginInvoke(New MethodInvoker(AddressOf .start_ok.PerformClick))
+                           End With
+                       End Sub)
+                Assert.Equal("History", M.HistoricalSpectre.Name)
+                ' The well now produced before the start: it starts at its first history.
+                Assert.True(W.HistoricalProductionExistsAtRunStart)
+                Dim Props As WellProperties = W(M.ActiveScenario)
+                Assert.Equal(#2/1/2020#, Props.TerminationDate)
+                Assert.Equal(3000.0, W.CumOilAtPredStart, 6)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WellRenamedInItsFormChangesItsReservoirsHistory()
+        TestProgram.Run(
+            Sub()
+                Dim MH = ModelAndHistory()
+                Dim M As Model = MH.Item1
+                M.HistoricalSpectreID = MH.Item2.ID
+                Dim W As Well = M.WellElements.Single
+                Assert.Equal(3000.0, W.ParentReservoir.HistoricalProductionProfile.Oil.Cumulative(3), 6)
+                ' WF_1 renamed WF_2 in its edit form, and OK.
+                AsUser(Sub() fMainForm.GUIEditSpecificEntity(W, False),
+                       Sub(f)
+                           With DirectCast(f, EditWellForm)
+                               .SSTab1.SelectedIndex = 0
+                               Assert.True(.wf1_name.Focus())
+                               .wf1_name.Text = "WF_2"
+                               .wf1_uptime.Focus()
+                               .OK_Button.PerformClick()
+                           End With
+                       End Sub)
+                Assert.Equal("WF_2", W.Name)
+                Assert.Equal(1800.0, W.CumOilAtPredStart, 6)
+                Assert.Equal(1800.0, W.ParentReservoir.HistoricalProductionProfile.Oil.Cumulative(3), 6)
+            End Sub)
+    End Sub
+
+End Class
