@@ -1,0 +1,278 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FUTURE
+
+''' <summary>
+''' The forecasting and results jobs as a user does them: a variant and a roll-up defined in the
+''' Forecasts window and kept through save and reopen, a calculation cancelled from its progress
+''' window, the reserves reports checked against the wells' declines by hand, a forecast's time
+''' steps merged and saved as a new spectre from its viewer, and an imported VFP table viewed.
+''' </summary>
+<Collection("GUI")>
+Public Class ForecastJobTests
+
+    Private Const DAYS_PER_YEAR As Double = 365.25
+    Private Shared m_Failure As Exception
+
+    ''' <summary>
+    ''' Runs Body in the shared program, given a new model in a new .ftrs database, while a user
+    ''' meets each window shown: Act acts on it (its clicks posted, so the windows they open are
+    ''' met too) or returns False, and then a modal window (a message) is closed. Returns the
+    ''' captions of the windows closed so.
+    ''' </summary>
+    Private Shared Function AsUser(Act As Func(Of Form, Boolean), Body As Action(Of Model, String)) As List(Of String)
+        Dim Closed As New List(Of String), Met As New HashSet(Of Form)
+        m_Failure = Nothing
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim User As New Timer With {.Interval = 100}
+                AddHandler User.Tick,
+                    Sub()
+                        Met.RemoveWhere(Function(f) Not f.Visible)
+                        For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x IsNot fMainForm AndAlso Not Met.Contains(x)).ToList
+                            Met.Add(f)
+                            If Not Act(f) AndAlso f.Modal Then Closed.Add(f.Text) : f.Close()
+                        Next
+                    End Sub
+                Dim Address As String = Path.Combine(Folder, "Forecasts.ftrs")
+                FutureApp.CreateFtrsDatabase(Address)
+                User.Start()
+                Try
+                    Body(fMainForm.CreateNewModel("Field F", FutureApp.FutureDatabaseFromAddress(Address), "1"), Folder)
+                Finally
+                    User.Dispose()
+                End Try
+            End Sub)
+        If m_Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(m_Failure).Throw()
+        Return Closed
+    End Function
+
+    ''' <summary>
+    ''' Posts Steps to Form, as a user's clicks come; their failure fails the test.
+    ''' </summary>
+    Private Shared Function Post(Form As Form, Steps As Action) As Boolean
+        Form.BeginInvoke(New MethodInvoker(
+            Sub()
+                Try
+                    Steps()
+                Catch ex As Exception
+                    m_Failure = ex
+                End Try
+            End Sub))
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Saves the model and runs its forecasts monthly from 2030 for Years, as Save with
+    ''' Calculation does (without the closing message).
+    ''' </summary>
+    Private Shared Sub Calculate(M As Model, Years As Integer)
+        M.TimeSteps.StartDate = New Date(2030, 1, 1)
+        M.TimeSteps.EndDate = New Date(2030 + Years, 1, 1)
+        M.UseGUIs = False
+        Assert.True(M.FileSaveFromGUI(False, False))
+        M.Calculate(M.DateOfLastComputation)
+        Assert.False(M.ErrorEncounteredDuringCalculation)
+        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+    End Sub
+
+    Private Shared Function Docked(Of T As FutureGUIDockableControl)() As T
+        Return fMainForm.ReportsDockPage.GetDockedControls.OfType(Of T).Last
+    End Function
+
+    ''' <summary>
+    ''' Add/Edit Forecasts: two forecasts added, the first set as a roll-up and the third as a
+    ''' variant of the second, OK; saved, closed and opened again, the model has them so.
+    ''' </summary>
+    <Fact>
+    Public Sub VariantAndRollUpForecastDefinitionsAreKept()
+        Dim Kept As String() = Nothing
+        Dim Closed = AsUser(
+            Function(f)
+                If Not TypeOf f Is ForecastsForm Then Return False
+                Dim Form = DirectCast(f, ForecastsForm)
+                Return Post(f, Sub()
+                                   Form.addItemButton.PerformClick()
+                                   Form.addItemButton.PerformClick()
+                                   Form.dgvForecasts.CurrentCell = Form.dgvForecasts.Rows(0).Cells(0)
+                                   Form.RollupRadioButton.Checked = True
+                                   Form.dgvForecasts.CurrentCell = Form.dgvForecasts.Rows(2).Cells(0)
+                                   Form.VariantRadioButton.Checked = True
+                                   Form.btnOk.PerformClick()
+                               End Sub)
+            End Function,
+            Sub(M, Folder)
+                fMainForm.ForecastsToolStripButton.PerformClick()
+                Assert.True(M.FileSaveFromGUI(False, False))
+                Assert.True(fMainForm.CloseModel(M, False))
+                fMainForm.OpenDatabaseRun(M.Database.Folders("1").DatabaseRunFromName(M.Name), False)
+                Dim Opened As Model = FutureApp.Models.Single(Function(x) x.Database Is M.Database)
+                Kept = Opened.ForecastDefinitions.Select(Function(d) d.Name & If(d.IsRollup, " roll-up", "") & If(d.IsVariantForecast, " variant of " & d.ParentStandardForecast.Name, "")).ToArray
+            End Sub)
+        Assert.Empty(Closed)
+        Assert.Equal({"BaseCase roll-up", "BaseCase_Copy", "BaseCase_Copy_Copy variant of BaseCase_Copy"}, Kept)
+    End Sub
+
+    ''' <summary>
+    ''' A long calculation cancelled from its progress window stops part way, with no closing
+    ''' message, and its progress window closed.
+    ''' </summary>
+    <Fact>
+    Public Sub CalculationIsCancelledFromItsProgressWindow()
+        Dim Progress As CalculationProgress = Nothing, Steps As Integer() = Nothing
+        Dim Closed = AsUser(
+            Function(f)
+                If Not TypeOf f Is CalculationProgress Then Return False
+                Progress = DirectCast(f, CalculationProgress)
+                Progress.cancelBtn.PerformClick()
+                Return True
+            End Function,
+            Sub(M, Folder)
+                M.TimeSteps.StartDate = New Date(2030, 1, 1)
+                M.TimeSteps.EndDate = New Date(2230, 1, 1)
+                Assert.True(M.FileSaveFromGUI(False, False))
+                M.Calculate(M.DateOfLastComputation)
+                M.Database.PauseUntilBackgroundTransactionsExecuted("")
+                Dim Run As ForecastRun = M.ForecastDefinitions(0).ForecastRun
+                Steps = {Run.CurrentTimeStepIndex, Run.NumberOfCalculationSteps}
+            End Sub)
+        Assert.Empty(Closed)
+        Assert.True(Progress.IsDisposed)
+        Assert.InRange(Steps(0), 1, Steps(1) - 1)
+    End Sub
+
+    ''' <summary>
+    ''' Three wells on exponential declines, two in the first reservoir (with some production
+    ''' before) and one in a second, run for ten years. The reserves reports by well, by reservoir
+    ''' (from the ribbon) and for a selection of a well and a reservoir (chosen in the selection
+    ''' form) give each what the declines give by hand, qi / D (1 - exp(-D t)), within 1%.
+    ''' </summary>
+    <Fact>
+    Public Sub ReservesByWellByReservoirAndForASelectionFollowTheDeclines()
+        Dim Reports As New List(Of Dictionary(Of String, Double)), Expected As New Dictionary(Of String, Double)
+        Dim Closed = AsUser(
+            Function(f)
+                If Not TypeOf f Is ReservesReportSelectionForm Then Return False
+                Dim Form = DirectCast(f, ReservesReportSelectionForm)
+                Return Post(f, Sub()
+                                   Form.EntitiesSelection.ChooseListedItems({"NewWell_1", "Reservoir_2"})
+                                   Form.OK_Button.PerformClick()
+                               End Sub)
+            End Function,
+            Sub(M, Folder)
+                M.UserInputsDeclineRateNotUR = True
+                Dim R1 As Reservoir = M.Reservoirs(0), R2 As Reservoir = fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
+                Dim Head As Node = M.ActiveNetwork.HeadNode
+                Dim Wells = {(M.WellElements(0), 600.0, 0.3), (New Well(Head, R1, "W2"), 400.0, 0.2), (New Well(Head, R2, "W3"), 800.0, 0.3)}
+                For Each W In Wells
+                    ' The first reservoir's wells have produced 0.1 MM stb each before the forecast.
+                    If W.Item1.ParentReservoir Is R1 Then W.Item1.CumulativeOil(0) = 100000.0
+                    Dim Props As WellProperties = W.Item1(M.ActiveScenario)
+                    With Props.ProductionModel.OilWaterDeclineModel.RateModel
+                        .Equation = DeclineModel.DeclineEquation.ftExponential
+                        .SetParametersFrom_D_and_dQ_dX(W.Item3 / DAYS_PER_YEAR, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
+                    End With
+                Next
+                Calculate(M, 10)
+                Dim Years As Double = (M.EndDate - M.StartDate).TotalDays / DAYS_PER_YEAR
+                For Each W In Wells
+                    Expected(W.Item1.Name) = W.Item2 * DAYS_PER_YEAR / W.Item3 * (1 - Math.Exp(-W.Item3 * Years)) / 1000000.0
+                Next
+                Expected(R1.Name) = Expected("NewWell_1") + Expected("W2")
+                Expected(R2.Name) = Expected("W3")
+
+                For Each Item In {fMainForm.OilReservesByWellToolStripMenuItem, fMainForm.OilReservesByReservoirToolStripMenuItem, fMainForm.OilReservesSelectionToolStripMenuItem}
+                    Item.PerformClick()
+                    Dim Table = CType(Docked(Of ReportViewer).ReportDataGridView.DataSource, DataTable)
+                    Dim Reserves = Table.Columns.Cast(Of DataColumn).Single(Function(c) c.ColumnName.StartsWith("Oil Reserves at"))
+                    Reports.Add(Table.Rows.Cast(Of DataRow).ToDictionary(Function(r) CStr(r(0)), Function(r) CDbl(r(Reserves))))
+                Next
+            End Sub)
+        Assert.Empty(Closed)
+        Assert.Equal({"NewWell_1", "W2", "W3"}, Reports(0).Keys)
+        Assert.Equal({"Reservoir 1", "Reservoir_2"}, Reports(1).Keys)
+        Assert.Equal({"NewWell_1", "Reservoir_2"}, Reports(2).Keys)
+        For Each Report In Reports
+            For Each Row In Report
+                Assert.InRange(Row.Value / Expected(Row.Key), 0.99, 1.01)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A year's monthly forecast opened in its viewer; Merge &amp; Save As with a minimum of 40 days,
+    ''' saved under the name offered: the viewer shows the new spectre, whose well has every other
+    ''' month's date with the forecast's cumulatives there.
+    ''' </summary>
+    <Fact>
+    Public Sub SpectreViewerMergesTimeStepsIntoANewSpectre()
+        Dim Title As String = Nothing, Merged As DataRow() = Nothing, Original As DatabaseProductionProfile = Nothing
+        Dim Closed = AsUser(
+            Function(f)
+                If TypeOf f Is frmSaveAsExplorer Then Return Post(f, AddressOf DirectCast(f, frmSaveAsExplorer).OK_Button.PerformClick)
+                Dim Answer = f.Controls.OfType(Of TextBox).FirstOrDefault
+                If Answer Is Nothing OrElse Not f.Text.StartsWith("Specify Minimum Timestep") Then Return False
+                Return Post(f, Sub()
+                                   Answer.Text = "40"
+                                   f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                               End Sub)
+            End Function,
+            Sub(M, Folder)
+                Calculate(M, 1)
+                Dim Forecast As DatabaseRun = M(False).GetProfileRuns.Single
+                Original = Forecast.GetDatabaseProfile("NewWell_1")
+                fMainForm.OpenDatabaseRun(Forecast, False)
+                Dim Viewer = Docked(Of SpectreViewer)()
+                GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.MergeAndSaveAsButton, {EventArgs.Empty})
+                Title = Viewer.Text
+                Viewer.EntitiesListBox.SelectedItem = "NewWell_1"
+                Merged = CType(Viewer.SpectreDataGridView.DataSource, DataView).Table.Rows.Cast(Of DataRow).ToArray
+            End Sub)
+        Assert.Empty(Closed)
+        Assert.EndsWith("_MergedTimeSteps", Title)
+        Dim Dates = {1, 3, 5, 7, 9, 11}.Select(Function(m) New Date(2030, m, 1)).Concat({New Date(2031, 1, 1)})
+        Assert.Equal(Dates, Merged.Select(Function(r) CDate(r("Date"))))
+        For Each Row In Merged
+            Dim i As Integer = Array.IndexOf(Original.Dates.ToArray, CDate(Row("Date")))
+            Assert.Equal(Original.Oil.Cumulative(i), CDbl(Row("OilCumulative")), 6)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A VFPPROD table of two tubing-head pressures and three oil rates imported with Import > VFP
+    ''' Table (Import, its message, Close), then opened: the viewer lists a row a pressure with
+    ''' its bottom-hole pressures.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportedVfpTableIsShownInThePipelineViewer()
+        Dim Rows As String() = Nothing, Headers As String() = Nothing
+        Dim Closed = AsUser(
+            Function(f)
+                If Not TypeOf f Is LoadVFPTables Then Return False
+                Return Post(f, Sub()
+                                   With DirectCast(f, LoadVFPTables)
+                                       .DatabaseBrowseControl.Text = FutureApp.ActiveModel.Database.Address
+                                       .VFPFileNameTextBox.Text = Path.Combine(Path.GetDirectoryName(.DatabaseBrowseControl.Text), "well.vfp")
+                                       .PipelineBrowseControl.Text = "Tubing A"
+                                       .OKButton.PerformClick()
+                                       .CancelButton_Renamed.PerformClick()
+                                   End With
+                               End Sub)
+            End Function,
+            Sub(M, Folder)
+                File.WriteAllLines(Path.Combine(Folder, "well.vfp"), {
+                    "VFPPROD", "-- table datum FLO WFR GFR THP ALQ UNITS", "1 2000.0 'OIL' 'WCT' 'GOR' 'THP' ' ' 'FIELD' 'BHP' /",
+                    "100 500 1000 /", "100 200 /", "0 /", "0.5 /", "0 /",
+                    "1 1 1 1 1500 1600 1700 /", "2 1 1 1 1800 1900 2000 /"})
+                fMainForm.ImportVFPTableToolStripButton.PerformClick()
+                M.Database.DatabasePipelineFromLongName("Tubing A", False).Open()
+                Dim Grid = Docked(Of DBPipelineViewer).DBItemDataGridView
+                Headers = Grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText.Replace(Environment.NewLine, "")).ToArray
+                Rows = Grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))).ToArray
+            End Sub)
+        Assert.Equal({"Load VFP Table"}, Closed)
+        Assert.Equal({"THP(psi)", "WCT(stb/stb)", "GOR(kscf/stb)", "OTHER", "BHP (psi) at OIL=100 stb", "BHP (psi) at OIL=500 stb", "BHP (psi) at OIL=1000 stb"}, Headers)
+        Assert.Equal({"100 0 0.5 0 1500 1600 1700", "200 0 0.5 0 1800 1900 2000"}, Rows)
+    End Sub
+
+End Class
