@@ -83,12 +83,16 @@ Public Class AggregateImportTests
             Sub()
                 Dim Model = fMainForm.CreateNewModel("Wells")
                 Dim Wells = Model.WellElements.Count
+                Dim Logged = Function()
+                                 FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
+                                 Return FutureApp.DBForUndoChanges.OpenDataTable("SELECT TextOfEntry FROM LogEntries ORDER BY rowid", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
+                             End Function
+                Dim Before = Logged().Count
                 CreateWellsFromRange(Workbook("wells.xlsx", {"W-1", "Res A", "Pad A"}, {"W-2", "Res A", "Pad A"}), "Sheet1!A1:C2")
 
-                ' The message the box showed, as ErrorsFromGUI logs it.
-                FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
-                Dim Logged = FutureApp.DBForUndoChanges.OpenDataTable("SELECT TextOfEntry FROM LogEntries ORDER BY DateTimeOfEntry DESC LIMIT 1", Nothing)
-                Assert.StartsWith("Invalid input - Description - You need to select five columns of data in Excel", CStr(Logged.Rows(0)(0)))
+                ' The message the box showed, as ErrorsFromGUI logs it, among the entries logged since
+                ' (background maintenance of a database closed earlier may log its own at any time).
+                Assert.Contains(Logged().Skip(Before), Function(e) e.StartsWith("Invalid input - Description - You need to select five columns of data in Excel"))
                 Assert.Equal(Wells, Model.WellElements.Count)
             End Sub)
     End Sub

@@ -94,16 +94,23 @@ Public Class UsersAndSourcesTests
                     End Sub
                 User.Start()
                 ' The message logged says plainly the source can't be opened here: no connection was tried
-                ' (the test host outlives a finalizer's exception, which would end the program).
-                Dim LastLogged = Function()
-                                     FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
-                                     Return CStr(FutureApp.DBForUndoChanges.OpenDataTable("SELECT TextOfEntry FROM LogEntries ORDER BY DateTimeOfEntry DESC LIMIT 1", Nothing).Rows(0)(0))
-                                 End Function
+                ' (the test host outlives a finalizer's exception, which would end the program). Read are
+                ' the entries logged since the last read: background maintenance of a database closed
+                ' earlier may log its own at any time.
+                Dim Seen = 0
+                Dim LoggedSince = Function()
+                                      FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
+                                      Dim Texts = FutureApp.DBForUndoChanges.OpenDataTable("SELECT TextOfEntry FROM LogEntries ORDER BY rowid", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
+                                      Dim Since = String.Join(vbLf, Texts.Skip(Seen))
+                                      Seen = Texts.Count
+                                      Return Since
+                                  End Function
+                LoggedSince()
                 Try
                     Assert.Null(FutureApp.FutureDatabaseFromAddress(Ftrl))
-                    Assert.Contains("SQL Server databases are not available on this machine", LastLogged())
+                    Assert.Contains("SQL Server databases are not available on this machine", LoggedSince())
                     Assert.Null(FutureApp.GenericDatabaseFromAddress(Mdb))
-                    Assert.Contains(".udl databases are not available on this machine", LastLogged())
+                    Assert.Contains(".udl databases are not available on this machine", LoggedSince())
                 Finally
                     User.Stop()
                 End Try
