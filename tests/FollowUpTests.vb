@@ -71,6 +71,13 @@ Public Class FollowUpTests
                 Dim Boxes = AsUser(Of TableEditWellSegmentForm)(Sub() fMainForm.GUIEditEntities(Wells, True, False),
                     Sub(Table)
                         Dim Grid = Table.DGVEditTable
+                        ' The user clicks once the table is drawn (Mono lays out the grid's scroll bars as it paints).
+                        Dim Drawn As Boolean
+                        AddHandler Grid.Paint, Sub() Drawn = True
+                        Grid.Invalidate()
+                        Do Until Drawn
+                            Windows.Forms.Application.DoEvents()
+                        Loop
                         FirstColumn = Grid.ColumnGroupByName("Cumulatives")(0).Index
                         Table.ToolStrip1.Items("CumulativesButton").PerformClick()
                         ShownAt = Grid.GetColumnDisplayRectangle(FirstColumn, False).X
