@@ -37,8 +37,11 @@ Public Class WorkSequenceTests
 
                 ' The user: Import in the edit form, the workbook given in its dialog, OK there, then OK.
                 ' Clicks are posted, as a user's are, so the timer ticks on inside the dialogs they open;
-                ' a click lost while a form is still being shown is given again a second later.
-                Dim Pressed As New List(Of String), Unexpected As New List(Of String), Ticks As Integer
+                ' a click lost while a form is still being shown is given again a second later. The edit
+                ' form is pressed only once its last click has returned: on Mono a closed dialog's
+                ' ShowDialog returns only at the next message, so an OK posted then closed the edit
+                ' form under the import still running.
+                Dim Pressed As New List(Of String), Unexpected As New List(Of String), Ticks As Integer, Clicking As Boolean
                 Dim User As New Timer With {.Interval = 100}
                 AddHandler User.Tick,
                     Sub()
@@ -50,10 +53,14 @@ Public Class WorkSequenceTests
                                 If Not Pressed.Contains("OK in dialog") Then Pressed.Add("OK in dialog")
                                 f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f, LoadWorkSequenceFromExcel).OKButton.PerformClick))
                             ElseIf TypeOf f Is EditWorkSequenceForm Then
-                                If Ticks Mod 10 <> 1 OrElse Application.OpenForms.OfType(Of LoadWorkSequenceFromExcel).Any Then Continue For
+                                If Ticks Mod 10 <> 1 OrElse Clicking Then Continue For
                                 If Not Pressed.Contains("Import") Then Pressed.Add("Import")
-                                Dim Form = DirectCast(f, EditWorkSequenceForm)
-                                f.BeginInvoke(New MethodInvoker(AddressOf If(Pressed.Contains("OK in dialog"), Form.OK_Button, Form.ImportButton).PerformClick))
+                                Dim Form = DirectCast(f, EditWorkSequenceForm), Button = If(Pressed.Contains("OK in dialog"), Form.OK_Button, Form.ImportButton)
+                                Clicking = True
+                                f.BeginInvoke(New MethodInvoker(Sub()
+                                                                    Button.PerformClick()
+                                                                    Clicking = False
+                                                                End Sub))
                             Else
                                 Unexpected.Add(f.Text)
                                 f.Close()
