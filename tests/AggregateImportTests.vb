@@ -25,7 +25,7 @@ Public Class AggregateImportTests
     ''' Runs Body as the user at its dialogs: Answer fills in and presses each dialog once; a message
     ''' box is answered No where it asks, otherwise with its first button.
     ''' </summary>
-    Private Shared Sub AsUser(Body As Action, Answer As Action(Of Form))
+    Friend Shared Sub AsUser(Body As Action, Answer As Action(Of Form))
         Dim Answered As New HashSet(Of Form)
         Dim User As New Timer With {.Interval = 100}
         AddHandler User.Tick,

@@ -58,45 +58,6 @@ Public Class DatabaseJobTests
         Return Db.OpenDataTable(Sql, Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
     End Function
 
-    ''' <summary>
-    ''' Runs Act while the user answers each dialog it opens with Answer, posted as a click is; a
-    ''' failure of Answer closes its dialog and fails the test.
-    ''' </summary>
-    Private Shared Sub AsUser(Act As Action, Answer As Action(Of Form))
-        Dim Answered As New List(Of Form), Failure As Exception = Nothing
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not Answered.Contains(x)).ToList
-                    Answered.Add(f)
-                    f.BeginInvoke(New MethodInvoker(
-                        Sub()
-                            Try
-                                Answer(f)
-                            Catch ex As Exception
-                                Failure = If(Failure, ex)
-                                f.Close()
-                            End Try
-                        End Sub))
-                Next
-            End Sub
-        User.Start()
-        Try
-            Act()
-        Finally
-            User.Dispose()
-        End Try
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-    End Sub
-
-    ''' <summary>Clicks the button of that text in the dialog.</summary>
-    Private Shared Sub Press(Parent As Control, Text As String)
-        For Each Child As Control In Parent.Controls
-            If TypeOf Child Is Button AndAlso Child.Text = Text Then CType(Child, Button).PerformClick() : Return
-            Press(Child, Text)
-        Next
-    End Sub
-
     <Fact>
     Public Sub NewFolderAndNewModelFromTheExplorersMenuAreWrittenToTheDatabase()
         TestProgram.Run(
@@ -108,7 +69,7 @@ Public Class DatabaseJobTests
 
                 ' Into the new folder, New > Run, its name typed and OK.
                 Browser.TreeView.SelectedNode = Browser.TreeView.Nodes.Find(FolderID, True).Single
-                AsUser(AddressOf Browser.RunLVToolStripMenuItem.PerformClick,
+                ExportJobTests.AsUser(AddressOf Browser.RunLVToolStripMenuItem.PerformClick,
                        Sub(f)
                            CType(f, frmExplorerNewItemName).NewItemNameTextBox.Text = "Well Plan"
                            CType(f, frmExplorerNewItemName).OK_Button.PerformClick()
@@ -154,7 +115,7 @@ Public Class DatabaseJobTests
                 fMainForm.CloseModel(SavedModel(Browser, "Old Plan"), False)
                 For Each Answer In {"No", "Yes"}
                     SelectRow(Browser, "Old Plan")
-                    AsUser(AddressOf Browser.DeleteRunSpectreToolStripMenuItem.PerformClick, Sub(f) Press(f, Answer))
+                    ExportJobTests.AsUser(AddressOf Browser.DeleteRunSpectreToolStripMenuItem.PerformClick, Sub(f) ExportJobTests.Press(f, Answer))
                     Browser.Database.PauseUntilBackgroundTransactionsExecuted("")
                     Assert.Equal(Answer = "No", ListNames(Browser).Contains("Old Plan"))
                     Assert.Equal(If(Answer = "No", 1, 0), Column(Browser.Database, "SELECT RunName FROM Runs WHERE RunName = 'Old Plan' AND RunType = 'Model'").Count)
@@ -178,7 +139,7 @@ Public Class DatabaseJobTests
                 ' Open Previous Version: the oldest of the list, OK; then OK to the place to restore it.
                 SelectRow(Browser, "Plan")
                 Dim Listed As New List(Of String)
-                AsUser(AddressOf Browser.OpenPreviousVersionToolStripMenuItem.PerformClick,
+                ExportJobTests.AsUser(AddressOf Browser.OpenPreviousVersionToolStripMenuItem.PerformClick,
                        Sub(f)
                            If TypeOf f Is OpenPreviousVersionForm Then
                                Dim Versions As ListView = CType(f, OpenPreviousVersionForm).VersionsListView
@@ -237,10 +198,10 @@ Public Class DatabaseJobTests
                 Dim Kept As Integer = Column(Db, "SELECT Well FROM GUIWells WHERE Run IN (SELECT Run FROM Runs)").Count
 
                 ' Run Maintenance Now: the database's file given in its dialog, Open.
-                AsUser(AddressOf fMainForm.RunMaintenanceNowToolStripButton.PerformClick,
+                ExportJobTests.AsUser(AddressOf fMainForm.RunMaintenanceNowToolStripButton.PerformClick,
                        Sub(f)
                            f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Db.Address
-                           Press(f, "Open")
+                           ExportJobTests.Press(f, "Open")
                        End Sub)
                 Dim Waited As Stopwatch = Stopwatch.StartNew
                 While Column(Db, Orphans).Count > 0 AndAlso Waited.ElapsedMilliseconds < 10000

@@ -27,48 +27,9 @@ Public Class ModelJobTests
         Return FutureApp.FutureDatabaseFromAddress(Address)
     End Function
 
-    ''' <summary>
-    ''' Runs Act while the user answers each dialog it opens with Answer, posted as a click is; a
-    ''' failure of Answer closes its dialog and fails the test.
-    ''' </summary>
-    Private Shared Sub AsUser(Act As Action, Answer As Action(Of Form))
-        Dim Answered As New List(Of Form), Failure As Exception = Nothing
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not Answered.Contains(x)).ToList
-                    Answered.Add(f)
-                    f.BeginInvoke(New MethodInvoker(
-                        Sub()
-                            Try
-                                Answer(f)
-                            Catch ex As Exception
-                                Failure = If(Failure, ex)
-                                f.Close()
-                            End Try
-                        End Sub))
-                Next
-            End Sub
-        User.Start()
-        Try
-            Act()
-        Finally
-            User.Dispose()
-        End Try
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-    End Sub
-
-    ''' <summary>Clicks the button of that text in the dialog.</summary>
-    Private Shared Sub Press(Parent As Control, Text As String)
-        For Each Child As Control In Parent.Controls
-            If TypeOf Child Is Button AndAlso Child.Text = Text Then CType(Child, Button).PerformClick() : Return
-            Press(Child, Text)
-        Next
-    End Sub
-
     ''' <summary>Renames the well in its edit form as a double-click opens it: the name typed, the box left, OK.</summary>
     Private Shared Sub RenameInForm(W As Well, NewName As String)
-        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {W}, False, False),
+        ExportJobTests.AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {W}, False, False),
                Sub(f)
                    With CType(f, EditWellForm)
                        .wf1_name.Focus()
@@ -91,14 +52,14 @@ Public Class ModelJobTests
 
                 ' Save As > Browse: the second database's file given in its dialog, Save; then
                 ' the name typed in the Save As window, OK.
-                AsUser(AddressOf fMainForm.SaveAsBrowseToolStripMenuItem.PerformClick,
+                ExportJobTests.AsUser(AddressOf fMainForm.SaveAsBrowseToolStripMenuItem.PerformClick,
                        Sub(f)
                            If TypeOf f Is frmSaveAsExplorer Then
                                CType(f, frmSaveAsExplorer).NameTextBox.Text = "Plan B"
                                CType(f, frmSaveAsExplorer).OK_Button.PerformClick()
                            Else
                                f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Second.Address
-                               Press(f, "Save")
+                               ExportJobTests.Press(f, "Save")
                            End If
                        End Sub)
                 Assert.True(fMainForm.CloseModel(M, False))
@@ -126,7 +87,7 @@ Public Class ModelJobTests
 
                 ' Undo list: the older of the two edits left chosen, OK.
                 Dim Listed As Integer
-                AsUser(AddressOf fMainForm.UndoListToolStripButton.PerformClick,
+                ExportJobTests.AsUser(AddressOf fMainForm.UndoListToolStripButton.PerformClick,
                        Sub(f)
                            Dim List As ListBox = CType(f, undo).List1
                            Listed = List.Items.Count
@@ -145,7 +106,7 @@ Public Class ModelJobTests
                 Dim Db As FUTUREDatabase = NewDatabase("Scenarios")
                 Dim Saved As Model = fMainForm.CreateNewModel("Plan", Db, "1")
                 ' Scenarios: a copy of Base added, then renamed, Close.
-                AsUser(AddressOf fMainForm.ScenariosToolStripButton.PerformClick,
+                ExportJobTests.AsUser(AddressOf fMainForm.ScenariosToolStripButton.PerformClick,
                        Sub(f)
                            With CType(f, ScenariosForm)
                                .NameTextBox.Text = "High"
@@ -163,7 +124,7 @@ Public Class ModelJobTests
 
                 ' In a new model, Read Scenario Settings from the saved scenario, Copy, OK, Close.
                 Dim Target As Model = fMainForm.CreateNewModel("Target")
-                AsUser(AddressOf fMainForm.ReadScenarioSettingsToolStripButton.PerformClick,
+                ExportJobTests.AsUser(AddressOf fMainForm.ReadScenarioSettingsToolStripButton.PerformClick,
                        Sub(f)
                            If TypeOf f Is CopyRunToScenario Then
                                With CType(f, CopyRunToScenario)
@@ -173,7 +134,7 @@ Public Class ModelJobTests
                                    .Close_Button.PerformClick()
                                End With
                            Else
-                               Press(f, "OK")
+                               ExportJobTests.Press(f, "OK")
                            End If
                        End Sub)
                 Assert.Equal(0.8, CType(Target.WellElements.Single()(Target.ActiveScenario), WellProperties).UptimeFactor)
@@ -190,7 +151,7 @@ Public Class ModelJobTests
                 M.WellElements(0).ApprovalStatus = EntityInModel.ApprovalStates.Submitted
                 M.WellElements(1).ApprovalStatus = EntityInModel.ApprovalStates.Approved
                 Assert.Equal(1, M.WellCountByApprovalStatus(EntityInModel.ApprovalStates.Approved))
-                AsUser(AddressOf fMainForm.ResetApprovalsToolStripButton.PerformClick, Sub(f) Press(f, "Yes"))
+                ExportJobTests.AsUser(AddressOf fMainForm.ResetApprovalsToolStripButton.PerformClick, Sub(f) ExportJobTests.Press(f, "Yes"))
                 Assert.All(M.WellElements, Sub(w) Assert.Equal(EntityInModel.ApprovalStates.Working, w.ApprovalStatus))
             End Sub)
     End Sub
@@ -204,7 +165,7 @@ Public Class ModelJobTests
                 Dim Extra As Well = fMainForm.GUIAddNewEntity(GetType(Well), B, False)
                 CType(B.WellElements(0)(B.ActiveScenario), WellProperties).UptimeFactor = 0.5
                 Dim Rows As New List(Of String)
-                AsUser(AddressOf fMainForm.CompareModelsToolStripButton.PerformClick,
+                ExportJobTests.AsUser(AddressOf fMainForm.CompareModelsToolStripButton.PerformClick,
                        Sub(f)
                            With CType(f, CompareModelsForm)
                                .ModelAComboBox.SelectedItem = A
@@ -227,7 +188,7 @@ Public Class ModelJobTests
                 B.WellElements(0).Name = "P-1"
                 Dim Shown As New List(Of String)
                 ' Compare Names: P-1's cell in B chosen, Rename, the old name typed, OK; then OK.
-                AsUser(AddressOf fMainForm.CompareNamesInOpenModelsToolStripButton.PerformClick,
+                ExportJobTests.AsUser(AddressOf fMainForm.CompareNamesInOpenModelsToolStripButton.PerformClick,
                        Sub(f)
                            If TypeOf f Is ReconcileWells Then
                                Dim Grid As DataGridView = CType(f, ReconcileWells).dgvReconcileEntities
@@ -237,7 +198,7 @@ Public Class ModelJobTests
                                CType(f, ReconcileWells).OKButton.PerformClick()
                            Else
                                f.Controls.OfType(Of TextBox).Single.Text = "NewWell_1"
-                               Press(f, "OK")
+                               ExportJobTests.Press(f, "OK")
                            End If
                        End Sub)
                 Assert.Equal("NewWell_1", B.WellElements.Single.Name)
@@ -266,7 +227,7 @@ Public Class ModelJobTests
 
                 ' Compare to Historicals: the model's name of the unmatched well typed over, OK.
                 Dim Before As New List(Of String), After As New List(Of String)
-                AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
+                ExportJobTests.AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
                        Sub(f)
                            Dim Grid As DataGridView = CType(f, CheckAgainstHistoricals).sdgvMergedData
                            Dim Rows = Function() Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) Convert.ToString(r.Cells("NamesFromModel").Value) & "|" & Convert.ToString(r.Cells("NamesFromHist").Value)).ToList

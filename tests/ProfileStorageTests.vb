@@ -47,32 +47,6 @@ Public Class ProfileStorageTests
         Return M.Database.DatabaseRunFromId(M.ForecastDefinitions(0).ForecastRun.ID)
     End Function
 
-    ''' <summary>
-    ''' Runs Body as the user at its dialogs: Answer fills in and presses each dialog once; a message
-    ''' box is answered No where it asks, otherwise with its first button.
-    ''' </summary>
-    Private Shared Sub AsUser(Body As Action, Answer As Action(Of Form))
-        Dim Answered As New HashSet(Of Form)
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Answered.Add(x)).ToList
-                    If f.GetType.Name <> "MessageBoxForm" Then
-                        Answer(f)
-                    Else
-                        Dim Buttons = f.Controls.OfType(Of Button).ToList
-                        f.BeginInvoke(New MethodInvoker(AddressOf If(Buttons.FirstOrDefault(Function(b) b.Text = "No"), Buttons(0)).PerformClick))
-                    End If
-                Next
-            End Sub
-        User.Start()
-        Try
-            Body()
-        Finally
-            User.Stop()
-        End Try
-    End Sub
-
     <Fact>
     Public Sub UncompressedForecastIsReadBackAndExportedToVOLTS()
         TestProgram.Run(
@@ -86,7 +60,7 @@ Public Class ProfileStorageTests
                 Assert.Equal(500.0, W1.Oil.RatePerCalendarDay(0), 6)
 
                 ' Export > VOLTS: the database, the forecast and the VOLTS run name, then OK.
-                AsUser(Sub() fMainForm.VOLTSToolStripMenuItem.PerformClick(),
+                AggregateImportTests.AsUser(Sub() fMainForm.VOLTSToolStripMenuItem.PerformClick(),
                        Sub(f)
                            With DirectCast(f, ExportForVOLTS)
                                .dbBox.Text = Forecast.Database.Address
@@ -116,7 +90,7 @@ Public Class ProfileStorageTests
                 Dim OldGuid As String = Spectre.ID
 
                 ' Tools > Change Spectre GUID: the database and the spectre, the GUID offered, OK.
-                AsUser(Sub() fMainForm.ChangeSpectreGUIDToolStripButton.PerformClick(),
+                AggregateImportTests.AsUser(Sub() fMainForm.ChangeSpectreGUIDToolStripButton.PerformClick(),
                        Sub(f)
                            With DirectCast(f, ChangeDbItemGUID)
                                .DatabaseComboBox.SelectedItem = Spectre.Database
