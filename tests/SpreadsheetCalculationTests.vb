@@ -84,13 +84,14 @@ Public Class SpreadsheetCalculationTests
                 Dim Db As FUTUREDatabase = NewDatabaseAndWorkbook(Workbook)
 
                 ' The user: Import with the database only (a mistake), then with the workbook typed
-                ' in, then Close.
-                Dim Pressed As New List(Of String)
+                ' in, then Close; each press once the last has returned (its message, shown inside
+                ' the click, may not be on screen yet at the next tick).
+                Dim Pressed As New List(Of String), Clicking As Boolean
                 Dim Messages = AsUser(Sub() fMainForm.ImportSpreadsheetToolStripButton.PerformClick(),
                     Function(f)
                         Dim Import = TryCast(f, ImportSpreadsheetForCalculationsForm)
                         If Import Is Nothing Then Return False
-                        If Pressed.Count = 3 Then Return True
+                        If Pressed.Count = 3 OrElse Clicking Then Return True
                         If Pressed.Count = 0 Then
                             Import.DatabaseBrowseControl.Text = Db.Address
                         ElseIf Pressed.Count = 1 Then
@@ -99,7 +100,11 @@ Public Class SpreadsheetCalculationTests
                         End If
                         Dim Button As Button = If(Pressed.Count < 2, Import.OKButton, Import.CancelButton_Renamed)
                         Pressed.Add(Button.Text)
-                        Import.BeginInvoke(New MethodInvoker(AddressOf Button.PerformClick))
+                        Clicking = True
+                        Import.BeginInvoke(New MethodInvoker(Sub()
+                                                                 Button.PerformClick()
+                                                                 Clicking = False
+                                                             End Sub))
                         Return True
                     End Function)
 
