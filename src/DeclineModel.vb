@@ -87,7 +87,8 @@ Public MustInherit Class DeclineModel
         End Set
     End Property
     ''' <summary>
-    ''' Hyperbolic exponent, kept between 0.001 and 0.999.
+    ''' Hyperbolic exponent, kept between 0.001 and 0.999. The edit forms' b box writes bh for every
+    ''' equation but the exponential, so on a C-curve it sets bc, the b the C-curve reads.
     ''' </summary>
     Public Property bh As Double
         Get
@@ -95,7 +96,7 @@ Public MustInherit Class DeclineModel
         End Get
         Set(value As Double)
             If Double.IsNaN(value) Then Exit Property
-            m_bh = Math.Min(0.999, Math.Max(0.001, value))
+            If m_Equation = DeclineEquation.ftCcurve Then bc = value Else m_bh = Math.Min(0.999, Math.Max(0.001, value))
             OnParametersChanged()
         End Set
     End Property
@@ -274,7 +275,9 @@ Public MustInherit Class DeclineModel
             Dim f As Double = If(MovableHCIIP > 0, Q / MovableHCIIP, 0)
             Dim Exponent As Double = Math.Min(700, ac + bc * f + cc * f * f)
             If Not TypeOf Me Is DeclineModel_Rate Then Return 1 / (1 + Math.Exp(Exponent))
-            ' A rate on a C-curve follows the cut, scaled to the plateau value at the plateau end.
+            ' A rate on a C-curve follows the cut, scaled to the plateau value at the plateau end,
+            ' and stops at its UR (MovableHCIIP) as the other declines do at theirs.
+            If Q >= MovableHCIIP Then Return 0
             f = If(MovableHCIIP > 0, m_CumAtPlateauEnd / MovableHCIIP, 0)
             If Q > m_CumAtPlateauEnd OrElse Not m_UsePlateau Then Return m_dQ_dX_OnPlateau * (1 + Math.Exp(Math.Min(700, ac + bc * f + cc * f * f))) / (1 + Math.Exp(Exponent))
         End If
@@ -321,7 +324,8 @@ Public MustInherit Class DeclineModel
                 Dim Mid As Double = 0.5 * (Low + High)
                 If XFromCum(Mid) < X Then Low = Mid Else High = Mid
             Next
-            Return 0.5 * (Low + High)
+            ' High, which stays at MovableHCIIP once X is past the time the curve takes to reach it.
+            Return High
         End If
         If X <= 0 AndAlso m_UsePlateau Then Return m_CumAtPlateauEnd + X * m_dQ_dX_OnPlateau
         Dim D As Double = d_Nominal, qi As Double = m_dQ_dX_OnPlateau

@@ -86,7 +86,7 @@ Public Class WellDeclineTests
                         Assert.Equal("2000", F.OilRateAtDeclineStartTextBox.Text)
                     End Sub)
                 ' The rate is the C-curve's oil cut 1/(1 + exp(f)), f = Np/3 MM stb, scaled to 2000 at the start.
-                For Each Np In {0, 1000000.0, 2000000.0, 3000000.0}
+                For Each Np In {0, 1000000.0, 2000000.0}
                     Assert.Equal(2000 * 2 / (1 + Math.Exp(Np / 3000000.0)), Props.ProductionModel.ChartOilRateFromCumulative(Np), 6)
                 Next
             End Sub)
@@ -138,6 +138,60 @@ Public Class WellDeclineTests
                     Assert.Equal(0.02 * P.ProdGas.RatePerCalendarDay(i), P.Oil.RatePerCalendarDay(i), 6)
                     Assert.Equal(0.005 * P.ProdGas.RatePerCalendarDay(i), P.Water.RatePerCalendarDay(i), 6)
                 Next
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CcurveFollowsTheTypedBAndTheWellStopsAtItsUR()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("CcurveB")
+                ' 2000 * (1 + e^a) / (1 + e^(a + b Np/UR)), a = -2, UR 3 MM stb.
+                Dim Curve = Function(b As Double, Np As Double) 2000 * (1 + Math.Exp(-2)) / (1 + Math.Exp(-2 + b * Np / 3000000.0))
+                Dim Props As WellProperties = AddWellThroughForm(M,
+                    Sub(F)
+                        F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
+                        TypeInto(F.OilRateAtDeclineStartTextBox, "2000", F.urOrDeclineRateTextBox)
+                        TypeInto(F.urOrDeclineRateTextBox, "3", F.OilRateAtDeclineStartTextBox)
+                        ' The water cut reaches 100% only at 100 MM stb.
+                        TypeInto(F.urOrDeclineCutTextBox, "100", F.OilRateAtDeclineStartTextBox)
+                        F.optionCcurveRate.PerformClick()
+                        TypeInto(F.a_rateTextBox, "-2", F.b_rateTextBox)
+                        For Each b In {5, 1}
+                            TypeInto(F.b_rateTextBox, CStr(b), F.a_rateTextBox)
+                            Assert.Equal(Curve(b, 1000000.0), F.DataWellSegment.ProductionModel.ChartOilRateFromCumulative(1000000.0), 6)
+                        Next
+                    End Sub)
+                ' The forecast follows the curve until 3 MM stb are produced (day 1628), then the well stops.
+                Dim P As DatabaseProductionProfile = Forecast(M, Props.Name)
+                For i = 0 To 59
+                    Assert.Equal(If(P.Oil.Cumulative(i) < 3000000.0, Curve(1, P.Oil.Cumulative(i)), 0), P.Oil.RatePerCalendarDay(i), 6)
+                Next
+                Assert.Equal(0.0, P.Oil.RatePerCalendarDay(59))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DragOnTheGasRateCumChartChangesTheGasDecline()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("PZDrag")
+                Dim Dropped As (X As Double, Y As Double)
+                Dim Props As WellProperties = AddWellThroughForm(M,
+                    Sub(F)
+                        F.wf2_opt_gas.PerformClick()
+                        F.SSTab1.SelectedTab = F._SSTab1_GasTabPage
+                        TypeInto(F.GasRateAtDeclineStartTextBox, "5000", F.urOrDeclineGasRateTextBox)
+                        TypeInto(F.urOrDeclineGasRateTextBox, "10", F.GasRateAtDeclineStartTextBox)
+                        F.SSTab1.SelectedTab = F.ChartsTabPage
+                        F.EnlargeButton3.PerformClick()
+                        Dim Chart = WellHistoryFitTests.Descendants(F).OfType(Of InteractivePZChartForm).Single
+                        Assert.Equal({"ProdGas_Base", "OGR_Base", "WGR_Base"}, Chart.AdjustableLines.Select(Function(l) l.Title))
+                        Dropped = WellHistoryFitTests.DragDeclinePoint(Chart)
+                        Assert.NotEqual(5000.0, CDbl(F.GasRateAtDeclineStartTextBox.Text))
+                    End Sub)
+                ' The gas decline now runs through the dropped point.
+                Assert.Equal(Dropped.Y, Props.ProductionModel.ChartGasRateFromCumulative(Dropped.X), 6)
             End Sub)
     End Sub
 
