@@ -231,9 +231,9 @@ Friend Class InteractivePZChartForm
         End If
         ' Prediction start and end marker series are set up before the scenario lines.
         SetUpPredictionStartAndEndPointSeries(True)
-        ' Forecast lines are drawn only for a single-well network. Other network types show
-        ' measured points alone.
-        If NetworkType = Network.NetworkTypeList.single_well Then
+        ' Forecast lines are drawn only on the chart of one production well (NetworkType 0, as the
+        ' water-cut chart tests it). Injection wells show measured points alone.
+        If NetworkType = Network.NetworkTypeList.ftProduction Then
             'solo an cell well
             Dim ThisDataProductionSource As IProductionSource
             For Each ModelEntity_ In MyModelEntity.GetEditableScenarioEntities
@@ -318,7 +318,7 @@ Friend Class InteractivePZChartForm
     ''' </summary>
     Public Overrides Sub UpdateCurveSetUp_DerivedClassSpecific()
 
-        If NetworkType = Network.NetworkTypeList.single_well Then
+        If NetworkType = Network.NetworkTypeList.ftProduction Then
 
             'solo gas well
             For Each TL1 In GasRateAdjustableLines

@@ -213,7 +213,6 @@ Public Class Network
         MultiInflow = -3
         ConversionNetwork = -4
         Secondary = -5
-        single_well = -6
     End Enum
     Sub New()
         MyBase.New()
