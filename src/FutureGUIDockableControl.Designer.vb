@@ -13,7 +13,7 @@ Partial Public Class FutureGUIDockableControl
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
             'Bring departure of self to the notice of the Dock that's containing us
-            If m_parentDock IsNot Nothing Then
+            If disposing AndAlso m_parentDock IsNot Nothing Then
                 m_parentDock.RemoveDockedControl(Me)
                 m_parentDock = Nothing
             End If

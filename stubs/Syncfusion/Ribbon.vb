@@ -473,6 +473,11 @@ Namespace Syncfusion.Windows.Forms.Tools
             Return New Size(width + InnerStrip.Padding.Horizontal + Padding.Horizontal, height + InnerStrip.Padding.Vertical + Padding.Vertical)
         End Function
 
+        ''' <summary>Mono's host disposes its control from the finalizer too, laying out a group whose font may be finalized already: only Dispose does here.</summary>
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then MyBase.Dispose(disposing)
+        End Sub
+
         ''' <summary>Draws the stacked column like a group, without a border of its own.</summary>
         Private Class ColumnRenderer
             Inherits ToolStripProfessionalRenderer
@@ -533,6 +538,11 @@ Namespace Syncfusion.Windows.Forms.Tools
         Public Overrides Function GetPreferredSize(constrainingSize As Size) As Size
             Return CheckBoxControl.GetPreferredSize(constrainingSize) + Padding.Size
         End Function
+
+        ''' <summary>Mono's host disposes its control from the finalizer too, laying out a group whose font may be finalized already: only Dispose does here.</summary>
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then MyBase.Dispose(disposing)
+        End Sub
 
         ''' <summary>The check box fills the bounds its strip gives this item.</summary>
         Protected Overrides Sub OnBoundsChanged()
