@@ -234,6 +234,9 @@ Public Class CheckAgainstHistoricals
             m_DTMerged.Merge(m_DTfromHistorical, preserveChanges:=False, missingSchemaAction:=MissingSchemaAction.AddWithKey)
             m_BSforDataTable = New BindingSource
             m_BSforDataTable.DataSource = m_DTMerged
+            ' Mono's grid binds again when its handle is made, with new columns that lack the set-up
+            ' below: the handle is made before the grid is bound.
+            sdgvMergedData.Handle.ToString()
             sdgvMergedData.DataSource = m_BSforDataTable
 
             ' Sorting on the merged key interleaves names from both sources alphabetically.
@@ -327,7 +330,16 @@ Public Class CheckAgainstHistoricals
 
             End If
 
+            ' Mono's grid is still leaving the cell here, and fails on a cell of a row that
+            ' RebuildRows removed: the rows are rebuilt once it has left it.
+            BeginInvoke(New MethodInvoker(Sub() RebuildRows(newName, existingName)))
+        Catch ex As Exception
+            Utilities.ErrorsFromGUI(True, ex, "", Nothing)
+        End Try
+    End Sub
 
+    Private Sub RebuildRows(newName As String, existingName As String)
+        Try
             'deal with the data source records
             Dim DRoldRecord As DataRow = m_DTMerged.Rows.Find(existingName)
 

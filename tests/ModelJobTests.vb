@@ -225,7 +225,8 @@ Public Class ModelJobTests
                 Dim Renamed As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, False)
                 M.HistoricalSpectreID = Historicals.ID
 
-                ' Compare to Historicals: the model's name of the unmatched well typed over, OK.
+                ' Compare to Historicals: the model's name of the unmatched well typed over, its
+                ' historical cell clicked, OK once the grid shows the rename.
                 Dim Before As New List(Of String), After As New List(Of String)
                 ExportJobTests.AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
                        Sub(f)
@@ -235,13 +236,39 @@ Public Class ModelJobTests
                            Grid.CurrentCell = Grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) Convert.ToString(r.Cells("NamesFromModel").Value) = "NewWell_2").Cells("NamesFromModel")
                            Grid.BeginEdit(True)
                            Grid.EditingControl.Text = "P-2"
-                           Grid.EndEdit()
-                           After.AddRange(Rows())
-                           CType(f, CheckAgainstHistoricals).OKButton.PerformClick()
+                           Grid.CurrentCell = Grid.CurrentRow.Cells("NamesFromHist")
+                           f.BeginInvoke(New MethodInvoker(Sub()
+                                                               After.AddRange(Rows())
+                                                               CType(f, CheckAgainstHistoricals).OKButton.PerformClick()
+                                                           End Sub))
                        End Sub)
                 Assert.Equal({"NewWell_1|NewWell_1", "NewWell_2|", "|P-2"}, Before)
                 Assert.Equal({"NewWell_1|NewWell_1", "P-2|P-2"}, After)
                 Assert.Equal("P-2", Renamed.Name)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WellRenamedInTheHistoricalsCheckIsRestoredByCancel()
+        TestProgram.Run(
+            Sub()
+                Dim W As Well = fMainForm.CreateNewModel("Cancelled").WellElements.Single
+                ' Compare to Historicals (none here): the well's name typed over in the column
+                ' headed by the model's name, the next cell clicked, Cancel.
+                Dim Typed As String = Nothing
+                ExportJobTests.AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
+                       Sub(f)
+                           With CType(f, CheckAgainstHistoricals)
+                               .sdgvMergedData.CurrentCell = .sdgvMergedData(0, 0)
+                               .sdgvMergedData.BeginEdit(True)
+                               .sdgvMergedData.EditingControl.Text = "P-1"
+                               .sdgvMergedData.CurrentCell = .sdgvMergedData(2, 0)
+                               Typed = .sdgvMergedData.Columns(0).HeaderText & "|" & W.Name
+                               .Cancel_Button.PerformClick()
+                           End With
+                       End Sub)
+                Assert.Equal("Cancelled|P-1", Typed)
+                Assert.Equal("NewWell_1", W.Name)
             End Sub)
     End Sub
 
