@@ -712,6 +712,7 @@ Public Class DatabaseProductionProfile
     End Sub
     ''' <summary>
     ''' Reads rows of CumulativesandPressures in date order, as CreateDataTableOfRows makes them.
+    ''' No period starts at the last date, so it has no rates.
     ''' </summary>
     Private Sub ReadFromRows(ByVal Rows As DataRowCollection)
         ReDimArrays(Rows.Count - 1, False)
@@ -726,7 +727,7 @@ Public Class DatabaseProductionProfile
             For f As Integer = 0 To m_Arrays.Length - 1
                 If RowColumnNames(f) Is Nothing Then Continue For
                 m_Arrays(f).Cumulative(i) = RemoveDBNulls(Row(RowColumnNames(f)))
-                m_Arrays(f).Array(i) = RemoveDBNulls(PeriodEnd(RowColumnNames(f) & "PerCalendarDay"))
+                If i < UpperBound Then m_Arrays(f).Array(i) = RemoveDBNulls(PeriodEnd(RowColumnNames(f) & "PerCalendarDay"))
             Next
         Next
         m_NoDataFound = UpperBound < 0

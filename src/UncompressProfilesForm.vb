@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Writes the compressed profile arrays of a Model's forecasts (or of one forecast) also as rows of
-''' CumulativesandPressures, one per date, so external SQL queries can read them. Entities that
-''' already have rows there are skipped.
+''' CumulativesandPressures, one per date as an uncompressed forecast writes them, so external SQL
+''' queries can read them. Entities that already have rows there are skipped.
 ''' </summary>
 Public Class UncompressProfilesForm
 
@@ -30,26 +30,11 @@ Public Class UncompressProfilesForm
             For Each Forecast As DatabaseRun In Forecasts
                 If Not Forecast.UseCompressedProfiles Then Continue For
                 Dim AlreadyUncompressed As HashSet(Of String) = Forecast.GetEntitiesWithUncompressedProfiles()
-                Dim Insert As New SqlInsertStringForProductionProfile(Forecast.Database)
                 For Each NameAndProfile In Forecast.GetAllDatabaseProductionProfiles()
                     If AlreadyUncompressed.Contains(NameAndProfile.Key) Then Continue For
-                    Dim Table As DataTable = NameAndProfile.Value.CreateDataTableForProfiles()
-                    For Each Row As DataRow In Table.Rows
-                        Insert.ChangeValue("Run", Forecast.ID)
-                        Insert.ChangeValue("Name", NameAndProfile.Key)
-                        Insert.ChangeValue("DatePoint", Row("Date"))
-                        ' Table columns "OilCumulative", "TotalGasPerCalendarDay" ... become the
-                        ' table's "Oil", "GasPerCalendarDay" ...
-                        For Each Column As DataColumn In Table.Columns
-                            Dim FieldName As String = Column.ColumnName.Replace("TotalGas", "Gas")
-                            If FieldName.EndsWith("Cumulative") Then FieldName = FieldName.Substring(0, FieldName.Length - "Cumulative".Length)
-                            If Insert.Fields.Contains(FieldName) Then Insert.ChangeValue(FieldName, Row(Column))
-                        Next
-                        Insert.SubmitCurrentValuesToGroup()
-                    Next
+                    NameAndProfile.Value.WriteToCumulativesAndPressuresTableWithTimestepMerging(Forecast.Database, Forecast.ID, 0)
                     ProfilesWritten += 1
                 Next
-                Insert.SubmitGroup()
             Next
             EvvezoTaskDialog.EvvezoMessageBox.Show(ProfilesWritten & " profiles written uncompressed.", "Uncompress Profiles", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.DialogResult = DialogResult.OK

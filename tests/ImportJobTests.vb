@@ -558,7 +558,9 @@ Public Class ImportJobTests
                 Dim Well = Rows.Where(Function(r) CStr(r("Name")) = "NewWell_1").ToList
                 Assert.Equal(Forecast.GetDatabaseProfile("NewWell_1").Dates, Well.Select(Function(r) CDate(r("DatePoint"))))
                 Assert.Equal({Jan, Feb}, Well.Take(2).Select(Function(r) CDate(r("DatePoint"))))
-                Assert.Equal(500.0, CDbl(Well(0)("OilPerCalendarDay")), 6)
+                ' As an uncompressed forecast writes them: January's rate on the row ending January.
+                Assert.True(IsDBNull(Well(0)("OilPerCalendarDay")))
+                Assert.Equal(500.0, CDbl(Well(1)("OilPerCalendarDay")), 6)
             End Sub)
     End Sub
 

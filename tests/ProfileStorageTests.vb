@@ -53,11 +53,13 @@ Public Class ProfileStorageTests
             Sub()
                 Dim Forecast As DatabaseRun = CalculatedForecast(False)
                 Assert.False(Forecast.UseCompressedProfiles)
-                ' Read back from its rows, dates as dates: January 2030 at 500 stb/d.
+                ' Read back from its rows, dates as dates: January 2030 at 500 stb/d, and no rate at the
+                ' last date (no period starts there), as a compressed run reads it.
                 Dim W1 As DatabaseProductionProfile = Forecast.GetDatabaseProfile("NewWell_1")
                 Assert.Equal(25, W1.Dates.Length)
                 Assert.Equal({New Date(2030, 1, 1), New Date(2030, 2, 1)}, W1.Dates.Take(2))
                 Assert.Equal(500.0, W1.Oil.RatePerCalendarDay(0), 6)
+                Assert.Equal(0.0, W1.Oil.RatePerCalendarDay(24))
 
                 ' Export > VOLTS: the database, the forecast and the VOLTS run name, then OK.
                 AggregateImportTests.AsUser(Sub() fMainForm.VOLTSToolStripMenuItem.PerformClick(),
