@@ -397,14 +397,17 @@ Public MustInherit Class EntityInModelWithForecastProfile
         Dim t As Integer = Math.Min(Run.CurrentTimeStepIndex, Source.UpperBound)
         Dim r As Integer = ReportIndexOfTimeStep(Run, t)
         If r < 0 OrElse r > ReportingProfile.UpperBound Then Exit Sub
-        ' A variant's results hold the rates of each step only: its cumulatives are their sum.
-        For k As Integer = 1 To If(Run.IsRatesCalculatedFromCumulatives, 0, t)
-            Dim Days As Double = (Run.TimeStepArray(k) - Run.TimeStepArray(k - 1)).TotalDays
-            For Each Fluid As DatabaseProductionProfile.RateAndCumulativeArray In Source.RateAndCumulativeArrays
-                Fluid.Cumulative(k) = Fluid.Cumulative(k - 1) + Fluid.Array(k - 1) * Days
+        ' A variant's results hold the rates of each step only: its cumulatives are their sum,
+        ' carried on over the steps calculated since the last report step.
+        If Not Run.IsRatesCalculatedFromCumulatives Then
+            For k As Integer = Run.PreviousReportStepIndex + 1 To t
+                Dim Days As Double = (Run.TimeStepArray(k) - Run.TimeStepArray(k - 1)).TotalDays
+                For Each Fluid As DatabaseProductionProfile.RateAndCumulativeArray In Source.RateAndCumulativeArrays
+                    Fluid.Cumulative(k) = Fluid.Cumulative(k - 1) + Fluid.Array(k - 1) * Days
+                Next
+                Source.CumulativeOperatingDays(k) = Source.CumulativeOperatingDays(k - 1) + Source.UptimeFraction(k - 1) * Days
             Next
-            Source.CumulativeOperatingDays(k) = Source.CumulativeOperatingDays(k - 1) + Source.UptimeFraction(k - 1) * Days
-        Next
+        End If
         CarryCumulativesForward(Source, t, r)
         With ReportingProfile
             If r > 0 AndAlso t > 0 Then
