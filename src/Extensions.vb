@@ -36,11 +36,11 @@ Public Module Extensions
     ''' <summary>
     ''' Appends the items joined by the separator, ItemsPerLine to a line (0: all on one line), each
     ''' line starting with LinePrefix. With MaxItems above 0, only that many are listed and the rest
-    ''' are counted. Items are listed by their text (an entity by its name).
+    ''' are counted.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension>
-    Public Sub AppendGroupedList(Builder As Text.StringBuilder, Separator As String, Items As IEnumerable, ItemsPerLine As Integer, MaxItems As Integer, LinePrefix As String)
-        Dim AllItems As List(Of String) = Items.Cast(Of Object).Select(Function(i) i.ToString).ToList
+    Public Sub AppendGroupedList(Builder As Text.StringBuilder, Separator As String, Items As IEnumerable(Of String), ItemsPerLine As Integer, MaxItems As Integer, LinePrefix As String)
+        Dim AllItems As List(Of String) = Items.ToList
         Dim Listed As List(Of String) = If(MaxItems > 0, AllItems.Take(MaxItems).ToList, AllItems)
         Dim PerLine As Integer = If(ItemsPerLine > 0, ItemsPerLine, Math.Max(Listed.Count, 1))
         For i = 0 To Listed.Count - 1 Step PerLine

@@ -34,7 +34,7 @@ Public Class LoadEntityPropsFromExcel
         PreviewDataGridView.DataSource = m_PM.DataPreviewBindingSource
 
         MappingsDataGridView.AutoGenerateColumns = False
-        PropertyColumn.CellTemplate = New PropertyComboBoxCell
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then PropertyColumn.CellTemplate = New PropertyComboBoxCell
         PropertyColumn.DataSource = m_PM.EntityPropertiesList
         PropertyColumn.DisplayMember = "DisplayText"
         PropertyColumn.ValueType = GetType(EntityPropertyInformation)
@@ -42,13 +42,14 @@ Public Class LoadEntityPropsFromExcel
     End Sub
 
     ''' <summary>
-    ''' A property cell that turns the text chosen in its list back into the listed property, as
-    ''' Windows does; Mono's combo cell converts the text to the value type and fails.
+    ''' A property cell that turns the text chosen in its list back into the listed property (none
+    ''' for text not in the list), as Windows does; Mono's combo cell converts the text to the
+    ''' value type and fails, so the cell is used on Mono only.
     ''' </summary>
     Private Class PropertyComboBoxCell
         Inherits DataGridViewComboBoxCell
         Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As ComponentModel.TypeConverter, valueTypeConverter As ComponentModel.TypeConverter) As Object
-            Return DirectCast(DataSource, IEnumerable(Of EntityPropertyInformation)).First(Function(p) p.DisplayText = CStr(formattedValue))
+            Return DirectCast(DataSource, IEnumerable(Of EntityPropertyInformation)).FirstOrDefault(Function(p) p.DisplayText = CStr(formattedValue))
         End Function
     End Class
 

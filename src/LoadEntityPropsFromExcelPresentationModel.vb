@@ -839,7 +839,7 @@ Public Class LoadEntityPropsFromExcelPresentationModel
         ' Prompt the user as to the number of new entities created.
         If newlyCreatedEntites.Count > 0 Then
             Dim message As New Text.StringBuilder("New entities created: " & Environment.NewLine)
-            message.AppendGroupedList(", ", newlyCreatedEntites, 0, 0, "")
+            message.AppendGroupedList(", ", newlyCreatedEntites.Select(Function(e) e.Name), 0, 0, "")
             EvvezoTaskDialog.ShowInformationMessage(fMainForm,
                                                      "Number of new entities created: " & newlyCreatedEntites.Count.ToString(),
                                                      "", "", message.ToString)
