@@ -84,9 +84,9 @@ Friend Class FtrlContent
                 OracleConn.Unicode = True
                 CurrentDbConnection = OracleConn
             Case global.FUTURE.DatabaseType.ftMicrosoftSQLServer
-                ' SqlClient for .NET Framework connects through its Windows network library (SNI). Elsewhere its failed load leaves
-                ' a half-built SNILoadHandle whose finalizer ends the whole program under Mono, so it is not tried.
-                If Environment.OSVersion.Platform = PlatformID.Unix Then Throw New NotSupportedException("SQL Server databases are not available on this machine: Microsoft.Data.SqlClient needs its Windows network library (SNI).")
+                ' SqlClient for .NET Framework connects through its Windows network library (SNI). Under Mono its failed load leaves
+                ' a half-built SNILoadHandle whose finalizer ends the whole program, so it is not tried there.
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotSupportedException("SQL Server databases are not available on this machine: Microsoft.Data.SqlClient needs its Windows network library (SNI).")
                 CurrentDbConnection = New SqlConnection
             Case DatabaseType.ftSqlServerCompact
                 CurrentDbConnection = New System.Data.SqlServerCe.SqlCeConnection

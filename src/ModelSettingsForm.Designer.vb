@@ -727,8 +727,6 @@ Partial Class ModelSettingsForm
         Me.AcceptButton = Me.start_ok
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.CancelButton = Me.start_cancel
-        ' CancelButton gives the button DialogResult Cancel; start_cancel_Click closes the form itself.
-        Me.start_cancel.DialogResult = System.Windows.Forms.DialogResult.None
         Me.ClientSize = New System.Drawing.Size(502, 695)
         Me.Controls.Add(Me.TableLayoutPanel1)
         Me.Controls.Add(Me.TabControl1)

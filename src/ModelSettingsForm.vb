@@ -6,6 +6,8 @@ Friend Class ModelSettingsForm
 		
 		MyBase.New()
         InitializeComponent()
+        ' CancelButton gives the button DialogResult Cancel; start_cancel_Click closes the form itself.
+        start_cancel.DialogResult = DialogResult.None
         FormTools.ApplyOSFont(Me)
         m_Run = xRun
 		

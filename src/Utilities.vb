@@ -1693,7 +1693,7 @@ Friend Module Utilities
 
 
     ''' <summary>
-    ''' "C:\a\b.txt" gives "C:\a", and "/tmp/a/b.txt" gives "/tmp/a". A path with neither a
+    ''' "C:\a\b.txt" gives "C:\a", and "/data/a/b.txt" gives "/data/a". A path with neither a
     ''' backslash nor a slash passes -1 to Left, which throws.
     ''' </summary>
     Public Function Directory(ByRef FileAddress As String) As String
