@@ -72,8 +72,10 @@ Public Class DeclineModel_OilWater
                 Return RateModel.dQ_dXAtCum(CumOil) / Cut
         End Select
     End Function
-    Private Function OilRateAt(ByVal CumOil As Double) As Double
+    Friend Function OilRateAt(ByVal CumOil As Double) As Double
         If LiquidCalculationType = LiquidCalculationTypes.CutDeclineWithLiquidTrend Then Return CutModel.dQ_dXAtCum(CumOil) * LiquidRateAt(CumOil)
+        ' Independent declines give no oil once the cut decline reaches 100% water (no liquid).
+        If LiquidCalculationType = LiquidCalculationTypes.IndependentCutAndRateDeclines AndAlso CutModel.dQ_dXAtCum(CumOil) <= 0 Then Return 0
         Return RateModel.dQ_dXAtCum(CumOil)
     End Function
     Private Function CutAt(ByVal CumOil As Double) As Double

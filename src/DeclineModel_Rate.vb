@@ -10,10 +10,14 @@ Public Class DeclineModel_Rate
     End Sub
 
     ''' <summary>
-    ''' Rate per operating day at the current point.
+    ''' Rate per operating day at the current point. The oil-rate decline of an oil and water model
+    ''' gives that model's oil rate (the cut times the liquid trend for a cut decline with a liquid
+    ''' trend, none at 100% water), as the forecast takes the oil rate from it.
     ''' </summary>
     Public ReadOnly Property HydrocarbonRate As Double
         Get
+            Dim OilWater As DeclineModel_OilWater = ParentOilWaterDeclineModel
+            If OilWater IsNot Nothing AndAlso Me Is OilWater.RateModel Then Return OilWater.OilRateAt(CumHydrocarbon)
             Return dQ_dX
         End Get
     End Property

@@ -80,6 +80,8 @@ Public Class WellDeclineTests
                 Dim Props As WellProperties = AddWellThroughForm(M,
                     Sub(F)
                         F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
+                        ' 100% water (where the oil stops) at 4 MM stb, past the points read below.
+                        TypeInto(F.urOrDeclineCutTextBox, "4", F.OilRateAtDeclineStartTextBox)
                         TypeInto(F.OilRateAtDeclineStartTextBox, "2000", F.urOrDeclineRateTextBox)
                         TypeInto(F.urOrDeclineRateTextBox, "3", F.OilRateAtDeclineStartTextBox)
                         F.optionCcurveRate.PerformClick()
