@@ -310,12 +310,19 @@ Public Class ProductionModel
     End Property
     Public Function ChartOilRateFromOADate(ByVal OADate As Double) As Double
         If IsTable Then Return ChartRate(Table.OilRateFromOADate(OADate))
+        ' A gas well's oil is its condensate: the gas rate times the CGR, as the forecast takes it.
+        If ProductionModelType = ProductionModelTypes.GasOnly Then
+            m_GasDeclineModel.MoveToPointOnCurves_Date(Date.FromOADate(OADate))
+            Return ChartRate(m_GasDeclineModel.HydrocarbonRate * m_GasDeclineModel.Cgr)
+        End If
         m_OilWaterDeclineModel.MoveToPointOnCurves_Date(Date.FromOADate(OADate))
         Return ChartRate(m_OilWaterDeclineModel.HydrocarbonRate)
     End Function
     Public Function ChartWaterRateFromOADate(ByVal OADate As Double) As Double
         If IsTable Then Return ChartRate(Table.WaterRateFromOADate(OADate))
-        If UsingGasDecline Then
+        ' Only a gas well takes its water from the WGR; an oil decline with a gas decline takes it
+        ' from the oil and water declines, as the forecast does.
+        If ProductionModelType = ProductionModelTypes.GasOnly Then
             m_GasDeclineModel.MoveToPointOnCurves_Date(Date.FromOADate(OADate))
             Return ChartRate(m_GasDeclineModel.HydrocarbonRate * m_GasDeclineModel.Wgr)
         End If
@@ -324,6 +331,10 @@ Public Class ProductionModel
     End Function
     Public Function ChartLiquidRateFromOADate(ByVal OADate As Double) As Double
         If IsTable Then Return ChartRate(Table.LiquidRateFromOADate(OADate))
+        If ProductionModelType = ProductionModelTypes.GasOnly Then
+            m_GasDeclineModel.MoveToPointOnCurves_Date(Date.FromOADate(OADate))
+            Return ChartRate(m_GasDeclineModel.HydrocarbonRate * (m_GasDeclineModel.Cgr + m_GasDeclineModel.Wgr))
+        End If
         m_OilWaterDeclineModel.MoveToPointOnCurves_Date(Date.FromOADate(OADate))
         Return ChartRate(m_OilWaterDeclineModel.LiquidRate)
     End Function
