@@ -197,4 +197,70 @@ Public Class WellDeclineTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' A water-cut decline with a liquid-rate trend (WL), independent rate and cut declines past
+    ''' 100% water at 1 MM stb (WG) and a gas decline with CGR and WGR trends (WGS): the oil, water
+    ''' and liquid lines of the well form's rate-time chart give the forecast's rates at the start
+    ''' and later on (issue 51).
+    ''' </summary>
+    <Fact>
+    Public Sub RateTimeChartGivesTheForecastRates()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("ChartAndForecast")
+                M.TimeSteps.StartDate = New Date(2030, 1, 1)
+                M.TimeSteps.EndDate = New Date(2035, 1, 1)
+                Dim Cases As New Dictionary(Of String, Action(Of EditWellForm)) From {
+                    {"WL", Sub(F)
+                               F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
+                               F.cutDeclineWithLiquidTrendRadioButton.PerformClick()
+                               TypeInto(F.WcAtStartTextBox, "0.2", F.urOrDeclineCutTextBox)
+                               TypeInto(F.urOrDeclineCutTextBox, "2", F.LiquidRateAtStartTextBox)
+                               TypeInto(F.LiquidRateAtStartTextBox, "3000", F.LiquidRateAtEndTextBox)
+                               TypeInto(F.LiquidRateAtEndTextBox, "1000", F.WcAtStartTextBox)
+                           End Sub},
+                    {"WG", Sub(F)
+                               F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
+                               TypeInto(F.urOrDeclineRateTextBox, "2", F.urOrDeclineCutTextBox)
+                               TypeInto(F.urOrDeclineCutTextBox, "1", F.urOrDeclineRateTextBox)
+                           End Sub},
+                    {"WGS", Sub(F)
+                                F.wf2_opt_gas.PerformClick()
+                                F.SSTab1.SelectedTab = F._SSTab1_GasTabPage
+                                TypeInto(F.GasRateAtDeclineStartTextBox, "5000", F.urOrDeclineGasRateTextBox)
+                                TypeInto(F.urOrDeclineGasRateTextBox, "10", F.CgrAtStartTextBox)
+                                TypeInto(F.CgrAtStartTextBox, "20", F.CgrAtEndTextBox)
+                                TypeInto(F.CgrAtEndTextBox, "10", F.WgrAtStartTextBox)
+                                TypeInto(F.WgrAtStartTextBox, "5", F.WgrAtEndTextBox)
+                                TypeInto(F.WgrAtEndTextBox, "15", F.CgrAtStartTextBox)
+                            End Sub}}
+                ' Chart points (well, line, date, rate): the start, and a year on (four years for
+                ' WG, past 100% water); lines 0, 2 and 3 are oil, water and liquid.
+                Dim Wells As New List(Of WellProperties), Points As New List(Of (Well As Integer, Line As Integer, At As Date, Rate As Double))
+                For Each C In Cases
+                    Wells.Add(AddWellThroughForm(M,
+                        Sub(F)
+                            C.Value.Invoke(F)
+                            F.SSTab1.SelectedTab = F.ChartsTabPage
+                            Dim Chart = CType(F.Controls.Find("InteractiveRateTimeChartForm", True).Single, InteractiveRateTimeChartForm)
+                            For Each k In {0, If(C.Key = "WG", 240, 60)}
+                                For Each Line In {0, 2, 3}
+                                    With Chart.AdjustableLines(Line).FastLine
+                                        Points.Add((Wells.Count, Line, Date.FromOADate(Math.Round(.XValues(k))), .YValues(k)))
+                                    End With
+                                Next
+                            Next
+                        End Sub))
+                Next
+                Forecast(M, Wells(0).Name)
+                For Each Pt In Points
+                    Dim P As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(Wells(Pt.Well).Name, True, True).ReportingProfile
+                    Dim Month As Integer = (Pt.At.Year - 2030) * 12 + Pt.At.Month - 1
+                    Dim Rate As Double = {P.Oil, Nothing, P.Water, P.Liquid}(Pt.Line).RatePerCalendarDay(Month)
+                    ' Monthly steps take each month's rate at its start, 1.5% off the curve a year on.
+                    Assert.InRange(Rate, Pt.Rate * 0.98 - 0.001, Pt.Rate * 1.02 + 0.001)
+                Next
+            End Sub)
+    End Sub
+
 End Class
