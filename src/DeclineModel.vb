@@ -55,7 +55,8 @@ Public MustInherit Class DeclineModel
     Private m_TechnicalUR As Double = 1000000.0
     Private m_bh As Double = DEFAULT_BH
     Public CutOff As Double
-    Public ac As Double, bc As Double = 1, cc As Double
+    Public ac As Double, cc As Double
+    Private m_bc As Double = 1
     Public Area As Double
     Public MovableHCIIP As Double = 1000000.0
     Public UseDefaultBc As Boolean = True
@@ -101,6 +102,17 @@ Public MustInherit Class DeclineModel
         End Set
     End Property
     ''' <summary>
+    ''' C-curve b; on a hyperbolic curve the hyperbolic exponent bh, which the database keeps as b.
+    ''' </summary>
+    Public Property bc As Double
+        Get
+            Return If(m_Equation = DeclineEquation.ftHyperbolic, m_bh, m_bc)
+        End Get
+        Set(value As Double)
+            If m_Equation = DeclineEquation.ftHyperbolic Then m_bh = Math.Min(0.999, Math.Max(0.001, value)) Else m_bc = value
+        End Set
+    End Property
+    ''' <summary>
     ''' Arps exponent of the curve in use (0 exponential, 1 harmonic).
     ''' </summary>
     Public ReadOnly Property bh_Equivalent As Double
@@ -118,7 +130,7 @@ Public MustInherit Class DeclineModel
     ''' </summary>
     Public Sub ScaleCurvature(ByVal OtherModel As DeclineModel, ByVal ScaleFactor As Double)
         m_bh = Math.Min(0.999, Math.Max(0.001, m_bh + ScaleFactor * (OtherModel.m_bh - m_bh)))
-        bc += ScaleFactor * (OtherModel.bc - bc)
+        m_bc += ScaleFactor * (OtherModel.m_bc - m_bc)
         OnParametersChanged()
     End Sub
     Public Property UsePlateau As Boolean
@@ -797,7 +809,7 @@ Public MustInherit Class DeclineModel
             m_TechnicalUR = .m_TechnicalUR
             m_bh = .m_bh
             CutOff = .CutOff
-            ac = .ac : bc = .bc : cc = .cc
+            ac = .ac : m_bc = .m_bc : cc = .cc
             Area = .Area
             MovableHCIIP = .MovableHCIIP
             UseDefaultBc = .UseDefaultBc
