@@ -838,15 +838,20 @@ Partial Public Class Node
     End Sub
 
     ''' <summary>
-    ''' The sub-nodes and wells go with the node, and its step-children lose it as step-parent.
-    ''' The node then leaves its step-parent, its parent and its network. A closing model, whose
-    ''' scenarios are already gone, drops its nodes with their networks.
+    ''' The sub-nodes and wells go with the node, and so do its production-injection links, which
+    ''' need both their ends; its step-children lose it as step-parent. The node then leaves its
+    ''' step-parent, its parent and its network, and stops being the network's active node, as in
+    ''' m_SetParentNetwork. A closing model, whose scenarios are already gone, drops its nodes with
+    ''' their networks.
     ''' </summary>
     Protected Overrides Sub Delete_EntitySpecific()
         MyBase.Delete_EntitySpecific()
         If ParentModel.IsClosing Then Exit Sub
         For Each ChildNode As Node In ChildNodes.ToList
             ChildNode.Delete(m_UserEditSpecificallyForDeletingThisEntity)
+        Next
+        For Each Link As Connector In Connectors.ToList
+            Link.Delete(m_UserEditSpecificallyForDeletingThisEntity)
         Next
         m_RemoveMeAsStepParent(m_UserEditSpecificallyForDeletingThisEntity IsNot Nothing)
         If m_StepParent IsNot Nothing Then StepParentNode = Nothing
@@ -858,6 +863,7 @@ Partial Public Class Node
             m_Parent.ResetNodesCollectionsBecauseDescendentChanged()
             m_Parent.NotifyPropertyChanged("ChildNodes")
         End If
+        If m_ParentNetwork IsNot Nothing AndAlso m_ParentNetwork.ActiveNode Is Me Then m_ParentNetwork.MapModel.ActiveEntityInModel = If(m_ParentNetwork.HeadNode Is Me, Nothing, m_ParentNetwork.HeadNode)
         RemoveMeFromCollectionOfParentEntityWithMap()
     End Sub
 

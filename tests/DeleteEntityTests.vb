@@ -39,6 +39,24 @@ Public Class DeleteEntityTests
     End Function
 
     ''' <summary>
+    ''' Right-clicks the entity's name in the approval table, which opens the table's menu for it
+    ''' (and makes a node the network's active node), and presses Delete.
+    ''' </summary>
+    Private Shared Sub DeleteFromTable(M As Model, Entity As EntityInModel)
+        Dim ModelGUI As ModelMainGUIControl = fMainForm.GetModelGUI(M)
+        ModelGUI.DisplayApprovalsView()
+        Dim Table = CType(ModelGUI.ActiveView, MACTableForm)
+        Dim Grid = If(TypeOf Entity Is Well, Table.WellsDGV, Table.NodesDGV)
+        Table.TabControl1.SelectedTab = If(TypeOf Entity Is Well, Table.WellsTabPage, Table.NodesTabPage)
+        Grid.ClearSelection()
+        Dim Row = Grid.Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) r.Tag Is Entity)
+        Row.Cells.Cast(Of Windows.Forms.DataGridViewCell).First(Function(c) CStr(c.Value) = Entity.Name).Selected = True
+        GetType(Windows.Forms.ToolStripDropDown).GetMethod("OnOpening", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
+            Invoke(ModelGUI.BaseModelContextMenuStrip, {New ComponentModel.CancelEventArgs})
+        ModelGUI.DeleteMenuItem.PerformClick()
+    End Sub
+
+    ''' <summary>
     ''' Node B under node A, holding node D, step-parent of node C and step-child of the head node,
     ''' and a well under node A (added through its edit form, which keeps the well's charts) are
     ''' deleted from the approval table's context menu. D goes with B; B and the well leave A, C,
@@ -64,16 +82,8 @@ Public Class DeleteEntityTests
                 NodeC.StepParentNode = NodeB
                 NodeB.StepParentNode = Net.HeadNode
 
-                Dim ModelGUI As ModelMainGUIControl = fMainForm.GetModelGUI(M)
-                ModelGUI.DisplayApprovalsView()
-                Dim Table = CType(ModelGUI.ActiveView, MACTableForm)
-                For Each Item In {(Table.NodesTabPage, Table.NodesDGV, NodeB), (Table.WellsTabPage, Table.WellsDGV, W)}
-                    Table.TabControl1.SelectedTab = Item.Item1
-                    Item.Item2.ClearSelection()
-                    Dim Row = Item.Item2.Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) r.Tag Is Item.Item3)
-                    Row.Cells.Cast(Of Windows.Forms.DataGridViewCell).First(Function(c) CStr(c.Value) = Item.Item3.Name).Selected = True
-                    ModelGUI.DeleteMenuItem.PerformClick()
-                Next
+                DeleteFromTable(M, NodeB)
+                DeleteFromTable(M, W)
 
                 Assert.True(NodeB.IsDeleted And NodeD.IsDeleted And W.IsDeleted)
                 Assert.Empty(NodeA.ChildNodes)
@@ -82,7 +92,7 @@ Public Class DeleteEntityTests
                 Assert.Equal({Net.HeadNode.Name, "NewWell_1", NodeA.Name, NodeC.Name}, Net.Nodes.Select(Function(n) n.Name))
                 Assert.Equal(0, Utilities.GetSubEntitiesCount(New List(Of EntityInModel) From {NodeA}))
                 Assert.Equal(Windows.Forms.DialogResult.OK, fMainForm.GUIEditSpecificEntity(NodeA, False))
-                Assert.DoesNotContain(W, Table.WellsDGV.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) r.Tag))
+                Assert.DoesNotContain(W, CType(fMainForm.GetModelGUI(M).ActiveView, MACTableForm).WellsDGV.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) r.Tag))
             End Sub)
         Assert.Empty(Errors)
     End Sub
@@ -109,6 +119,57 @@ Public Class DeleteEntityTests
                 Assert.Equal({Net.HeadNode.Name, "NewWell_1"}, Net.Nodes.Select(Function(n) n.Name))
                 Assert.Equal({"NewWell_1"}, Net.HeadNode.ChildNodes.Select(Function(n) n.Name))
                 Assert.True(Empty.IsDeleted)
+            End Sub)
+        Assert.Empty(Errors)
+    End Sub
+
+    ''' <summary>
+    ''' A production-injection link from node A to the head node of a water injection network goes
+    ''' with node A when A is deleted from the approval table, and leaves that head node.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedNodeTakesItsLinkWithIt()
+        Dim Errors = RunAnsweringYes(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("LinkModel")
+                Dim Production As Network = M.ActiveNetwork
+                Dim NodeA = CType(fMainForm.GUIAddNewEntity(GetType(Node), M), Node)
+                Dim Injection = CType(fMainForm.GUIAddNewEntity(GetType(Network), M, False), Network)
+                Injection.NetworkType = Network.NetworkTypeList.ftWaterInjection
+                M.ActiveNetwork = Production
+                Production.ActiveNode = NodeA
+                Dim Link = CType(fMainForm.GUIAddNewEntity(GetType(Connector), M), Connector)
+
+                DeleteFromTable(M, NodeA)
+
+                Assert.True(Link.IsDeleted)
+                Assert.Empty(M.Connectors)
+                Assert.Empty(Injection.HeadNode.Connectors)
+            End Sub)
+        Assert.Empty(Errors)
+    End Sub
+
+    ''' <summary>
+    ''' Node B under node A are deleted from the approval table, B first (which leaves the map no
+    ''' active node to clear), then A. Add New > Well Element and Add New > Node then open their
+    ''' edit forms and add both under the head node.
+    ''' </summary>
+    <Fact>
+    Public Sub AddNewAfterDeletingTheActiveNodeAddsUnderTheHeadNode()
+        Dim Errors = RunAnsweringYes(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("ActiveModel")
+                Dim Net As Network = M.ActiveNetwork
+                Dim NodeA = CType(fMainForm.GUIAddNewEntity(GetType(Node), M), Node)
+                Net.ActiveNode = NodeA
+                Dim NodeB = CType(fMainForm.GUIAddNewEntity(GetType(Node), M), Node)
+                DeleteFromTable(M, NodeB)
+                DeleteFromTable(M, NodeA)
+
+                fMainForm.AddNewWellElementToolStripMenuItem.PerformClick()
+                fMainForm.AddNewNodeToolStripMenuItem.PerformClick()
+
+                Assert.Equal({"Head Node", "Head Node"}, Net.Nodes.Skip(2).Select(Function(n) n.ParentNode.Name))
             End Sub)
         Assert.Empty(Errors)
     End Sub
