@@ -405,7 +405,8 @@ Partial Friend Class EditReservoirForm
 	End Sub
 	''' <summary>
 	''' The boxes are also written as each is left, as the other boxes of the program's forms are,
-	''' so that the form read again after another control's change keeps them.
+	''' so that the form read again after another control's change keeps them. Text that is not a
+	''' number is refused, as the node form's uptime refuses it, and the form read again shows the old value.
 	''' </summary>
 	Private Sub FormBoxes_Validating(ByVal sender As Object, ByVal e As System.EventArgs) Handles SpecGrav_Text.Validating, CO2_Text.Validating, N2_Text.Validating, H2S_Text.Validating,
 		_GasC_Text_0.Validating, _GasC_Text_1.Validating, _GasC_Text_2.Validating, _GasC_Text_3.Validating, _GasC_Text_4.Validating, _GasC_Text_5.Validating, _GasC_Text_6.Validating, EstimatedGasCompCheck.CheckedChanged,
@@ -415,9 +416,11 @@ Partial Friend Class EditReservoirForm
 		resoilvalue.Validating, reswatervalue.Validating, resgasvalue.Validating, WaterInjectionValueBox.Validating, GasInjectionValueBox.Validating, resliftgascost.Validating, OilGravityText.Validating
 		Try
 			If m_initialising Or m_ReadingFormDataFromEntity Then Exit Sub
+			If TypeOf sender Is TextBox AndAlso Trim(sender.Text) <> "" AndAlso Not IsNumeric(sender.Text) Then Throw New ApplicationException("Please enter a valid number.")
 			WriteFormDataToEntity()
 		Catch ex As Exception
 			ErrorsFromGUI(True, ex, "", Nothing)
+			MyModelEntity.RaiseUserActionCompletionEvents_WithExceptionHandling(Me)
 		End Try
 	End Sub
 	Private Sub WriteGasCompositionToEntity()
