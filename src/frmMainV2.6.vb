@@ -484,7 +484,9 @@ Partial Public Class frmMainV2
 
             xModel.NameCheck(NewName)
             Dim NewWell As New Well(xNode, xReservoir, NewName)
-            If _EditWellForm IsNot Nothing Then _EditWellForm.SSTab1.SelectedIndex = 0
+            ' The well edit form is reset to its first tab. Mono gives a closed dialog no window, and there a
+            ' change of index leaves the page shown last visible over every tab, so that page is hidden first.
+            If _EditWellForm IsNot Nothing AndAlso Not _EditWellForm.IsDisposed Then _EditWellForm.SSTab1.SelectedTab.Hide() : _EditWellForm.SSTab1.SelectedIndex = 0 : _EditWellForm.SSTab1.SelectedTab.Show()
             xEntity = NewWell
         ElseIf EntityType Is GetType(PlannedChange) Then
             NewName = "Facilities mod " & (FutureApp.ActiveModel.PlannedChanges.Count + 1).ToString

@@ -263,4 +263,24 @@ Public Class WellDeclineTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub NewWellsFormAfterACancelledAdjustableTableShowsOnlyItsFirstPage()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Cancelled")
+                ExportJobTests.AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(Well), M, True),
+                                      Sub(F)
+                                          With CType(F, EditWellForm)
+                                              .wf2_opt_table.PerformClick()
+                                              .SSTab1.SelectedTab = .TableTabPage
+                                              .AdjustableTableRadioButton.PerformClick()
+                                              .Cancel_Button.PerformClick()
+                                          End With
+                                      End Sub)
+                Dim Shown As String() = Nothing
+                AddWellThroughForm(M, Sub(F) Shown = F.SSTab1.TabPages.Cast(Of TabPage).Where(Function(p) p.Visible).Select(Function(p) p.Text).ToArray)
+                Assert.Equal({"Basic settings"}, Shown)
+            End Sub)
+    End Sub
+
 End Class
