@@ -125,12 +125,14 @@ Public Class SpreadsheetOutput
         Dim StepNumber As Integer = ParentCalculation.CurrentReadWriteStep
         Select Case OutputType
             Case OutputTypes.ProfileRatesPerCalendarDay
+                ' Each point is dated by the calculation, not by the run's current step: with the
+                ' default dates all points are read after the last step.
                 ' A row of dates holds the outputs down the first column, and otherwise they run
                 ' along the first row. Both branches must keep the same slot for each quantity,
                 ' with 9 for uptime and 10 for active wells.
                 If ParentCalculation.Uses_A_RowOfDates Then
                     With ResultsProfile
-                        .Dates(StepNumber) = ParentModel.MeAsForecastRun.Date_StartOfCurrentTimeStep
+                        .Dates(StepNumber) = ParentCalculation.CurrentDate
                         .Oil(StepNumber) = Range(0, 0).Value
                         .Condensate(StepNumber) = Range(1, 0).Value
                         .TotalGas(StepNumber) = Range(2, 0).Value
@@ -163,7 +165,7 @@ Public Class SpreadsheetOutput
                     End With
                 Else  'A Column of Outlets
                     With ResultsProfile
-                        .Dates(StepNumber) = ParentModel.MeAsForecastRun.Date_StartOfCurrentTimeStep
+                        .Dates(StepNumber) = ParentCalculation.CurrentDate
                         .Oil(StepNumber) = Range(0, 0).Value
                         .Condensate(StepNumber) = Range(0, 1).Value
                         .TotalGas(StepNumber) = Range(0, 2).Value

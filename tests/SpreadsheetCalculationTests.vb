@@ -193,4 +193,39 @@ Public Class SpreadsheetCalculationTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CalculationFedByAWellsOilRateGivesItsDoubleAtEachStep()
+        TestProgram.Run(
+            Sub()
+                Dim Workbook As String = Nothing
+                Dim Db As FUTUREDatabase = NewDatabaseAndWorkbook(Workbook)
+                Dim Stored As New DatabaseSpreadsheet(Db, "CalcSheet")
+                Stored.SetExcelFile(New FileInfo(Workbook))
+                Stored.WritePropertiesToDatabase()
+                Db.AddOrUpdateDatabaseSpreadsheetsDictionary(Stored)
+                Dim M As Model = fMainForm.CreateNewModel("Fed", Db, "1")
+                Dim WG = M.WellElements.First
+
+                ' As the calculation's form leaves it: the well's oil rate into B2, C2 read back, default layout.
+                Dim Calc As New SpreadsheetCalculation(M, "Calc1") With {.DbSpreadsheetId = Stored.ID}
+                Dim Rate As New SpreadsheetInput(Calc, "Rate") With {.ExcelRange = "Calc!B2", .InputType = SpreadsheetInputOrExport.InputTypes.OilRate, .SourceEntityName = WG.Name}
+                Dim Doubled As New SpreadsheetOutput(Calc, "DoubleOut") With {.ExcelRange = "Calc!C2"}
+
+                M.TimeSteps.StartDate = New Date(2030, 1, 1)
+                M.TimeSteps.EndDate = New Date(2030, 7, 1)
+                Assert.True(M.FileSaveFromGUI(False, False))
+                Dim Ended = AsUser(Sub() M.Calculate(M.DateOfLastComputation), Function(f) False)
+                Assert.StartsWith("Model calculations completed. ", Ended.Single)
+                M.Database.PauseUntilBackgroundTransactionsExecuted("")
+                Dim Run As ForecastRun = M.ForecastDefinitions(0).ForecastRun
+                Dim Oil As DatabaseProductionProfile = Run.NodeFoundFromName(WG.Name, True, True).ReportingProfile
+                Dim Out As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single.GetReportingProfile
+                Assert.True(Oil.Oil.RatePerCalendarDay(0) > 0)
+                Assert.Equal(Oil.DatesArray, Out.DatesArray)
+                For i = 0 To 5
+                    Assert.Equal(2 * Oil.Oil.RatePerCalendarDay(i), Out.Oil.RatePerCalendarDay(i), 6)
+                Next
+            End Sub)
+    End Sub
+
 End Class
