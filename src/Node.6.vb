@@ -840,8 +840,8 @@ Partial Public Class Node
     ''' <summary>
     ''' The sub-nodes and wells go with the node, and so do its production-injection links, which
     ''' need both their ends; its step-children lose it as step-parent. The node then leaves its
-    ''' step-parent, its parent and its network, and stops being the network's active node, as in
-    ''' m_SetParentNetwork. A closing model, whose scenarios are already gone, drops its nodes with
+    ''' step-parent, its parent and its network, and stops being the network's active node or well, as
+    ''' in m_SetParentNetwork. A closing model, whose scenarios are already gone, drops its nodes with
     ''' their networks.
     ''' </summary>
     Protected Overrides Sub Delete_EntitySpecific()
@@ -863,7 +863,10 @@ Partial Public Class Node
             m_Parent.ResetNodesCollectionsBecauseDescendentChanged()
             m_Parent.NotifyPropertyChanged("ChildNodes")
         End If
-        If m_ParentNetwork IsNot Nothing AndAlso m_ParentNetwork.ActiveNode Is Me Then m_ParentNetwork.MapModel.ActiveEntityInModel = If(m_ParentNetwork.HeadNode Is Me, Nothing, m_ParentNetwork.HeadNode)
+        If m_ParentNetwork IsNot Nothing Then
+            If m_ParentNetwork.MapModel.ActiveEntityInModel Is Me Then m_ParentNetwork.MapModel.ActiveEntityInModel = If(m_ParentNetwork.HeadNode Is Me, Nothing, m_ParentNetwork.HeadNode)
+            If m_ParentNetwork.ActiveWellElement Is Me Then m_ParentNetwork.ActiveWellElement = Nothing
+        End If
         RemoveMeFromCollectionOfParentEntityWithMap()
     End Sub
 

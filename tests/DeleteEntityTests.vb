@@ -151,8 +151,9 @@ Public Class DeleteEntityTests
 
     ''' <summary>
     ''' Node B under node A are deleted from the approval table, B first (which leaves the map no
-    ''' active node to clear), then A. Add New > Well Element and Add New > Node then open their
-    ''' edit forms and add both under the head node.
+    ''' active node to clear), then A, then a well (which makes it the network's active well).
+    ''' Add New > Planned Change then modifies the head node, and Add New > Well Element and Add
+    ''' New > Node open their edit forms and add both under the head node.
     ''' </summary>
     <Fact>
     Public Sub AddNewAfterDeletingTheActiveNodeAddsUnderTheHeadNode()
@@ -165,11 +166,14 @@ Public Class DeleteEntityTests
                 Dim NodeB = CType(fMainForm.GUIAddNewEntity(GetType(Node), M), Node)
                 DeleteFromTable(M, NodeB)
                 DeleteFromTable(M, NodeA)
+                DeleteFromTable(M, CType(fMainForm.GUIAddNewEntity(GetType(Well), M), Well))
 
+                fMainForm.AddNewPlannedChangeToolStripMenuItem.PerformClick()
                 fMainForm.AddNewWellElementToolStripMenuItem.PerformClick()
                 fMainForm.AddNewNodeToolStripMenuItem.PerformClick()
 
                 Assert.Equal({"Head Node", "Head Node"}, Net.Nodes.Skip(2).Select(Function(n) n.ParentNode.Name))
+                Assert.Equal("Head Node", CType(M.PlannedChanges.Single, PlannedChange).EntityForModification.Name)
             End Sub)
         Assert.Empty(Errors)
     End Sub
