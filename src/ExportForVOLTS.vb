@@ -224,6 +224,11 @@ Private Sub okButton_Click(ByVal eventSender As System.Object, ByVal eventArgs A
                 entityName = nameRS.Fields("Name").Value
 
                 sqlInsert.ChangeValue("EntityName", entityName)
+                ' Only the columns the entity has volumes for are changed below, so each starts at 0
+                ' here rather than keeping the last value of the entity before.
+                For Each column As String In {"Oil", "ProducedGas", "InjectionGas", "InjectionWater", "ProducedWater", "LiftGas"}
+                    sqlInsert.ChangeValue(column, 0.0)
+                Next
 
                 Dim bValidOil As Boolean
                 Dim bValidGas As Boolean

@@ -22,8 +22,9 @@ Public Class ProfileStorageTests
     End Sub
 
     ''' <summary>
-    ''' Two wells on exponential declines (500 and 800 stb/d), the profile format as Model Settings
-    ''' sets it, saved in a new .ftrs and calculated as the Calculate dialog does: the forecast run.
+    ''' Two wells on exponential declines (500 and 800 stb/d) and a node with none, the profile format
+    ''' as Model Settings sets it, saved in a new .ftrs and calculated as the Calculate dialog does: the
+    ''' forecast run.
     ''' </summary>
     Private Function CalculatedForecast(Compressed As Boolean) As DatabaseRun
         Dim M As New Model(False)
@@ -33,6 +34,7 @@ Public Class ProfileStorageTests
         M.UseCompressedProfiles = Compressed
         Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
         Dim Well2 As New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2")
+        Dim Empty As New Node(M, "Manifold", True) With {.ParentNode = Well1.ParentNode}
         For Each W In {(Well1, 500.0), (Well2, 800.0)}
             Dim Props As WellProperties = W.Item1(M.ActiveScenario)
             Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
@@ -79,6 +81,8 @@ Public Class ProfileStorageTests
                     Assert.Equal("Base", CStr(OfWell(0)("RunNameForVOLTS")))
                     Assert.Equal(W.Item2 * 31, CDbl(OfWell(0)("Oil")), 6)
                 Next
+                ' The well-less node, after the Head Node by name, has nothing: not the Head Node's last month.
+                Assert.Equal(Enumerable.Repeat(0.0, 24), Rows.Where(Function(r) CStr(r("EntityName")) = "Manifold").Select(Function(r) CDbl(r("Oil"))))
             End Sub)
     End Sub
 
