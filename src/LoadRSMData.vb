@@ -440,7 +440,8 @@ Friend Class LoadRSMData
             oldDateValue = ftCDbl(parsedColumns(TimeColumn))
         End If
         Do
-            parsedColumns = ParseLine(RSMReader.ReadLine)
+            ' The end of the file reads as an empty line, which ends the dates as a short row does.
+            parsedColumns = ParseLine(If(RSMReader.ReadLine, ""))
             dataPoint += 1
             If UBound(parsedColumns) >= DateColumn Then
                 If foundDateColumn Then

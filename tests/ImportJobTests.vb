@@ -267,19 +267,24 @@ Public Class ImportJobTests
         Return Page
     End Function
 
-    <Fact>
-    Public Sub EclipseRsmFileOfTwoPagesIsStoredAsASpectre()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub EclipseRsmFileIsStoredAsASpectre(OnePage As Boolean)
         TestProgram.Run(
             Sub()
                 Dim Db As FUTUREDatabase = NewDatabase("Spectres")
-                ' Six monthly dates; page 1 holds the oil of W1 (100 stb/d) and W2 (200), page 2 the water of W1 (10).
-                Dim Oil(5, 1), Water(5, 1) As Double
+                ' Six monthly dates; page 1 holds the oil of W1 (100 stb/d) and W2 (200), page 2 the water of W1 (10),
+                ' or one page holds both, its data running to the end of the file.
+                Dim Oil(5, 1), Water(5, 1), Both(5, 3) As Double
                 For r = 1 To 5
                     Dim Days As Double = (Jan.AddMonths(r) - Jan).TotalDays
                     Oil(r, 0) = 100 * Days : Oil(r, 1) = 200 * Days : Water(r, 0) = 10 * Days
+                    Both(r, 0) = Oil(r, 0) : Both(r, 1) = Oil(r, 1) : Both(r, 2) = Water(r, 0)
                 Next
                 Dim File As String = Path.Combine(Folder, "Base.RSM")
-                IO.File.WriteAllLines(File, RsmPage({"WOPT", "WOPT"}, {"W1", "W2"}, Oil).Concat(RsmPage({"WWPT", "WWPT"}, {"W1", "W2"}, Water)))
+                IO.File.WriteAllLines(File, If(OnePage, RsmPage({"WOPT", "WOPT", "WWPT", "WWPT"}, {"W1", "W2", "W1", "W2"}, Both),
+                    RsmPage({"WOPT", "WOPT"}, {"W1", "W2"}, Oil).Concat(RsmPage({"WWPT", "WWPT"}, {"W1", "W2"}, Water))))
 
                 ' The file given and left, which lists its wells and names the spectre; Select All, Import.
                 Dim Messages = AsUser(Sub() fMainForm.ProdDataFromRSMToolStripButton.PerformClick(),
