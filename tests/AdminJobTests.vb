@@ -59,7 +59,7 @@ Public Class AdminJobTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = SavedModel("Listed")
-                ExportJobTests.AsUser(AddressOf fMainForm.PermissionsToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.PermissionsToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, frmPermissionLists)
                             .writeListOption.Checked = True
@@ -93,7 +93,7 @@ Public Class AdminJobTests
                 Assert.All({Browser, Browser.TreeView, Browser.ListView}, Sub(c) Assert.NotEqual(IntPtr.Zero, c.Handle))
                 Browser.ReloadData()
                 Browser.GetItemByName("Shared").Selected = True
-                ExportJobTests.AsUser(AddressOf Browser.RunPrivilegeToolStripMenuItem.PerformClick,
+                AsUser(AddressOf Browser.RunPrivilegeToolStripMenuItem.PerformClick,
                     Sub(f)
                         With CType(f, frmPermissionsForDbRun)
                             .writePrivateOption.Checked = True
@@ -119,7 +119,7 @@ Public Class AdminJobTests
                 Dim Run As DatabaseRun = M(False)
                 fMainForm.ActiveDockedControl = fMainForm.GetModelGUI(M)
                 Dim States As New List(Of String)
-                ExportJobTests.AsUser(AddressOf fMainForm.ModelApprovalsToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ModelApprovalsToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, frmFreezeRun)
                             .DescriptionTextBox.Text = "Reserves 2030"
@@ -144,7 +144,7 @@ Public Class AdminJobTests
                 Dim Run As DatabaseRun = SavedModel("Locked")(False)
                 Assert.Equal({FutureApp.UserName}, RowsOf(Run, "Runs", "NameOfUserLockingRun"))
                 Dim Listed As List(Of String) = Nothing
-                ExportJobTests.AsUser(AddressOf fMainForm.RemoveUserLockToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.RemoveUserLockToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, LockedRunsForm)
                             .RunsListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Tag Is Run).Checked = True
@@ -168,7 +168,7 @@ Public Class AdminJobTests
         TestProgram.Run(
             Sub()
                 Try
-                    ExportJobTests.AsUser(AddressOf fMainForm.OptionsToolStripButton.PerformClick,
+                    AsUser(AddressOf fMainForm.OptionsToolStripButton.PerformClick,
                         Sub(f)
                             CType(f, frmOptions).OilCutCheckBox.Checked = True
                             CType(f, frmOptions).OK_Button.PerformClick()
@@ -194,7 +194,7 @@ Public Class AdminJobTests
                 File.WriteAllText(ChangeLog, "2.1: Payments exported to Excel")
                 Dim Shown As String = Nothing
                 Try
-                    ExportJobTests.AsUser(AddressOf fMainForm.ReleaseNotesToolStripButton.PerformClick,
+                    AsUser(AddressOf fMainForm.ReleaseNotesToolStripButton.PerformClick,
                         Sub(f)
                             Shown = CType(f, ChangeLogForm).InfoTextBox.Text
                             f.Close()
@@ -211,7 +211,7 @@ Public Class AdminJobTests
         TestProgram.Run(
             Sub()
                 Dim Shown As String() = Nothing
-                ExportJobTests.AsUser(AddressOf fMainForm.HelpAboutToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.HelpAboutToolStripButton.PerformClick,
                     Sub(f)
                         Shown = CType(f, frmAbout).InfoTextBox.Lines
                         f.Close()
@@ -227,7 +227,7 @@ Public Class AdminJobTests
         TestProgram.Run(
             Sub()
                 Dim Shown As String() = Nothing
-                ExportJobTests.AsUser(AddressOf fMainForm.HelpCreditsToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.HelpCreditsToolStripButton.PerformClick,
                     Sub(f)
                         Shown = CType(f, frmCredits).InfoTextBox.Lines
                         f.Close()

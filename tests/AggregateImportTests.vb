@@ -21,32 +21,6 @@ Public Class AggregateImportTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>
-    ''' Runs Body as the user at its dialogs: Answer fills in and presses each dialog once; a message
-    ''' box is answered No where it asks, otherwise with its first button.
-    ''' </summary>
-    Friend Shared Sub AsUser(Body As Action, Answer As Action(Of Form))
-        Dim Answered As New HashSet(Of Form)
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Answered.Add(x)).ToList
-                    If f.GetType.Name <> "MessageBoxForm" Then
-                        Answer(f)
-                    Else
-                        Dim Buttons = f.Controls.OfType(Of Button).ToList
-                        f.BeginInvoke(New MethodInvoker(AddressOf If(Buttons.FirstOrDefault(Function(b) b.Text = "No"), Buttons(0)).PerformClick))
-                    End If
-                Next
-            End Sub
-        User.Start()
-        Try
-            Body()
-        Finally
-            User.Stop()
-        End Try
-    End Sub
-
     ''' <summary>Import > Create from Excel > Wells on the range, as the user gives it and presses OK.</summary>
     Private Shared Sub CreateWellsFromRange(Workbook As String, Range As String)
         Using Dialog As New CreateWellsFromExcel
@@ -55,10 +29,8 @@ Public Class AggregateImportTests
                        Dialog.TextWorkbook.Text = Workbook
                        Dialog.DataBox.Text = Range
                        ' A refused list leaves the dialog open: the user then cancels it.
-                       f.BeginInvoke(New MethodInvoker(Sub()
-                                                           Dialog.OKButton.PerformClick()
-                                                           If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
-                                                       End Sub))
+                       Dialog.OKButton.PerformClick()
+                       If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
                    End Sub)
         End Using
     End Sub
@@ -120,7 +92,7 @@ Public Class AggregateImportTests
                                Import.ExcelFileTextBox.Text = Production
                                Import.ExcelRangeTextBox.Text = "Sheet1!A1:I4"
                                Import.optionTimePeriod.Checked = True
-                               f.BeginInvoke(New MethodInvoker(AddressOf Import.ImportButton.PerformClick))
+                               Import.ImportButton.PerformClick()
                            End Sub)
                 End Using
                 Dim History = Db.Folders("1").DatabaseRunFromName("History")
@@ -128,7 +100,7 @@ Public Class AggregateImportTests
 
                 ' Import > Aggregate Profiles, saved under the name offered.
                 AsUser(Sub() fMainForm.AggregateProfilesToolStripButton.PerformClick(),
-                       Sub(f) f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f, frmSaveAsExplorer).OK_Button.PerformClick)))
+                       Sub(f) DirectCast(f, frmSaveAsExplorer).OK_Button.PerformClick())
                 Db.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Aggregates = Db.Folders("1").DatabaseRunFromName("History_Aggregate")
                 Assert.Equal(DatabaseRun.RunTypes.HistoricalSpectre, Aggregates.RunType)

@@ -69,7 +69,7 @@ Public Class DatabaseJobTests
 
                 ' Into the new folder, New > Run, its name typed and OK.
                 Browser.TreeView.SelectedNode = Browser.TreeView.Nodes.Find(FolderID, True).Single
-                ExportJobTests.AsUser(AddressOf Browser.RunLVToolStripMenuItem.PerformClick,
+                AsUser(AddressOf Browser.RunLVToolStripMenuItem.PerformClick,
                        Sub(f)
                            CType(f, frmExplorerNewItemName).NewItemNameTextBox.Text = "Well Plan"
                            CType(f, frmExplorerNewItemName).OK_Button.PerformClick()
@@ -115,7 +115,7 @@ Public Class DatabaseJobTests
                 fMainForm.CloseModel(SavedModel(Browser, "Old Plan"), False)
                 For Each Answer In {"No", "Yes"}
                     SelectRow(Browser, "Old Plan")
-                    ExportJobTests.AsUser(AddressOf Browser.DeleteRunSpectreToolStripMenuItem.PerformClick, Sub(f) ExportJobTests.Press(f, Answer))
+                    AsUser(AddressOf Browser.DeleteRunSpectreToolStripMenuItem.PerformClick, Reply:=Answer)
                     Browser.Database.PauseUntilBackgroundTransactionsExecuted("")
                     Assert.Equal(Answer = "No", ListNames(Browser).Contains("Old Plan"))
                     Assert.Equal(If(Answer = "No", 1, 0), Column(Browser.Database, "SELECT RunName FROM Runs WHERE RunName = 'Old Plan' AND RunType = 'Model'").Count)
@@ -139,7 +139,7 @@ Public Class DatabaseJobTests
                 ' Open Previous Version: the oldest of the list, OK; then OK to the place to restore it.
                 SelectRow(Browser, "Plan")
                 Dim Listed As New List(Of String)
-                ExportJobTests.AsUser(AddressOf Browser.OpenPreviousVersionToolStripMenuItem.PerformClick,
+                AsUser(AddressOf Browser.OpenPreviousVersionToolStripMenuItem.PerformClick,
                        Sub(f)
                            If TypeOf f Is OpenPreviousVersionForm Then
                                Dim Versions As ListView = CType(f, OpenPreviousVersionForm).VersionsListView
@@ -198,11 +198,7 @@ Public Class DatabaseJobTests
                 Dim Kept As Integer = Column(Db, "SELECT Well FROM GUIWells WHERE Run IN (SELECT Run FROM Runs)").Count
 
                 ' Run Maintenance Now: the database's file given in its dialog, Open.
-                ExportJobTests.AsUser(AddressOf fMainForm.RunMaintenanceNowToolStripButton.PerformClick,
-                       Sub(f)
-                           f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Db.Address
-                           ExportJobTests.Press(f, "Open")
-                       End Sub)
+                AsUser(AddressOf fMainForm.RunMaintenanceNowToolStripButton.PerformClick, Sub(f) NameFile(f, Db.Address))
                 Dim Waited As Stopwatch = Stopwatch.StartNew
                 While Column(Db, Orphans).Count > 0 AndAlso Waited.ElapsedMilliseconds < 10000
                     Threading.Thread.Sleep(200)

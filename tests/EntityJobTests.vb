@@ -9,55 +9,6 @@ Imports FUTURE
 <Collection("GUI")>
 Public Class EntityJobTests
 
-    Private Shared m_Failure As Exception
-
-    ''' <summary>
-    ''' Runs Body in the shared program while a user meets each modal window: Act acts on it (its
-    ''' clicks posted, so the windows they open are met too) or returns False, and then the window
-    ''' (a message) is closed. Returns the captions of the windows closed so.
-    ''' </summary>
-    Private Shared Function AsUser(Act As Func(Of Form, Boolean), Body As Action(Of Model)) As List(Of String)
-        Dim Closed As New List(Of String), Met As New HashSet(Of Form)
-        m_Failure = Nothing
-        ChartMapTests.RunInProgram(
-            Sub(Folder)
-                Dim User As New Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        Met.RemoveWhere(Function(f) Not f.Visible)
-                        For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not Met.Contains(x)).ToList
-                            Met.Add(f)
-                            If Not Act(f) Then Closed.Add(f.Text) : f.Close()
-                        Next
-                    End Sub
-                User.Start()
-                Try
-                    Body(fMainForm.CreateNewModel("Entities"))
-                Finally
-                    User.Dispose()
-                End Try
-            End Sub)
-        If m_Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(m_Failure).Throw()
-        Return Closed
-    End Function
-
-    ''' <summary>
-    ''' Posts to Form what a user does there: Steps (their failure fails the test), then OK (if it
-    ''' is an edit form).
-    ''' </summary>
-    Private Shared Function Post(Form As Form, Steps As Action) As Boolean
-        Form.BeginInvoke(New MethodInvoker(
-            Sub()
-                Try
-                    Steps()
-                Catch ex As Exception
-                    m_Failure = ex
-                End Try
-                TryCast(Form, EditRunEntityForm)?.OK_Button.PerformClick()
-            End Sub))
-        Return True
-    End Function
-
     ''' <summary>
     ''' Types Text into Box and tabs on, as a user does.
     ''' </summary>
@@ -91,24 +42,22 @@ Public Class EntityJobTests
     <InlineData(GetType(RecurrentPayment), "PaymentNameTextBox")>
     <InlineData(GetType(SpreadsheetCalculation), "CalculationNameTextBox")>
     Public Sub EachKindIsAddedThroughItsEditForm(Kind As Type, NameBox As String)
-        Dim Shown As New List(Of String), Added As EntityInModel = Nothing, Found As EntityInModel = Nothing
-        Dim Closed = AsUser(
-            Function(f)
-                If Not TypeOf f Is EditRunEntityForm Then Return False
-                Shown.Add(f.GetType.Name)
-                Return Post(f, Sub() If NameBox IsNot Nothing Then TypeIn(Box(f, NameBox), "Added " & Kind.Name))
-            End Function,
-            Sub(M)
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("Entities"), Shown As New List(Of String), Added As EntityInModel = Nothing
                 ' An inter-tank flow joins two reservoirs; a link joins a production and an injection network.
                 If Kind Is GetType(InterTankFlow) Then fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
                 If Kind Is GetType(Connector) Then CType(fMainForm.GUIAddNewEntity(GetType(Network), M, False), Network).NetworkType = Network.NetworkTypeList.ftWaterInjection
-                Added = fMainForm.GUIAddNewEntity(Kind, M)
-                Found = M.EntityFoundFromNameAndType(If(NameBox Is Nothing, Added.Name, "Added " & Kind.Name), Kind, False)
+                Assert.Empty(AsUser(Sub() Added = fMainForm.GUIAddNewEntity(Kind, M),
+                    Sub(f)
+                        Shown.Add(f.GetType.Name)
+                        If NameBox IsNot Nothing Then TypeIn(Box(f, NameBox), "Added " & Kind.Name)
+                        CType(f, EditRunEntityForm).OK_Button.PerformClick()
+                    End Sub))
+                Assert.Equal(1, Shown.Count)
+                Assert.IsType(Kind, Added)
+                Assert.Same(Added, M.EntityFoundFromNameAndType(If(NameBox Is Nothing, Added.Name, "Added " & Kind.Name), Kind, False))
             End Sub)
-        Assert.Empty(Closed)
-        Assert.Equal(1, Shown.Count)
-        Assert.IsType(Kind, Added)
-        Assert.Same(Added, Found)
     End Sub
 
     ''' <summary>
@@ -117,30 +66,26 @@ Public Class EntityJobTests
     ''' </summary>
     <Fact>
     Public Sub TwoReservoirsAreEditedInOneDialogFromTheSelectForm()
-        Dim Names As String() = Nothing
-        Dim Closed = AsUser(
-            Function(f)
-                If TypeOf f Is SelectReservoirForm Then
-                    Return Post(f, Sub()
-                                       DirectCast(f, SelectReservoirForm).SelectAllButton.PerformClick()
-                                       DirectCast(f, SelectReservoirForm).OKButton.PerformClick()
-                                   End Sub)
-                ElseIf TypeOf f Is EditReservoirForm Then
-                    Return Post(f, Sub()
-                                       TypeIn(DirectCast(f, EditReservoirForm).res_name, "North")
-                                       DirectCast(f, EditReservoirForm).NextEntityButton.PerformClick()
-                                       TypeIn(DirectCast(f, EditReservoirForm).res_name, "South")
-                                   End Sub)
-                End If
-                Return False
-            End Function,
-            Sub(M)
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("Entities")
                 fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
-                fMainForm.EditReservoirToolStripMenuItem.PerformClick()
-                Names = M.Reservoirs.Select(Function(r) r.Name).ToArray
+                Assert.Empty(AsUser(AddressOf fMainForm.EditReservoirToolStripMenuItem.PerformClick,
+                    Sub(f)
+                        If TypeOf f Is SelectReservoirForm Then
+                            DirectCast(f, SelectReservoirForm).SelectAllButton.PerformClick()
+                            DirectCast(f, SelectReservoirForm).OKButton.PerformClick()
+                        Else
+                            With DirectCast(f, EditReservoirForm)
+                                TypeIn(.res_name, "North")
+                                .NextEntityButton.PerformClick()
+                                TypeIn(.res_name, "South")
+                                .OK_Button.PerformClick()
+                            End With
+                        End If
+                    End Sub))
+                Assert.Equal({"North", "South"}, M.Reservoirs.Select(Function(r) r.Name))
             End Sub)
-        Assert.Empty(Closed)
-        Assert.Equal({"North", "South"}, Names)
     End Sub
 
     ''' <summary>
@@ -149,25 +94,23 @@ Public Class EntityJobTests
     ''' </summary>
     <Fact>
     Public Sub EmptyAndDuplicateNamesAreRefused()
-        Dim Kept As New List(Of String), Names As String() = Nothing, NodeName As String = Nothing
-        Dim Closed = AsUser(
-            Function(f)
-                If Not TypeOf f Is EditNodeForm Then Return False
-                Dim Form = DirectCast(f, EditNodeForm)
-                Return Post(f, Sub()
-                                   For Each Typed In {"", "NewWell_1"}
-                                       TypeIn(Form.pf1_name, Typed)
-                                       Kept.Add(Form.GUIEntities(0).Name)
-                                   Next
-                               End Sub)
-            End Function,
-            Sub(M)
-                NodeName = "NewNode_" & (M.ActiveNetwork.Nodes.Count + 1)
-                fMainForm.GUIAddNewEntity(GetType(Node), M)
-                Names = M.ActiveNetwork.Nodes.Select(Function(n) n.Name).ToArray
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("Entities"), Kept As New List(Of String)
+                Dim NodeName As String = "NewNode_" & (M.ActiveNetwork.Nodes.Count + 1)
+                AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(Node), M),
+                    Sub(f)
+                        With DirectCast(f, EditNodeForm)
+                            For Each Typed In {"", "NewWell_1"}
+                                TypeIn(.pf1_name, Typed)
+                                Kept.Add(.GUIEntities(0).Name)
+                            Next
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub)
+                Assert.Equal({NodeName, NodeName}, Kept)
+                Assert.Single(M.ActiveNetwork.Nodes.Cast(Of Node).Where(Function(n) n.Name = "NewWell_1"))
             End Sub)
-        Assert.Equal({NodeName, NodeName}, Kept)
-        Assert.Equal(1, Names.Count(Function(n) n = "NewWell_1"))
     End Sub
 
     ''' <summary>
@@ -176,20 +119,17 @@ Public Class EntityJobTests
     ''' </summary>
     <Fact>
     Public Sub TwentySixthWellIsRefusedUnderTheCommunityLicence()
-        Dim Wells As String() = Nothing
-        Dim Closed = AsUser(
-            Function(f) False,
-            Sub(M)
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("Entities")
                 Assert.Equal(FUTUREApplication.LicenceLevels.Community, FutureApp.LicenceLevelHeld)
                 For i = 2 To 25
                     fMainForm.GUIAddNewEntity(GetType(Well), M, False)
                 Next
-                fMainForm.AddNewWellElementToolStripMenuItem.PerformClick()
-                Wells = M.WellElements.Select(Function(w) w.Name).ToArray
+                AsUser(AddressOf fMainForm.AddNewWellElementToolStripMenuItem.PerformClick)
+                Assert.Equal(25, M.WellElements.Count)
+                Assert.DoesNotContain("NewWell_26", M.WellElements.Select(Function(w) w.Name))
             End Sub)
-        Assert.Equal(25, Wells.Length)
-        Assert.DoesNotContain("NewWell_26", Wells)
-        Assert.DoesNotContain(Closed, Function(c) c.StartsWith("Edit"))
     End Sub
 
 End Class

@@ -21,83 +21,16 @@ Public Class ExportJobTests
     End Sub
 
     ''' <summary>
-    ''' Runs Act while the user answers each dialog it opens with Answer, posted as a click is; a
-    ''' failure of Answer closes its dialog and fails the test. Returns the dialogs' captions.
-    ''' </summary>
-    Friend Shared Function AsUser(Act As Action, Answer As Action(Of Form)) As List(Of String)
-        Dim Answered As New List(Of Form), Failure As Exception = Nothing
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not Answered.Contains(x)).ToList
-                    Answered.Add(f)
-                    f.BeginInvoke(New MethodInvoker(
-                        Sub()
-                            Try
-                                Answer(f)
-                            Catch ex As Exception
-                                Failure = If(Failure, ex)
-                                f.Close()
-                            End Try
-                        End Sub))
-                Next
-            End Sub
-        User.Start()
-        Try
-            Act()
-        Finally
-            User.Dispose()
-        End Try
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-        Return Answered.Select(Function(f) f.Text).ToList
-    End Function
-
-    ''' <summary>Clicks the button of that text in the dialog.</summary>
-    Friend Shared Sub Press(Parent As Control, Text As String)
-        For Each Child As Control In Parent.Controls
-            If TypeOf Child Is Button AndAlso Child.Text.Replace("&", "") = Text Then CType(Child, Button).PerformClick() : Return
-            Press(Child, Text)
-        Next
-    End Sub
-
-    ''' <summary>
-    ''' Answers a save dialog (Mono's is a form) with the file name and a message box or task
-    ''' dialog with its default button; other dialogs go to Answer.
-    ''' </summary>
-    Friend Shared Sub FileOrMessage(f As Form, File As String, Optional Answer As Action(Of Form) = Nothing)
-        Dim Name = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-        If f.GetType Is GetType(Form) OrElse f.GetType.Name = "MessageBoxForm" Then
-            CType(If(f.AcceptButton, f.CancelButton), Button).PerformClick()
-        ElseIf Name IsNot Nothing Then
-            Name.Text = File
-            Press(f, "Save")
-        Else
-            Answer(f)
-        End If
-    End Sub
-
-    ''' <summary>
-    ''' A new model in a new .ftrs, made the active one: a well on an exponential decline from
-    ''' 500 stb/d and a payment of 10 a day at the head node, forecast over 2030 to the database.
-    ''' Returns the forecast run.
+    ''' The two-well model in a new .ftrs, made the active one, with a payment of 10 a day at the
+    ''' head node, forecast over 2030 to the database. Returns the forecast run.
     ''' </summary>
     Private Function CalculatedForecast() As DatabaseRun
         Dim Address As String = Path.Combine(Folder, "Exports.ftrs")
         FutureApp.CreateFtrsDatabase(Address)
-        Dim M As Model = fMainForm.CreateNewModel("Exported", FutureApp.FutureDatabaseFromAddress(Address), "1")
-        Dim W As Well = M.NodeFoundFromName("NewWell_1", True, True)
-        Dim Props As WellProperties = W(M.ActiveScenario)
-        Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, 500, Props.CumOilAtPredStart)
+        Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Exported", FutureApp.FutureDatabaseFromAddress(Address), "1"))
         Dim Payment As New RecurrentPayment(M, "Rent") With {.ParentNode = M.ActiveNetwork.HeadNode}
         Payment.ForecastProperties.PerDayTerm = 10
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2031, 1, 1)
-        M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
-        Assert.True(M.FileSaveFromGUI(False, False))
-        ' The calculation's closing message answered with OK.
-        AsUser(Sub() M.Calculate(M.DateOfLastComputation), Sub(f) FileOrMessage(f, ""))
-        Assert.False(M.ErrorEncounteredDuringCalculation)
-        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+        Calculate(M, 1)
         Return M.Database.DatabaseRunFromId(M.ForecastDefinitions(0).ForecastRun.ID)
     End Function
 
@@ -109,10 +42,11 @@ Public Class ExportJobTests
                 Dim File As String = Path.Combine(Folder, "payments.xlsx")
                 ' Results > Export Payment Profiles: the entities chosen, Export..., the file named.
                 AsUser(AddressOf fMainForm.ExportPaymentProfilesToolStripButton.PerformClick,
-                       Sub(f) FileOrMessage(f, File, Sub(Form)
-                                                         Press(Form, "Choose shown")
-                                                         Press(Form, "Export...")
-                                                     End Sub))
+                       Sub(f)
+                           If NameFile(f, File) Then Return
+                           Press(f, "Choose shown")
+                           Press(f, "Export...")
+                       End Sub)
                 Dim Rows = ExcelUtilities.GetDataTableFromXLSIORange(File, "FUTURE_Payments!A3:G15").Rows.Cast(Of DataRow).ToList
                 ' A row a month: 10 a day, so 310 for January and 3650 by the year's end.
                 Assert.Equal(12, Rows.Count)
@@ -124,7 +58,7 @@ Public Class ExportJobTests
 
     ''' <summary>
     ''' Export to Reserves > PHDWin on the forecast: the output file named (.fut or .csv), Export;
-    ''' a row a month for the well, named with the case, January's oil 500 stb/d times 31 days.
+    ''' a row a month for the first well, named with the case, January's oil 500 stb/d times 31 days.
     ''' </summary>
     <Theory>
     <InlineData(".fut")>
@@ -135,19 +69,19 @@ Public Class ExportJobTests
                 Dim Forecast As DatabaseRun = CalculatedForecast()
                 Dim File As String = Path.Combine(Folder, "phdwin" & Extension)
                 AsUser(AddressOf fMainForm.PHDWinToolStripMenuItem.PerformClick,
-                       Sub(f) FileOrMessage(f, File, Sub(Form)
-                                                         With CType(Form, ExportForPHDWin)
-                                                             .futureRunBox.Text = Forecast.LongName
-                                                             .pHDWinRunBox.Text = "PDP"
-                                                             If Extension = ".csv" Then .SimpleCsvRadioButton.Checked = True
-                                                             .outputFileTextBox.Text = File
-                                                             .okbutton.PerformClick()
-                                                             .Close()
-                                                         End With
-                                                     End Sub))
-                ' Two header lines, then the rows.
+                       Sub(f)
+                           With CType(f, ExportForPHDWin)
+                               .futureRunBox.Text = Forecast.LongName
+                               .pHDWinRunBox.Text = "PDP"
+                               If Extension = ".csv" Then .SimpleCsvRadioButton.Checked = True
+                               .outputFileTextBox.Text = File
+                               .okbutton.PerformClick()
+                               .Close()
+                           End With
+                       End Sub)
+                ' Two header lines, then the rows (the first well's first).
                 Dim Lines = IO.File.ReadAllLines(File)
-                Dim Rows = Lines.Skip(2).Select(Function(l) l.Split(","c)).ToList
+                Dim Rows = Lines.Skip(2).Select(Function(l) l.Split(","c)).Where(Function(r) r.Contains("NewWell_1_" & Forecast.CaseName)).ToList
                 Assert.Equal(12, Rows.Count)
                 Dim First As String() = Rows(0)
                 If Extension = ".fut" Then
@@ -212,9 +146,8 @@ Public Class ExportJobTests
                 Dim Map As EntityMapGUI = fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single.mapGUI
                 Dim Shown As Drawing.RectangleF = If(ViewOnly, Map.TabbedDiagramView1.Viewport, Map.MainMap.Bounds)
                 Dim File As String = Path.Combine(Folder, "map.png")
-                Dim Dialogs = AsUser(AddressOf If(ViewOnly, fMainForm.ExportViewToolStripButton, fMainForm.ExportMapToolStripButton).PerformClick,
-                                     Sub(f) FileOrMessage(f, File))
-                Assert.Equal({"Export Map to Image File", "Evvezo FUTURES"}, Dialogs)
+                Dim Messages = AsUser(AddressOf If(ViewOnly, fMainForm.ExportViewToolStripButton, fMainForm.ExportMapToolStripButton).PerformClick, Sub(f) NameFile(f, File))
+                Assert.StartsWith("'Production Network 1' map successfully exported to", Messages.Single)
                 Using Img = Drawing.Image.FromFile(File)
                     Assert.Equal(Drawing.Imaging.ImageFormat.Png, Img.RawFormat)
                     Dim Scale As Single = Map.MainMap.PixelsPerUnit

@@ -46,23 +46,6 @@ Public Class FollowUpHistoryTests
         Return (M, History)
     End Function
 
-    ''' <summary>
-    ''' Runs Body with Answer pressing the buttons of the one modal form it opens.
-    ''' </summary>
-    Private Shared Sub AsUser(Body As Action, Answer As Action(Of Form))
-        Dim Timer As New Timer With {.Interval = 200}
-        AddHandler Timer.Tick,
-            Sub()
-                Dim F = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.Modal)
-                If F Is Nothing Then Return
-                Timer.Stop()
-                Answer(F)
-            End Sub
-        Timer.Start()
-        Body()
-        Timer.Dispose()
-    End Sub
-
     <Fact>
     Public Sub HistoricalSpectreChosenInModelSettingsReachesAnExistingWell()
         TestProgram.Run(
@@ -75,7 +58,7 @@ Public Class FollowUpHistoryTests
                        Sub(f)
                            With DirectCast(f, ModelSettingsForm)
                                .HistSpectreNameTextBox.Text = "DB:\History"
-                               .BeginInvoke(New MethodInvoker(AddressOf .start_ok.PerformClick))
+                               .start_ok.PerformClick()
                            End With
                        End Sub)
                 Assert.Equal("History", M.HistoricalSpectre.Name)

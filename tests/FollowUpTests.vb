@@ -16,41 +16,6 @@ Public Class FollowUpTests
         TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
 
-    ''' <summary>
-    ''' Runs Open; once its dialog of type T shows, User works in it (and closes it). Any other
-    ''' dialog (message box, task dialog, table) is noted by its caption and answered with OK.
-    ''' Returns the captions noted; a failure of User closes T and fails the test.
-    ''' </summary>
-    Private Shared Function AsUser(Of T As Windows.Forms.Form)(Open As Action, User As Action(Of T)) As List(Of String)
-        Dim Boxes As New List(Of String), Seen As New HashSet(Of Windows.Forms.Form), Failure As Exception = Nothing
-        Using Ticker As New Windows.Forms.Timer With {.Interval = 100}
-            AddHandler Ticker.Tick,
-                Sub()
-                    For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Seen.Add(x)).ToList
-                        If TypeOf f Is T Then
-                            f.BeginInvoke(New Windows.Forms.MethodInvoker(
-                                Sub()
-                                    Try
-                                        User(DirectCast(f, T))
-                                    Catch ex As Exception
-                                        Failure = ex
-                                        f.Close()
-                                    End Try
-                                End Sub))
-                        Else
-                            Boxes.Add(f.Text)
-                            Dim Ok = GetControls(f, GetType(Windows.Forms.Button)).First(Function(b) b.Text = "OK")
-                            f.BeginInvoke(New Windows.Forms.MethodInvoker(AddressOf DirectCast(Ok, Windows.Forms.Button).PerformClick))
-                        End If
-                    Next
-                End Sub
-            Ticker.Start()
-            Open()
-        End Using
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-        Return Boxes
-    End Function
-
     ''' <summary>Types Text into the grid's cell as a user does; returns whether it was taken.</summary>
     Private Shared Function TypeInto(Cell As Windows.Forms.DataGridViewCell, Text As String) As Boolean
         Dim Grid = Cell.DataGridView
@@ -68,8 +33,9 @@ Public Class FollowUpTests
                 Dim M = fMainForm.CreateNewModel("Jump")
                 Dim Wells As New List(Of EntityInModel)(M.WellElements)
                 Dim FirstColumn As Integer, ShownAt As Integer = -1, RowHeaders As Integer, Taken As Boolean = True
-                Dim Boxes = AsUser(Of TableEditWellSegmentForm)(Sub() fMainForm.GUIEditEntities(Wells, True, False),
-                    Sub(Table)
+                Dim Boxes = AsUser(Sub() fMainForm.GUIEditEntities(Wells, True, False),
+                    Sub(f)
+                        Dim Table = CType(f, TableEditWellSegmentForm)
                         Dim Grid = Table.DGVEditTable
                         ' The user clicks once the table is drawn (Mono lays out the grid's scroll bars as it paints).
                         Dim Drawn As Boolean
@@ -89,7 +55,7 @@ Public Class FollowUpTests
                 ' The group's first column is now the first shown, just right of the row headers.
                 Assert.InRange(ShownAt, RowHeaders, RowHeaders + 1)
                 Assert.False(Taken)
-                Assert.Equal({"Evvezo FUTURES"}, Boxes)
+                Assert.Equal({"Please enter a valid fraction between 0 and 1."}, Boxes)
             End Sub)
     End Sub
 
@@ -100,13 +66,15 @@ Public Class FollowUpTests
                 Dim M = fMainForm.CreateNewModel("Typed text")
                 Dim Reservoirs As New List(Of EntityInModel)(M.Reservoirs)
                 Dim Taken As Boolean = True
-                Dim Boxes = AsUser(Of TableEditReservoirForm)(Sub() fMainForm.GUIEditEntities(Reservoirs, True, False),
-                    Sub(Table)
-                        Taken = TypeInto(Table.DGVEditTable(Table.DGVEditTable.Columns("MatBalSTOIIP").Index, 0), "abc")
-                        Table.BtnCancel.PerformClick()
+                Dim Boxes = AsUser(Sub() fMainForm.GUIEditEntities(Reservoirs, True, False),
+                    Sub(f)
+                        With CType(f, TableEditReservoirForm)
+                            Taken = TypeInto(.DGVEditTable(.DGVEditTable.Columns("MatBalSTOIIP").Index, 0), "abc")
+                            .BtnCancel.PerformClick()
+                        End With
                     End Sub)
                 Assert.False(Taken)
-                Assert.Equal({"Evvezo FUTURES"}, Boxes)
+                Assert.Equal({"Please enter a valid number."}, Boxes)
             End Sub)
     End Sub
 
@@ -131,8 +99,10 @@ Public Class FollowUpTests
                 End Using
 
                 Dim Mapped As String = ""
-                Dim Boxes = AsUser(Of LoadEntityPropsFromExcel)(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
-                    Sub(Dialog)
+                Dim Boxes = AsUser(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
+                    Sub(f)
+                        If TypeOf f Is TableEditWellSegmentForm Then CType(f, TableEditWellSegmentForm).btnOK.PerformClick() : Return
+                        Dim Dialog = CType(f, LoadEntityPropsFromExcel)
                         Dialog.ExcelFileTextBox.Text = File
                         Dialog.ExcelFileTextBox.DataBindings(0).WriteValue()
                         Dialog.ExcelRangeTextBox.Text = "Wells!A1:B4"
@@ -152,7 +122,7 @@ Public Class FollowUpTests
                     End Sub)
 
                 Assert.Equal("Well Name", Mapped)
-                Assert.Equal({"Evvezo FUTURES", "Wells Table"}, Boxes)
+                Assert.StartsWith("Number of new entities created: 1", Boxes.Single)
                 Assert.Equal({0.8, 0.7, 0.6}, {"NewWell_1", "NewWell_2", "NewWell_3"}.Select(Function(n) DirectCast(M.NodeFoundFromName(n, True, True)(M.ActiveScenario), WellProperties).UptimeFactor))
             End Sub)
     End Sub

@@ -12,69 +12,13 @@ Imports FUTURE
 Public Class ForecastJobTests
 
     Private Const DAYS_PER_YEAR As Double = 365.25
-    Private Shared m_Failure As Exception
 
-    ''' <summary>
-    ''' Runs Body in the shared program, given a new model in a new .ftrs database, while a user
-    ''' meets each window shown: Act acts on it (its clicks posted, so the windows they open are
-    ''' met too) or returns False, and then a modal window (a message) is closed. Returns the
-    ''' captions of the windows closed so.
-    ''' </summary>
-    Private Shared Function AsUser(Act As Func(Of Form, Boolean), Body As Action(Of Model, String)) As List(Of String)
-        Dim Closed As New List(Of String), Met As New HashSet(Of Form)
-        m_Failure = Nothing
-        ChartMapTests.RunInProgram(
-            Sub(Folder)
-                Dim User As New Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        Met.RemoveWhere(Function(f) Not f.Visible)
-                        For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x IsNot fMainForm AndAlso Not Met.Contains(x)).ToList
-                            Met.Add(f)
-                            If Not Act(f) AndAlso f.Modal Then Closed.Add(f.Text) : f.Close()
-                        Next
-                    End Sub
-                Dim Address As String = Path.Combine(Folder, "Forecasts.ftrs")
-                FutureApp.CreateFtrsDatabase(Address)
-                User.Start()
-                Try
-                    Body(fMainForm.CreateNewModel("Field F", FutureApp.FutureDatabaseFromAddress(Address), "1"), Folder)
-                Finally
-                    User.Dispose()
-                End Try
-            End Sub)
-        If m_Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(m_Failure).Throw()
-        Return Closed
+    ''' <summary>A new model in a new .ftrs database in Folder.</summary>
+    Private Shared Function NewModel(Folder As String) As Model
+        Dim Address As String = Path.Combine(Folder, "Forecasts.ftrs")
+        FutureApp.CreateFtrsDatabase(Address)
+        Return fMainForm.CreateNewModel("Field F", FutureApp.FutureDatabaseFromAddress(Address), "1")
     End Function
-
-    ''' <summary>
-    ''' Posts Steps to Form, as a user's clicks come; their failure fails the test.
-    ''' </summary>
-    Private Shared Function Post(Form As Form, Steps As Action) As Boolean
-        Form.BeginInvoke(New MethodInvoker(
-            Sub()
-                Try
-                    Steps()
-                Catch ex As Exception
-                    m_Failure = ex
-                End Try
-            End Sub))
-        Return True
-    End Function
-
-    ''' <summary>
-    ''' Saves the model and runs its forecasts monthly from 2030 for Years, as Save with
-    ''' Calculation does (without the closing message).
-    ''' </summary>
-    Private Shared Sub Calculate(M As Model, Years As Integer)
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2030 + Years, 1, 1)
-        M.UseGUIs = False
-        Assert.True(M.FileSaveFromGUI(False, False))
-        M.Calculate(M.DateOfLastComputation)
-        Assert.False(M.ErrorEncounteredDuringCalculation)
-        M.Database.PauseUntilBackgroundTransactionsExecuted("")
-    End Sub
 
     Private Shared Function Docked(Of T As FutureGUIDockableControl)() As T
         Return fMainForm.ReportsDockPage.GetDockedControls.OfType(Of T).Last
@@ -86,31 +30,28 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub VariantAndRollUpForecastDefinitionsAreKept()
-        Dim Kept As String() = Nothing
-        Dim Closed = AsUser(
-            Function(f)
-                If Not TypeOf f Is ForecastsForm Then Return False
-                Dim Form = DirectCast(f, ForecastsForm)
-                Return Post(f, Sub()
-                                   Form.addItemButton.PerformClick()
-                                   Form.addItemButton.PerformClick()
-                                   Form.dgvForecasts.CurrentCell = Form.dgvForecasts.Rows(0).Cells(0)
-                                   Form.RollupRadioButton.Checked = True
-                                   Form.dgvForecasts.CurrentCell = Form.dgvForecasts.Rows(2).Cells(0)
-                                   Form.VariantRadioButton.Checked = True
-                                   Form.btnOk.PerformClick()
-                               End Sub)
-            End Function,
-            Sub(M, Folder)
-                fMainForm.ForecastsToolStripButton.PerformClick()
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = NewModel(Folder)
+                Assert.Empty(AsUser(AddressOf fMainForm.ForecastsToolStripButton.PerformClick,
+                    Sub(f)
+                        With DirectCast(f, ForecastsForm)
+                            .addItemButton.PerformClick()
+                            .addItemButton.PerformClick()
+                            .dgvForecasts.CurrentCell = .dgvForecasts.Rows(0).Cells(0)
+                            .RollupRadioButton.Checked = True
+                            .dgvForecasts.CurrentCell = .dgvForecasts.Rows(2).Cells(0)
+                            .VariantRadioButton.Checked = True
+                            .btnOk.PerformClick()
+                        End With
+                    End Sub))
                 Assert.True(M.FileSaveFromGUI(False, False))
                 Assert.True(fMainForm.CloseModel(M, False))
                 fMainForm.OpenDatabaseRun(M.Database.Folders("1").DatabaseRunFromName(M.Name), False)
                 Dim Opened As Model = FutureApp.Models.Single(Function(x) x.Database Is M.Database)
-                Kept = Opened.ForecastDefinitions.Select(Function(d) d.Name & If(d.IsRollup, " roll-up", "") & If(d.IsVariantForecast, " variant of " & d.ParentStandardForecast.Name, "")).ToArray
+                Assert.Equal({"BaseCase roll-up", "BaseCase_Copy", "BaseCase_Copy_Copy variant of BaseCase_Copy"},
+                             Opened.ForecastDefinitions.Select(Function(d) d.Name & If(d.IsRollup, " roll-up", "") & If(d.IsVariantForecast, " variant of " & d.ParentStandardForecast.Name, "")))
             End Sub)
-        Assert.Empty(Closed)
-        Assert.Equal({"BaseCase roll-up", "BaseCase_Copy", "BaseCase_Copy_Copy variant of BaseCase_Copy"}, Kept)
     End Sub
 
     ''' <summary>
@@ -119,26 +60,22 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub CalculationIsCancelledFromItsProgressWindow()
-        Dim Progress As CalculationProgress = Nothing, Steps As Integer() = Nothing
-        Dim Closed = AsUser(
-            Function(f)
-                If Not TypeOf f Is CalculationProgress Then Return False
-                Progress = DirectCast(f, CalculationProgress)
-                Progress.cancelBtn.PerformClick()
-                Return True
-            End Function,
-            Sub(M, Folder)
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = NewModel(Folder), Progress As CalculationProgress = Nothing
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
                 M.TimeSteps.EndDate = New Date(2230, 1, 1)
                 Assert.True(M.FileSaveFromGUI(False, False))
-                M.Calculate(M.DateOfLastComputation)
+                Assert.Empty(AsUser(Sub() M.Calculate(M.DateOfLastComputation),
+                    Sub(f)
+                        Progress = DirectCast(f, CalculationProgress)
+                        Progress.cancelBtn.PerformClick()
+                    End Sub))
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Run As ForecastRun = M.ForecastDefinitions(0).ForecastRun
-                Steps = {Run.CurrentTimeStepIndex, Run.NumberOfCalculationSteps}
+                Assert.True(Progress.IsDisposed)
+                Assert.InRange(Run.CurrentTimeStepIndex, 1, Run.NumberOfCalculationSteps - 1)
             End Sub)
-        Assert.Empty(Closed)
-        Assert.True(Progress.IsDisposed)
-        Assert.InRange(Steps(0), 1, Steps(1) - 1)
     End Sub
 
     ''' <summary>
@@ -149,17 +86,9 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub ReservesByWellByReservoirAndForASelectionFollowTheDeclines()
-        Dim Reports As New List(Of Dictionary(Of String, Double)), Expected As New Dictionary(Of String, Double)
-        Dim Closed = AsUser(
-            Function(f)
-                If Not TypeOf f Is ReservesReportSelectionForm Then Return False
-                Dim Form = DirectCast(f, ReservesReportSelectionForm)
-                Return Post(f, Sub()
-                                   Form.EntitiesSelection.ChooseListedItems({"NewWell_1", "Reservoir_2"})
-                                   Form.OK_Button.PerformClick()
-                               End Sub)
-            End Function,
-            Sub(M, Folder)
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = NewModel(Folder), Reports As New List(Of Dictionary(Of String, Double)), Expected As New Dictionary(Of String, Double)
                 M.UserInputsDeclineRateNotUR = True
                 Dim R1 As Reservoir = M.Reservoirs(0), R2 As Reservoir = fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
                 Dim Head As Node = M.ActiveNetwork.HeadNode
@@ -182,21 +111,26 @@ Public Class ForecastJobTests
                 Expected(R2.Name) = Expected("W3")
 
                 For Each Item In {fMainForm.OilReservesByWellToolStripMenuItem, fMainForm.OilReservesByReservoirToolStripMenuItem, fMainForm.OilReservesSelectionToolStripMenuItem}
-                    Item.PerformClick()
+                    Assert.Empty(AsUser(AddressOf Item.PerformClick,
+                        Sub(f)
+                            With DirectCast(f, ReservesReportSelectionForm)
+                                .EntitiesSelection.ChooseListedItems({"NewWell_1", "Reservoir_2"})
+                                .OK_Button.PerformClick()
+                            End With
+                        End Sub))
                     Dim Table = CType(Docked(Of ReportViewer).ReportDataGridView.DataSource, DataTable)
                     Dim Reserves = Table.Columns.Cast(Of DataColumn).Single(Function(c) c.ColumnName.StartsWith("Oil Reserves at"))
                     Reports.Add(Table.Rows.Cast(Of DataRow).ToDictionary(Function(r) CStr(r(0)), Function(r) CDbl(r(Reserves))))
                 Next
+                Assert.Equal({"NewWell_1", "W2", "W3"}, Reports(0).Keys)
+                Assert.Equal({"Reservoir 1", "Reservoir_2"}, Reports(1).Keys)
+                Assert.Equal({"NewWell_1", "Reservoir_2"}, Reports(2).Keys)
+                For Each Report In Reports
+                    For Each Row In Report
+                        Assert.InRange(Row.Value / Expected(Row.Key), 0.99, 1.01)
+                    Next
+                Next
             End Sub)
-        Assert.Empty(Closed)
-        Assert.Equal({"NewWell_1", "W2", "W3"}, Reports(0).Keys)
-        Assert.Equal({"Reservoir 1", "Reservoir_2"}, Reports(1).Keys)
-        Assert.Equal({"NewWell_1", "Reservoir_2"}, Reports(2).Keys)
-        For Each Report In Reports
-            For Each Row In Report
-                Assert.InRange(Row.Value / Expected(Row.Key), 0.99, 1.01)
-            Next
-        Next
     End Sub
 
     ''' <summary>
@@ -206,36 +140,31 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub SpectreViewerMergesTimeStepsIntoANewSpectre()
-        Dim Title As String = Nothing, Merged As DataRow() = Nothing, Original As DatabaseProductionProfile = Nothing
-        Dim Closed = AsUser(
-            Function(f)
-                If TypeOf f Is frmSaveAsExplorer Then Return Post(f, AddressOf DirectCast(f, frmSaveAsExplorer).OK_Button.PerformClick)
-                Dim Answer = f.Controls.OfType(Of TextBox).FirstOrDefault
-                If Answer Is Nothing OrElse Not f.Text.StartsWith("Specify Minimum Timestep") Then Return False
-                Return Post(f, Sub()
-                                   Answer.Text = "40"
-                                   f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
-                               End Sub)
-            End Function,
-            Sub(M, Folder)
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = NewModel(Folder)
                 Calculate(M, 1)
                 Dim Forecast As DatabaseRun = M(False).GetProfileRuns.Single
-                Original = Forecast.GetDatabaseProfile("NewWell_1")
+                Dim Original As DatabaseProductionProfile = Forecast.GetDatabaseProfile("NewWell_1")
                 fMainForm.OpenDatabaseRun(Forecast, False)
                 Dim Viewer = Docked(Of SpectreViewer)()
-                GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.MergeAndSaveAsButton, {EventArgs.Empty})
-                Title = Viewer.Text
+                Assert.Empty(AsUser(Sub() GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.MergeAndSaveAsButton, {EventArgs.Empty}),
+                    Sub(f)
+                        If TypeOf f Is frmSaveAsExplorer Then DirectCast(f, frmSaveAsExplorer).OK_Button.PerformClick() : Return
+                        Assert.StartsWith("Specify Minimum Timestep", f.Text)
+                        f.Controls.OfType(Of TextBox).First.Text = "40"
+                        Press(f, "OK")
+                    End Sub))
+                Assert.EndsWith("_MergedTimeSteps", Viewer.Text)
                 Viewer.EntitiesListBox.SelectedItem = "NewWell_1"
-                Merged = CType(Viewer.SpectreDataGridView.DataSource, DataView).Table.Rows.Cast(Of DataRow).ToArray
+                Dim Merged = CType(Viewer.SpectreDataGridView.DataSource, DataView).Table.Rows.Cast(Of DataRow).ToArray
+                Dim Dates = {1, 3, 5, 7, 9, 11}.Select(Function(Month) New Date(2030, Month, 1)).Concat({New Date(2031, 1, 1)})
+                Assert.Equal(Dates, Merged.Select(Function(r) CDate(r("Date"))))
+                For Each Row In Merged
+                    Dim i As Integer = Array.IndexOf(Original.Dates.ToArray, CDate(Row("Date")))
+                    Assert.Equal(Original.Oil.Cumulative(i), CDbl(Row("OilCumulative")), 6)
+                Next
             End Sub)
-        Assert.Empty(Closed)
-        Assert.EndsWith("_MergedTimeSteps", Title)
-        Dim Dates = {1, 3, 5, 7, 9, 11}.Select(Function(m) New Date(2030, m, 1)).Concat({New Date(2031, 1, 1)})
-        Assert.Equal(Dates, Merged.Select(Function(r) CDate(r("Date"))))
-        For Each Row In Merged
-            Dim i As Integer = Array.IndexOf(Original.Dates.ToArray, CDate(Row("Date")))
-            Assert.Equal(Original.Oil.Cumulative(i), CDbl(Row("OilCumulative")), 6)
-        Next
     End Sub
 
     ''' <summary>
@@ -245,34 +174,31 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub ImportedVfpTableIsShownInThePipelineViewer()
-        Dim Rows As String() = Nothing, Headers As String() = Nothing
-        Dim Closed = AsUser(
-            Function(f)
-                If Not TypeOf f Is LoadVFPTables Then Return False
-                Return Post(f, Sub()
-                                   With DirectCast(f, LoadVFPTables)
-                                       .DatabaseBrowseControl.Text = FutureApp.ActiveModel.Database.Address
-                                       .VFPFileNameTextBox.Text = Path.Combine(Path.GetDirectoryName(.DatabaseBrowseControl.Text), "well.vfp")
-                                       .PipelineBrowseControl.Text = "Tubing A"
-                                       .OKButton.PerformClick()
-                                       .CancelButton_Renamed.PerformClick()
-                                   End With
-                               End Sub)
-            End Function,
-            Sub(M, Folder)
+        ChartMapTests.RunInProgram(
+            Sub(Folder)
+                Dim M As Model = NewModel(Folder)
                 File.WriteAllLines(Path.Combine(Folder, "well.vfp"), {
                     "VFPPROD", "-- table datum FLO WFR GFR THP ALQ UNITS", "1 2000.0 'OIL' 'WCT' 'GOR' 'THP' ' ' 'FIELD' 'BHP' /",
                     "100 500 1000 /", "100 200 /", "0 /", "0.5 /", "0 /",
                     "1 1 1 1 1500 1600 1700 /", "2 1 1 1 1800 1900 2000 /"})
-                fMainForm.ImportVFPTableToolStripButton.PerformClick()
+                Dim Messages = AsUser(AddressOf fMainForm.ImportVFPTableToolStripButton.PerformClick,
+                    Sub(f)
+                        With DirectCast(f, LoadVFPTables)
+                            .DatabaseBrowseControl.Text = M.Database.Address
+                            .VFPFileNameTextBox.Text = Path.Combine(Folder, "well.vfp")
+                            .PipelineBrowseControl.Text = "Tubing A"
+                            .OKButton.PerformClick()
+                            .CancelButton_Renamed.PerformClick()
+                        End With
+                    End Sub)
+                Assert.Equal({$"'{Path.Combine(Folder, "well.vfp")}' successfully imported to 'Tubing A'."}, Messages)
                 M.Database.DatabasePipelineFromLongName("Tubing A", False).Open()
                 Dim Grid = Docked(Of DBPipelineViewer).DBItemDataGridView
-                Headers = Grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText.Replace(Environment.NewLine, "")).ToArray
-                Rows = Grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))).ToArray
+                Assert.Equal({"THP(psi)", "WCT(stb/stb)", "GOR(kscf/stb)", "OTHER", "BHP (psi) at OIL=100 stb", "BHP (psi) at OIL=500 stb", "BHP (psi) at OIL=1000 stb"},
+                             Grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText.Replace(Environment.NewLine, "")))
+                Assert.Equal({"100 0 0.5 0 1500 1600 1700", "200 0 0.5 0 1800 1900 2000"},
+                             Grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))))
             End Sub)
-        Assert.Equal({"Load VFP Table"}, Closed)
-        Assert.Equal({"THP(psi)", "WCT(stb/stb)", "GOR(kscf/stb)", "OTHER", "BHP (psi) at OIL=100 stb", "BHP (psi) at OIL=500 stb", "BHP (psi) at OIL=1000 stb"}, Headers)
-        Assert.Equal({"100 0 0.5 0 1500 1600 1700", "200 0 0.5 0 1800 1900 2000"}, Rows)
     End Sub
 
 End Class

@@ -9,7 +9,6 @@ Public Class ForecastVariantTests
     Implements IDisposable
 
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
-    Private Const DAYS_PER_YEAR As Double = 365.25
 
     Public Sub New()
         IO.Directory.CreateDirectory(Folder)
@@ -20,43 +19,9 @@ Public Class ForecastVariantTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>
-    ''' A new model (as in ForecastTests) with two wells under the head node on exponential oil
-    ''' declines: 1000 stb/d at 0.365 and 500 stb/d at 0.0913 per year.
-    ''' </summary>
-    Private Shared Function NewModelWithTwoDecliningWells() As Model
-        Dim M As New Model(False)
-        M.SetUpScenarioNetworkEtcForNewRun()
-        M.SetDatabase(FutureApp.DBForNewRuns)
-        M.FolderID = "1"
-        M.UserInputsDeclineRateNotUR = True
-        Dim Well2 As New Well(M.Networks(0).HeadNode, M.Reservoirs(0), "NewWell_2")
-        For Each W In {("NewWell_1", 1000.0, 0.365), ("NewWell_2", 500.0, 0.0913)}
-            Dim Props As WellProperties = M.NodeFoundFromName(W.Item1, True, True)(M.ActiveScenario)
-            With Props.ProductionModel.OilWaterDeclineModel.RateModel
-                .Equation = DeclineModel.DeclineEquation.ftExponential
-                .SetParametersFrom_D_and_dQ_dX(W.Item3 / DAYS_PER_YEAR, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
-            End With
-        Next
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2032, 1, 1)
-        Return M
-    End Function
-
-    ''' <summary>
-    ''' What the Calculate dialog (finalform) does on OK, saving into a database of this test.
-    ''' </summary>
-    Private Sub Calculate(M As Model)
-        M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
-        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Variants.ftrs")))
-        M.Calculate(M.DateOfLastComputation)
-        Assert.False(M.ErrorEncounteredDuringCalculation)
-        M.Database.PauseUntilBackgroundTransactionsExecuted("")
-    End Sub
-
     <Fact>
     Public Sub VariantIgnoringTheNodeCapAndItsDifferenceForecastHoldTheirOwnProfiles()
-        Dim M As Model = NewModelWithTwoDecliningWells()
+        Dim M As Model = TwoWellModel()
         ' The head node is capped at 1200 stb/d (as EditNodeForm stores it); the variant ignores
         ' node constraints (as ForecastsForm's OK sets a child row), and the difference forecast
         ' takes it from the standard forecast (as DifferenceForecastsForm's OK).
@@ -64,30 +29,30 @@ Public Class ForecastVariantTests
         Dim Standard As ForecastDefinition = M.ForecastDefinitions(0)
         Dim Uncapped As New ForecastDefinition(M, "Uncapped") With {.IgnoreNodeConstraints = True, .ParentStandardForecast = Standard}
         Dim Difference As New DifferenceForecast(M, "Difference") With {.MinuendForecastName = Standard.Name, .SubtrahendForecastName = Uncapped.Name, .Enabled = True}
-        Calculate(M)
+        Calculate(M, 2, Path.Combine(Folder, "Variants.ftrs"))
 
         Dim DifferenceRun As DatabaseRun = M.Database.DatabaseRunFromId(Difference.RunId)
-        For Each W In {("NewWell_1", 1000.0, 0.365), ("NewWell_2", 500.0, 0.0913)}
+        For Each W In {("NewWell_1", 500.0), ("NewWell_2", 800.0)}
             Dim Capped As DatabaseProductionProfile = Standard.ForecastRun.NodeFoundFromName(W.Item1, True, True).ReportingProfile
             Dim Free As DatabaseProductionProfile = Uncapped.ForecastRun.NodeFoundFromName(W.Item1, True, True).ReportingProfile
             Dim Written As New DatabaseProductionProfile(DifferenceRun, W.Item1)
             Assert.Equal(24, Free.UpperBound)
             For i = 0 To 23
                 ' Uncapped, each well follows its decline: q = qi - D.Np.
-                Assert.Equal(W.Item2 - W.Item3 / DAYS_PER_YEAR * (Free.Oil.Cumulative(i) - Free.Oil.Cumulative(0)), Free.Oil.RatePerCalendarDay(i), 6)
+                Assert.Equal(W.Item2 - 0.2 / 365.25 * (Free.Oil.Cumulative(i) - Free.Oil.Cumulative(0)), Free.Oil.RatePerCalendarDay(i), 6)
                 Assert.Equal(Capped.Oil.RatePerCalendarDay(i) - Free.Oil.RatePerCalendarDay(i), Written.Oil.RatePerCalendarDay(i), 6)
                 Assert.Equal(Capped.Oil.Cumulative(i + 1) - Free.Oil.Cumulative(i + 1), Written.Oil.Cumulative(i + 1), 3)
             Next
             Assert.Equal(W.Item2, Free.Oil.RatePerCalendarDay(0), 6)
         Next
-        ' The cap takes 300 of the 1500 stb/d the wells give at first.
+        ' The cap takes 100 of the 1300 stb/d the wells give at first.
         Dim Total As New DatabaseProductionProfile(DifferenceRun, "Head Node")
-        Assert.Equal(-300, Total.Oil.RatePerCalendarDay(0), 6)
+        Assert.Equal(-100, Total.Oil.RatePerCalendarDay(0), 6)
     End Sub
 
     <Fact>
     Public Sub SpreadsheetExportsWriteEachWellsRateAtTheDatesOfTheWorkbook()
-        Dim M As Model = NewModelWithTwoDecliningWells()
+        Dim M As Model = TwoWellModel()
         Dim File As String = Path.Combine(Folder, "export.xlsx")
         Dim Book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
         For i = 0 To 2
@@ -102,7 +67,7 @@ Public Class ForecastVariantTests
                 .SpreadsheetAddress = File, .DateRange = "A1:A3", .ExcelRange = W.Item2}
         Next
         M.ExecuteSpreadsheetExportsFlag = True
-        Calculate(M)
+        Calculate(M, 2, Path.Combine(Folder, "Variants.ftrs"))
 
         Dim Cells = SpreadsheetGear.Factory.GetWorkbook(File).Worksheets(0).Cells
         For Each W In {("NewWell_1", 1), ("NewWell_2", 2)}
@@ -112,7 +77,7 @@ Public Class ForecastVariantTests
                 Assert.Equal(Profile.Oil.RatePerCalendarDay(5 * i), CDbl(Cells(i, W.Item2).Value), 6)
             Next
         Next
-        Assert.Equal(1000.0, CDbl(Cells("B1").Value), 6)
+        Assert.Equal(500.0, CDbl(Cells("B1").Value), 6)
     End Sub
 
     <Fact>

@@ -50,76 +50,6 @@ Public Class ImportJobTests
     End Function
 
     ''' <summary>
-    ''' Runs Body while a user works at the topmost dialog each 100 ms: the next of Steps that takes
-    ''' it acts there (posting its clicks, as a user's are); a message box no step takes is read into
-    ''' the list returned and answered No where it asks, otherwise with its first button.
-    ''' </summary>
-    Private Shared Function AsUser(Body As Action, ParamArray Steps As Func(Of Form, Integer, Boolean)()) As List(Of String)
-        Dim Messages As New List(Of String), Answered As New HashSet(Of Form), StepIndex As Integer = 0, Idle As Integer = 0, Failure As Exception = Nothing
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
-                If f Is Nothing Then Return
-                Try
-                    If StepIndex < Steps.Length AndAlso Steps(StepIndex)(f, Messages.Count) Then
-                        StepIndex += 1
-                        Idle = 0
-                        Return
-                    End If
-                Catch ex As Exception
-                    ' A failed check ends the dialog; the test fails with it.
-                    If Failure Is Nothing Then Failure = ex
-                    f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
-                    Return
-                End Try
-                If f.GetType.Assembly Is GetType(Model).Assembly Then
-                    ' A form that no step takes for three seconds is closed, to fail the test.
-                    Idle += 1
-                    If Idle = 30 Then f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
-                    Return
-                End If
-                If Not Answered.Add(f) Then Return
-                ' Mono's message box paints its text; the program's task dialogs hold theirs in labels.
-                Dim Labels As New List(Of String), Buttons As New List(Of Button)
-                Dim Collect As Action(Of Control) = Sub(c)
-                                                        If TypeOf c Is Label Then Labels.Add(c.Text)
-                                                        If TypeOf c Is Button Then Buttons.Add(DirectCast(c, Button))
-                                                        For Each Child As Control In c.Controls
-                                                            Collect(Child)
-                                                        Next
-                                                    End Sub
-                Collect(f)
-                Dim Painted = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                Messages.Add(If(Painted Is Nothing, String.Join(" ", Labels), CStr(Painted.GetValue(f))))
-                Dim Answer As Button = If(Buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No"), Buttons.FirstOrDefault)
-                If Answer Is Nothing Then f.BeginInvoke(New MethodInvoker(AddressOf f.Close)) Else f.BeginInvoke(New MethodInvoker(AddressOf Answer.PerformClick))
-            End Sub
-        User.Start()
-        Try
-            Body()
-        Finally
-            User.Stop()
-        End Try
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-        Assert.True(StepIndex = Steps.Length, $"The user took {StepIndex} of {Steps.Length} steps; messages: {String.Join(" | ", Messages)}")
-        Return Messages
-    End Function
-
-    ''' <summary>
-    ''' A step at a form of type T once AfterMessages messages were shown: Act fills it in and
-    ''' returns the button to press.
-    ''' </summary>
-    Private Shared Function At(Of T As Form)(Act As Func(Of T, Button), Optional AfterMessages As Integer = 0) As Func(Of Form, Integer, Boolean)
-        Return Function(f, MessagesShown)
-                   If Not TypeOf f Is T OrElse MessagesShown < AfterMessages Then Return False
-                   Dim Pressed As Button = Act(DirectCast(f, T))
-                   f.BeginInvoke(New MethodInvoker(AddressOf Pressed.PerformClick))
-                   Return True
-               End Function
-    End Function
-
-    ''' <summary>
     ''' Another .ftrs database holding Table with Rows under the comma-separated Columns (each typed
     ''' as the first row's value), as a production database holds a query for FUTURES.
     ''' </summary>
@@ -156,16 +86,17 @@ Public Class ImportJobTests
         Dim Book As String = NewWorkbook("Production",
             {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31}, {"W1", Mar, 5900, 590, 590, 0, 0, 0, 59},
             {"W2", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W2", Feb, 6200, 620, 0, 0, 0, 0, 31}, {"W2", Mar, 11800, 1180, 0, 0, 0, 0, 59})
-        Return AsUser(Sub() fMainForm.ProdDataFromExcelToolStripButton.PerformClick(),
-            At(Of LoadProductionTableFromExcel)(
-                Function(f)
-                    f.DatabaseTextBox.Text = Db.Address
-                    f.RunNameTextBox.Text = "DB:\Production"
-                    f.ExcelFileTextBox.Text = Book
-                    f.ExcelRangeTextBox.Text = "Data!A1:I6"
-                    f.HistoricalCheckBox.Checked = Historical
-                    Return f.ImportButton
-                End Function))
+        Return AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
+            Sub(f)
+                With CType(f, LoadProductionTableFromExcel)
+                    .DatabaseTextBox.Text = Db.Address
+                    .RunNameTextBox.Text = "DB:\Production"
+                    .ExcelFileTextBox.Text = Book
+                    .ExcelRangeTextBox.Text = "Data!A1:I6"
+                    .HistoricalCheckBox.Checked = Historical
+                    .ImportButton.PerformClick()
+                End With
+            End Sub)
     End Function
 
     <Theory>
@@ -196,19 +127,20 @@ Public Class ImportJobTests
                 Dim Browser As EvvezoBrowser = fMainForm.FindExplorerInMDI(Db.Address).ExplorerEvvezoBrowser
                 Assert.NotEqual(IntPtr.Zero, Browser.Handle)
                 ' Spectre > From Excel on the list's menu: a name, then the import form given the database and the name.
-                AsUser(Sub() Browser.FromExcelToolStripMenuItem1.PerformClick(),
-                    At(Of frmExplorerNewItemName)(
-                        Function(f)
-                            f.NewItemNameTextBox.Text = "Rates"
-                            Return f.OK_Button
-                        End Function),
-                    At(Of LoadProductionTableFromExcel)(
-                        Function(f)
-                            Assert.Equal(Db.Address, f.DatabaseTextBox.Text)
-                            f.ExcelFileTextBox.Text = Book
-                            f.ExcelRangeTextBox.Text = "Data!A1:I2"
-                            Return f.ImportButton
-                        End Function))
+                AsUser(AddressOf Browser.FromExcelToolStripMenuItem1.PerformClick,
+                    Sub(f)
+                        If TypeOf f Is frmExplorerNewItemName Then
+                            CType(f, frmExplorerNewItemName).NewItemNameTextBox.Text = "Rates"
+                            CType(f, frmExplorerNewItemName).OK_Button.PerformClick()
+                            Return
+                        End If
+                        With CType(f, LoadProductionTableFromExcel)
+                            Assert.Equal(Db.Address, .DatabaseTextBox.Text)
+                            .ExcelFileTextBox.Text = Book
+                            .ExcelRangeTextBox.Text = "Data!A1:I2"
+                            .ImportButton.PerformClick()
+                        End With
+                    End Sub)
                 Db.PauseUntilBackgroundTransactionsExecuted("")
                 Assert.Equal({0.0, 3100.0}, Db.DatabaseRunFromLongName("DB:\Rates").GetDatabaseProfile("W1").Oil.Cumulative)
             End Sub)
@@ -224,15 +156,16 @@ Public Class ImportJobTests
                     {"W1", Jan, 3100.0, 310.0, 0.0, 0.0, 0.0, 0.0, 31.0}, {"W1", Feb, 2800.0, 280.0, 0.0, 0.0, 0.0, 0.0, 28.0},
                     {"W2", Jan, 1550.0, 0.0, 155.0, 0.0, 0.0, 0.0, 31.0})
 
-                Dim Messages = AsUser(Sub() fMainForm.ProdDataFromDatabaseToolStripButton.PerformClick(),
-                    At(Of LoadProductionTableFromDatabase)(
-                        Function(f)
-                            Assert.Equal("EVVEZOFUTUREDOWNLOAD", f.SourceDBQueryTextBox.Text)
-                            f.SourceDBTextBox.Text = Source
-                            f.DatabaseTextBox.Text = Db.Address
-                            f.RunNameTextBox.Text = "DB:\History"
-                            Return f.ImportButton
-                        End Function))
+                Dim Messages = AsUser(AddressOf fMainForm.ProdDataFromDatabaseToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, LoadProductionTableFromDatabase)
+                            Assert.Equal("EVVEZOFUTUREDOWNLOAD", .SourceDBQueryTextBox.Text)
+                            .SourceDBTextBox.Text = Source
+                            .DatabaseTextBox.Text = Db.Address
+                            .RunNameTextBox.Text = "DB:\History"
+                            .ImportButton.PerformClick()
+                        End With
+                    End Sub)
 
                 Assert.Equal({"Data successfully imported. Would you like to load more data?"}, Messages)
                 Db.PauseUntilBackgroundTransactionsExecuted("")
@@ -287,18 +220,19 @@ Public Class ImportJobTests
                     RsmPage({"WOPT", "WOPT"}, {"W1", "W2"}, Oil).Concat(RsmPage({"WWPT", "WWPT"}, {"W1", "W2"}, Water))))
 
                 ' The file given and left, which lists its wells and names the spectre; Select All, Import.
-                Dim Messages = AsUser(Sub() fMainForm.ProdDataFromRSMToolStripButton.PerformClick(),
-                    At(Of LoadRSMData)(
-                        Function(f)
-                            f.DatabaseTextBox.Text = Db.Address
-                            f.ValidateChildren()
-                            f.RSMTextBox.Text = File
-                            f.ValidateChildren()
-                            Assert.Equal({"W1", "W2"}, f.EntitiesListBox.Items.Cast(Of String))
-                            Assert.Equal("DB:\Base", f.RunNameTextBox.Text)
-                            f.SelectAllButton.PerformClick()
-                            Return f.ImportButton
-                        End Function))
+                Dim Messages = AsUser(AddressOf fMainForm.ProdDataFromRSMToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, LoadRSMData)
+                            .DatabaseTextBox.Text = Db.Address
+                            .ValidateChildren()
+                            .RSMTextBox.Text = File
+                            .ValidateChildren()
+                            Assert.Equal({"W1", "W2"}, .EntitiesListBox.Items.Cast(Of String))
+                            Assert.Equal("DB:\Base", .RunNameTextBox.Text)
+                            .SelectAllButton.PerformClick()
+                            .ImportButton.PerformClick()
+                        End With
+                    End Sub)
 
                 Assert.Equal({"Data successfully imported. Would you like to load more data?"}, Messages)
                 Db.PauseUntilBackgroundTransactionsExecuted("")
@@ -342,16 +276,17 @@ Public Class ImportJobTests
                 ImportProductionFromExcel(Db, True)
                 Dim Source As String = SourceDatabase("EVVEZOFUTUREWELLTESTDOWNLOAD", "Well,DateOfTest,OilRate,WaterRate,TotalGasRate,LiftGasRate,FBHP,FTHP,Choke", WellTests)
 
-                Dim Messages = AsUser(Sub() fMainForm.WellTestFromDatabaseToolStripButton.PerformClick(),
-                    At(Of LoadWellTestData)(
-                        Function(f)
-                            Assert.Equal("EVVEZOFUTUREWELLTESTDOWNLOAD", f.QueryNameTextBox.Text)
-                            f.OFMDatabaseBrowseControl.Text = Source
-                            f.FuturesDBBrowseControl.Text = Db.Address
-                            f.WelltestSpectreBrowseControl.Text = "DB:\Tests"
-                            f.HistoricalSpectreBrowseControl.Text = "DB:\Production"
-                            Return f.CommandButtonOK
-                        End Function))
+                Dim Messages = AsUser(AddressOf fMainForm.WellTestFromDatabaseToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, LoadWellTestData)
+                            Assert.Equal("EVVEZOFUTUREWELLTESTDOWNLOAD", .QueryNameTextBox.Text)
+                            .OFMDatabaseBrowseControl.Text = Source
+                            .FuturesDBBrowseControl.Text = Db.Address
+                            .WelltestSpectreBrowseControl.Text = "DB:\Tests"
+                            .HistoricalSpectreBrowseControl.Text = "DB:\Production"
+                            .CommandButtonOK.PerformClick()
+                        End With
+                    End Sub)
                 AssertWellTestsStored(Db, Messages)
             End Sub)
     End Sub
@@ -364,16 +299,17 @@ Public Class ImportJobTests
                 ImportProductionFromExcel(Db, True)
                 Dim Book As String = NewWorkbook("Tests", WellTests)
 
-                Dim Messages = AsUser(Sub() fMainForm.WelltestFromExcelToolStripButton.PerformClick(),
-                    At(Of LoadWellTestFromExcelForm)(
-                        Function(f)
-                            f.ExcelBrowseControl.Text = Book
-                            f.ExcelRangeTextBox.Text = "Data!A1:I3"
-                            f.DatabaseBrowseControl.Text = Db.Address
-                            f.WelltestBrowseControl.Text = "DB:\Tests"
-                            f.HistoricalSpectreBrowseControl.Text = "DB:\Production"
-                            Return f.OK_Button
-                        End Function))
+                Dim Messages = AsUser(AddressOf fMainForm.WelltestFromExcelToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, LoadWellTestFromExcelForm)
+                            .ExcelBrowseControl.Text = Book
+                            .ExcelRangeTextBox.Text = "Data!A1:I3"
+                            .DatabaseBrowseControl.Text = Db.Address
+                            .WelltestBrowseControl.Text = "DB:\Tests"
+                            .HistoricalSpectreBrowseControl.Text = "DB:\Production"
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub)
                 Assert.Equal("WellTest data successfully loaded.", Messages.Last)
                 AssertWellTestsStored(Db, Messages)
             End Sub)
@@ -392,15 +328,16 @@ Public Class ImportJobTests
                     " 1 1 1 1  1000 1100 1200 /", " 2 1 1 1  1500 1600 1700 /", " 1 2 1 1  1200 1300 1400 /", " 2 2 1 1  1700 1800 1900 /"))
 
                 ' OK, then Cancel once it has said so.
-                Dim Messages = AsUser(Sub() fMainForm.ImportVFPTableToolStripButton.PerformClick(),
-                    At(Of LoadVFPTables)(
-                        Function(f)
-                            f.DatabaseBrowseControl.Text = Db.Address
-                            f.VFPFileNameTextBox.Text = File
-                            f.PipelineBrowseControl.Text = "DB:\Tubing"
-                            Return f.OKButton
-                        End Function),
-                    At(Of LoadVFPTables)(Function(f) f.CancelButton_Renamed, 1))
+                Dim Messages = AsUser(AddressOf fMainForm.ImportVFPTableToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, LoadVFPTables)
+                            .DatabaseBrowseControl.Text = Db.Address
+                            .VFPFileNameTextBox.Text = File
+                            .PipelineBrowseControl.Text = "DB:\Tubing"
+                            .OKButton.PerformClick()
+                            .CancelButton_Renamed.PerformClick()
+                        End With
+                    End Sub)
 
                 Assert.Equal({$"'{File}' successfully imported to 'DB:\Tubing'."}, Messages)
                 Dim Pipeline As DatabasePipeline = Db.DatabasePipelineFromLongName("DB:\Tubing")
@@ -425,15 +362,16 @@ Public Class ImportJobTests
                 End Using
 
                 ' The database, then the file, which names the image; OK, then Cancel once it has said so.
-                Dim Messages = AsUser(Sub() fMainForm.ImportImageToolStripButton.PerformClick(),
-                    At(Of LoadImage)(
-                        Function(f)
-                            f.DatabaseBrowseControl.Text = Db.Address
-                            f.ImageFileBrowseControl.Text = File
-                            Assert.Equal("DB:\logo.png", f.DBItemBrowseControl.Text)
-                            Return f.OKButton
-                        End Function),
-                    At(Of LoadImage)(Function(f) f.CancelButton_Renamed, 1))
+                Dim Messages = AsUser(AddressOf fMainForm.ImportImageToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, LoadImage)
+                            .DatabaseBrowseControl.Text = Db.Address
+                            .ImageFileBrowseControl.Text = File
+                            Assert.Equal("DB:\logo.png", .DBItemBrowseControl.Text)
+                            .OKButton.PerformClick()
+                            .CancelButton_Renamed.PerformClick()
+                        End With
+                    End Sub)
 
                 Assert.Equal({$"'{File}' successfully imported to 'DB:\logo.png'."}, Messages)
                 Dim Stored As DatabaseImage = Db.DatabaseImageFromLongName("DB:\logo.png")
@@ -451,13 +389,14 @@ Public Class ImportJobTests
     ''' </summary>
     Private Function CreateFromExcel(Item As ToolStripItem, ParamArray Rows As Object()()) As List(Of String)
         Dim Book As String = NewWorkbook("List", Rows)
-        Return AsUser(Sub() Item.PerformClick(),
-            At(Of CreateEntitiesFromExcel)(
-                Function(f)
-                    f.TextWorkbook.Text = Book
-                    f.DataBox.Text = $"Data!A1:{ChrW(AscW("A"c) + Rows(0).Length - 1)}{Rows.Length}"
-                    Return f.OKButton
-                End Function))
+        Return AsUser(AddressOf Item.PerformClick,
+            Sub(f)
+                With CType(f, CreateEntitiesFromExcel)
+                    .TextWorkbook.Text = Book
+                    .DataBox.Text = $"Data!A1:{ChrW(AscW("A"c) + Rows(0).Length - 1)}{Rows.Length}"
+                    .OKButton.PerformClick()
+                End With
+            End Sub)
     End Function
 
     <Theory>
@@ -537,23 +476,15 @@ Public Class ImportJobTests
     Public Sub UncompressWritesTheForecastsProfilesAsRows()
         TestProgram.Run(
             Sub()
-                ' A saved model, its well declining from 500 stb/d, calculated for a year into the
-                ' database (compressed, the model's default).
-                Dim M As Model = fMainForm.CreateNewModel("Declines", NewDatabase("Forecasts"), "1")
-                Dim Props As WellProperties = M.NodeFoundFromName("NewWell_1", True)(M.ActiveScenario)
-                Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, 500, Props.CumOilAtPredStart)
-                M.TimeSteps.StartDate = Jan
-                M.TimeSteps.EndDate = Jan.AddYears(1)
-                M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
-                Assert.True(M.FileSaveFromGUI(False, False))
-                AsUser(Sub() M.Calculate(M.DateOfLastComputation))
-                M.Database.PauseUntilBackgroundTransactionsExecuted("")
+                ' The saved two-well model calculated for a year into the database (compressed, the
+                ' model's default).
+                Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Declines", NewDatabase("Forecasts"), "1"))
+                Calculate(M, 1)
                 Dim Forecast As DatabaseRun = M.Database.DatabaseRunFromId(M.ForecastDefinitions(0).ForecastRun.ID)
                 Assert.True(Forecast.UseCompressedProfiles)
 
                 ' The form offers the active model: OK.
-                Dim Messages = AsUser(Sub() fMainForm.UncompressProfileToolStripButton.PerformClick(),
-                    At(Of UncompressProfilesForm)(Function(f) f.OK_Button))
+                Dim Messages = AsUser(AddressOf fMainForm.UncompressProfileToolStripButton.PerformClick, Sub(f) CType(f, UncompressProfilesForm).OK_Button.PerformClick())
 
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Rows = M.Database.OpenDataTable("SELECT Run, Name, DatePoint, OilPerCalendarDay FROM CumulativesandPressures ORDER BY Name, DatePoint", Nothing).Rows.Cast(Of DataRow).ToList
@@ -569,16 +500,6 @@ Public Class ImportJobTests
             End Sub)
     End Sub
 
-    ''' <summary>A step at a file dialog (Mono's is a form): the file named, then Save or Open.</summary>
-    Private Shared Function InFileDialog(File As String) As Func(Of Form, Integer, Boolean)
-        Return Function(f, MessagesShown)
-                   If f.GetType.DeclaringType IsNot GetType(CommonDialog) Then Return False
-                   f.Controls.OfType(Of ComboBox).Single(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = File
-                   f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f.AcceptButton, Button).PerformClick))
-                   Return True
-               End Function
-    End Function
-
     <Fact>
     Public Sub EntityPropertiesFromExcelFollowASavedTemplate()
         TestProgram.Run(
@@ -591,32 +512,35 @@ Public Class ImportJobTests
 
                 ' The workbook and range with headers, wells, the columns assigned to the well's name and
                 ' its remarks (the headers name neither); Save Template, Cancel.
-                Dim Messages = AsUser(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
-                    At(Of LoadEntityPropsFromExcel)(
-                        Function(f)
-                            f.ExcelFileTextBox.Text = Book
-                            f.ExcelRangeTextBox.Text = "Data!A1:B3"
-                            f.HeadersCheckBox.Checked = True
-                            f.ValidateChildren()
-                            f.EntityTypeComboBox.SelectedItem = GetType(Well)
-                            Dim Properties = DirectCast(f.PropertyColumn.DataSource, IEnumerable).Cast(Of EntityPropertyInformation)
+                Dim Messages = AsUser(AddressOf fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick,
+                    Sub(f)
+                        If NameFile(f, Template) Then Return
+                        With CType(f, LoadEntityPropsFromExcel)
+                            .ExcelFileTextBox.Text = Book
+                            .ExcelRangeTextBox.Text = "Data!A1:B3"
+                            .HeadersCheckBox.Checked = True
+                            .ValidateChildren()
+                            .EntityTypeComboBox.SelectedItem = GetType(Well)
+                            Dim Properties = DirectCast(.PropertyColumn.DataSource, IEnumerable).Cast(Of EntityPropertyInformation)
                             For Each Assigned In {"Well Name", "Remarks"}.Select(Function(p, i) (Properties.Single(Function(x) x.DisplayName = p), i))
-                                f.MappingsDataGridView.Rows(Assigned.i).Cells(f.PropertyColumn.Index).Value = Assigned.Item1
+                                .MappingsDataGridView.Rows(Assigned.i).Cells(.PropertyColumn.Index).Value = Assigned.Item1
                             Next
-                            Return f.SaveTemplateButton
-                        End Function),
-                    InFileDialog(Template),
-                    At(Of LoadEntityPropsFromExcel)(Function(f) f.CancelButton_Renamed))
+                            .SaveTemplateButton.PerformClick()
+                            .CancelButton_Renamed.PerformClick()
+                        End With
+                    End Sub)
                 Assert.Empty(Messages)
                 Assert.True(File.Exists(Template))
                 Assert.Equal("", Well1.Remarks.ToString)
 
                 ' Again: Load Template, OK, and OK in the table of wells it fills in.
-                Messages = AsUser(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
-                    At(Of LoadEntityPropsFromExcel)(Function(f) f.LoadTemplateButton),
-                    InFileDialog(Template),
-                    At(Of LoadEntityPropsFromExcel)(Function(f) f.OKButton),
-                    At(Of TableEditWellSegmentForm)(Function(f) f.btnOK))
+                Messages = AsUser(AddressOf fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick,
+                    Sub(f)
+                        If NameFile(f, Template) Then Return
+                        If TypeOf f Is TableEditWellSegmentForm Then CType(f, TableEditWellSegmentForm).btnOK.PerformClick() : Return
+                        CType(f, LoadEntityPropsFromExcel).LoadTemplateButton.PerformClick()
+                        CType(f, LoadEntityPropsFromExcel).OKButton.PerformClick()
+                    End Sub)
                 Assert.Empty(Messages)
                 Assert.Equal({"Sand control", "ESP"}, {Well1.Remarks.ToString, Well2.Remarks.ToString})
             End Sub)

@@ -48,7 +48,7 @@ Public Class MapLayoutJobTests
             Sub()
                 Dim M As Model = ModelWithMapShown("Coloured")
                 ' Map Layout > Background Color: the user clicks the light blue swatch, OK.
-                ExportJobTests.AsUser(AddressOf fMainForm.BackgroundColorToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.BackgroundColorToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, EvvezoExtendedColorDialog)
                             Dim Swatch = .PalettePanel.Controls.Cast(Of Control).First(Function(c) c.BackColor.ToArgb = Drawing.Color.LightBlue.ToArgb)
@@ -82,18 +82,18 @@ Public Class MapLayoutJobTests
                     Picture.Save(Png, Drawing.Imaging.ImageFormat.Png)
                 End Using
                 If FromFile Then
-                    ExportJobTests.AsUser(AddressOf fMainForm.SelectImageFromFileToolStripMenuItem.PerformClick,
-                        Sub(f) ExportJobTests.FileOrMessage(f, "", Sub(Form)
-                                                                       With CType(Form, LoadImage)
-                                                                           .ImageFileBrowseControl.Text = Png
-                                                                           .OKButton.PerformClick()
-                                                                       End With
-                                                                   End Sub))
+                    AsUser(AddressOf fMainForm.SelectImageFromFileToolStripMenuItem.PerformClick,
+                        Sub(f)
+                            With CType(f, LoadImage)
+                                .ImageFileBrowseControl.Text = Png
+                                .OKButton.PerformClick()
+                            End With
+                        End Sub)
                 Else
                     Dim Stored As New DatabaseImage(M.Database, "DB:\field.png")
                     Stored.ReadImageFromFile(Png)
                     Stored.WritePropertiesToDatabase()
-                    ExportJobTests.AsUser(AddressOf fMainForm.SelectImageFromDatabaseToolStripMenuItem.PerformClick,
+                    AsUser(AddressOf fMainForm.SelectImageFromDatabaseToolStripMenuItem.PerformClick,
                         Sub(f)
                             With CType(f, OpenRunExplorer)
                                 .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "field.png").Selected = True
@@ -142,7 +142,7 @@ Public Class MapLayoutJobTests
                 Dim N As Node = NodePlacedAt(Target, 100, 100)
                 Assert.True(Target.FileSaveFromGUI(False, False))
 
-                ExportJobTests.AsUser(AddressOf fMainForm.ReadNetworkLayoutToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ReadNetworkLayoutToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, OpenRunExplorer)
                             .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "Laid Out").Selected = True

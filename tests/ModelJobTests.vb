@@ -29,7 +29,7 @@ Public Class ModelJobTests
 
     ''' <summary>Renames the well in its edit form as a double-click opens it: the name typed, the box left, OK.</summary>
     Private Shared Sub RenameInForm(W As Well, NewName As String)
-        ExportJobTests.AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {W}, False, False),
+        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {W}, False, False),
                Sub(f)
                    With CType(f, EditWellForm)
                        .wf1_name.Focus()
@@ -52,15 +52,11 @@ Public Class ModelJobTests
 
                 ' Save As > Browse: the second database's file given in its dialog, Save; then
                 ' the name typed in the Save As window, OK.
-                ExportJobTests.AsUser(AddressOf fMainForm.SaveAsBrowseToolStripMenuItem.PerformClick,
+                AsUser(AddressOf fMainForm.SaveAsBrowseToolStripMenuItem.PerformClick,
                        Sub(f)
-                           If TypeOf f Is frmSaveAsExplorer Then
-                               CType(f, frmSaveAsExplorer).NameTextBox.Text = "Plan B"
-                               CType(f, frmSaveAsExplorer).OK_Button.PerformClick()
-                           Else
-                               f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Second.Address
-                               ExportJobTests.Press(f, "Save")
-                           End If
+                           If NameFile(f, Second.Address) Then Return
+                           CType(f, frmSaveAsExplorer).NameTextBox.Text = "Plan B"
+                           CType(f, frmSaveAsExplorer).OK_Button.PerformClick()
                        End Sub)
                 Assert.True(fMainForm.CloseModel(M, False))
 
@@ -87,7 +83,7 @@ Public Class ModelJobTests
 
                 ' Undo list: the older of the two edits left chosen, OK.
                 Dim Listed As Integer
-                ExportJobTests.AsUser(AddressOf fMainForm.UndoListToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.UndoListToolStripButton.PerformClick,
                        Sub(f)
                            Dim List As ListBox = CType(f, undo).List1
                            Listed = List.Items.Count
@@ -106,7 +102,7 @@ Public Class ModelJobTests
                 Dim Db As FUTUREDatabase = NewDatabase("Scenarios")
                 Dim Saved As Model = fMainForm.CreateNewModel("Plan", Db, "1")
                 ' Scenarios: a copy of Base added, then renamed, Close.
-                ExportJobTests.AsUser(AddressOf fMainForm.ScenariosToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ScenariosToolStripButton.PerformClick,
                        Sub(f)
                            With CType(f, ScenariosForm)
                                .NameTextBox.Text = "High"
@@ -124,18 +120,14 @@ Public Class ModelJobTests
 
                 ' In a new model, Read Scenario Settings from the saved scenario, Copy, OK, Close.
                 Dim Target As Model = fMainForm.CreateNewModel("Target")
-                ExportJobTests.AsUser(AddressOf fMainForm.ReadScenarioSettingsToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ReadScenarioSettingsToolStripButton.PerformClick,
                        Sub(f)
-                           If TypeOf f Is CopyRunToScenario Then
-                               With CType(f, CopyRunToScenario)
-                                   .DatabaseBrowseControl.Text = Db.Address
-                                   .DBItemBrowseControl.Text = "DB:\Plan_Upside"
-                                   .Copy_Button.PerformClick()
-                                   .Close_Button.PerformClick()
-                               End With
-                           Else
-                               ExportJobTests.Press(f, "OK")
-                           End If
+                           With CType(f, CopyRunToScenario)
+                               .DatabaseBrowseControl.Text = Db.Address
+                               .DBItemBrowseControl.Text = "DB:\Plan_Upside"
+                               .Copy_Button.PerformClick()
+                               .Close_Button.PerformClick()
+                           End With
                        End Sub)
                 Assert.Equal(0.8, CType(Target.WellElements.Single()(Target.ActiveScenario), WellProperties).UptimeFactor)
             End Sub)
@@ -151,7 +143,7 @@ Public Class ModelJobTests
                 M.WellElements(0).ApprovalStatus = EntityInModel.ApprovalStates.Submitted
                 M.WellElements(1).ApprovalStatus = EntityInModel.ApprovalStates.Approved
                 Assert.Equal(1, M.WellCountByApprovalStatus(EntityInModel.ApprovalStates.Approved))
-                ExportJobTests.AsUser(AddressOf fMainForm.ResetApprovalsToolStripButton.PerformClick, Sub(f) ExportJobTests.Press(f, "Yes"))
+                AsUser(AddressOf fMainForm.ResetApprovalsToolStripButton.PerformClick, Reply:="Yes")
                 Assert.All(M.WellElements, Sub(w) Assert.Equal(EntityInModel.ApprovalStates.Working, w.ApprovalStatus))
             End Sub)
     End Sub
@@ -165,7 +157,7 @@ Public Class ModelJobTests
                 Dim Extra As Well = fMainForm.GUIAddNewEntity(GetType(Well), B, False)
                 CType(B.WellElements(0)(B.ActiveScenario), WellProperties).UptimeFactor = 0.5
                 Dim Rows As New List(Of String)
-                ExportJobTests.AsUser(AddressOf fMainForm.CompareModelsToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.CompareModelsToolStripButton.PerformClick,
                        Sub(f)
                            With CType(f, CompareModelsForm)
                                .ModelAComboBox.SelectedItem = A
@@ -188,7 +180,7 @@ Public Class ModelJobTests
                 B.WellElements(0).Name = "P-1"
                 Dim Shown As New List(Of String)
                 ' Compare Names: P-1's cell in B chosen, Rename, the old name typed, OK; then OK.
-                ExportJobTests.AsUser(AddressOf fMainForm.CompareNamesInOpenModelsToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.CompareNamesInOpenModelsToolStripButton.PerformClick,
                        Sub(f)
                            If TypeOf f Is ReconcileWells Then
                                Dim Grid As DataGridView = CType(f, ReconcileWells).dgvReconcileEntities
@@ -198,7 +190,7 @@ Public Class ModelJobTests
                                CType(f, ReconcileWells).OKButton.PerformClick()
                            Else
                                f.Controls.OfType(Of TextBox).Single.Text = "NewWell_1"
-                               ExportJobTests.Press(f, "OK")
+                               Press(f, "OK")
                            End If
                        End Sub)
                 Assert.Equal("NewWell_1", B.WellElements.Single.Name)
@@ -228,7 +220,7 @@ Public Class ModelJobTests
                 ' Compare to Historicals: the model's name of the unmatched well typed over, its
                 ' historical cell clicked, OK once the grid shows the rename.
                 Dim Before As New List(Of String), After As New List(Of String)
-                ExportJobTests.AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
                        Sub(f)
                            Dim Grid As DataGridView = CType(f, CheckAgainstHistoricals).sdgvMergedData
                            Dim Rows = Function() Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) Convert.ToString(r.Cells("NamesFromModel").Value) & "|" & Convert.ToString(r.Cells("NamesFromHist").Value)).ToList
@@ -256,7 +248,7 @@ Public Class ModelJobTests
                 ' Compare to Historicals (none here): the well's name typed over in the column
                 ' headed by the model's name, the next cell clicked, Cancel.
                 Dim Typed As String = Nothing
-                ExportJobTests.AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
                        Sub(f)
                            With CType(f, CheckAgainstHistoricals)
                                .sdgvMergedData.CurrentCell = .sdgvMergedData(0, 0)

@@ -20,49 +20,22 @@ Public Class ModelSettingsTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>
-    ''' Runs Body as the user at its dialogs: Answer fills in and presses each dialog once; a message
-    ''' box is noted in Boxes and answered with its first button.
-    ''' </summary>
-    Private Shared Sub AsUser(Body As Action, Answer As Action(Of Form), Boxes As List(Of String))
-        Dim Answered As New HashSet(Of Form)
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Answered.Add(x)).ToList
-                    If f.GetType.Name <> "MessageBoxForm" Then
-                        Answer(f)
-                    Else
-                        Boxes.Add(String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                        f.BeginInvoke(New MethodInvoker(AddressOf f.Controls.OfType(Of Button).First.PerformClick))
-                    End If
-                Next
-            End Sub
-        User.Start()
-        Try
-            Body()
-        Finally
-            User.Stop()
-        End Try
-    End Sub
-
     <Fact>
     Public Sub ModelSettingsApplyOnOkAndNotOnCancel()
         TestProgram.Run(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Settings")
-                Dim Boxes As New List(Of String)
                 ' Name, currency and gas-to-BOE typed in, then OK; then another name, then Cancel.
-                For Each Press In {"OK", "Cancel"}
-                    AsUser(Sub() fMainForm.ModelSettingsToolStripButton.PerformClick(),
+                For Each Pressed In {"OK", "Cancel"}
+                    Dim Boxes = AsUser(Sub() fMainForm.ModelSettingsToolStripButton.PerformClick(),
                            Sub(f)
                                With DirectCast(f, ModelSettingsForm)
-                                   .start_name.Text = "Renamed by " & Press
+                                   .start_name.Text = "Renamed by " & Pressed
                                    .CurrencyUnitsComboBox.SelectedItem = "GBP"
                                    .GasToOilEquivalentTextBox.Text = "5.5"
-                                   .BeginInvoke(New MethodInvoker(AddressOf If(Press = "OK", .start_ok, .start_cancel).PerformClick))
+                                   Call If(Pressed = "OK", .start_ok, .start_cancel).PerformClick()
                                End With
-                           End Sub, Boxes)
+                           End Sub)
                     Assert.Empty(Boxes)
                     Assert.Equal("Renamed by OK", M.Name)
                     Assert.Equal("GBP", M.CurrencyString)
@@ -96,9 +69,7 @@ Public Class ModelSettingsTests
                 M.HistoricalSpectreID = History.ID
 
                 ' Tools > Anonymize Model, Yes.
-                Dim Boxes As New List(Of String)
-                AsUser(Sub() fMainForm.AnonymizeModelToolStripButton.PerformClick(), Sub(f) Boxes.Add(f.Text), Boxes)
-                Assert.Single(Boxes)
+                Assert.Single(AsUser(Sub() fMainForm.AnonymizeModelToolStripButton.PerformClick(), Reply:="Yes"))
                 Assert.StartsWith("Anonymized Model ", M.Name)
                 Assert.False(M.ChangesMadeButNotSaved)
                 Assert.NotNull(M.Database.DatabaseRunFromLongName(M.LongName))

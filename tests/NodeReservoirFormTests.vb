@@ -180,7 +180,7 @@ Public Class NodeReservoirFormTests
                 Dim M As Model = fMainForm.CreateNewModel("Field T")
                 Dim R As Reservoir = M.Reservoirs(0)
                 Dim Shown As String = Nothing
-                Dim Boxes = ExportJobTests.AsUser(
+                Dim Boxes = AsUser(
                     Sub() EditInForm(New EditReservoirForm, R,
                                      Sub(Form)
                                          TypeIn(Form.CO2_Text, "0.1")
@@ -188,8 +188,8 @@ Public Class NodeReservoirFormTests
                                          TypeIn(Form.N2_Text, "0.02")
                                          Shown = Form.CO2_Text.Text
                                      End Sub),
-                    Sub(f) If TypeOf f IsNot EditReservoirForm Then ExportJobTests.Press(f, "OK"))
-                Assert.Equal({"Invalid input"}, Boxes.Where(Function(c) Not c.StartsWith("Edit ")))
+                    Sub(f) Assert.IsType(Of EditReservoirForm)(f))
+                Assert.Equal({"Please enter a valid number."}, Boxes)
                 Assert.Equal("0.1", Shown)
                 Dim Props As ReservoirProperties = R(M.ActiveScenario)
                 Assert.Equal({0.1, 0.02}, {Props.GasComposition.CO2, Props.GasComposition.N2})

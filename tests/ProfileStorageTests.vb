@@ -22,30 +22,14 @@ Public Class ProfileStorageTests
     End Sub
 
     ''' <summary>
-    ''' Two wells on exponential declines (500 and 800 stb/d) and a node with none, the profile format
-    ''' as Model Settings sets it, saved in a new .ftrs and calculated as the Calculate dialog does: the
-    ''' forecast run.
+    ''' The two-well model and a node with none, the profile format as Model Settings sets it, saved
+    ''' in a new .ftrs and calculated over two years: the forecast run.
     ''' </summary>
     Private Function CalculatedForecast(Compressed As Boolean) As DatabaseRun
-        Dim M As New Model(False)
-        M.SetUpScenarioNetworkEtcForNewRun()
-        M.SetDatabase(FutureApp.DBForNewRuns)
-        M.FolderID = "1"
+        Dim M As Model = TwoWellModel()
         M.UseCompressedProfiles = Compressed
-        Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
-        Dim Well2 As New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2")
-        Dim Empty As New Node(M, "Manifold", True) With {.ParentNode = Well1.ParentNode}
-        For Each W In {(Well1, 500.0), (Well2, 800.0)}
-            Dim Props As WellProperties = W.Item1(M.ActiveScenario)
-            Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
-        Next
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2032, 1, 1)
-        M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
-        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Profiles.ftrs")))
-        M.Calculate(M.DateOfLastComputation)
-        Assert.False(M.ErrorEncounteredDuringCalculation)
-        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+        Dim Empty As New Node(M, "Manifold", True) With {.ParentNode = M.ActiveNetwork.HeadNode}
+        Calculate(M, 2, Path.Combine(Folder, "Profiles.ftrs"))
         Return M.Database.DatabaseRunFromId(M.ForecastDefinitions(0).ForecastRun.ID)
     End Function
 
@@ -64,13 +48,13 @@ Public Class ProfileStorageTests
                 Assert.Equal(0.0, W1.Oil.RatePerCalendarDay(24))
 
                 ' Export > VOLTS: the database, the forecast and the VOLTS run name, then OK.
-                AggregateImportTests.AsUser(Sub() fMainForm.VOLTSToolStripMenuItem.PerformClick(),
+                AsUser(Sub() fMainForm.VOLTSToolStripMenuItem.PerformClick(),
                        Sub(f)
                            With DirectCast(f, ExportForVOLTS)
                                .dbBox.Text = Forecast.Database.Address
                                .futureRunBox.Text = Forecast.LongName
                                .voltsRunBox.Text = "Base"
-                               .BeginInvoke(New MethodInvoker(AddressOf .okbutton.PerformClick))
+                               .okbutton.PerformClick()
                            End With
                        End Sub)
                 Dim Rows = Forecast.Database.OpenDataTable("SELECT * FROM ExportForVOLTS ORDER BY EntityName, DateAtStartOfMonth", Nothing).Rows.Cast(Of DataRow)
@@ -96,12 +80,12 @@ Public Class ProfileStorageTests
                 Dim OldGuid As String = Spectre.ID
 
                 ' Tools > Change Spectre GUID: the database and the spectre, the GUID offered, OK.
-                AggregateImportTests.AsUser(Sub() fMainForm.ChangeSpectreGUIDToolStripButton.PerformClick(),
+                AsUser(Sub() fMainForm.ChangeSpectreGUIDToolStripButton.PerformClick(),
                        Sub(f)
                            With DirectCast(f, ChangeDbItemGUID)
                                .DatabaseComboBox.SelectedItem = Spectre.Database
                                .SpectreTextBox.Text = Spectre.LongName
-                               .BeginInvoke(New MethodInvoker(AddressOf .OK_Button.PerformClick))
+                               .OK_Button.PerformClick()
                            End With
                        End Sub)
                 Assert.NotEqual(OldGuid, Spectre.ID)

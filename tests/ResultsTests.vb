@@ -22,34 +22,19 @@ Public Class ResultsTests
     End Sub
 
     ''' <summary>
-    ''' Two wells on exponential declines (500 and 800 stb/d) under the head node, whose uptime a
-    ''' planned change sets to Uptime from 2031; saved in the test's .ftrs and calculated as the
-    ''' Calculate dialog does, to the database and memory.
+    ''' The two-well model, whose head node's uptime a planned change sets to Uptime from 2031,
+    ''' saved in the test's .ftrs and calculated over three years.
     ''' </summary>
     Private Function CalculatedModel(Name As String, Uptime As Double) As Model
-        Dim M As New Model(False) With {.Name = Name}
-        M.SetUpScenarioNetworkEtcForNewRun()
-        M.SetDatabase(FutureApp.DBForNewRuns)
-        M.FolderID = "1"
-        Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
-        Dim Well2 As New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2")
-        For Each W In {(Well1, 500.0), (Well2, 800.0)}
-            Dim Props As WellProperties = W.Item1(M.ActiveScenario)
-            Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
-        Next
+        Dim M As Model = TwoWellModel()
+        M.Name = Name
         ' As EditModificationForm's grid sets them.
-        Dim Change As New PlannedChange(M, "Facilities mod 1") With {.EntityForModification = Well1.ParentNode}
+        Dim Change As New PlannedChange(M, "Facilities mod 1") With {.EntityForModification = M.ActiveNetwork.HeadNode}
         With CType(Change(M.ActiveScenario), PlannedChangeProperties)
             .TerminationDate = New Date(2031, 1, 1)
             .NewUptimeFactor = Uptime
         End With
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2033, 1, 1)
-        M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
-        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Results.ftrs")))
-        M.Calculate(M.DateOfLastComputation)
-        Assert.False(M.ErrorEncounteredDuringCalculation)
-        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+        Calculate(M, 3, Path.Combine(Folder, "Results.ftrs"))
         Return M
     End Function
 

@@ -37,45 +37,6 @@ Public Class SpreadsheetCalculationTests
         Return FutureApp.FutureDatabaseFromAddress(Address)
     End Function
 
-    ''' <summary>
-    ''' Runs Body while a user acts at the topmost dialog each 100 ms: Act gets it and returns whether
-    ''' it acted; a message box it leaves (or its failure) is read into Messages and closed.
-    ''' </summary>
-    Private Shared Function AsUser(Body As Action, Act As Func(Of Form, Boolean)) As List(Of String)
-        Dim Messages As New List(Of String), Answered As New HashSet(Of Form)
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
-                If f Is Nothing Then Return
-                Try
-                    If Act(f) Then Return
-                Catch ex As Exception
-                    Messages.Add(ex.Message)
-                End Try
-                If Not Answered.Add(f) Then Return
-                ' Mono's message box paints its text; the program's task dialogs hold theirs in labels.
-                Dim Painted = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                Dim Labels As New List(Of String)
-                Dim Collect As Action(Of Control) = Sub(c)
-                                                        If TypeOf c Is Label Then Labels.Add(c.Text)
-                                                        For Each Child As Control In c.Controls
-                                                            Collect(Child)
-                                                        Next
-                                                    End Sub
-                Collect(f)
-                Messages.Add(If(Painted Is Nothing, String.Join(" ", Labels), CStr(Painted.GetValue(f))))
-                f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
-            End Sub
-        User.Start()
-        Try
-            Body()
-        Finally
-            User.Stop()
-        End Try
-        Return Messages
-    End Function
-
     <Fact>
     Public Sub WorkbookIsStoredThroughTheImportForm()
         TestProgram.Run(
@@ -84,31 +45,19 @@ Public Class SpreadsheetCalculationTests
                 Dim Db As FUTUREDatabase = NewDatabaseAndWorkbook(Workbook)
 
                 ' The user: Import with the database only (a mistake), then with the workbook typed
-                ' in, then Close; each press once the last has returned (its message, shown inside
-                ' the click, may not be on screen yet at the next tick).
-                Dim Pressed As New List(Of String), Clicking As Boolean
-                Dim Messages = AsUser(Sub() fMainForm.ImportSpreadsheetToolStripButton.PerformClick(),
-                    Function(f)
-                        Dim Import = TryCast(f, ImportSpreadsheetForCalculationsForm)
-                        If Import Is Nothing Then Return False
-                        If Pressed.Count = 3 OrElse Clicking Then Return True
-                        If Pressed.Count = 0 Then
-                            Import.DatabaseBrowseControl.Text = Db.Address
-                        ElseIf Pressed.Count = 1 Then
-                            Import.ExcelFileBrowseControl.Text = Workbook
-                            Import.DescriptionTextBox.Text = "Price deck"
-                        End If
-                        Dim Button As Button = If(Pressed.Count < 2, Import.OKButton, Import.CancelButton_Renamed)
-                        Pressed.Add(Button.Text)
-                        Clicking = True
-                        Import.BeginInvoke(New MethodInvoker(Sub()
-                                                                 Button.PerformClick()
-                                                                 Clicking = False
-                                                             End Sub))
-                        Return True
-                    End Function)
+                ' in, then Close.
+                Dim Messages = AsUser(AddressOf fMainForm.ImportSpreadsheetToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, ImportSpreadsheetForCalculationsForm)
+                            .DatabaseBrowseControl.Text = Db.Address
+                            .OKButton.PerformClick()
+                            .ExcelFileBrowseControl.Text = Workbook
+                            .DescriptionTextBox.Text = "Price deck"
+                            .OKButton.PerformClick()
+                            .CancelButton_Renamed.PerformClick()
+                        End With
+                    End Sub)
 
-                Assert.Equal({"Import", "Import", "Close"}, Pressed)
                 Assert.Equal(2, Messages.Count)
                 Assert.StartsWith("'' does not exist.", Messages(0))
                 Assert.Equal($"'{Workbook}' successfully imported to 'Prices'.", Messages(1))
@@ -134,14 +83,12 @@ Public Class SpreadsheetCalculationTests
 
                 ' The user, in the new calculation's form: Browse, the stored workbook; dates from the
                 ' spreadsheet, Browse, A1:A3; successive rows; an input of 21 in B1, an output from C1; OK.
-                Dim Pressed As New List(Of String)
                 Dim Messages = AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(SpreadsheetCalculation), M, True),
-                    Function(f)
-                        Dim Button As Button = Nothing
+                    Sub(f)
                         If TypeOf f Is OpenRunExplorer Then
                             With DirectCast(f, OpenRunExplorer)
                                 .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "Prices").Selected = True
-                                Button = .OK_Button
+                                .OK_Button.PerformClick()
                             End With
                         ElseIf TypeOf f Is ExcelViewer Then
                             With DirectCast(f, ExcelViewer)
@@ -150,31 +97,22 @@ Public Class SpreadsheetCalculationTests
                                 For r = 0 To 2
                                     Cells(0, r).Selected = True
                                 Next
-                                Button = .OKButton
+                                .OKButton.PerformClick()
                             End With
-                        ElseIf TypeOf f Is EditSpreadsheetCalculationForm Then
+                        Else
                             With DirectCast(f, EditSpreadsheetCalculationForm)
-                                If Pressed.Count = 0 Then
-                                    Button = .ExcelBrowseButton
-                                ElseIf Pressed.Count = 2 Then
-                                    .DatesFromSpreadsheetOption.Checked = True
-                                    Button = .DatesRangeBrowseButton
-                                ElseIf Pressed.Count < 5 Then
-                                    .SuccessiveRowsRadioButton.Checked = True
-                                    .SdgvWriteInput.Rows.Add("Price", "'Calc'!B1", "Constant", "", 21, "")
-                                    .SdgvReadOutput.Rows.Add("Revenue", "'Calc'!C1:M1", "ProfileRatesPerCalendarDay", "")
-                                    Button = .OK_Button
-                                End If
+                                .ExcelBrowseButton.PerformClick()
+                                .DatesFromSpreadsheetOption.Checked = True
+                                .DatesRangeBrowseButton.PerformClick()
+                                .SuccessiveRowsRadioButton.Checked = True
+                                .SdgvWriteInput.Rows.Add("Price", "'Calc'!B1", "Constant", "", 21, "")
+                                .SdgvReadOutput.Rows.Add("Revenue", "'Calc'!C1:M1", "ProfileRatesPerCalendarDay", "")
+                                .OK_Button.PerformClick()
                             End With
                         End If
-                        If Button Is Nothing Then Return TypeOf f Is EditSpreadsheetCalculationForm
-                        Pressed.Add(Button.Name)
-                        f.BeginInvoke(New MethodInvoker(AddressOf Button.PerformClick))
-                        Return True
-                    End Function)
+                    End Sub)
 
                 Assert.Empty(Messages)
-                Assert.Equal({"ExcelBrowseButton", "OK_Button", "DatesRangeBrowseButton", "OKButton", "OK_Button"}, Pressed)
                 Dim Calc As SpreadsheetCalculation = M.SpreadsheetCalculations.Single
                 Assert.Equal(Stored.ID, Calc.DbSpreadsheet.ID)
                 Assert.Equal("'Calc'!A1:A3", Calc.DateRange)
@@ -184,7 +122,7 @@ Public Class SpreadsheetCalculationTests
                 M.TimeSteps.EndDate = New Date(2030, 4, 1)
                 M.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
                 Assert.True(M.FileSaveFromGUI(False, False))
-                Dim Ended = AsUser(Sub() M.Calculate(M.DateOfLastComputation), Function(f) False)
+                Dim Ended = AsUser(Sub() M.Calculate(M.DateOfLastComputation), Sub(f) Assert.IsType(Of CalculationProgress)(f))
                 Assert.StartsWith("Model calculations completed. ", Ended.Single)
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
                 ' Each step wrote 21 into the next row of the stored workbook's copy and read C = 42 back.

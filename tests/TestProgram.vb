@@ -63,6 +63,120 @@ Friend Module TestProgram
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Runs Act as a user at the dialogs it opens (modal ones, and the calculation's progress window
+    ''' the main form owns), each met once shown: a message box or task dialog (not an input box) has
+    ''' its message noted and is answered with the button Reply names if it has one, else its default; another dialog
+    ''' is posted to Answer, as a click is. A failure of Answer (or no Answer) closes its dialog and
+    ''' fails the test. Returns the messages.
+    ''' </summary>
+    Friend Function AsUser(Act As Action, Optional Answer As Action(Of Form) = Nothing, Optional Reply As String = "No") As List(Of String)
+        Dim Met As New HashSet(Of Form), Messages As New List(Of String), Failure As Exception = Nothing
+        Dim User As New Timer With {.Interval = 100}
+        AddHandler User.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso (x.Modal OrElse x.Owner Is fMainForm) AndAlso Met.Add(x)).ToList
+                    ' Mono's message box paints its text; the program's task dialogs hold theirs in labels.
+                    Dim Painted = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    If Painted IsNot Nothing OrElse f.GetType Is GetType(Form) AndAlso GetControls(f, GetType(TextBox)).Count = 0 Then
+                        Messages.Add(If(Painted?.GetValue(f), String.Join(" ", GetControls(f, GetType(Label)).Select(Function(l) l.Text))))
+                        Dim Buttons = GetControls(f, GetType(Button)).Cast(Of Button)
+                        f.BeginInvoke(New MethodInvoker(AddressOf If(Buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = Reply), If(TryCast(f.AcceptButton, Button), Buttons.First)).PerformClick))
+                    Else
+                        f.BeginInvoke(New MethodInvoker(
+                            Sub()
+                                Try
+                                    Answer(f)
+                                Catch ex As Exception
+                                    Failure = If(Failure, ex)
+                                    f.Close()
+                                End Try
+                            End Sub))
+                    End If
+                Next
+            End Sub
+        User.Start()
+        Try
+            Act()
+        Finally
+            User.Dispose()
+        End Try
+        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+        Return Messages
+    End Function
+
+    ''' <summary>Clicks the button of that text in the dialog.</summary>
+    Friend Sub Press(Parent As Control, Text As String)
+        CType(GetControls(Parent, GetType(Button)).First(Function(b) b.Text.Replace("&", "") = Text), Button).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' If f is a file dialog (Mono's is a form), names File there and presses its Save or Open.
+    ''' Returns whether it was.
+    ''' </summary>
+    Friend Function NameFile(f As Form, File As String) As Boolean
+        If f.GetType.DeclaringType IsNot GetType(CommonDialog) Then Return False
+        f.Controls.OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = File
+        CType(f.AcceptButton, Button).PerformClick()
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Adds a well to M as the ribbon's Add New > Well Element does: in its EditWellForm, Name (if
+    ''' given) is typed into the name box and left, Edit runs, then OK. Returns the well's properties.
+    ''' </summary>
+    Friend Function AddWellThroughForm(M As Model, Edit As Action(Of EditWellForm), Optional Name As String = Nothing) As WellProperties
+        Dim NewWell As Well = Nothing
+        AsUser(Sub() NewWell = fMainForm.GUIAddNewEntity(GetType(Well), M, True),
+               Sub(f)
+                   With CType(f, EditWellForm)
+                       If Name IsNot Nothing Then
+                           Assert.True(.wf1_name.Focus())
+                           .wf1_name.Text = Name
+                           .wf1_uptime.Focus()
+                       End If
+                       Edit(CType(f, EditWellForm))
+                       .OK_Button.PerformClick()
+                   End With
+               End Sub)
+        If Name IsNot Nothing Then Assert.Equal(Name, NewWell.Name)
+        Return NewWell(M.ActiveScenario)
+    End Function
+
+    ''' <summary>
+    ''' M (a new model in the database for new runs if Nothing) given NewWell_2 beside NewWell_1,
+    ''' the two on exponential declines of 20% a year from 500 and 800 stb/d.
+    ''' </summary>
+    Friend Function TwoWellModel(Optional M As Model = Nothing) As Model
+        If M Is Nothing Then
+            M = New Model(False)
+            M.SetUpScenarioNetworkEtcForNewRun()
+            M.SetDatabase(FutureApp.DBForNewRuns)
+            M.FolderID = "1"
+        End If
+        Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
+        For Each W In {(Well1, 500.0), (New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2"), 800.0)}
+            Dim Props As WellProperties = W.Item1(M.ActiveScenario)
+            Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
+        Next
+        Return M
+    End Function
+
+    ''' <summary>
+    ''' What the Calculate dialog does on OK, without its closing message: monthly from 2030 for
+    ''' Years, to the database and memory, saved (into File, if given) and calculated.
+    ''' </summary>
+    Friend Sub Calculate(M As Model, Years As Integer, Optional File As String = "")
+        M.TimeSteps.StartDate = New Date(2030, 1, 1)
+        M.TimeSteps.EndDate = New Date(2030 + Years, 1, 1)
+        M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
+        M.UseGUIs = False
+        Assert.True(M.FileSaveFromGUI(False, False, File))
+        M.Calculate(M.DateOfLastComputation)
+        Assert.False(M.ErrorEncounteredDuringCalculation)
+        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+    End Sub
+
     Friend Sub Start()
         If m_Thread IsNot Nothing Then Return
         Dim Running = Process.GetProcesses.Select(Function(p) CStr(p.Id)).ToList

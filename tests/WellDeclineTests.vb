@@ -22,32 +22,6 @@ Public Class WellDeclineTests
     End Sub
 
     ''' <summary>
-    ''' Adds a well to a new model as the ribbon's Add New > Well Element does; Edit runs in the
-    ''' open EditWellForm, then OK is pressed. Returns the new well's properties.
-    ''' </summary>
-    Private Function AddWellThroughForm(M As Model, Edit As Action(Of EditWellForm)) As WellProperties
-        Dim Failure As Exception = Nothing
-        Dim Timer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler Timer.Tick,
-            Sub()
-                Dim F As EditWellForm = Application.OpenForms.OfType(Of EditWellForm).FirstOrDefault(Function(x) x.Visible)
-                If F Is Nothing Then Return
-                Timer.Stop()
-                Try
-                    Edit(F)
-                Catch ex As Exception
-                    Failure = ex
-                End Try
-                F.OK_Button.PerformClick()
-            End Sub
-        Timer.Start()
-        Dim NewWell As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, True)
-        Timer.Dispose()
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-        Return NewWell(M.ActiveScenario)
-    End Function
-
-    ''' <summary>
     ''' Types Value into Box and leaves it for NextBox, as a user does.
     ''' </summary>
     Private Shared Sub TypeInto(Box As TextBox, Value As String, NextBox As Control)
@@ -289,7 +263,7 @@ Public Class WellDeclineTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Cancelled")
-                ExportJobTests.AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(Well), M, True),
+                AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(Well), M, True),
                                       Sub(F)
                                           With CType(F, EditWellForm)
                                               .wf2_opt_table.PerformClick()

@@ -52,28 +52,17 @@ Public Class WellHistoryFitTests
             Next
             Book.SaveAs(File)
         End Using
-        Dim Answered As New HashSet(Of Form)
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal AndAlso Answered.Add(x)).ToList
-                    Dim Load = TryCast(f, LoadProductionTableFromExcel)
-                    If Load Is Nothing Then
-                        Dim Buttons = f.Controls.OfType(Of Button).ToList
-                        f.BeginInvoke(New MethodInvoker(AddressOf If(Buttons.FirstOrDefault(Function(b) b.Text = "No"), Buttons(0)).PerformClick))
-                    Else
-                        Load.ExcelFileTextBox.Text = File
-                        Load.ExcelRangeTextBox.Text = "Hist!A1:I48"
-                        Load.optionRate.Checked = True
-                        Load.HistoricalCheckBox.Checked = True
-                        Load.RunNameTextBox.Text = "WFHist"
-                        Load.BeginInvoke(New MethodInvoker(AddressOf Load.ImportButton.PerformClick))
-                    End If
-                Next
-            End Sub
-        User.Start()
-        fMainForm.ProdDataFromExcelToolStripButton.PerformClick()
-        User.Dispose()
+        AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
+            Sub(f)
+                With CType(f, LoadProductionTableFromExcel)
+                    .ExcelFileTextBox.Text = File
+                    .ExcelRangeTextBox.Text = "Hist!A1:I48"
+                    .optionRate.Checked = True
+                    .HistoricalCheckBox.Checked = True
+                    .RunNameTextBox.Text = "WFHist"
+                    .ImportButton.PerformClick()
+                End With
+            End Sub)
         M.HistoricalSpectreID = M.Database.DatabaseRunFromLongName("WFHist", True).ID
         Return M
     End Function
@@ -85,43 +74,13 @@ Public Class WellHistoryFitTests
         Return Enumerable.Range(0, i).Sum(Function(m) Q0 * Math.Exp(-0.1 * m / 12) * Date.DaysInMonth(New Date(2024, 12, 1).AddMonths(m).Year, New Date(2024, 12, 1).AddMonths(m).Month))
     End Function
 
-    ''' <summary>
-    ''' Adds a well to M as the ribbon's Add New > Well Element does, types Name into its name box
-    ''' and leaves it; Edit runs in the open EditWellForm, then OK is pressed.
-    ''' </summary>
-    Private Function AddWellThroughForm(M As Model, Name As String, Edit As Action(Of EditWellForm)) As WellProperties
-        Dim Failure As Exception = Nothing
-        Dim Timer As New Timer With {.Interval = 200}
-        AddHandler Timer.Tick,
-            Sub()
-                Dim F As EditWellForm = Application.OpenForms.OfType(Of EditWellForm).FirstOrDefault(Function(x) x.Visible)
-                If F Is Nothing Then Return
-                Timer.Stop()
-                Try
-                    Assert.True(F.wf1_name.Focus())
-                    F.wf1_name.Text = Name
-                    F.wf1_uptime.Focus()
-                    Edit(F)
-                Catch ex As Exception
-                    Failure = ex
-                End Try
-                F.OK_Button.PerformClick()
-            End Sub
-        Timer.Start()
-        Dim NewWell As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, True)
-        Timer.Dispose()
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-        Assert.Equal(Name, NewWell.Name)
-        Return NewWell(M.ActiveScenario)
-    End Function
-
     <Fact>
     Public Sub AutofitOfAWellToAnImportedTwoYearHistory()
         TestProgram.Run(
             Sub()
                 Dim M As Model = ModelWithHistory()
                 Dim CumAtStart As Double = Cum(1000, 24)
-                Dim Props As WellProperties = AddWellThroughForm(M, "WF_1",
+                Dim Props As WellProperties = AddWellThroughForm(M,
                     Sub(F)
                         F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
                         ' Chosen, then a rate typed by hand and chosen again: each time the form
@@ -137,7 +96,7 @@ Public Class WellHistoryFitTests
                             F.DeclineFitComboBox.SelectedItem = "Autofit declines to historical data"
                             Assert.InRange(CDbl(F.OilRateAtDeclineStartTextBox.Text), 818.0, 819.5)
                         Next
-                    End Sub)
+                    End Sub, "WF_1")
                 ' The renamed well's cumulatives at start are read from its history...
                 Assert.Equal(CumAtStart, Props.CumOilAtPredStart, 3)
                 ' ...and the fit is at them: exponential at 1000 exp(-0.2), oil fraction falling 0.5 per MM stb.
@@ -152,7 +111,7 @@ Public Class WellHistoryFitTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = ModelWithHistory()
-                Dim Props As WellProperties = AddWellThroughForm(M, "WF_2",
+                Dim Props As WellProperties = AddWellThroughForm(M,
                     Sub(F)
                         F.wf2_opt_table.PerformClick()
                         F.SSTab1.SelectedTab = F.TableTabPage
@@ -162,7 +121,7 @@ Public Class WellHistoryFitTests
                         Assert.Equal("WF_2", F.tableEntityNameCombo.Text)
                         F.TableJoinSpecifiedRadioButton.PerformClick()
                         F.SetJoinHistToPredStartButton.PerformClick()
-                    End Sub)
+                    End Sub, "WF_2")
                 With Props.ProductionModel
                     Assert.Equal(ProductionModel.ProductionModelTypes.Table, .ProductionModelType)
                     Assert.Equal("WF_2", .TableFromProfile.EntityName)
@@ -179,7 +138,7 @@ Public Class WellHistoryFitTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Drag")
                 Dim Cum, Rate As Double
-                Dim Props As WellProperties = AddWellThroughForm(M, "W_1",
+                Dim Props As WellProperties = AddWellThroughForm(M,
                     Sub(F)
                         F.SSTab1.SelectedTab = F.ChartsTabPage
                         F.EnlargeButton2.PerformClick()
@@ -188,7 +147,7 @@ Public Class WellHistoryFitTests
                         Cum = Dropped.X : Rate = Dropped.Y
                         ' The decline now runs through the dropped point, and the form shows its new start rate.
                         Assert.NotEqual(1000.0, CDbl(F.OilRateAtDeclineStartTextBox.Text))
-                    End Sub)
+                    End Sub, "W_1")
                 Assert.Equal(Rate, Props.ProductionModel.ChartOilRateFromCumulative(Cum), 6)
                 Assert.NotEqual(1000.0, Props.ProductionModel.ChartOilRateFromCumulative(0))
             End Sub)
