@@ -190,6 +190,8 @@ Friend Module TestProgram
                     IO.Directory.CreateDirectory(Folder)
                     ' Mono keeps the settings file under XDG_CONFIG_HOME: the tests get their own.
                     Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
+                    ' Mono's file dialogs open first at the Desktop: one that is there, or they say it isn't.
+                    File.WriteAllText(Path.Combine(Folder, "user-dirs.dirs"), $"XDG_DESKTOP_DIR=""{Folder}""")
                     fMainForm = New frmMainV2
                     MyFutureUserSettings.UtilityDirectory = Folder
                     MyFutureUserSettings.IsUsingCommunityLicence = True
