@@ -90,7 +90,7 @@ Public Class EntityJobTests
 
     ''' <summary>
     ''' In a new node's edit form an empty name and then the name of the model's well are typed:
-    ''' each is refused (its error closed) and the node keeps its name, the well its own.
+    ''' each is refused with its message and the node keeps its name, the well its own.
     ''' </summary>
     <Fact>
     Public Sub EmptyAndDuplicateNamesAreRefused()
@@ -98,7 +98,7 @@ Public Class EntityJobTests
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities"), Kept As New List(Of String)
                 Dim NodeName As String = "NewNode_" & (M.ActiveNetwork.Nodes.Count + 1)
-                AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(Node), M),
+                Dim Messages = AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(Node), M),
                     Sub(f)
                         With DirectCast(f, EditNodeForm)
                             For Each Typed In {"", "NewWell_1"}
@@ -108,14 +108,15 @@ Public Class EntityJobTests
                             .OK_Button.PerformClick()
                         End With
                     End Sub)
+                Assert.Equal({"A name has been set to nothing", "The name 'NewWell_1' is already used by a Well"}, Messages)
                 Assert.Equal({NodeName, NodeName}, Kept)
                 Assert.Single(M.ActiveNetwork.Nodes.Cast(Of Node).Where(Function(n) n.Name = "NewWell_1"))
             End Sub)
     End Sub
 
     ''' <summary>
-    ''' With 25 wells, Add New > Well Element under the Community licence is refused (its error
-    ''' closed): no edit form opens and the model keeps 25 wells.
+    ''' With 25 wells, Add New > Well Element under the Community licence is refused with the
+    ''' licence's message: no edit form opens and the model keeps 25 wells.
     ''' </summary>
     <Fact>
     Public Sub TwentySixthWellIsRefusedUnderTheCommunityLicence()
@@ -126,7 +127,7 @@ Public Class EntityJobTests
                 For i = 2 To 25
                     fMainForm.GUIAddNewEntity(GetType(Well), M, False)
                 Next
-                AsUser(AddressOf fMainForm.AddNewWellElementToolStripMenuItem.PerformClick)
+                Assert.StartsWith("Unable to create 'NewWell_26', since FUTURES Community Edition is limited to a maximum of 25 Wells.", AsUser(AddressOf fMainForm.AddNewWellElementToolStripMenuItem.PerformClick).Single)
                 Assert.Equal(25, M.WellElements.Count)
                 Assert.DoesNotContain("NewWell_26", M.WellElements.Select(Function(w) w.Name))
             End Sub)
