@@ -91,26 +91,34 @@ Public Class ResultsTests
     End Sub
 
     ''' <summary>
-    ''' Results > Oil Reserves > Selection with a second run picked with Base...: the difference of
-    ''' the two runs' reserves for the chosen wells, in the reports dock.
+    ''' Results > Oil Reserves > Selection, the run picked with Model... and a second with Base...
+    ''' (each: the database's file, then the run in its list): the difference of the two runs'
+    ''' reserves for the chosen wells, in the reports dock.
     ''' </summary>
     <Fact>
     Public Sub ReservesDifferenceOfTwoRunsIsReportedForASelection()
         TestProgram.Run(
             Sub()
                 Dim Base As Model = CalculatedModel("Base", 0.5), Head As Model = CalculatedModel("Head", 0.8)
-                Using Form As New ReservesReportSelectionForm
-                    AddHandler Form.Shown,
-                        Sub()
-                            ' The runs the Model... and Base... buttons hand on once picked.
-                            For Each Pick In {("SetRun", Head), ("SetBaseRun", Base)}
-                                GetType(ReservesReportSelectionForm).GetMethod(Pick.Item1, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form, {Pick.Item2.DatabaseRunOpenedFrom})
-                            Next
-                            Form.EntitiesSelection.ChooseListedItems({"NewWell_1", "NewWell_2"})
-                            Form.OK_Button.PerformClick()
-                        End Sub
-                    Form.ShowDialog(fMainForm)
-                End Using
+                Dim Picks As New Queue(Of String)({"Head", "Base"})
+                Assert.Empty(AsUser(AddressOf fMainForm.OilReservesSelectionToolStripMenuItem.PerformClick,
+                    Sub(f)
+                        If NameFile(f, Base.Database.Address) Then Return
+                        If TypeOf f Is OpenRunExplorer Then
+                            With CType(f, OpenRunExplorer)
+                                .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = Picks.Peek).Selected = True
+                                Picks.Dequeue()
+                                .OK_Button.PerformClick()
+                            End With
+                            Return
+                        End If
+                        With CType(f, ReservesReportSelectionForm)
+                            .BrowseButton.PerformClick()
+                            .BaseButton.PerformClick()
+                            .EntitiesSelection.ChooseListedItems({"NewWell_1", "NewWell_2"})
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub))
                 Dim Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
                 Dim Table = CType(Viewer.ReportDataGridView.DataSource, DataTable)
                 Assert.Equal({"NewWell_1", "NewWell_2"}, Table.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
