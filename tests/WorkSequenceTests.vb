@@ -35,48 +35,22 @@ Public Class WorkSequenceTests
                     book.SaveAs(file)
                 End Using
 
-                ' The user: Import in the edit form, the workbook given in its dialog, OK there, then OK.
-                ' Clicks are posted, as a user's are, so the timer ticks on inside the dialogs they open;
-                ' a click lost while a form is still being shown is given again a second later. The edit
-                ' form is pressed only once its last click has returned: on Mono a closed dialog's
-                ' ShowDialog returns only at the next message, so an OK posted then closed the edit
-                ' form under the import still running.
-                Dim Pressed As New List(Of String), Unexpected As New List(Of String), Ticks As Integer, Clicking As Boolean
-                Dim User As New Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        Ticks += 1
-                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal).ToList
-                            If TypeOf f Is LoadWorkSequenceFromExcel Then
-                                If Ticks Mod 10 <> 1 Then Continue For
-                                DirectCast(f, LoadWorkSequenceFromExcel).WorkbookTextBox.Text = file
-                                If Not Pressed.Contains("OK in dialog") Then Pressed.Add("OK in dialog")
-                                f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(f, LoadWorkSequenceFromExcel).OKButton.PerformClick))
-                            ElseIf TypeOf f Is EditWorkSequenceForm Then
-                                If Ticks Mod 10 <> 1 OrElse Clicking Then Continue For
-                                If Not Pressed.Contains("Import") Then Pressed.Add("Import")
-                                Dim Form = DirectCast(f, EditWorkSequenceForm), Button = If(Pressed.Contains("OK in dialog"), Form.OK_Button, Form.ImportButton)
-                                Clicking = True
-                                f.BeginInvoke(New MethodInvoker(Sub()
-                                                                    Button.PerformClick()
-                                                                    Clicking = False
-                                                                End Sub))
-                            Else
-                                Unexpected.Add(f.Text)
-                                f.Close()
-                            End If
-                        Next
-                    End Sub
-                User.Start()
-                Dim added As WorkSequence
-                Try
-                    added = fMainForm.GUIAddNewEntity(GetType(WorkSequence), model, True)
-                Finally
-                    User.Stop()
-                End Try
-
-                Assert.Empty(Unexpected)
-                Assert.Equal({"Import", "OK in dialog"}, Pressed)
+                ' The user: Import in the edit form, the workbook given in its dialog, OK there once (the
+                ' dialog is done with it), then OK.
+                Dim added As WorkSequence = Nothing
+                Assert.Empty(AsUser(Sub() added = fMainForm.GUIAddNewEntity(GetType(WorkSequence), model, True),
+                    Sub(f)
+                        If TypeOf f Is EditWorkSequenceForm Then
+                            DirectCast(f, EditWorkSequenceForm).ImportButton.PerformClick()
+                            DirectCast(f, EditWorkSequenceForm).OK_Button.PerformClick()
+                            Return
+                        End If
+                        With DirectCast(f, LoadWorkSequenceFromExcel)
+                            .WorkbookTextBox.Text = file
+                            .OKButton.PerformClick()
+                            Assert.Equal(DialogResult.OK, .DialogResult)
+                        End With
+                    End Sub))
                 Assert.Equal({added}, model.WorkSequences)
                 Dim items = DirectCast(added.EntityInActiveScenario, WorkSequenceProperties).WorkItems
                 Assert.Equal({"Drill", "Complete"}, items.Select(Function(i) i.Name))
