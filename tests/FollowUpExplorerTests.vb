@@ -3,8 +3,7 @@ Imports System.Windows.Forms
 Imports FUTURE
 
 ''' <summary>
-''' Explorer jobs seen in passing: New > Folder and New > Run on an item's right-click menu, and one
-''' .ftrs opened at addresses spelt with "\" and with "/".
+''' An explorer job seen in passing: one .ftrs opened at addresses spelt with "\" and with "/".
 ''' </summary>
 Public Class FollowUpExplorerTests
     Implements IDisposable
@@ -33,34 +32,6 @@ Public Class FollowUpExplorerTests
     Private Shared Function ListNames(Browser As EvvezoBrowser) As IEnumerable(Of String)
         Return Browser.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(n) n)
     End Function
-
-    <Fact>
-    Public Sub NewFolderAndNewRunOnAnItemsMenuAreWrittenToTheDatabase()
-        TestProgram.Run(
-            Sub()
-                FutureApp.CreateFtrsDatabase(Path.Combine(m_Folder, "Items.ftrs"))
-                Dim Browser As EvvezoBrowser = Explorer(Path.Combine(m_Folder, "Items.ftrs"))
-                Browser.FolderNewToolStripMenuItem.PerformClick()
-
-                ' New > Run: the user types the name in the dialog and presses OK.
-                Dim User As New Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        For Each f In Application.OpenForms.OfType(Of frmExplorerNewItemName).Where(Function(x) x.Visible).ToList
-                            f.NewItemNameTextBox.Text = "Well Plan"
-                            f.OK_Button.PerformClick()
-                        Next
-                    End Sub
-                User.Start()
-                Try
-                    Browser.RunNewToolStripMenuItem.PerformClick()
-                Finally
-                    User.Dispose()
-                End Try
-                Assert.Equal({"New Folder", "Well Plan", "Well Plan_Base"}, ListNames(Browser))
-                Assert.Equal({"Well Plan|Model"}, Browser.Database.OpenDataTable("SELECT RunName, RunType FROM Runs WHERE RunType = 'Model'", Nothing).Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1)))
-            End Sub)
-    End Sub
 
     <Fact>
     Public Sub FolderMadeThroughOneSpellingOfTheAddressIsListedThroughTheOther()

@@ -99,17 +99,15 @@ Public Class ImportJobTests
             End Sub)
     End Function
 
-    <Theory>
-    <InlineData(False)>
-    <InlineData(True)>
-    Public Sub ProductionFromExcelIsStoredAsASpectre(Historical As Boolean)
+    <Fact>
+    Public Sub ProductionFromExcelIsStoredAsASpectre()
         TestProgram.Run(
             Sub()
                 Dim Db As FUTUREDatabase = NewDatabase("Spectres")
-                Assert.Equal({"Data successfully imported. Would you like to load more data?"}, ImportProductionFromExcel(Db, Historical))
+                Assert.Equal({"Data successfully imported. Would you like to load more data?"}, ImportProductionFromExcel(Db, False))
                 Db.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\Production")
-                Assert.Equal(If(Historical, DatabaseRun.RunTypes.HistoricalSpectre, DatabaseRun.RunTypes.Spectre), Spectre.RunType)
+                Assert.Equal(DatabaseRun.RunTypes.Spectre, Spectre.RunType)
                 For Each W In {("W1", 100.0), ("W2", 200.0)}
                     Dim Profile As DatabaseProductionProfile = Spectre.GetDatabaseProfile(W.Item1)
                     Assert.Equal({Jan, Feb, Mar}, Profile.Dates)

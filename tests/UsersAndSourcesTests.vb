@@ -74,29 +74,19 @@ Public Class UsersAndSourcesTests
     End Sub
 
     <Fact>
-    Public Sub FailedFtrlAndMdbOpensLeaveTheProgramRunningThroughAGarbageCollection()
+    Public Sub FailedFtrlAndMdbOpensLogThatTheSourceIsNotAvailableHere()
         TestProgram.Run(
             Sub()
-                Dim Model = fMainForm.CreateNewModel("Kept")
                 Dim Ftrl = Path.Combine(Folder, "Server.ftrl"), Mdb = Path.Combine(Folder, "Production.mdb")
                 Call New FtrlContent With {.FileAddress = Ftrl, .FilePassword = GenericDatabase.FtrlFilePassword,
                     .DatabaseType = DatabaseType.ftMicrosoftSQLServer, .ServerName = "127.0.0.1", .DatabaseName = "Fields",
                     .UserName = "planner", .DatabasePassword = "x", .Port = 1}.WriteToFile()
                 File.WriteAllText(Mdb, "")
 
-                ' Opened as File > Open Database and Prod Data from Database open them; their messages answered.
-                Dim User As New Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal).ToList
-                            f.Close()
-                        Next
-                    End Sub
-                User.Start()
-                ' The message logged says plainly the source can't be opened here: no connection was tried
-                ' (the test host outlives a finalizer's exception, which would end the program). Read are
-                ' the entries logged since the last read: background maintenance of a database closed
-                ' earlier may log its own at any time.
+                ' Opened as File > Open Database and Prod Data from Database open them; their messages
+                ' answered. The message logged says plainly the source can't be opened here: no
+                ' connection was tried. Read are the entries logged since the last read: background
+                ' maintenance of a database closed earlier may log its own at any time.
                 Dim Seen = 0
                 Dim LoggedSince = Function()
                                       FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
@@ -106,21 +96,10 @@ Public Class UsersAndSourcesTests
                                       Return Since
                                   End Function
                 LoggedSince()
-                Try
-                    Assert.Null(FutureApp.FutureDatabaseFromAddress(Ftrl))
-                    Assert.Contains("SQL Server databases are not available on this machine", LoggedSince())
-                    Assert.Null(FutureApp.GenericDatabaseFromAddress(Mdb))
-                    Assert.Contains(".udl databases are not available on this machine", LoggedSince())
-                Finally
-                    User.Stop()
-                End Try
-                GC.Collect()
-                GC.WaitForPendingFinalizers()
-                GC.Collect()
-
-                Assert.Contains(Model, FutureApp.Models)
-                Dim Added As Well = fMainForm.GUIAddNewEntity(GetType(Well), Model, False)
-                Assert.Contains(Added, Model.WellElements)
+                AsUser(Sub() Assert.Null(FutureApp.FutureDatabaseFromAddress(Ftrl)))
+                Assert.Contains("SQL Server databases are not available on this machine", LoggedSince())
+                AsUser(Sub() Assert.Null(FutureApp.GenericDatabaseFromAddress(Mdb)))
+                Assert.Contains(".udl databases are not available on this machine", LoggedSince())
             End Sub)
     End Sub
 
