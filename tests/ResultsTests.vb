@@ -22,34 +22,19 @@ Public Class ResultsTests
     End Sub
 
     ''' <summary>
-    ''' Two wells on exponential declines (500 and 800 stb/d) under the head node, whose uptime a
-    ''' planned change sets to Uptime from 2031; saved in the test's .ftrs and calculated as the
-    ''' Calculate dialog does, to the database and memory.
+    ''' The two-well model, whose head node's uptime a planned change sets to Uptime from 2031,
+    ''' saved in the test's .ftrs and calculated over three years.
     ''' </summary>
     Private Function CalculatedModel(Name As String, Uptime As Double) As Model
-        Dim M As New Model(False) With {.Name = Name}
-        M.SetUpScenarioNetworkEtcForNewRun()
-        M.SetDatabase(FutureApp.DBForNewRuns)
-        M.FolderID = "1"
-        Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
-        Dim Well2 As New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2")
-        For Each W In {(Well1, 500.0), (Well2, 800.0)}
-            Dim Props As WellProperties = W.Item1(M.ActiveScenario)
-            Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
-        Next
+        Dim M As Model = TwoWellModel()
+        M.Name = Name
         ' As EditModificationForm's grid sets them.
-        Dim Change As New PlannedChange(M, "Facilities mod 1") With {.EntityForModification = Well1.ParentNode}
+        Dim Change As New PlannedChange(M, "Facilities mod 1") With {.EntityForModification = M.ActiveNetwork.HeadNode}
         With CType(Change(M.ActiveScenario), PlannedChangeProperties)
             .TerminationDate = New Date(2031, 1, 1)
             .NewUptimeFactor = Uptime
         End With
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2033, 1, 1)
-        M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
-        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Results.ftrs")))
-        M.Calculate(M.DateOfLastComputation)
-        Assert.False(M.ErrorEncounteredDuringCalculation)
-        M.Database.PauseUntilBackgroundTransactionsExecuted("")
+        Calculate(M, 3, Path.Combine(Folder, "Results.ftrs"))
         Return M
     End Function
 
@@ -106,26 +91,34 @@ Public Class ResultsTests
     End Sub
 
     ''' <summary>
-    ''' Results > Oil Reserves > Selection with a second run picked with Base...: the difference of
-    ''' the two runs' reserves for the chosen wells, in the reports dock.
+    ''' Results > Oil Reserves > Selection, the run picked with Model... and a second with Base...
+    ''' (each: the database's file, then the run in its list): the difference of the two runs'
+    ''' reserves for the chosen wells, in the reports dock.
     ''' </summary>
     <Fact>
     Public Sub ReservesDifferenceOfTwoRunsIsReportedForASelection()
         TestProgram.Run(
             Sub()
                 Dim Base As Model = CalculatedModel("Base", 0.5), Head As Model = CalculatedModel("Head", 0.8)
-                Using Form As New ReservesReportSelectionForm
-                    AddHandler Form.Shown,
-                        Sub()
-                            ' The runs the Model... and Base... buttons hand on once picked.
-                            For Each Pick In {("SetRun", Head), ("SetBaseRun", Base)}
-                                GetType(ReservesReportSelectionForm).GetMethod(Pick.Item1, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form, {Pick.Item2.DatabaseRunOpenedFrom})
-                            Next
-                            Form.EntitiesSelection.ChooseListedItems({"NewWell_1", "NewWell_2"})
-                            Form.OK_Button.PerformClick()
-                        End Sub
-                    Form.ShowDialog(fMainForm)
-                End Using
+                Dim Picks As New Queue(Of String)({"Head", "Base"})
+                Assert.Empty(AsUser(AddressOf fMainForm.OilReservesSelectionToolStripMenuItem.PerformClick,
+                    Sub(f)
+                        If NameFile(f, Base.Database.Address) Then Return
+                        If TypeOf f Is OpenRunExplorer Then
+                            With CType(f, OpenRunExplorer)
+                                .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = Picks.Peek).Selected = True
+                                Picks.Dequeue()
+                                .OK_Button.PerformClick()
+                            End With
+                            Return
+                        End If
+                        With CType(f, ReservesReportSelectionForm)
+                            .BrowseButton.PerformClick()
+                            .BaseButton.PerformClick()
+                            .EntitiesSelection.ChooseListedItems({"NewWell_1", "NewWell_2"})
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub))
                 Dim Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
                 Dim Table = CType(Viewer.ReportDataGridView.DataSource, DataTable)
                 Assert.Equal({"NewWell_1", "NewWell_2"}, Table.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
