@@ -6,36 +6,13 @@
 Public Class DeleteEntityTests
 
     ''' <summary>
-    ''' Runs Body in the shared program while the user answers Yes to each message box and OK to
-    ''' each edit form; returns the captions of the other message boxes (errors), which are closed.
+    ''' Runs Body in the shared program as a user answering Yes to each question and OK to each
+    ''' edit form; returns the messages.
     ''' </summary>
     Private Shared Function RunAnsweringYes(Body As Action) As List(Of String)
-        Dim Unexpected As New List(Of String)
-        ChartMapTests.RunInProgram(
-            Sub(Folder)
-                Dim User As New Windows.Forms.Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Modal AndAlso x.Visible).ToList
-                            Dim Yes = f.Controls.OfType(Of Windows.Forms.Button).FirstOrDefault(Function(b) b.Text = "Yes")
-                            If TypeOf f Is EditRunEntityForm Then
-                                DirectCast(f, EditRunEntityForm).OK_Button.PerformClick()
-                            ElseIf Yes IsNot Nothing Then
-                                Yes.PerformClick()
-                            Else
-                                Unexpected.Add(f.Text)
-                                f.Close()
-                            End If
-                        Next
-                    End Sub
-                User.Start()
-                Try
-                    Body()
-                Finally
-                    User.Stop()
-                End Try
-            End Sub)
-        Return Unexpected
+        Dim Messages As List(Of String) = Nothing
+        ChartMapTests.RunInProgram(Sub() Messages = AsUser(Body, Sub(f) CType(f, EditRunEntityForm).OK_Button.PerformClick(), "Yes"))
+        Return Messages
     End Function
 
     ''' <summary>
@@ -65,7 +42,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     <Fact>
     Public Sub DeletedWellAndNodeLeaveTheirParentStepParentAndNetwork()
-        Dim Errors = RunAnsweringYes(
+        Dim Asked = RunAnsweringYes(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("DeleteModel")
                 Dim Net As Network = M.ActiveNetwork
@@ -94,7 +71,7 @@ Public Class DeleteEntityTests
                 Assert.Equal(Windows.Forms.DialogResult.OK, fMainForm.GUIEditSpecificEntity(NodeA, False))
                 Assert.DoesNotContain(W, CType(fMainForm.GetModelGUI(M).ActiveView, MACTableForm).WellsDGV.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) r.Tag))
             End Sub)
-        Assert.Empty(Errors)
+        Assert.Equal({"Do you wish to delete 1 Node(s) with 1 sub-node(s) or well(s)?", "Do you wish to delete 1 Well(s)?"}, Asked)
     End Sub
 
     ''' <summary>
@@ -103,7 +80,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     <Fact>
     Public Sub DeleteEmptyEntitiesDeletesTheEmptyReservoirAndNodes()
-        Dim Errors = RunAnsweringYes(
+        Dim Asked = RunAnsweringYes(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("EmptyModel")
                 Dim Net As Network = M.ActiveNetwork
@@ -120,7 +97,7 @@ Public Class DeleteEntityTests
                 Assert.Equal({"NewWell_1"}, Net.HeadNode.ChildNodes.Select(Function(n) n.Name))
                 Assert.True(Empty.IsDeleted)
             End Sub)
-        Assert.Empty(Errors)
+        Assert.Equal({"There are 1 Reservoirs with no WellSegments. Do you wish to delete them all?", "There are at least 2 Nodes with no lower WellSegments. Do you wish to delete them all?"}, Asked)
     End Sub
 
     ''' <summary>
@@ -129,7 +106,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     <Fact>
     Public Sub DeletedNodeTakesItsLinkWithIt()
-        Dim Errors = RunAnsweringYes(
+        Dim Asked = RunAnsweringYes(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("LinkModel")
                 Dim Production As Network = M.ActiveNetwork
@@ -146,7 +123,7 @@ Public Class DeleteEntityTests
                 Assert.Empty(M.Connectors)
                 Assert.Empty(Injection.HeadNode.Connectors)
             End Sub)
-        Assert.Empty(Errors)
+        Assert.Equal({"Do you wish to delete 1 Node(s)?"}, Asked)
     End Sub
 
     ''' <summary>
@@ -157,7 +134,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     <Fact>
     Public Sub AddNewAfterDeletingTheActiveNodeAddsUnderTheHeadNode()
-        Dim Errors = RunAnsweringYes(
+        Dim Asked = RunAnsweringYes(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("ActiveModel")
                 Dim Net As Network = M.ActiveNetwork
@@ -175,7 +152,7 @@ Public Class DeleteEntityTests
                 Assert.Equal({"Head Node", "Head Node"}, Net.Nodes.Skip(2).Select(Function(n) n.ParentNode.Name))
                 Assert.Equal("Head Node", CType(M.PlannedChanges.Single, PlannedChange).EntityForModification.Name)
             End Sub)
-        Assert.Empty(Errors)
+        Assert.Equal({"Do you wish to delete 1 Node(s)?", "Do you wish to delete 1 Node(s)?", "Do you wish to delete 1 Well(s)?"}, Asked)
     End Sub
 
 End Class

@@ -65,7 +65,7 @@ Friend Module TestProgram
 
     ''' <summary>
     ''' Runs Act as a user at the dialogs it opens (modal ones, and the calculation's progress window
-    ''' the main form owns), each met once shown: a message box or task dialog (not an input box) has
+    ''' the main form owns), each met each time it is shown: a message box or task dialog (not an input box) has
     ''' its message noted and is answered with the button Reply names if it has one, else its default; another dialog
     ''' is posted to Answer, as a click is. A failure of Answer (or no Answer) closes its dialog and
     ''' fails the test. Returns the messages.
@@ -76,6 +76,8 @@ Friend Module TestProgram
         AddHandler User.Tick,
             Sub()
                 For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso (x.Modal OrElse x.Owner Is fMainForm) AndAlso Met.Add(x)).ToList
+                    ' Hidden, it is met again when shown again (the program keeps its edit forms).
+                    AddHandler f.VisibleChanged, Sub() Met.Remove(f)
                     ' Mono's message box paints its text; the program's task dialogs hold theirs in labels.
                     Dim Painted = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                     If Painted IsNot Nothing OrElse f.GetType Is GetType(Form) AndAlso GetControls(f, GetType(TextBox)).Count = 0 Then
