@@ -34,26 +34,9 @@ Public Class ProjectsApprovalsClipboardTests
     ''' </summary>
     Private Shared Function CloseSavingAndReopen(M As Model) As Model
         Dim Db As FUTUREDatabase = M.Database
-        Dim User As New Timer With {.Interval = 100, .Enabled = True}
-        AddHandler User.Tick,
-            Sub()
-                For Each Asking As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList
-                    User.Stop()
-                    ButtonIn(Asking, "Save").PerformClick()
-                Next
-            End Sub
-        Assert.True(fMainForm.CloseModel(M, False))
-        User.Dispose()
+        Assert.Single(AsUser(Sub() Assert.True(fMainForm.CloseModel(M, False)), Reply:="Save"))
         fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName(M.Name), False)
         Return FutureApp.Models.Single(Function(x) x.Database Is Db)
-    End Function
-
-    Private Shared Function ButtonIn(Parent As Control, Text As String) As Button
-        For Each Child As Control In Parent.Controls
-            Dim Found As Button = If(TypeOf Child Is Button AndAlso Child.Text = Text, CType(Child, Button), ButtonIn(Child, Text))
-            If Found IsNot Nothing Then Return Found
-        Next
-        Return Nothing
     End Function
 
     <Fact>
@@ -106,28 +89,17 @@ Public Class ProjectsApprovalsClipboardTests
 
                 ' The model's window, floated on screen, where the first well is right-clicked:
                 ' the grid's menu offers the table's approval items, and Set to Submitted is pressed.
-                Dim Problem As Exception = Nothing
-                Dim User As New Timer With {.Interval = 100, .Enabled = True}
-                AddHandler User.Tick,
-                    Sub()
-                        User.Stop()
-                        Try
-                            Grid.CurrentCell = Grid.Rows(0).Cells("Well Element")
-                            GUI.BaseModelContextMenuStrip.Show(Grid, New Drawing.Point(5, 5))
-                            GUI.BaseModelContextMenuStrip.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Set to Submitted").PerformClick()
-                            GUI.BaseModelContextMenuStrip.Close()
-                            Assert.Equal(EntityInModel.ApprovalStates.Submitted, CType(Grid.Rows(0).Tag, Well).ApprovalStatus)
-                            Assert.Equal(EntityInModel.ApprovalStates.Working, CType(Grid.Rows(1).Tag, Well).ApprovalStatus)
-                            Assert.Equal({EntityInModel.ApprovalColors.Submitted, EntityInModel.ApprovalColors.Working}, {Grid.Rows(0).DefaultCellStyle.BackColor, Grid.Rows(1).DefaultCellStyle.BackColor})
-                        Catch ex As Exception
-                            Problem = ex
-                        Finally
-                            GUI.DialogResult = DialogResult.OK
-                        End Try
-                    End Sub
-                GUI.DisplayDockedFormAsModalFloat()
-                User.Dispose()
-                If Problem IsNot Nothing Then Throw Problem
+                Assert.Empty(AsUser(AddressOf GUI.DisplayDockedFormAsModalFloat,
+                    Sub(f)
+                        Grid.CurrentCell = Grid.Rows(0).Cells("Well Element")
+                        GUI.BaseModelContextMenuStrip.Show(Grid, New Drawing.Point(5, 5))
+                        GUI.BaseModelContextMenuStrip.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Set to Submitted").PerformClick()
+                        GUI.BaseModelContextMenuStrip.Close()
+                        Assert.Equal(EntityInModel.ApprovalStates.Submitted, CType(Grid.Rows(0).Tag, Well).ApprovalStatus)
+                        Assert.Equal(EntityInModel.ApprovalStates.Working, CType(Grid.Rows(1).Tag, Well).ApprovalStatus)
+                        Assert.Equal({EntityInModel.ApprovalColors.Submitted, EntityInModel.ApprovalColors.Working}, {Grid.Rows(0).DefaultCellStyle.BackColor, Grid.Rows(1).DefaultCellStyle.BackColor})
+                        GUI.DialogResult = DialogResult.OK
+                    End Sub))
             End Sub)
     End Sub
 
