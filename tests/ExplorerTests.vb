@@ -84,44 +84,21 @@ Public Class ExplorerTests
                 M.SetDatabase(FutureApp.FutureDatabaseFromAddress(Address))
                 M.FolderID = "1"
                 Dim W2 As New Well(M.Networks(0).HeadNode, M.Reservoirs(0), "NewWell_2")
-                M.TimeSteps.StartDate = New Date(2030, 1, 1)
-                M.TimeSteps.EndDate = New Date(2040, 1, 1)
-                Assert.True(M.FileSaveFromGUI(False, False))
-                M.Calculate(M.DateOfLastComputation)
-                M.Database.PauseUntilBackgroundTransactionsExecuted("")
+                TestProgram.Calculate(M, 10)
                 Dim File As String = m_Folder & "/reports/wells.xlsx"
                 IO.Directory.CreateDirectory(Path.GetDirectoryName(File))
 
                 ' The user: the file name typed in the Save As dialog, Save; then OK to the message.
-                Dim Messages As New List(Of String)
-                Dim User As New Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal).ToList
-                            Dim Name = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-                            If Name IsNot Nothing Then
-                                Name.Text = File
-                                f.Controls.OfType(Of Button).Single(Function(b) b.Text = "Save").PerformClick()
-                            Else
-                                Messages.Add(f.Text)
-                                f.Close()
-                            End If
-                        Next
-                    End Sub
                 Using Viewer As New ReportViewer(M(False), ReportViewer.DisplayFluids.Oil, ReportViewer.ReportTypes.ByWell)
                     Viewer.UpdateDisplayedReport()
                     Viewer.ShowOnMainForm(fMainForm.ReportsDockPage)
                     Dim Grid = CType(Viewer.ReportDataGridView.DataSource, DataTable).Rows.Cast(Of DataRow).ToList
                     Assert.Equal(2, Grid.Count)
-                    User.Start()
-                    Try
-                        ' Clicked as a user clicks it; the viewer's dock is not on screen in the tests.
-                        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.ExportButton, {EventArgs.Empty})
-                    Finally
-                        User.Stop()
-                    End Try
+                    ' Clicked as a user clicks it; the viewer's dock is not on screen in the tests.
+                    Dim Messages = AsUser(Sub() GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.ExportButton, {EventArgs.Empty}),
+                                          Sub(f) Assert.True(NameFile(f, File)))
 
-                    Assert.Equal({"Evvezo FUTURES"}, Messages)
+                    Assert.Equal({$"Data successfully written to '{File}'"}, Messages)
                     Assert.Equal(m_Folder & "/reports", FutureApp.ExportDirectory)
                     Dim Sheet = ExcelUtilities.GetDataTableFromXLSIORange(File, "FUTURE_Well_Reserves!A12:F13", Syncfusion.XlsIO.ExcelExportDataTableOptions.DefaultStyleColumnTypes).Rows.Cast(Of DataRow).ToList
                     Assert.Equal(Grid.Select(Function(r) CStr(r(0))), Sheet.Select(Function(r) CStr(r(1))))

@@ -62,29 +62,6 @@ Public Class NodeReservoirFormTests
         Return M
     End Function
 
-    ''' <summary>
-    ''' A year's calculation as Save with Calculation runs it, its closing message answered.
-    ''' </summary>
-    Private Shared Sub Calculate(M As Model)
-        Dim User As New Timer With {.Interval = 100}
-        AddHandler User.Tick,
-            Sub()
-                For Each Shown In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso f.Visible).ToList
-                    Shown.Close()
-                Next
-            End Sub
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2031, 1, 1)
-        User.Start()
-        Try
-            M.Calculate(M.DateOfLastComputation)
-        Finally
-            User.Dispose()
-        End Try
-        Assert.False(M.ErrorEncounteredDuringCalculation)
-        M.Database.PauseUntilBackgroundTransactionsExecuted("")
-    End Sub
-
     <Fact>
     Public Sub NodeConstraintsAreKeptThroughSaveAndCapTheWells()
         ChartMapTests.RunInProgram(
@@ -109,8 +86,7 @@ Public Class NodeReservoirFormTests
 
                 ' The new well could give 1000 stb/day of liquid; the node takes 600 of it, and uses
                 ' its base load of power.
-                Opened.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
-                Calculate(Opened)
+                TestProgram.Calculate(Opened, 1)
                 Dim Profile As DatabaseProductionProfile = Opened.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(Manifold.Name, False, True).ReportingProfile
                 Assert.Equal(600, Profile.Liquid.RatePerCalendarDay(0), 6)
                 Assert.Equal(100, Profile.PowerUsed.RatePerCalendarDay(0), 6)
@@ -137,8 +113,7 @@ Public Class NodeReservoirFormTests
                 Assert.Equal(50.0, Props.BhpConstant_Fixed)
 
                 ' Calculated into the database, the node is listed for Results > View FPR Chart.
-                Assert.True(M.FileSaveFromGUI(False, False))
-                Calculate(M)
+                TestProgram.Calculate(M, 1)
                 Using Fpr As New FPRSelectionForm
                     Dim Listed = Fpr.EntitiesSelection.Controls.OfType(Of DataGridView).Single.Rows.Cast(Of DataGridViewRow)
                     Assert.Contains(NewNode.Name, Listed.Select(Function(r) CStr(r.Cells(2).Value)))
