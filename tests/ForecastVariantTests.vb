@@ -86,24 +86,17 @@ Public Class ForecastVariantTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Stochastic")
                 Dim Typed As Object = Nothing
-                Using Ticker As New Windows.Forms.Timer With {.Interval = 100}
-                    AddHandler Ticker.Tick,
-                        Sub()
-                            Dim Form = Windows.Forms.Application.OpenForms.OfType(Of EditStochasticDataForm).FirstOrDefault(Function(f) f.Visible)
-                            If Form Is Nothing Then Return
-                            Ticker.Stop()
-                            Dim Grid = Form.ScenariosDGV
-                            ' Typed as a user does in the Base scenario's Reserves cell.
-                            Grid.CurrentCell = Grid(1, 0)
-                            Grid.BeginEdit(True)
-                            Grid.EditingControl.Text = "0.5"
-                            Grid.EndEdit()
-                            Typed = Grid(1, 0).Value
-                            Form.OKButton.PerformClick()
-                        End Sub
-                    Ticker.Start()
-                    fMainForm.StochasticToolStripButton.PerformClick()
-                End Using
+                Assert.Empty(AsUser(AddressOf fMainForm.StochasticToolStripButton.PerformClick,
+                    Sub(f)
+                        Dim Grid = CType(f, EditStochasticDataForm).ScenariosDGV
+                        ' Typed as a user does in the Base scenario's Reserves cell.
+                        Grid.CurrentCell = Grid(1, 0)
+                        Grid.BeginEdit(True)
+                        Grid.EditingControl.Text = "0.5"
+                        Grid.EndEdit()
+                        Typed = Grid(1, 0).Value
+                        CType(f, EditStochasticDataForm).OKButton.PerformClick()
+                    End Sub))
                 Assert.Equal(0.5, Typed)
                 Assert.Equal(0.5, M.Scenarios(0).ReservesProbability)
                 Assert.True(Double.IsNaN(M.Scenarios(0).RatesProbability))

@@ -31,22 +31,15 @@ Public Class MapTests
                 Dim M As Model = fMainForm.CreateNewModel("MapLabel")
                 Dim Map As EntityMapGUI = MapOf(M)
                 ' The label's form opens once the box is drawn: the user names the label and presses OK.
-                Dim User As New Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        For Each LabelForm In Application.OpenForms.OfType(Of EditMapLabelOrContainerForm).Where(Function(f) f.Visible).ToList
-                            LabelForm.LabelTextBox.Text = "Gathering"
-                            LabelForm.ValidateChildren()
-                            LabelForm.OK_Button.PerformClick()
-                        Next
-                    End Sub
-                User.Start()
-                Try
-                    Map.DrawLabelOption.Checked = True
-                    Drag(Map, New Drawing.PointF(300, 300), New Drawing.PointF(400, 340))
-                Finally
-                    User.Stop()
-                End Try
+                Map.DrawLabelOption.Checked = True
+                Assert.Empty(AsUser(Sub() Drag(Map, New Drawing.PointF(300, 300), New Drawing.PointF(400, 340)),
+                    Sub(f)
+                        With CType(f, EditMapLabelOrContainerForm)
+                            .LabelTextBox.Text = "Gathering"
+                            .ValidateChildren()
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub))
 
                 Dim Label As MapLabel = M.ActiveNetwork.MapModel.MapLabels.Single
                 Assert.Equal("Gathering", Label.Name)
@@ -132,21 +125,14 @@ Public Class MapTests
                 Assert.Equal($"Edit '{M.ActiveNetwork.Name}'", Map.EditMapEntityToolStripMenuItem.Text)
                 Assert.False(Map.AddNewReservoirToolStripMenuItem.Available)
                 ' The network's form opens: the user renames it and presses OK.
-                Dim User As New Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        For Each NetworkForm In Application.OpenForms.OfType(Of EditNetworkForm).Where(Function(f) f.Visible).ToList
-                            NetworkForm.NetworkNameTextBox.Text = "Gathering"
-                            NetworkForm.ValidateChildren()
-                            NetworkForm.OK_Button.PerformClick()
-                        Next
-                    End Sub
-                User.Start()
-                Try
-                    Map.EditMapEntityToolStripMenuItem.PerformClick()
-                Finally
-                    User.Stop()
-                End Try
+                Assert.Empty(AsUser(AddressOf Map.EditMapEntityToolStripMenuItem.PerformClick,
+                    Sub(f)
+                        With CType(f, EditNetworkForm)
+                            .NetworkNameTextBox.Text = "Gathering"
+                            .ValidateChildren()
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub))
                 Assert.Equal("Gathering", M.ActiveNetwork.Name)
             End Sub)
     End Sub

@@ -19,28 +19,12 @@ Public Class TableEditTests
     ''' <summary>
     ''' Opens the table of the entities as the ribbon does and, once the table of type T is shown,
     ''' lets User work in it (User presses OK). Returns the table's result; a failure of User
-    ''' closes the table and fails the test.
+    ''' closes the table and fails the test, as does a message.
     ''' </summary>
     Private Shared Function EditInTable(Of T As Windows.Forms.Form)(entities As List(Of EntityInModel), User As Action(Of T)) As Windows.Forms.DialogResult
-        Dim Failure As Exception = Nothing
-        Using Ticker As New Windows.Forms.Timer With {.Interval = 100}
-            AddHandler Ticker.Tick,
-                Sub()
-                    Dim Table = Windows.Forms.Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
-                    If Table Is Nothing Then Return
-                    Ticker.Stop()
-                    Try
-                        User(Table)
-                    Catch ex As Exception
-                        Failure = ex
-                        Table.Close()
-                    End Try
-                End Sub
-            Ticker.Start()
-            Dim Result = fMainForm.GUIEditEntities(entities, True, False)
-            If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-            Return Result
-        End Using
+        Dim Result As Windows.Forms.DialogResult
+        Assert.Empty(AsUser(Sub() Result = fMainForm.GUIEditEntities(entities, True, False), Sub(f) User(DirectCast(f, T))))
+        Return Result
     End Function
 
     ''' <summary>Types Text into the grid's cell as a user does: select it, edit, leave it.</summary>
