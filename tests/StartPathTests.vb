@@ -21,53 +21,45 @@ Public Class StartPathTests
         Dim GuiThread As New Threading.Thread(
             Sub()
                 Dim Main As frmMainV2 = Nothing
-                ' Answers EnterPinForm as the user does; any other modal dialog is closed and fails the test.
-                Dim User As New Timer With {.Interval = 100}
-                AddHandler User.Tick,
-                    Sub()
-                        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                            If TypeOf f Is EnterPinForm AndAlso f.Visible Then
-                                PinFormShown = True
-                                With DirectCast(f, EnterPinForm)
-                                    .CommunityLicenceRadioButton.Checked = True
-                                    .LicenceTermsCheckBox.Checked = True
-                                    .OkButton.PerformClick()
-                                End With
-                            ElseIf f.Modal AndAlso f.Visible Then
-                                Unexpected.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                                f.Close()
-                            End If
-                        Next
-                    End Sub
-                User.Start()
+                ' Answers EnterPinForm as the user does; any other dialog fails the test, and a message is noted.
                 Try
-                    Main = New frmMainV2
-                    Main.Show()
-                    Assert.True(PinFormShown)
-                    Assert.Equal(FUTUREApplication.LicenceLevels.Community, FutureApp.LicenceLevelHeld)
-                    Assert.NotEmpty(IO.Directory.GetFiles(Folder, "FuturesUserSettings.xml", SearchOption.AllDirectories))
-                    Assert.Same(Main, fMainForm)
-                    Assert.True(Main.Visible)
-                    Assert.Equal({"File", "Home", "Map Layout", "Results", "Import", "Tools", "Help"}, Main.RibbonControlAdv1.Header.MainItems.Cast(Of ToolStripItem).Select(Function(t) t.Text))
+                    Unexpected = AsUser(
+                        Sub()
+                            Main = New frmMainV2
+                            Main.Show()
+                            Assert.True(PinFormShown)
+                            Assert.Equal(FUTUREApplication.LicenceLevels.Community, FutureApp.LicenceLevelHeld)
+                            Assert.NotEmpty(IO.Directory.GetFiles(Folder, "FuturesUserSettings.xml", SearchOption.AllDirectories))
+                            Assert.Same(Main, fMainForm)
+                            Assert.True(Main.Visible)
+                            Assert.Equal({"File", "Home", "Map Layout", "Results", "Import", "Tools", "Help"}, Main.RibbonControlAdv1.Header.MainItems.Cast(Of ToolStripItem).Select(Function(t) t.Text))
 
-                    ' New FTRS: what its handler does once its file dialog gives the address.
-                    Dim Address As String = Path.Combine(Folder, "Start.ftrs")
-                    FutureApp.CreateFtrsDatabase(Address)
-                    Main.OpenDBExplorer(Address)
-                    Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
-                    Dim Made As Model = Main.CreateNewModel("Start Model", Db, "1")
-                    Assert.Same(Made, Main.GetActiveModel(True))
-                    Main.QuickSaveToolStripButton.PerformClick()
+                            ' New FTRS: what its handler does once its file dialog gives the address.
+                            Dim Address As String = Path.Combine(Folder, "Start.ftrs")
+                            FutureApp.CreateFtrsDatabase(Address)
+                            Main.OpenDBExplorer(Address)
+                            Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
+                            Dim Made As Model = Main.CreateNewModel("Start Model", Db, "1")
+                            Assert.Same(Made, Main.GetActiveModel(True))
+                            Main.QuickSaveToolStripButton.PerformClick()
 
-                    Assert.Equal("SQLite format 3", Text.Encoding.ASCII.GetString(File.ReadAllBytes(Address), 0, 15))
-                    Dim Runs = Db.OpenDataTable("SELECT RunName FROM Runs", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))
-                    Assert.Contains("Start Model", Runs)
+                            Assert.Equal("SQLite format 3", Text.Encoding.ASCII.GetString(File.ReadAllBytes(Address), 0, 15))
+                            Dim Runs = Db.OpenDataTable("SELECT RunName FROM Runs", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))
+                            Assert.Contains("Start Model", Runs)
+                        End Sub,
+                        Sub(f)
+                            PinFormShown = True
+                            With DirectCast(f, EnterPinForm)
+                                .CommunityLicenceRadioButton.Checked = True
+                                .LicenceTermsCheckBox.Checked = True
+                                .OkButton.PerformClick()
+                            End With
+                        End Sub)
                 Catch ex As Exception
                     Failure = ex
                 Finally
                     Main?.Close()
                     FutureApp?.ShutDown()
-                    User.Stop()
                     Main?.Dispose()
                 End Try
             End Sub) With {.IsBackground = True}
