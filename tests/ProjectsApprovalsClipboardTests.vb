@@ -28,17 +28,6 @@ Public Class ProjectsApprovalsClipboardTests
         Dialog.ShowDialog(fMainForm)
     End Sub
 
-    ''' <summary>
-    ''' Closes the model as the ribbon's Close does, answering Save when asked to save the
-    ''' changes, and opens it again from its database.
-    ''' </summary>
-    Private Shared Function CloseSavingAndReopen(M As Model) As Model
-        Dim Db As FUTUREDatabase = M.Database
-        Assert.Single(AsUser(Sub() Assert.True(fMainForm.CloseModel(M, False)), Reply:="Save"))
-        fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName(M.Name), False)
-        Return FutureApp.Models.Single(Function(x) x.Database Is Db)
-    End Function
-
     <Fact>
     Public Sub ProjectsAddedAndAssignedAreSavedOnCloseAndReadOnReopen()
         TestProgram.Run(

@@ -64,6 +64,17 @@ Friend Module TestProgram
     End Sub
 
     ''' <summary>
+    ''' Closes the model as the ribbon's Close does, answering Save when asked to save the
+    ''' changes, and opens it again from its database.
+    ''' </summary>
+    Friend Function CloseSavingAndReopen(M As Model) As Model
+        Dim Db As FUTUREDatabase = M.Database
+        Assert.Single(AsUser(Sub() Assert.True(fMainForm.CloseModel(M, False)), Reply:="Save"))
+        fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName(M.Name), False)
+        Return FutureApp.Models.Single(Function(x) x.Database Is Db)
+    End Function
+
+    ''' <summary>
     ''' Runs Act as a user at the dialogs it opens (modal ones, and the calculation's progress window
     ''' the main form owns), each met each time it is shown: a message box or task dialog (not an input box) has
     ''' its message noted and is answered with the button Reply names if it has one, else its default; another dialog

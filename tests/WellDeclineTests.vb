@@ -152,17 +152,14 @@ Public Class WellDeclineTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Hyperbolic")
+                Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Hyperbolic.ftrs")))
                 Dim Name As String = AddWellThroughForm(M,
                     Sub(F)
                         F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
                         F.optionHyperbolicRate.PerformClick()
                         TypeInto(F.b_rateTextBox, "0.3", F.OilRateAtDeclineStartTextBox)
                     End Sub).Name
-                Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Hyperbolic.ftrs")))
-                Dim Db As FUTUREDatabase = M.Database
-                Assert.True(fMainForm.CloseModel(M, False))
-                fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName("Hyperbolic"), False)
-                Dim Reopened As Model = FutureApp.Models.Single(Function(x) x.Database Is Db)
+                Dim Reopened As Model = CloseSavingAndReopen(M)
                 Dim Props As WellProperties = Reopened.WellElements.Single(Function(w) w.Name = Name)(Reopened.ActiveScenario)
                 Assert.Equal(0.3, Props.ProductionModel.OilWaterDeclineModel.RateModel.bh, 6)
             End Sub)
