@@ -32,6 +32,8 @@ Public Class LoadEntityPropsFromExcel
         ScenarioComboBox.Enabled = SingleScenarioRadioButton.Checked
 
         PreviewDataGridView.DataSource = m_PM.DataPreviewBindingSource
+        ' Mono's grid makes its columns only when it is bound, so there it is bound to each new preview table.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler m_PM.DataPreviewBindingSource.DataSourceChanged, Sub() PreviewDataGridView.DataSource = m_PM.DataPreviewBindingSource.DataSource
 
         MappingsDataGridView.AutoGenerateColumns = False
         If Type.GetType("Mono.Runtime") IsNot Nothing Then PropertyColumn.CellTemplate = New PropertyComboBoxCell
@@ -44,10 +46,15 @@ Public Class LoadEntityPropsFromExcel
     ''' <summary>
     ''' A property cell that turns the text chosen in its list back into the listed property (none
     ''' for text not in the list), as Windows does; Mono's combo cell converts the text to the
-    ''' value type and fails, so the cell is used on Mono only.
+    ''' value type and fails, and its editor opens on the last pick instead of the cell's own
+    ''' property, so the cell is used on Mono only.
     ''' </summary>
     Private Class PropertyComboBoxCell
         Inherits DataGridViewComboBoxCell
+        Public Overrides Sub InitializeEditingControl(rowIndex As Integer, initialFormattedValue As Object, dataGridViewCellStyle As DataGridViewCellStyle)
+            MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+            DataGridView.EditingControl.Text = CStr(initialFormattedValue)
+        End Sub
         Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As ComponentModel.TypeConverter, valueTypeConverter As ComponentModel.TypeConverter) As Object
             Return DirectCast(DataSource, IEnumerable(Of EntityPropertyInformation)).FirstOrDefault(Function(p) p.DisplayText = CStr(formattedValue))
         End Function
