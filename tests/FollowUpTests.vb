@@ -98,7 +98,7 @@ Public Class FollowUpTests
                     Book.SaveAs(File)
                 End Using
 
-                Dim Mapped As String = ""
+                Dim Mapped As String = "", Preview As (Rows As Integer, Columns As Integer)
                 Dim Boxes = AsUser(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
                     Sub(f)
                         If TypeOf f Is TableEditWellSegmentForm Then CType(f, TableEditWellSegmentForm).btnOK.PerformClick() : Return
@@ -117,11 +117,17 @@ Public Class FollowUpTests
                         Dim List = DirectCast(Grid.EditingControl, Windows.Forms.ComboBox)
                         List.SelectedIndex = List.FindStringExact("Well Uptime")
                         Grid.EndEdit()
+                        ' The name's cell, entered and left without a pick, keeps its property.
+                        Grid.CurrentCell = Grid(1, 0)
+                        Grid.BeginEdit(True)
+                        Grid.EndEdit()
+                        Preview = (Dialog.PreviewDataGridView.Rows.Count, Dialog.PreviewDataGridView.Columns.Count)
                         Dialog.OKButton.PerformClick()
                         If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
                     End Sub)
 
                 Assert.Equal("Well Name", Mapped)
+                Assert.Equal((3, 2), Preview)
                 Assert.StartsWith("Number of new entities created: 1", Boxes.Single)
                 Assert.Equal({0.8, 0.7, 0.6}, {"NewWell_1", "NewWell_2", "NewWell_3"}.Select(Function(n) DirectCast(M.NodeFoundFromName(n, True, True)(M.ActiveScenario), WellProperties).UptimeFactor))
             End Sub)
