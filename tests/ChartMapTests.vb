@@ -10,20 +10,6 @@ Imports FUTURE
 <Collection("GUI")>
 Public Class ChartMapTests
 
-    ''' <summary>
-    ''' Runs Body in the program the tests share (TestProgram), with a temp folder for its files;
-    ''' the windows, models and databases it left open are closed afterwards.
-    ''' </summary>
-    Friend Shared Sub RunInProgram(Body As Action(Of String))
-        Dim Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
-        System.IO.Directory.CreateDirectory(Folder)
-        Try
-            TestProgram.Run(Sub() Body(Folder))
-        Finally
-            TestProgram.CloseWhatWasOpened(Folder)
-        End Try
-    End Sub
-
     <Fact>
     Public Sub ProfileChartHoldsTheProfileAndExportsAJpeg()
         RunInProgram(

@@ -18,7 +18,7 @@ Public Class ChatbotTests
         Using Server As Process = Process.Start(New ProcessStartInfo("mono", """" & Service & """ " & Port) With {.UseShellExecute = False, .RedirectStandardOutput = True})
             Try
                 Server.StandardOutput.ReadLine() ' it says so once it listens
-                ChartMapTests.RunInProgram(
+                RunInProgram(
                     Sub(Folder)
                         MyFutureUserSettings.AIServiceAddress = "http://127.0.0.1:" & Port & "/v1"
                         MyFutureUserSettings.AIServiceKey = "any"

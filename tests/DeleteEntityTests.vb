@@ -11,7 +11,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     Private Shared Function RunAnsweringYes(Body As Action) As List(Of String)
         Dim Messages As List(Of String) = Nothing
-        ChartMapTests.RunInProgram(Sub() Messages = AsUser(Body, Sub(f) CType(f, EditRunEntityForm).OK_Button.PerformClick(), "Yes"))
+        RunInProgram(Sub() Messages = AsUser(Body, Sub(f) CType(f, EditRunEntityForm).OK_Button.PerformClick(), "Yes"))
         Return Messages
     End Function
 

@@ -42,7 +42,7 @@ Public Class EntityJobTests
     <InlineData(GetType(RecurrentPayment), "PaymentNameTextBox")>
     <InlineData(GetType(SpreadsheetCalculation), "CalculationNameTextBox")>
     Public Sub EachKindIsAddedThroughItsEditForm(Kind As Type, NameBox As String)
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities"), Shown As New List(Of String), Added As EntityInModel = Nothing
                 ' An inter-tank flow joins two reservoirs; a link joins a production and an injection network.
@@ -66,7 +66,7 @@ Public Class EntityJobTests
     ''' </summary>
     <Fact>
     Public Sub TwoReservoirsAreEditedInOneDialogFromTheSelectForm()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities")
                 fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
@@ -94,7 +94,7 @@ Public Class EntityJobTests
     ''' </summary>
     <Fact>
     Public Sub EmptyAndDuplicateNamesAreRefused()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities"), Kept As New List(Of String)
                 Dim NodeName As String = "NewNode_" & (M.ActiveNetwork.Nodes.Count + 1)
@@ -120,7 +120,7 @@ Public Class EntityJobTests
     ''' </summary>
     <Fact>
     Public Sub TwentySixthWellIsRefusedUnderTheCommunityLicence()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities")
                 Assert.Equal(FUTUREApplication.LicenceLevels.Community, FutureApp.LicenceLevelHeld)

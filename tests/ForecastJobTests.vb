@@ -30,7 +30,7 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub VariantAndRollUpForecastDefinitionsAreKept()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = NewModel(Folder)
                 Assert.Empty(AsUser(AddressOf fMainForm.ForecastsToolStripButton.PerformClick,
@@ -60,7 +60,7 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub CalculationIsCancelledFromItsProgressWindow()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = NewModel(Folder), Progress As CalculationProgress = Nothing
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
@@ -86,7 +86,7 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub ReservesByWellByReservoirAndForASelectionFollowTheDeclines()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = NewModel(Folder), Reports As New List(Of Dictionary(Of String, Double)), Expected As New Dictionary(Of String, Double)
                 M.UserInputsDeclineRateNotUR = True
@@ -140,7 +140,7 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub SpectreViewerMergesTimeStepsIntoANewSpectre()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = NewModel(Folder)
                 Calculate(M, 1)
@@ -174,7 +174,7 @@ Public Class ForecastJobTests
     ''' </summary>
     <Fact>
     Public Sub ImportedVfpTableIsShownInThePipelineViewer()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = NewModel(Folder)
                 File.WriteAllLines(Path.Combine(Folder, "well.vfp"), {

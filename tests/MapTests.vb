@@ -26,7 +26,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub LabelIsDrawnThroughTheMapsOptionButtons()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("MapLabel")
                 Dim Map As EntityMapGUI = MapOf(M)
@@ -51,7 +51,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub RibbonCheckBoxReachesTheMap()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("MapGrid")
                 fMainForm.GetModelGUI(M).DisplayMapView(M.ActiveNetwork)
@@ -67,7 +67,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub ShapeChangeReachesTheDrawnNode()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("MapShape")
                 M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
@@ -85,7 +85,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub DraggingALinksEndOntoAnotherNodeReparentsTheNode()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 ' NodeA and NodeB under the head node; NodeB is drawn above the head node, so its
                 ' line to its parent ends on the head node's top edge, inside the head node.
@@ -115,7 +115,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub MapMenuEditsTheNetworkItShows()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("MapMenu")
                 Dim Map As EntityMapGUI = MapOf(M)

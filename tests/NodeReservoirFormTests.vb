@@ -64,7 +64,7 @@ Public Class NodeReservoirFormTests
 
     <Fact>
     Public Sub NodeConstraintsAreKeptThroughSaveAndCapTheWells()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim Manifold As Node = Nothing
                 Dim M As Model = NewModelWithNodeAndWell(Folder, Manifold)
@@ -95,7 +95,7 @@ Public Class NodeReservoirFormTests
 
     <Fact>
     Public Sub NewNodeCalculatesPressuresAndGivesFlowPressureData()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim NewNode As Node = Nothing
                 Dim M As Model = NewModelWithNodeAndWell(Folder, NewNode)
@@ -123,7 +123,7 @@ Public Class NodeReservoirFormTests
 
     <Fact>
     Public Sub ReservoirGasCompositionAndVolumesAreKeptWhenTheFormIsReadAgain()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Field R")
                 Dim R As Reservoir = M.Reservoirs(0)
@@ -150,7 +150,7 @@ Public Class NodeReservoirFormTests
 
     <Fact>
     Public Sub TextInAReservoirBoxIsRefusedOnceAndTheOldValueKept()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Field T")
                 Dim R As Reservoir = M.Reservoirs(0)

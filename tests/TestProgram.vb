@@ -38,6 +38,20 @@ Friend Module TestProgram
     End Sub
 
     ''' <summary>
+    ''' Runs Body as Run does, with a temp folder for its files; the windows, models and databases
+    ''' it left open are closed afterwards.
+    ''' </summary>
+    Friend Sub RunInProgram(Body As Action(Of String))
+        Dim TestFolder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+        IO.Directory.CreateDirectory(TestFolder)
+        Try
+            Run(Sub() Body(TestFolder))
+        Finally
+            CloseWhatWasOpened(TestFolder)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Closes the windows a test left open (tooltips), its models and the databases it opened in
     ''' TestFolder once their queued writes end, then deletes TestFolder.
     ''' </summary>
