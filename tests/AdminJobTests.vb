@@ -26,13 +26,10 @@ Public Class AdminJobTests
     ''' as Users and Admins adds them).
     ''' </summary>
     Private Function SavedModel(Name As String) As Model
-        Dim Address As String = Path.Combine(Folder, Name & ".ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
-        Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
+        Dim M As Model = NewModelInNewDatabase(Folder, Name)
         For Each User In {"alice", "bob"}
-            Db.Execute($"INSERT INTO UserWindowsIDs (FutureUser) VALUES ('{User}')", True)
+            M.Database.Execute($"INSERT INTO UserWindowsIDs (FutureUser) VALUES ('{User}')", True)
         Next
-        Dim M As Model = fMainForm.CreateNewModel(Name, Db, "1")
         Assert.True(M.FileSaveFromGUI(False, False))
         Return M
     End Function

@@ -73,9 +73,7 @@ Public Class AggregateImportTests
     Public Sub AggregatesOfTwoWellsInTwoReservoirsUnderOneNodeAreTheirNamedSums()
         TestProgram.Run(
             Sub()
-                Dim Address = Path.Combine(Folder, "Aggregates.ftrs")
-                FutureApp.CreateFtrsDatabase(Address)
-                Dim Db = FutureApp.FutureDatabaseFromAddress(Address)
+                Dim Db = NewDatabase(Folder, "Aggregates"), Address = Db.Address
                 Dim Model = fMainForm.CreateNewModel("Field", Db, "1")
                 CreateWellsFromRange(Workbook("wells.xlsx", {"WELL_A", "Res_A", "Pad_1", 0, 0}, {"WELL_B", "Res_B", "Pad_1", 0, 0}), "Sheet1!A1:E2")
 

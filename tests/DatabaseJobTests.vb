@@ -23,8 +23,7 @@ Public Class DatabaseJobTests
 
     ''' <summary>A new .ftrs of this test's folder shown in its explorer, as Open Database shows it.</summary>
     Private Function NewExplorer(Name As String) As EvvezoBrowser
-        Dim Address As String = Path.Combine(m_Folder, Name & ".ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
+        Dim Address As String = NewDatabase(m_Folder, Name).Address
         Dim Browser As EvvezoBrowser = fMainForm.FindExplorerInMDI(Address).ExplorerEvvezoBrowser
         ' Its windows made, as on screen, so that it reloads when its database changes.
         For Each Shown As Control In {Browser, Browser.TreeView, Browser.ListView}

@@ -20,18 +20,11 @@ Public Class ExplorerTests
         TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
 
-    ''' <summary>A new model in a new .ftrs of this test's folder, as New FTRS and New Model make them.</summary>
-    Private Function NewModelInNewFtrs(Name As String) As Model
-        Dim Address As String = Path.Combine(m_Folder, Name & ".ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
-        Return fMainForm.CreateNewModel(Name, FutureApp.FutureDatabaseFromAddress(Address), "1")
-    End Function
-
     <Fact>
     Public Sub ModelRenamedInItsPropertiesNamesItsScenarioRunsFromTheNewName()
         TestProgram.Run(
             Sub()
-                Dim M As Model = NewModelInNewFtrs("Alpha")
+                Dim M As Model = NewModelInNewDatabase(m_Folder, "Alpha")
                 M.AddNewScenario("High", M.ActiveScenario)
                 Assert.True(M.FileSaveFromGUI(False, False))
                 Dim Run As DatabaseRun = M.Database.Folders("1").DatabaseRunFromName("Alpha")
@@ -54,7 +47,7 @@ Public Class ExplorerTests
     Public Sub SearchFindsTheModelInTheUsersDatabaseAndNothingInTheUndoDatabase()
         TestProgram.Run(
             Sub()
-                Dim M As Model = NewModelInNewFtrs("Searched Field")
+                Dim M As Model = NewModelInNewDatabase(m_Folder, "Searched Field")
                 Assert.True(M.FileSaveFromGUI(False, False))
                 ' The undo database keeps its own copy of the run's row, read as after its refresh interval.
                 FutureApp.DBForUndoChanges.RequireFoldersAndRunsRefresh()
@@ -77,11 +70,9 @@ Public Class ExplorerTests
         TestProgram.Run(
             Sub()
                 ' Without its window, so the calculation ends without a message.
-                Dim Address As String = Path.Combine(m_Folder, "Reserves.ftrs")
-                FutureApp.CreateFtrsDatabase(Address)
                 Dim M As New Model(False)
                 M.SetUpScenarioNetworkEtcForNewRun()
-                M.SetDatabase(FutureApp.FutureDatabaseFromAddress(Address))
+                M.SetDatabase(NewDatabase(m_Folder, "Reserves"))
                 M.FolderID = "1"
                 Dim W2 As New Well(M.Networks(0).HeadNode, M.Reservoirs(0), "NewWell_2")
                 TestProgram.Calculate(M, 10)

@@ -25,9 +25,7 @@ Public Class ExportJobTests
     ''' head node, forecast over 2030 to the database. Returns the forecast run.
     ''' </summary>
     Private Function CalculatedForecast() As DatabaseRun
-        Dim Address As String = Path.Combine(Folder, "Exports.ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
-        Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Exported", FutureApp.FutureDatabaseFromAddress(Address), "1"))
+        Dim M As Model = TwoWellModel(NewModelInNewDatabase(Folder, "Exported"))
         Dim Payment As New RecurrentPayment(M, "Rent") With {.ParentNode = M.ActiveNetwork.HeadNode}
         Payment.ForecastProperties.PerDayTerm = 10
         Calculate(M, 1)

@@ -13,13 +13,6 @@ Public Class ForecastJobTests
 
     Private Const DAYS_PER_YEAR As Double = 365.25
 
-    ''' <summary>A new model in a new .ftrs database in Folder.</summary>
-    Private Shared Function NewModel(Folder As String) As Model
-        Dim Address As String = Path.Combine(Folder, "Forecasts.ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
-        Return fMainForm.CreateNewModel("Field F", FutureApp.FutureDatabaseFromAddress(Address), "1")
-    End Function
-
     Private Shared Function Docked(Of T As FutureGUIDockableControl)() As T
         Return fMainForm.ReportsDockPage.GetDockedControls.OfType(Of T).Last
     End Function
@@ -32,7 +25,7 @@ Public Class ForecastJobTests
     Public Sub VariantAndRollUpForecastDefinitionsAreKept()
         RunInProgram(
             Sub(Folder)
-                Dim M As Model = NewModel(Folder)
+                Dim M As Model = NewModelInNewDatabase(Folder, "Field F")
                 Assert.Empty(AsUser(AddressOf fMainForm.ForecastsToolStripButton.PerformClick,
                     Sub(f)
                         With DirectCast(f, ForecastsForm)
@@ -62,7 +55,7 @@ Public Class ForecastJobTests
     Public Sub CalculationIsCancelledFromItsProgressWindow()
         RunInProgram(
             Sub(Folder)
-                Dim M As Model = NewModel(Folder), Progress As CalculationProgress = Nothing
+                Dim M As Model = NewModelInNewDatabase(Folder, "Field F"), Progress As CalculationProgress = Nothing
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
                 M.TimeSteps.EndDate = New Date(2230, 1, 1)
                 Assert.True(M.FileSaveFromGUI(False, False))
@@ -88,7 +81,7 @@ Public Class ForecastJobTests
     Public Sub ReservesByWellByReservoirAndForASelectionFollowTheDeclines()
         RunInProgram(
             Sub(Folder)
-                Dim M As Model = NewModel(Folder), Reports As New List(Of Dictionary(Of String, Double)), Expected As New Dictionary(Of String, Double)
+                Dim M As Model = NewModelInNewDatabase(Folder, "Field F"), Reports As New List(Of Dictionary(Of String, Double)), Expected As New Dictionary(Of String, Double)
                 M.UserInputsDeclineRateNotUR = True
                 Dim R1 As Reservoir = M.Reservoirs(0), R2 As Reservoir = fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
                 Dim Head As Node = M.ActiveNetwork.HeadNode
@@ -142,7 +135,7 @@ Public Class ForecastJobTests
     Public Sub SpectreViewerMergesTimeStepsIntoANewSpectre()
         RunInProgram(
             Sub(Folder)
-                Dim M As Model = NewModel(Folder)
+                Dim M As Model = NewModelInNewDatabase(Folder, "Field F")
                 Calculate(M, 1)
                 Dim Forecast As DatabaseRun = M(False).GetProfileRuns.Single
                 Dim Original As DatabaseProductionProfile = Forecast.GetDatabaseProfile("NewWell_1")
@@ -176,7 +169,7 @@ Public Class ForecastJobTests
     Public Sub ImportedVfpTableIsShownInThePipelineViewer()
         RunInProgram(
             Sub(Folder)
-                Dim M As Model = NewModel(Folder)
+                Dim M As Model = NewModelInNewDatabase(Folder, "Field F")
                 File.WriteAllLines(Path.Combine(Folder, "well.vfp"), {
                     "VFPPROD", "-- table datum FLO WFR GFR THP ALQ UNITS", "1 2000.0 'OIL' 'WCT' 'GOR' 'THP' ' ' 'FIELD' 'BHP' /",
                     "100 500 1000 /", "100 200 /", "0 /", "0.5 /", "0 /",

@@ -20,13 +20,6 @@ Public Class ImportJobTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>A new .ftrs database in the test folder.</summary>
-    Private Function NewDatabase(Name As String) As FUTUREDatabase
-        Dim Address As String = Path.Combine(Folder, Name & ".ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
-        Return FutureApp.FutureDatabaseFromAddress(Address)
-    End Function
-
     ''' <summary>A workbook of one sheet "Data" holding Rows from A1: text, numbers, dates as numbers.</summary>
     Private Function NewWorkbook(Name As String, ParamArray Rows As Object()()) As String
         Dim File As String = Path.Combine(Folder, Name & ".xlsx")
@@ -54,7 +47,7 @@ Public Class ImportJobTests
     ''' as the first row's value), as a production database holds a query for FUTURES.
     ''' </summary>
     Private Function SourceDatabase(Table As String, Columns As String, ParamArray Rows As Object()()) As String
-        Dim Source As FUTUREDatabase = NewDatabase("Source")
+        Dim Source As FUTUREDatabase = NewDatabase(Folder, "Source")
         Dim Names As String() = Columns.Split(","c)
         Using Connection = Source.CreateADONETConnection(), Command = Connection.CreateCommand
             Dim Types = Rows(0).Select(Function(v) If(TypeOf v Is String, " TEXT", If(TypeOf v Is Date, " DATETIME", " DOUBLE")))
@@ -103,7 +96,7 @@ Public Class ImportJobTests
     Public Sub ProductionFromExcelIsStoredAsASpectre()
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                Dim Db As FUTUREDatabase = NewDatabase(Folder, "Spectres")
                 Assert.Equal({"Data successfully imported. Would you like to load more data?"}, ImportProductionFromExcel(Db, False))
                 Db.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\Production")
@@ -120,7 +113,7 @@ Public Class ImportJobTests
     Public Sub SpectreFromExcelOnTheExplorersMenuIsStoredInItsDatabase()
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("Explored")
+                Dim Db As FUTUREDatabase = NewDatabase(Folder, "Explored")
                 Dim Book As String = NewWorkbook("Rates", {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31})
                 Dim Browser As EvvezoBrowser = fMainForm.FindExplorerInMDI(Db.Address).ExplorerEvvezoBrowser
                 Assert.NotEqual(IntPtr.Zero, Browser.Handle)
@@ -148,7 +141,7 @@ Public Class ImportJobTests
     Public Sub ProductionFromAnotherDatabaseIsStoredAsAHistoricalSpectre()
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                Dim Db As FUTUREDatabase = NewDatabase(Folder, "Spectres")
                 ' The query the form offers, of monthly volumes (the form's choice for a database).
                 Dim Source As String = SourceDatabase("EVVEZOFUTUREDOWNLOAD", "Well,OFMdate,Oil,TotalGas,Water,GasLift,GasInj,WaterInj,Days",
                     {"W1", Jan, 3100.0, 310.0, 0.0, 0.0, 0.0, 0.0, 31.0}, {"W1", Feb, 2800.0, 280.0, 0.0, 0.0, 0.0, 0.0, 28.0},
@@ -204,7 +197,7 @@ Public Class ImportJobTests
     Public Sub EclipseRsmFileIsStoredAsASpectre(OnePage As Boolean)
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                Dim Db As FUTUREDatabase = NewDatabase(Folder, "Spectres")
                 ' Six monthly dates; page 1 holds the oil of W1 (100 stb/d) and W2 (200), page 2 the water of W1 (10),
                 ' or one page holds both, its data running to the end of the file.
                 Dim Oil(5, 1), Water(5, 1), Both(5, 3) As Double
@@ -270,7 +263,7 @@ Public Class ImportJobTests
     Public Sub WellTestsFromADatabaseAreStoredWithCumulativesFromHistory()
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                Dim Db As FUTUREDatabase = NewDatabase(Folder, "Spectres")
                 ImportProductionFromExcel(Db, True)
                 Dim Source As String = SourceDatabase("EVVEZOFUTUREWELLTESTDOWNLOAD", "Well,DateOfTest,OilRate,WaterRate,TotalGasRate,LiftGasRate,FBHP,FTHP,Choke", WellTests)
 
@@ -293,7 +286,7 @@ Public Class ImportJobTests
     Public Sub WellTestsFromExcelAreStoredWithCumulativesFromHistory()
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("Spectres")
+                Dim Db As FUTUREDatabase = NewDatabase(Folder, "Spectres")
                 ImportProductionFromExcel(Db, True)
                 Dim Book As String = NewWorkbook("Tests", WellTests)
 
@@ -317,7 +310,7 @@ Public Class ImportJobTests
     Public Sub VfpProdTableIsStoredAsAPipeline()
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("Pipelines")
+                Dim Db As FUTUREDatabase = NewDatabase(Folder, "Pipelines")
                 ' Three liquid rates, two THPs, two water cuts, one GOR and ALQ; a BHP record each
                 ' THP and water cut (their indexes first).
                 Dim File As String = Path.Combine(Folder, "Well.VFP")
@@ -352,7 +345,7 @@ Public Class ImportJobTests
     Public Sub ImageIsStoredInTheDatabase()
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("Images")
+                Dim Db As FUTUREDatabase = NewDatabase(Folder, "Images")
                 Dim File As String = Path.Combine(Folder, "logo.png")
                 Using Picture As New Drawing.Bitmap(30, 20)
                     Picture.SetPixel(3, 4, Drawing.Color.Red)
@@ -476,7 +469,7 @@ Public Class ImportJobTests
             Sub()
                 ' The saved two-well model calculated for a year into the database (compressed, the
                 ' model's default).
-                Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Declines", NewDatabase("Forecasts"), "1"))
+                Dim M As Model = TwoWellModel(NewModelInNewDatabase(Folder, "Declines"))
                 Calculate(M, 1)
                 Dim Forecast As DatabaseRun = M.Database.DatabaseRunFromId(M.ForecastDefinitions(0).ForecastRun.ID)
                 Assert.True(Forecast.UseCompressedProfiles)

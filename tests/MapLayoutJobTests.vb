@@ -21,11 +21,9 @@ Public Class MapLayoutJobTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>A new model in the .ftrs of this test's folder, its network map shown.</summary>
-    Private Function ModelWithMapShown(Name As String) As Model
-        Dim Address As String = Path.Combine(Folder, "Maps.ftrs")
-        If Not IO.File.Exists(Address) Then FutureApp.CreateFtrsDatabase(Address)
-        Dim M As Model = fMainForm.CreateNewModel(Name, FutureApp.FutureDatabaseFromAddress(Address), "1")
+    ''' <summary>A new model in Db (a new .ftrs of this test's folder if not given), its network map shown.</summary>
+    Private Function ModelWithMapShown(Name As String, Optional Db As FUTUREDatabase = Nothing) As Model
+        Dim M As Model = fMainForm.CreateNewModel(Name, If(Db, NewDatabase(Folder, Name)), "1")
         fMainForm.GetModelGUI(M).DisplayMapView(M.ActiveNetwork)
         Return M
     End Function
@@ -138,7 +136,7 @@ Public Class MapLayoutJobTests
                 NodePlacedAt(Source, 420, 260)
                 Source.ActiveNetwork.MapModel.MapBackColor = Drawing.Color.Khaki
                 Assert.True(Source.FileSaveFromGUI(False, False))
-                Dim Target As Model = ModelWithMapShown("Unlaid")
+                Dim Target As Model = ModelWithMapShown("Unlaid", Source.Database)
                 Dim N As Node = NodePlacedAt(Target, 100, 100)
                 Assert.True(Target.FileSaveFromGUI(False, False))
 

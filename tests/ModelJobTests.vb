@@ -21,12 +21,6 @@ Public Class ModelJobTests
         TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
 
-    Private Function NewDatabase(Name As String) As FUTUREDatabase
-        Dim Address As String = Path.Combine(m_Folder, Name & ".ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
-        Return FutureApp.FutureDatabaseFromAddress(Address)
-    End Function
-
     ''' <summary>Renames the well in its edit form as a double-click opens it: the name typed, the box left, OK.</summary>
     Private Shared Sub RenameInForm(W As Well, NewName As String)
         AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {W}, False, False),
@@ -44,7 +38,7 @@ Public Class ModelJobTests
     Public Sub SavedAsIntoAnotherDatabaseTheModelReopensFromIt()
         TestProgram.Run(
             Sub()
-                Dim First As FUTUREDatabase = NewDatabase("First"), Second As FUTUREDatabase = NewDatabase("Second")
+                Dim First As FUTUREDatabase = NewDatabase(m_Folder, "First"), Second As FUTUREDatabase = NewDatabase(m_Folder, "Second")
                 Dim M As Model = fMainForm.CreateNewModel("Plan", First, "1")
                 M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
                 Dim Added As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, False)
@@ -99,7 +93,7 @@ Public Class ModelJobTests
     Public Sub ScenarioAddedAndRenamedIsSavedAndItsSettingsCopiedIntoAnotherModel()
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("Scenarios")
+                Dim Db As FUTUREDatabase = NewDatabase(m_Folder, "Scenarios")
                 Dim Saved As Model = fMainForm.CreateNewModel("Plan", Db, "1")
                 ' Scenarios: a copy of Base added, then renamed, Close.
                 AsUser(AddressOf fMainForm.ScenariosToolStripButton.PerformClick,
@@ -202,7 +196,7 @@ Public Class ModelJobTests
     Public Sub WellRenamedInTheHistoricalsCheckMatchesTheHistoricalName()
         TestProgram.Run(
             Sub()
-                Dim Db As FUTUREDatabase = NewDatabase("History")
+                Dim Db As FUTUREDatabase = NewDatabase(m_Folder, "History")
                 Dim Historicals As New DatabaseRun(Db, "DB:\History")
                 Historicals.SetRunTypetoHistoricalSpectre()
                 For Each Name In {"NewWell_1", "P-2"}

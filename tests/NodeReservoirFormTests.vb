@@ -53,9 +53,7 @@ Public Class NodeReservoirFormTests
     ''' node, added as the ribbon adds them.
     ''' </summary>
     Private Shared Function NewModelWithNodeAndWell(Folder As String, ByRef NewNode As Node) As Model
-        Dim Address As String = Path.Combine(Folder, "Nodes.ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
-        Dim M As Model = fMainForm.CreateNewModel("Field N", FutureApp.FutureDatabaseFromAddress(Address), "1")
+        Dim M As Model = NewModelInNewDatabase(Folder, "Field N")
         NewNode = fMainForm.GUIAddNewEntity(GetType(Node), M, False)
         M.ActiveNetwork.ActiveNode = NewNode
         fMainForm.GUIAddNewEntity(GetType(Well), M, False)

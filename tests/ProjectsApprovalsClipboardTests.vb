@@ -32,9 +32,7 @@ Public Class ProjectsApprovalsClipboardTests
     Public Sub ProjectsAddedAndAssignedAreSavedOnCloseAndReadOnReopen()
         TestProgram.Run(
             Sub()
-                Dim Address As String = Path.Combine(Folder, "Projects.ftrs")
-                FutureApp.CreateFtrsDatabase(Address)
-                Dim M As Model = fMainForm.CreateNewModel("Projects", FutureApp.FutureDatabaseFromAddress(Address), "1")
+                Dim M As Model = NewModelInNewDatabase(Folder, "Projects")
                 Assert.True(M.FileSaveFromGUI(False, False))
 
                 Using Projects As New EditProjectsListForm(M)

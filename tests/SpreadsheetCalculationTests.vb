@@ -22,8 +22,6 @@ Public Class SpreadsheetCalculationTests
 
     ''' <summary>A new .ftrs database, and a workbook: dates in A1:A3 of sheet Calc, C = B * 2.</summary>
     Private Function NewDatabaseAndWorkbook(ByRef Workbook As String) As FUTUREDatabase
-        Dim Address As String = Path.Combine(Folder, "Calculations.ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
         Workbook = Path.Combine(Folder, "Prices.xlsx")
         Dim Book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
         With Book.Worksheets(0)
@@ -34,7 +32,7 @@ Public Class SpreadsheetCalculationTests
             .Cells("C1:C4").Formula = "=B1*2"
         End With
         Book.SaveAs(Workbook, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
-        Return FutureApp.FutureDatabaseFromAddress(Address)
+        Return NewDatabase(Folder, "Calculations")
     End Function
 
     <Fact>

@@ -77,6 +77,18 @@ Friend Module TestProgram
         End Try
     End Sub
 
+    ''' <summary>A new .ftrs database Name in Folder, as File > New FTRS makes it.</summary>
+    Friend Function NewDatabase(Folder As String, Name As String) As FUTUREDatabase
+        Dim Address As String = Path.Combine(Folder, Name & ".ftrs")
+        FutureApp.CreateFtrsDatabase(Address)
+        Return FutureApp.FutureDatabaseFromAddress(Address)
+    End Function
+
+    ''' <summary>A new model Name in a new .ftrs database Name in Folder, as New FTRS and New Model make them.</summary>
+    Friend Function NewModelInNewDatabase(Folder As String, Name As String) As Model
+        Return fMainForm.CreateNewModel(Name, NewDatabase(Folder, Name), "1")
+    End Function
+
     ''' <summary>
     ''' Closes the model as the ribbon's Close does, answering Save when asked to save the
     ''' changes, and opens it again from its database.
