@@ -9,15 +9,6 @@ Imports FUTURE
 <Collection("GUI")>
 Public Class EntityJobTests
 
-    ''' <summary>
-    ''' Types Text into Box and tabs on, as a user does.
-    ''' </summary>
-    Private Shared Sub TypeIn(Box As Control, Text As String)
-        Assert.True(Box.Focus(), Box.Name & " can't be typed in")
-        Box.Text = Text
-        Box.FindForm.SelectNextControl(Box, True, True, True, True)
-    End Sub
-
     Private Shared Function Box(Form As Form, Name As String) As Control
         Return Form.Controls.Find(Name, True).Single
     End Function

@@ -83,10 +83,7 @@ Public Class FollowUpHistoryTests
                 AsUser(Sub() fMainForm.GUIEditSpecificEntity(W, False),
                        Sub(f)
                            With DirectCast(f, EditWellForm)
-                               .SSTab1.SelectedIndex = 0
-                               Assert.True(.wf1_name.Focus())
-                               .wf1_name.Text = "WF_2"
-                               .wf1_uptime.Focus()
+                               TypeIn(.wf1_name, "WF_2")
                                .OK_Button.PerformClick()
                            End With
                        End Sub)

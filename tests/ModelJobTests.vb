@@ -26,9 +26,7 @@ Public Class ModelJobTests
         AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {W}, False, False),
                Sub(f)
                    With CType(f, EditWellForm)
-                       .wf1_name.Focus()
-                       .wf1_name.Text = NewName
-                       .wf1_uptime.Focus()
+                       TypeIn(.wf1_name, NewName)
                        .OK_Button.PerformClick()
                    End With
                End Sub)

@@ -34,21 +34,6 @@ Public Class NodeReservoirFormTests
     End Sub
 
     ''' <summary>
-    ''' As a user types into a box and tabs on: its tab page is chosen, the box focused and typed
-    ''' into, and the focus moved on.
-    ''' </summary>
-    Private Shared Sub TypeIn(Box As Control, Text As String)
-        Dim Page As Control = Box.Parent
-        Do Until Page Is Nothing OrElse TypeOf Page Is TabPage
-            Page = Page.Parent
-        Loop
-        If Page IsNot Nothing Then CType(Page.Parent, TabControl).SelectedTab = Page
-        Box.Focus()
-        Box.Text = Text
-        Box.FindForm.SelectNextControl(Box, True, True, True, True)
-    End Sub
-
-    ''' <summary>
     ''' A model in a new .ftrs database with a node under the head node and a new well under the
     ''' node, added as the ribbon adds them.
     ''' </summary>

@@ -150,6 +150,21 @@ Friend Module TestProgram
     End Sub
 
     ''' <summary>
+    ''' Types Text into Box as a user does: its tab page chosen, the box focused and typed into,
+    ''' and left for the next box.
+    ''' </summary>
+    Friend Sub TypeIn(Box As Control, Text As String)
+        Dim Page As Control = Box.Parent
+        Do Until Page Is Nothing OrElse TypeOf Page Is TabPage
+            Page = Page.Parent
+        Loop
+        If Page IsNot Nothing Then CType(Page.Parent, TabControl).SelectedTab = Page
+        Assert.True(Box.Focus(), Box.Name & " can't be typed in")
+        Box.Text = Text
+        Box.FindForm.SelectNextControl(Box, True, True, True, True)
+    End Sub
+
+    ''' <summary>
     ''' If f is a file dialog (Mono's is a form), names File there and presses its Save or Open.
     ''' Returns whether it was.
     ''' </summary>
@@ -169,11 +184,7 @@ Friend Module TestProgram
         AsUser(Sub() NewWell = fMainForm.GUIAddNewEntity(GetType(Well), M, True),
                Sub(f)
                    With CType(f, EditWellForm)
-                       If Name IsNot Nothing Then
-                           Assert.True(.wf1_name.Focus())
-                           .wf1_name.Text = Name
-                           .wf1_uptime.Focus()
-                       End If
+                       If Name IsNot Nothing Then TypeIn(.wf1_name, Name)
                        Edit(CType(f, EditWellForm))
                        .OK_Button.PerformClick()
                    End With

@@ -22,15 +22,6 @@ Public Class WellDeclineTests
     End Sub
 
     ''' <summary>
-    ''' Types Value into Box and leaves it for NextBox, as a user does.
-    ''' </summary>
-    Private Shared Sub TypeInto(Box As TextBox, Value As String, NextBox As Control)
-        Assert.True(Box.Focus(), Box.Name & " can't be typed in")
-        Box.Text = Value
-        NextBox.Focus()
-    End Sub
-
-    ''' <summary>
     ''' What the Calculate dialog does on OK, for five years monthly; returns the well's profile.
     ''' </summary>
     Private Function Forecast(M As Model, WellName As String) As DatabaseProductionProfile
@@ -53,11 +44,10 @@ Public Class WellDeclineTests
                 Dim M As Model = fMainForm.CreateNewModel("Ccurve")
                 Dim Props As WellProperties = AddWellThroughForm(M,
                     Sub(F)
-                        F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
                         ' 100% water (where the oil stops) at 4 MM stb, past the points read below.
-                        TypeInto(F.urOrDeclineCutTextBox, "4", F.OilRateAtDeclineStartTextBox)
-                        TypeInto(F.OilRateAtDeclineStartTextBox, "2000", F.urOrDeclineRateTextBox)
-                        TypeInto(F.urOrDeclineRateTextBox, "3", F.OilRateAtDeclineStartTextBox)
+                        TypeIn(F.urOrDeclineCutTextBox, "4")
+                        TypeIn(F.OilRateAtDeclineStartTextBox, "2000")
+                        TypeIn(F.urOrDeclineRateTextBox, "3")
                         F.optionCcurveRate.PerformClick()
                         Assert.Equal("2000", F.OilRateAtDeclineStartTextBox.Text)
                     End Sub)
@@ -75,9 +65,8 @@ Public Class WellDeclineTests
                 Dim M As Model = fMainForm.CreateNewModel("Gor")
                 Dim Props As WellProperties = AddWellThroughForm(M,
                     Sub(F)
-                        F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
-                        TypeInto(F.gorAtStartTextBox, "0.8", F.gorAtEndTextBox)
-                        TypeInto(F.gorAtEndTextBox, "0.8", F.gorAtStartTextBox)
+                        TypeIn(F.gorAtStartTextBox, "0.8")
+                        TypeIn(F.gorAtEndTextBox, "0.8")
                     End Sub)
                 Dim P As DatabaseProductionProfile = Forecast(M, Props.Name)
                 For i = 0 To 59
@@ -98,13 +87,12 @@ Public Class WellDeclineTests
                         F.wf2_opt_gas.PerformClick()
                         F.wf2_opt_decline.PerformClick()
                         F.wf2_opt_gas.PerformClick()
-                        F.SSTab1.SelectedTab = F._SSTab1_GasTabPage
-                        TypeInto(F.GasRateAtDeclineStartTextBox, "5000", F.urOrDeclineGasRateTextBox)
-                        TypeInto(F.urOrDeclineGasRateTextBox, "10", F.GasRateAtDeclineStartTextBox)
-                        TypeInto(F.CgrAtStartTextBox, "20", F.CgrAtEndTextBox)
-                        TypeInto(F.CgrAtEndTextBox, "20", F.WgrAtStartTextBox)
-                        TypeInto(F.WgrAtStartTextBox, "5", F.WgrAtEndTextBox)
-                        TypeInto(F.WgrAtEndTextBox, "5", F.CgrAtStartTextBox)
+                        TypeIn(F.GasRateAtDeclineStartTextBox, "5000")
+                        TypeIn(F.urOrDeclineGasRateTextBox, "10")
+                        TypeIn(F.CgrAtStartTextBox, "20")
+                        TypeIn(F.CgrAtEndTextBox, "20")
+                        TypeIn(F.WgrAtStartTextBox, "5")
+                        TypeIn(F.WgrAtEndTextBox, "5")
                     End Sub)
                 Dim P As DatabaseProductionProfile = Forecast(M, Props.Name)
                 For i = 0 To 59
@@ -126,15 +114,14 @@ Public Class WellDeclineTests
                 Dim Curve = Function(b As Double, Np As Double) 2000 * (1 + Math.Exp(-2)) / (1 + Math.Exp(-2 + b * Np / 3000000.0))
                 Dim Props As WellProperties = AddWellThroughForm(M,
                     Sub(F)
-                        F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
-                        TypeInto(F.OilRateAtDeclineStartTextBox, "2000", F.urOrDeclineRateTextBox)
-                        TypeInto(F.urOrDeclineRateTextBox, "3", F.OilRateAtDeclineStartTextBox)
+                        TypeIn(F.OilRateAtDeclineStartTextBox, "2000")
+                        TypeIn(F.urOrDeclineRateTextBox, "3")
                         ' The water cut reaches 100% only at 100 MM stb.
-                        TypeInto(F.urOrDeclineCutTextBox, "100", F.OilRateAtDeclineStartTextBox)
+                        TypeIn(F.urOrDeclineCutTextBox, "100")
                         F.optionCcurveRate.PerformClick()
-                        TypeInto(F.a_rateTextBox, "-2", F.b_rateTextBox)
+                        TypeIn(F.a_rateTextBox, "-2")
                         For Each b In {5, 1}
-                            TypeInto(F.b_rateTextBox, CStr(b), F.a_rateTextBox)
+                            TypeIn(F.b_rateTextBox, CStr(b))
                             Assert.Equal(Curve(b, 1000000.0), F.DataWellSegment.ProductionModel.ChartOilRateFromCumulative(1000000.0), 6)
                         Next
                     End Sub)
@@ -157,7 +144,7 @@ Public Class WellDeclineTests
                     Sub(F)
                         F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
                         F.optionHyperbolicRate.PerformClick()
-                        TypeInto(F.b_rateTextBox, "0.3", F.OilRateAtDeclineStartTextBox)
+                        TypeIn(F.b_rateTextBox, "0.3")
                     End Sub).Name
                 Dim Reopened As Model = CloseSavingAndReopen(M)
                 Dim Props As WellProperties = Reopened.WellElements.Single(Function(w) w.Name = Name)(Reopened.ActiveScenario)
@@ -174,9 +161,8 @@ Public Class WellDeclineTests
                 Dim Props As WellProperties = AddWellThroughForm(M,
                     Sub(F)
                         F.wf2_opt_gas.PerformClick()
-                        F.SSTab1.SelectedTab = F._SSTab1_GasTabPage
-                        TypeInto(F.GasRateAtDeclineStartTextBox, "5000", F.urOrDeclineGasRateTextBox)
-                        TypeInto(F.urOrDeclineGasRateTextBox, "10", F.GasRateAtDeclineStartTextBox)
+                        TypeIn(F.GasRateAtDeclineStartTextBox, "5000")
+                        TypeIn(F.urOrDeclineGasRateTextBox, "10")
                         F.SSTab1.SelectedTab = F.ChartsTabPage
                         F.EnlargeButton3.PerformClick()
                         Dim Chart = WellHistoryFitTests.Descendants(F).OfType(Of InteractivePZChartForm).Single
@@ -206,25 +192,23 @@ Public Class WellDeclineTests
                     {"WL", Sub(F)
                                F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
                                F.cutDeclineWithLiquidTrendRadioButton.PerformClick()
-                               TypeInto(F.WcAtStartTextBox, "0.2", F.urOrDeclineCutTextBox)
-                               TypeInto(F.urOrDeclineCutTextBox, "2", F.LiquidRateAtStartTextBox)
-                               TypeInto(F.LiquidRateAtStartTextBox, "3000", F.LiquidRateAtEndTextBox)
-                               TypeInto(F.LiquidRateAtEndTextBox, "1000", F.WcAtStartTextBox)
+                               TypeIn(F.WcAtStartTextBox, "0.2")
+                               TypeIn(F.urOrDeclineCutTextBox, "2")
+                               TypeIn(F.LiquidRateAtStartTextBox, "3000")
+                               TypeIn(F.LiquidRateAtEndTextBox, "1000")
                            End Sub},
                     {"WG", Sub(F)
-                               F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
-                               TypeInto(F.urOrDeclineRateTextBox, "2", F.urOrDeclineCutTextBox)
-                               TypeInto(F.urOrDeclineCutTextBox, "1", F.urOrDeclineRateTextBox)
+                               TypeIn(F.urOrDeclineRateTextBox, "2")
+                               TypeIn(F.urOrDeclineCutTextBox, "1")
                            End Sub},
                     {"WGS", Sub(F)
                                 F.wf2_opt_gas.PerformClick()
-                                F.SSTab1.SelectedTab = F._SSTab1_GasTabPage
-                                TypeInto(F.GasRateAtDeclineStartTextBox, "5000", F.urOrDeclineGasRateTextBox)
-                                TypeInto(F.urOrDeclineGasRateTextBox, "10", F.CgrAtStartTextBox)
-                                TypeInto(F.CgrAtStartTextBox, "20", F.CgrAtEndTextBox)
-                                TypeInto(F.CgrAtEndTextBox, "10", F.WgrAtStartTextBox)
-                                TypeInto(F.WgrAtStartTextBox, "5", F.WgrAtEndTextBox)
-                                TypeInto(F.WgrAtEndTextBox, "15", F.CgrAtStartTextBox)
+                                TypeIn(F.GasRateAtDeclineStartTextBox, "5000")
+                                TypeIn(F.urOrDeclineGasRateTextBox, "10")
+                                TypeIn(F.CgrAtStartTextBox, "20")
+                                TypeIn(F.CgrAtEndTextBox, "10")
+                                TypeIn(F.WgrAtStartTextBox, "5")
+                                TypeIn(F.WgrAtEndTextBox, "15")
                             End Sub}}
                 ' Chart points (well, line, date, rate): the start, and a year on (four years for
                 ' WG, past 100% water); lines 0, 2 and 3 are oil, water and liquid.

@@ -88,9 +88,7 @@ Public Class WellHistoryFitTests
                         For Each Typed In {"", "2000"}
                             If Typed <> "" Then
                                 F.DeclineFitComboBox.SelectedItem = "Manually fit declines"
-                                Assert.True(F.OilRateAtDeclineStartTextBox.Focus())
-                                F.OilRateAtDeclineStartTextBox.Text = Typed
-                                F.urOrDeclineRateTextBox.Focus()
+                                TypeIn(F.OilRateAtDeclineStartTextBox, Typed)
                                 Assert.Equal(2000.0, CDbl(F.OilRateAtDeclineStartTextBox.Text), 6)
                             End If
                             F.DeclineFitComboBox.SelectedItem = "Autofit declines to historical data"
