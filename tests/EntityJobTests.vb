@@ -9,15 +9,6 @@ Imports FUTURE
 <Collection("GUI")>
 Public Class EntityJobTests
 
-    ''' <summary>
-    ''' Types Text into Box and tabs on, as a user does.
-    ''' </summary>
-    Private Shared Sub TypeIn(Box As Control, Text As String)
-        Assert.True(Box.Focus(), Box.Name & " can't be typed in")
-        Box.Text = Text
-        Box.FindForm.SelectNextControl(Box, True, True, True, True)
-    End Sub
-
     Private Shared Function Box(Form As Form, Name As String) As Control
         Return Form.Controls.Find(Name, True).Single
     End Function
@@ -42,7 +33,7 @@ Public Class EntityJobTests
     <InlineData(GetType(RecurrentPayment), "PaymentNameTextBox")>
     <InlineData(GetType(SpreadsheetCalculation), "CalculationNameTextBox")>
     Public Sub EachKindIsAddedThroughItsEditForm(Kind As Type, NameBox As String)
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities"), Shown As New List(Of String), Added As EntityInModel = Nothing
                 ' An inter-tank flow joins two reservoirs; a link joins a production and an injection network.
@@ -66,7 +57,7 @@ Public Class EntityJobTests
     ''' </summary>
     <Fact>
     Public Sub TwoReservoirsAreEditedInOneDialogFromTheSelectForm()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities")
                 fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
@@ -94,7 +85,7 @@ Public Class EntityJobTests
     ''' </summary>
     <Fact>
     Public Sub EmptyAndDuplicateNamesAreRefused()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities"), Kept As New List(Of String)
                 Dim NodeName As String = "NewNode_" & (M.ActiveNetwork.Nodes.Count + 1)
@@ -120,7 +111,7 @@ Public Class EntityJobTests
     ''' </summary>
     <Fact>
     Public Sub TwentySixthWellIsRefusedUnderTheCommunityLicence()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities")
                 Assert.Equal(FUTUREApplication.LicenceLevels.Community, FutureApp.LicenceLevelHeld)

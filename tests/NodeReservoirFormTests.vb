@@ -34,28 +34,11 @@ Public Class NodeReservoirFormTests
     End Sub
 
     ''' <summary>
-    ''' As a user types into a box and tabs on: its tab page is chosen, the box focused and typed
-    ''' into, and the focus moved on.
-    ''' </summary>
-    Private Shared Sub TypeIn(Box As Control, Text As String)
-        Dim Page As Control = Box.Parent
-        Do Until Page Is Nothing OrElse TypeOf Page Is TabPage
-            Page = Page.Parent
-        Loop
-        If Page IsNot Nothing Then CType(Page.Parent, TabControl).SelectedTab = Page
-        Box.Focus()
-        Box.Text = Text
-        Box.FindForm.SelectNextControl(Box, True, True, True, True)
-    End Sub
-
-    ''' <summary>
     ''' A model in a new .ftrs database with a node under the head node and a new well under the
     ''' node, added as the ribbon adds them.
     ''' </summary>
     Private Shared Function NewModelWithNodeAndWell(Folder As String, ByRef NewNode As Node) As Model
-        Dim Address As String = Path.Combine(Folder, "Nodes.ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
-        Dim M As Model = fMainForm.CreateNewModel("Field N", FutureApp.FutureDatabaseFromAddress(Address), "1")
+        Dim M As Model = NewModelInNewDatabase(Folder, "Field N")
         NewNode = fMainForm.GUIAddNewEntity(GetType(Node), M, False)
         M.ActiveNetwork.ActiveNode = NewNode
         fMainForm.GUIAddNewEntity(GetType(Well), M, False)
@@ -64,7 +47,7 @@ Public Class NodeReservoirFormTests
 
     <Fact>
     Public Sub NodeConstraintsAreKeptThroughSaveAndCapTheWells()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim Manifold As Node = Nothing
                 Dim M As Model = NewModelWithNodeAndWell(Folder, Manifold)
@@ -95,7 +78,7 @@ Public Class NodeReservoirFormTests
 
     <Fact>
     Public Sub NewNodeCalculatesPressuresAndGivesFlowPressureData()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim NewNode As Node = Nothing
                 Dim M As Model = NewModelWithNodeAndWell(Folder, NewNode)
@@ -123,7 +106,7 @@ Public Class NodeReservoirFormTests
 
     <Fact>
     Public Sub ReservoirGasCompositionAndVolumesAreKeptWhenTheFormIsReadAgain()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Field R")
                 Dim R As Reservoir = M.Reservoirs(0)
@@ -150,7 +133,7 @@ Public Class NodeReservoirFormTests
 
     <Fact>
     Public Sub TextInAReservoirBoxIsRefusedOnceAndTheOldValueKept()
-        ChartMapTests.RunInProgram(
+        RunInProgram(
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Field T")
                 Dim R As Reservoir = M.Reservoirs(0)

@@ -38,6 +38,20 @@ Friend Module TestProgram
     End Sub
 
     ''' <summary>
+    ''' Runs Body as Run does, with a temp folder for its files; the windows, models and databases
+    ''' it left open are closed afterwards.
+    ''' </summary>
+    Friend Sub RunInProgram(Body As Action(Of String))
+        Dim TestFolder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
+        IO.Directory.CreateDirectory(TestFolder)
+        Try
+            Run(Sub() Body(TestFolder))
+        Finally
+            CloseWhatWasOpened(TestFolder)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Closes the windows a test left open (tooltips), its models and the databases it opened in
     ''' TestFolder once their queued writes end, then deletes TestFolder.
     ''' </summary>
@@ -62,6 +76,18 @@ Friend Module TestProgram
         Catch ex As IOException
         End Try
     End Sub
+
+    ''' <summary>A new .ftrs database Name in Folder, as File > New FTRS makes it.</summary>
+    Friend Function NewDatabase(Folder As String, Name As String) As FUTUREDatabase
+        Dim Address As String = Path.Combine(Folder, Name & ".ftrs")
+        FutureApp.CreateFtrsDatabase(Address)
+        Return FutureApp.FutureDatabaseFromAddress(Address)
+    End Function
+
+    ''' <summary>A new model Name in a new .ftrs database Name in Folder, as New FTRS and New Model make them.</summary>
+    Friend Function NewModelInNewDatabase(Folder As String, Name As String) As Model
+        Return fMainForm.CreateNewModel(Name, NewDatabase(Folder, Name), "1")
+    End Function
 
     ''' <summary>
     ''' Closes the model as the ribbon's Close does, answering Save when asked to save the
@@ -124,6 +150,21 @@ Friend Module TestProgram
     End Sub
 
     ''' <summary>
+    ''' Types Text into Box as a user does: its tab page chosen, the box focused and typed into,
+    ''' and left for the next box.
+    ''' </summary>
+    Friend Sub TypeIn(Box As Control, Text As String)
+        Dim Page As Control = Box.Parent
+        Do Until Page Is Nothing OrElse TypeOf Page Is TabPage
+            Page = Page.Parent
+        Loop
+        If Page IsNot Nothing Then CType(Page.Parent, TabControl).SelectedTab = Page
+        Assert.True(Box.Focus(), Box.Name & " can't be typed in")
+        Box.Text = Text
+        Box.FindForm.SelectNextControl(Box, True, True, True, True)
+    End Sub
+
+    ''' <summary>
     ''' If f is a file dialog (Mono's is a form), names File there and presses its Save or Open.
     ''' Returns whether it was.
     ''' </summary>
@@ -143,11 +184,7 @@ Friend Module TestProgram
         AsUser(Sub() NewWell = fMainForm.GUIAddNewEntity(GetType(Well), M, True),
                Sub(f)
                    With CType(f, EditWellForm)
-                       If Name IsNot Nothing Then
-                           Assert.True(.wf1_name.Focus())
-                           .wf1_name.Text = Name
-                           .wf1_uptime.Focus()
-                       End If
+                       If Name IsNot Nothing Then TypeIn(.wf1_name, Name)
                        Edit(CType(f, EditWellForm))
                        .OK_Button.PerformClick()
                    End With
