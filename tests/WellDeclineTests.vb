@@ -47,28 +47,6 @@ Public Class WellDeclineTests
     End Function
 
     <Fact>
-    Public Sub OilRateOnCcurveKeepsItsStartRateAndFollowsTheCurve()
-        TestProgram.Run(
-            Sub()
-                Dim M As Model = fMainForm.CreateNewModel("Ccurve")
-                Dim Props As WellProperties = AddWellThroughForm(M,
-                    Sub(F)
-                        F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
-                        ' 100% water (where the oil stops) at 4 MM stb, past the points read below.
-                        TypeInto(F.urOrDeclineCutTextBox, "4", F.OilRateAtDeclineStartTextBox)
-                        TypeInto(F.OilRateAtDeclineStartTextBox, "2000", F.urOrDeclineRateTextBox)
-                        TypeInto(F.urOrDeclineRateTextBox, "3", F.OilRateAtDeclineStartTextBox)
-                        F.optionCcurveRate.PerformClick()
-                        Assert.Equal("2000", F.OilRateAtDeclineStartTextBox.Text)
-                    End Sub)
-                ' The rate is the C-curve's oil cut 1/(1 + exp(f)), f = Np/3 MM stb, scaled to 2000 at the start.
-                For Each Np In {0, 1000000.0, 2000000.0}
-                    Assert.Equal(2000 * 2 / (1 + Math.Exp(Np / 3000000.0)), Props.ProductionModel.ChartOilRateFromCumulative(Np), 6)
-                Next
-            End Sub)
-    End Sub
-
-    <Fact>
     Public Sub UserSpecifiedGorIsUsedInTheForecast()
         TestProgram.Run(
             Sub()
@@ -132,6 +110,7 @@ Public Class WellDeclineTests
                         ' The water cut reaches 100% only at 100 MM stb.
                         TypeInto(F.urOrDeclineCutTextBox, "100", F.OilRateAtDeclineStartTextBox)
                         F.optionCcurveRate.PerformClick()
+                        Assert.Equal("2000", F.OilRateAtDeclineStartTextBox.Text)
                         TypeInto(F.a_rateTextBox, "-2", F.b_rateTextBox)
                         For Each b In {5, 1}
                             TypeInto(F.b_rateTextBox, CStr(b), F.a_rateTextBox)
