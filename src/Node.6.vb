@@ -839,9 +839,10 @@ Partial Public Class Node
 
     ''' <summary>
     ''' The sub-nodes and wells go with the node, and so do its production-injection links, which
-    ''' need both their ends; its step-children lose it as step-parent. The node then leaves its
-    ''' step-parent, its parent and its network, and stops being the network's active node or well, as
-    ''' in m_SetParentNetwork. A closing model, whose scenarios are already gone, drops its nodes with
+    ''' need both their ends, and its planned changes, curbs and recurrent payments, which need their
+    ''' node; its step-children lose it as step-parent. The node then leaves its step-parent, its
+    ''' parent and its network, and stops being the network's active node or well, as in
+    ''' m_SetParentNetwork. A closing model, whose scenarios are already gone, drops its nodes with
     ''' their networks.
     ''' </summary>
     Protected Overrides Sub Delete_EntitySpecific()
@@ -850,8 +851,8 @@ Partial Public Class Node
         For Each ChildNode As Node In ChildNodes.ToList
             ChildNode.Delete(m_UserEditSpecificallyForDeletingThisEntity)
         Next
-        For Each Link As Connector In Connectors.ToList
-            Link.Delete(m_UserEditSpecificallyForDeletingThisEntity)
+        For Each Dependent As EntityInModel In Connectors.Cast(Of EntityInModel).Concat(PlannedChanges).Concat(Curbs).Concat(RecurrentPayments).ToList
+            Dependent.Delete(m_UserEditSpecificallyForDeletingThisEntity)
         Next
         m_RemoveMeAsStepParent(m_UserEditSpecificallyForDeletingThisEntity IsNot Nothing)
         If m_StepParent IsNot Nothing Then StepParentNode = Nothing

@@ -101,8 +101,9 @@ Public Class DeleteEntityTests
     End Sub
 
     ''' <summary>
-    ''' A production-injection link from node A to the head node of a water injection network goes
-    ''' with node A when A is deleted from the approval table, and leaves that head node.
+    ''' A production-injection link from node A to the head node of a water injection network, and a
+    ''' planned change on A, go with node A when A is deleted from the approval table, and the link
+    ''' leaves that head node; Undo brings A back with its planned change.
     ''' </summary>
     <Fact>
     Public Sub DeletedNodeTakesItsLinkWithIt()
@@ -116,12 +117,16 @@ Public Class DeleteEntityTests
                 M.ActiveNetwork = Production
                 Production.ActiveNode = NodeA
                 Dim Link = CType(fMainForm.GUIAddNewEntity(GetType(Connector), M), Connector)
+                Dim Change = fMainForm.GUIAddNewEntity(GetType(PlannedChange), M)
 
                 DeleteFromTable(M, NodeA)
 
-                Assert.True(Link.IsDeleted)
+                Assert.True(Link.IsDeleted And Change.IsDeleted)
                 Assert.Empty(M.Connectors)
+                Assert.Empty(M.PlannedChanges)
                 Assert.Empty(Injection.HeadNode.Connectors)
+                fMainForm.UndoToolStripButton.PerformClick()
+                Assert.Equal({Change.Name}, M.NodeFoundFromName(NodeA.Name, False).PlannedChanges.Select(Function(c) c.Name))
             End Sub)
         Assert.Equal({"Do you wish to delete 1 Node(s)?"}, Asked)
     End Sub
