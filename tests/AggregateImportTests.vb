@@ -21,8 +21,8 @@ Public Class AggregateImportTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>Import > Create from Excel > Wells on the range, as the user gives it and presses OK.</summary>
-    Private Shared Sub CreateWellsFromRange(Workbook As String, Range As String)
+    ''' <summary>Import > Create from Excel > Wells on the range, as the user gives it and presses OK; the message Said is shown.</summary>
+    Private Shared Sub CreateWellsFromRange(Workbook As String, Range As String, Said As String)
         Using Dialog As New CreateWellsFromExcel
             AsUser(Sub() Dialog.ShowDialog(fMainForm),
                    Sub(f)
@@ -31,7 +31,7 @@ Public Class AggregateImportTests
                        ' A refused list leaves the dialog open: the user then cancels it.
                        Dialog.OKButton.PerformClick()
                        If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
-                   End Sub)
+                   End Sub, Expected:={Said})
         End Using
     End Sub
 
@@ -55,16 +55,7 @@ Public Class AggregateImportTests
             Sub()
                 Dim Model = fMainForm.CreateNewModel("Wells")
                 Dim Wells = Model.WellElements.Count
-                Dim Logged = Function()
-                                 FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
-                                 Return FutureApp.DBForUndoChanges.OpenDataTable("SELECT TextOfEntry FROM LogEntries ORDER BY rowid", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
-                             End Function
-                Dim Before = Logged().Count
-                CreateWellsFromRange(Workbook("wells.xlsx", {"W-1", "Res A", "Pad A"}, {"W-2", "Res A", "Pad A"}), "Sheet1!A1:C2")
-
-                ' The message the box showed, as ErrorsFromGUI logs it, among the entries logged since
-                ' (background maintenance of a database closed earlier may log its own at any time).
-                Assert.Contains(Logged().Skip(Before), Function(e) e.StartsWith("Invalid input - Description - You need to select five columns of data in Excel"))
+                CreateWellsFromRange(Workbook("wells.xlsx", {"W-1", "Res A", "Pad A"}, {"W-2", "Res A", "Pad A"}), "Sheet1!A1:C2", "You need to select five columns of data in Excel")
                 Assert.Equal(Wells, Model.WellElements.Count)
             End Sub)
     End Sub
@@ -75,7 +66,7 @@ Public Class AggregateImportTests
             Sub()
                 Dim Db = NewDatabase(Folder, "Aggregates"), Address = Db.Address
                 Dim Model = fMainForm.CreateNewModel("Field", Db, "1")
-                CreateWellsFromRange(Workbook("wells.xlsx", {"WELL_A", "Res_A", "Pad_1", 0, 0}, {"WELL_B", "Res_B", "Pad_1", 0, 0}), "Sheet1!A1:E2")
+                CreateWellsFromRange(Workbook("wells.xlsx", {"WELL_A", "Res_A", "Pad_1", 0, 0}, {"WELL_B", "Res_B", "Pad_1", 0, 0}), "Sheet1!A1:E2", "2 entities created or updated.")
 
                 ' Import > Prod Data from Excel: two months of each well into the historical spectre History.
                 Dim Production = Workbook("production.xlsx",
@@ -91,7 +82,7 @@ Public Class AggregateImportTests
                                Import.ExcelRangeTextBox.Text = "Sheet1!A1:I4"
                                Import.optionTimePeriod.Checked = True
                                Import.ImportButton.PerformClick()
-                           End Sub)
+                           End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
                 End Using
                 Dim History = Db.Folders("1").DatabaseRunFromName("History")
                 Model.HistoricalSpectreID = History.ID

@@ -114,7 +114,7 @@ Public Class DatabaseJobTests
                 fMainForm.CloseModel(SavedModel(Browser, "Old Plan"), False)
                 For Each Answer In {"No", "Yes"}
                     SelectRow(Browser, "Old Plan")
-                    AsUser(AddressOf Browser.DeleteRunSpectreToolStripMenuItem.PerformClick, Reply:=Answer)
+                    AsUser(AddressOf Browser.DeleteRunSpectreToolStripMenuItem.PerformClick, Reply:=Answer, Expected:={"Are you sure you want to delete the Model 'Old Plan'?"})
                     Browser.Database.PauseUntilBackgroundTransactionsExecuted("")
                     Assert.Equal(Answer = "No", ListNames(Browser).Contains("Old Plan"))
                     Assert.Equal(If(Answer = "No", 1, 0), Column(Browser.Database, "SELECT RunName FROM Runs WHERE RunName = 'Old Plan' AND RunType = 'Model'").Count)

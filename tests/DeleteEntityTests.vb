@@ -6,14 +6,12 @@
 Public Class DeleteEntityTests
 
     ''' <summary>
-    ''' Runs Body in the shared program as a user answering Yes to each question and OK to each
-    ''' edit form; returns the messages.
+    ''' Runs Body in the shared program as a user answering Yes to each question, which must be the
+    ''' ones Asked, and OK to each edit form.
     ''' </summary>
-    Private Shared Function RunAnsweringYes(Body As Action) As List(Of String)
-        Dim Messages As List(Of String) = Nothing
-        RunInProgram(Sub() Messages = AsUser(Body, Sub(f) CType(f, EditRunEntityForm).OK_Button.PerformClick(), "Yes"))
-        Return Messages
-    End Function
+    Private Shared Sub RunAnsweringYes(Body As Action, ParamArray Asked As String())
+        RunInProgram(Sub() AsUser(Body, Sub(f) CType(f, EditRunEntityForm).OK_Button.PerformClick(), "Yes", Asked))
+    End Sub
 
     ''' <summary>
     ''' Right-clicks the entity's name in the approval table, which opens the table's menu for it
@@ -42,7 +40,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     <Fact>
     Public Sub DeletedWellAndNodeLeaveTheirParentStepParentAndNetwork()
-        Dim Asked = RunAnsweringYes(
+        RunAnsweringYes(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("DeleteModel")
                 Dim Net As Network = M.ActiveNetwork
@@ -70,8 +68,7 @@ Public Class DeleteEntityTests
                 Assert.Equal(0, Utilities.GetSubEntitiesCount(New List(Of EntityInModel) From {NodeA}))
                 Assert.Equal(Windows.Forms.DialogResult.OK, fMainForm.GUIEditSpecificEntity(NodeA, False))
                 Assert.DoesNotContain(W, CType(fMainForm.GetModelGUI(M).ActiveView, MACTableForm).WellsDGV.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) r.Tag))
-            End Sub)
-        Assert.Equal({"Do you wish to delete 1 Node(s) with 1 sub-node(s) or well(s)?", "Do you wish to delete 1 Well(s)?"}, Asked)
+            End Sub, "Do you wish to delete 1 Node(s) with 1 sub-node(s) or well(s)?", "Do you wish to delete 1 Well(s)?")
     End Sub
 
     ''' <summary>
@@ -80,7 +77,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     <Fact>
     Public Sub DeleteEmptyEntitiesDeletesTheEmptyReservoirAndNodes()
-        Dim Asked = RunAnsweringYes(
+        RunAnsweringYes(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("EmptyModel")
                 Dim Net As Network = M.ActiveNetwork
@@ -96,8 +93,7 @@ Public Class DeleteEntityTests
                 Assert.Equal({Net.HeadNode.Name, "NewWell_1"}, Net.Nodes.Select(Function(n) n.Name))
                 Assert.Equal({"NewWell_1"}, Net.HeadNode.ChildNodes.Select(Function(n) n.Name))
                 Assert.True(Empty.IsDeleted)
-            End Sub)
-        Assert.Equal({"There are 1 Reservoirs with no WellSegments. Do you wish to delete them all?", "There are at least 2 Nodes with no lower WellSegments. Do you wish to delete them all?"}, Asked)
+            End Sub, "There are 1 Reservoirs with no WellSegments. Do you wish to delete them all?", "There are at least 2 Nodes with no lower WellSegments. Do you wish to delete them all?")
     End Sub
 
     ''' <summary>
@@ -106,7 +102,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     <Fact>
     Public Sub DeletedNodeTakesItsLinkWithIt()
-        Dim Asked = RunAnsweringYes(
+        RunAnsweringYes(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("LinkModel")
                 Dim Production As Network = M.ActiveNetwork
@@ -122,8 +118,7 @@ Public Class DeleteEntityTests
                 Assert.True(Link.IsDeleted)
                 Assert.Empty(M.Connectors)
                 Assert.Empty(Injection.HeadNode.Connectors)
-            End Sub)
-        Assert.Equal({"Do you wish to delete 1 Node(s)?"}, Asked)
+            End Sub, "Do you wish to delete 1 Node(s)?")
     End Sub
 
     ''' <summary>
@@ -134,7 +129,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     <Fact>
     Public Sub AddNewAfterDeletingTheActiveNodeAddsUnderTheHeadNode()
-        Dim Asked = RunAnsweringYes(
+        RunAnsweringYes(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("ActiveModel")
                 Dim Net As Network = M.ActiveNetwork
@@ -151,8 +146,7 @@ Public Class DeleteEntityTests
 
                 Assert.Equal({"Head Node", "Head Node"}, Net.Nodes.Skip(2).Select(Function(n) n.ParentNode.Name))
                 Assert.Equal("Head Node", CType(M.PlannedChanges.Single, PlannedChange).EntityForModification.Name)
-            End Sub)
-        Assert.Equal({"Do you wish to delete 1 Node(s)?", "Do you wish to delete 1 Node(s)?", "Do you wish to delete 1 Well(s)?"}, Asked)
+            End Sub, "Do you wish to delete 1 Node(s)?", "Do you wish to delete 1 Node(s)?", "Do you wish to delete 1 Well(s)?")
     End Sub
 
 End Class

@@ -39,12 +39,12 @@ Public Class EntityJobTests
                 ' An inter-tank flow joins two reservoirs; a link joins a production and an injection network.
                 If Kind Is GetType(InterTankFlow) Then fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
                 If Kind Is GetType(Connector) Then CType(fMainForm.GUIAddNewEntity(GetType(Network), M, False), Network).NetworkType = Network.NetworkTypeList.ftWaterInjection
-                Assert.Empty(AsUser(Sub() Added = fMainForm.GUIAddNewEntity(Kind, M),
+                AsUser(Sub() Added = fMainForm.GUIAddNewEntity(Kind, M),
                     Sub(f)
                         Shown.Add(f.GetType.Name)
                         If NameBox IsNot Nothing Then TypeIn(Box(f, NameBox), "Added " & Kind.Name)
                         CType(f, EditRunEntityForm).OK_Button.PerformClick()
-                    End Sub))
+                    End Sub)
                 Assert.Equal(1, Shown.Count)
                 Assert.IsType(Kind, Added)
                 Assert.Same(Added, M.EntityFoundFromNameAndType(If(NameBox Is Nothing, Added.Name, "Added " & Kind.Name), Kind, False))
@@ -61,7 +61,7 @@ Public Class EntityJobTests
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities")
                 fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
-                Assert.Empty(AsUser(AddressOf fMainForm.EditReservoirToolStripMenuItem.PerformClick,
+                AsUser(AddressOf fMainForm.EditReservoirToolStripMenuItem.PerformClick,
                     Sub(f)
                         If TypeOf f Is SelectReservoirForm Then
                             DirectCast(f, SelectReservoirForm).SelectAllButton.PerformClick()
@@ -74,7 +74,7 @@ Public Class EntityJobTests
                                 .OK_Button.PerformClick()
                             End With
                         End If
-                    End Sub))
+                    End Sub)
                 Assert.Equal({"North", "South"}, M.Reservoirs.Select(Function(r) r.Name))
             End Sub)
     End Sub
@@ -89,7 +89,7 @@ Public Class EntityJobTests
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Entities"), Kept As New List(Of String)
                 Dim NodeName As String = "NewNode_" & (M.ActiveNetwork.Nodes.Count + 1)
-                Dim Messages = AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(Node), M),
+                AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(Node), M),
                     Sub(f)
                         With DirectCast(f, EditNodeForm)
                             For Each Typed In {"", "NewWell_1"}
@@ -98,8 +98,7 @@ Public Class EntityJobTests
                             Next
                             .OK_Button.PerformClick()
                         End With
-                    End Sub)
-                Assert.Equal({"A name has been set to nothing", "The name 'NewWell_1' is already used by a Well"}, Messages)
+                    End Sub, Expected:={"A name has been set to nothing", "The name 'NewWell_1' is already used by a Well"})
                 Assert.Equal({NodeName, NodeName}, Kept)
                 Assert.Single(M.ActiveNetwork.Nodes.Cast(Of Node).Where(Function(n) n.Name = "NewWell_1"))
             End Sub)
@@ -118,7 +117,7 @@ Public Class EntityJobTests
                 For i = 2 To 25
                     fMainForm.GUIAddNewEntity(GetType(Well), M, False)
                 Next
-                Assert.StartsWith("Unable to create 'NewWell_26', since FUTURES Community Edition is limited to a maximum of 25 Wells.", AsUser(AddressOf fMainForm.AddNewWellElementToolStripMenuItem.PerformClick).Single)
+                AsUser(AddressOf fMainForm.AddNewWellElementToolStripMenuItem.PerformClick, Expected:={"Unable to create 'NewWell_26', since FUTURES Community Edition is limited to a maximum of 25 Wells."})
                 Assert.Equal(25, M.WellElements.Count)
                 Assert.DoesNotContain("NewWell_26", M.WellElements.Select(Function(w) w.Name))
             End Sub)

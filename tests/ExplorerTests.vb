@@ -86,10 +86,9 @@ Public Class ExplorerTests
                     Dim Grid = CType(Viewer.ReportDataGridView.DataSource, DataTable).Rows.Cast(Of DataRow).ToList
                     Assert.Equal(2, Grid.Count)
                     ' Clicked as a user clicks it; the viewer's dock is not on screen in the tests.
-                    Dim Messages = AsUser(Sub() GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.ExportButton, {EventArgs.Empty}),
-                                          Sub(f) Assert.True(NameFile(f, File)))
+                    AsUser(Sub() GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.ExportButton, {EventArgs.Empty}),
+                           Sub(f) Assert.True(NameFile(f, File)), Expected:={$"Data successfully written to '{File}'"})
 
-                    Assert.Equal({$"Data successfully written to '{File}'"}, Messages)
                     Assert.Equal(m_Folder & "/reports", FutureApp.ExportDirectory)
                     Dim Sheet = ExcelUtilities.GetDataTableFromXLSIORange(File, "FUTURE_Well_Reserves!A12:F13", Syncfusion.XlsIO.ExcelExportDataTableOptions.DefaultStyleColumnTypes).Rows.Cast(Of DataRow).ToList
                     Assert.Equal(Grid.Select(Function(r) CStr(r(0))), Sheet.Select(Function(r) CStr(r(1))))

@@ -44,7 +44,7 @@ Public Class ExportJobTests
                            If NameFile(f, File) Then Return
                            Press(f, "Choose shown")
                            Press(f, "Export...")
-                       End Sub)
+                       End Sub, Expected:={$"Data successfully written to '{File}'"})
                 Dim Rows = ExcelUtilities.GetDataTableFromXLSIORange(File, "FUTURE_Payments!A3:G15").Rows.Cast(Of DataRow).ToList
                 ' A row a month: 10 a day, so 310 for January and 3650 by the year's end.
                 Assert.Equal(12, Rows.Count)
@@ -76,7 +76,7 @@ Public Class ExportJobTests
                                .okbutton.PerformClick()
                                .Close()
                            End With
-                       End Sub)
+                       End Sub, Expected:={"Data successfully written to ExportForPHDWin table"})
                 ' Two header lines, then the rows (the first well's first).
                 Dim Lines = IO.File.ReadAllLines(File)
                 Dim Rows = Lines.Skip(2).Select(Function(l) l.Split(","c)).Where(Function(r) r.Contains("NewWell_1_" & Forecast.CaseName)).ToList
@@ -144,8 +144,7 @@ Public Class ExportJobTests
                 Dim Map As EntityMapGUI = fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single.mapGUI
                 Dim Shown As Drawing.RectangleF = If(ViewOnly, Map.TabbedDiagramView1.Viewport, Map.MainMap.Bounds)
                 Dim File As String = Path.Combine(Folder, "map.png")
-                Dim Messages = AsUser(AddressOf If(ViewOnly, fMainForm.ExportViewToolStripButton, fMainForm.ExportMapToolStripButton).PerformClick, Sub(f) NameFile(f, File))
-                Assert.StartsWith("'Production Network 1' map successfully exported to", Messages.Single)
+                AsUser(AddressOf If(ViewOnly, fMainForm.ExportViewToolStripButton, fMainForm.ExportMapToolStripButton).PerformClick, Sub(f) NameFile(f, File), Expected:={"'Production Network 1' map successfully exported to"})
                 Using Img = Drawing.Image.FromFile(File)
                     Assert.Equal(Drawing.Imaging.ImageFormat.Png, Img.RawFormat)
                     Dim Scale As Single = Map.MainMap.PixelsPerUnit

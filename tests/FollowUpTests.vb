@@ -33,7 +33,7 @@ Public Class FollowUpTests
                 Dim M = fMainForm.CreateNewModel("Jump")
                 Dim Wells As New List(Of EntityInModel)(M.WellElements)
                 Dim FirstColumn As Integer, ShownAt As Integer = -1, RowHeaders As Integer, Taken As Boolean = True
-                Dim Boxes = AsUser(Sub() fMainForm.GUIEditEntities(Wells, True, False),
+                AsUser(Sub() fMainForm.GUIEditEntities(Wells, True, False),
                     Sub(f)
                         Dim Table = CType(f, TableEditWellSegmentForm)
                         Dim Grid = Table.DGVEditTable
@@ -50,12 +50,11 @@ Public Class FollowUpTests
                         RowHeaders = Grid.RowHeadersWidth
                         Taken = TypeInto(Grid(Grid.Columns("Well Uptime").Index, 0), "abc")
                         Table.btnCancel.PerformClick()
-                    End Sub)
+                    End Sub, Expected:={"Please enter a valid fraction between 0 and 1."})
                 Assert.True(FirstColumn > 5)
                 ' The group's first column is now the first shown, just right of the row headers.
                 Assert.InRange(ShownAt, RowHeaders, RowHeaders + 1)
                 Assert.False(Taken)
-                Assert.Equal({"Please enter a valid fraction between 0 and 1."}, Boxes)
             End Sub)
     End Sub
 
@@ -66,15 +65,14 @@ Public Class FollowUpTests
                 Dim M = fMainForm.CreateNewModel("Typed text")
                 Dim Reservoirs As New List(Of EntityInModel)(M.Reservoirs)
                 Dim Taken As Boolean = True
-                Dim Boxes = AsUser(Sub() fMainForm.GUIEditEntities(Reservoirs, True, False),
+                AsUser(Sub() fMainForm.GUIEditEntities(Reservoirs, True, False),
                     Sub(f)
                         With CType(f, TableEditReservoirForm)
                             Taken = TypeInto(.DGVEditTable(.DGVEditTable.Columns("MatBalSTOIIP").Index, 0), "abc")
                             .BtnCancel.PerformClick()
                         End With
-                    End Sub)
+                    End Sub, Expected:={"Please enter a valid number."})
                 Assert.False(Taken)
-                Assert.Equal({"Please enter a valid number."}, Boxes)
             End Sub)
     End Sub
 
@@ -99,7 +97,7 @@ Public Class FollowUpTests
                 End Using
 
                 Dim Mapped As String = "", Preview As (Rows As Integer, Columns As Integer)
-                Dim Boxes = AsUser(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
+                AsUser(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
                     Sub(f)
                         If TypeOf f Is TableEditWellSegmentForm Then CType(f, TableEditWellSegmentForm).btnOK.PerformClick() : Return
                         Dim Dialog = CType(f, LoadEntityPropsFromExcel)
@@ -124,11 +122,10 @@ Public Class FollowUpTests
                         Preview = (Dialog.PreviewDataGridView.Rows.Count, Dialog.PreviewDataGridView.Columns.Count)
                         Dialog.OKButton.PerformClick()
                         If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
-                    End Sub)
+                    End Sub, Expected:={"Number of new entities created: 1"})
 
                 Assert.Equal("Well Name", Mapped)
                 Assert.Equal((3, 2), Preview)
-                Assert.StartsWith("Number of new entities created: 1", Boxes.Single)
                 Assert.Equal({0.8, 0.7, 0.6}, {"NewWell_1", "NewWell_2", "NewWell_3"}.Select(Function(n) DirectCast(M.NodeFoundFromName(n, True, True)(M.ActiveScenario), WellProperties).UptimeFactor))
             End Sub)
     End Sub

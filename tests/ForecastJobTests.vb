@@ -26,7 +26,7 @@ Public Class ForecastJobTests
         RunInProgram(
             Sub(Folder)
                 Dim M As Model = NewModelInNewDatabase(Folder, "Field F")
-                Assert.Empty(AsUser(AddressOf fMainForm.ForecastsToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ForecastsToolStripButton.PerformClick,
                     Sub(f)
                         With DirectCast(f, ForecastsForm)
                             .addItemButton.PerformClick()
@@ -37,7 +37,7 @@ Public Class ForecastJobTests
                             .VariantRadioButton.Checked = True
                             .btnOk.PerformClick()
                         End With
-                    End Sub))
+                    End Sub)
                 Assert.True(M.FileSaveFromGUI(False, False))
                 Assert.True(fMainForm.CloseModel(M, False))
                 fMainForm.OpenDatabaseRun(M.Database.Folders("1").DatabaseRunFromName(M.Name), False)
@@ -59,11 +59,11 @@ Public Class ForecastJobTests
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
                 M.TimeSteps.EndDate = New Date(2230, 1, 1)
                 Assert.True(M.FileSaveFromGUI(False, False))
-                Assert.Empty(AsUser(Sub() M.Calculate(M.DateOfLastComputation),
+                AsUser(Sub() M.Calculate(M.DateOfLastComputation),
                     Sub(f)
                         Progress = DirectCast(f, CalculationProgress)
                         Progress.cancelBtn.PerformClick()
-                    End Sub))
+                    End Sub)
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Run As ForecastRun = M.ForecastDefinitions(0).ForecastRun
                 Assert.True(Progress.IsDisposed)
@@ -104,13 +104,13 @@ Public Class ForecastJobTests
                 Expected(R2.Name) = Expected("W3")
 
                 For Each Item In {fMainForm.OilReservesByWellToolStripMenuItem, fMainForm.OilReservesByReservoirToolStripMenuItem, fMainForm.OilReservesSelectionToolStripMenuItem}
-                    Assert.Empty(AsUser(AddressOf Item.PerformClick,
+                    AsUser(AddressOf Item.PerformClick,
                         Sub(f)
                             With DirectCast(f, ReservesReportSelectionForm)
                                 .EntitiesSelection.ChooseListedItems({"NewWell_1", "Reservoir_2"})
                                 .OK_Button.PerformClick()
                             End With
-                        End Sub))
+                        End Sub)
                     Dim Table = CType(Docked(Of ReportViewer).ReportDataGridView.DataSource, DataTable)
                     Dim Reserves = Table.Columns.Cast(Of DataColumn).Single(Function(c) c.ColumnName.StartsWith("Oil Reserves at"))
                     Reports.Add(Table.Rows.Cast(Of DataRow).ToDictionary(Function(r) CStr(r(0)), Function(r) CDbl(r(Reserves))))
@@ -141,13 +141,13 @@ Public Class ForecastJobTests
                 Dim Original As DatabaseProductionProfile = Forecast.GetDatabaseProfile("NewWell_1")
                 fMainForm.OpenDatabaseRun(Forecast, False)
                 Dim Viewer = Docked(Of SpectreViewer)()
-                Assert.Empty(AsUser(Sub() GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.MergeAndSaveAsButton, {EventArgs.Empty}),
+                AsUser(Sub() GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.MergeAndSaveAsButton, {EventArgs.Empty}),
                     Sub(f)
                         If TypeOf f Is frmSaveAsExplorer Then DirectCast(f, frmSaveAsExplorer).OK_Button.PerformClick() : Return
                         Assert.StartsWith("Specify Minimum Timestep", f.Text)
                         f.Controls.OfType(Of TextBox).First.Text = "40"
                         Press(f, "OK")
-                    End Sub))
+                    End Sub)
                 Assert.EndsWith("_MergedTimeSteps", Viewer.Text)
                 Viewer.EntitiesListBox.SelectedItem = "NewWell_1"
                 Dim Merged = CType(Viewer.SpectreDataGridView.DataSource, DataView).Table.Rows.Cast(Of DataRow).ToArray
@@ -174,7 +174,7 @@ Public Class ForecastJobTests
                     "VFPPROD", "-- table datum FLO WFR GFR THP ALQ UNITS", "1 2000.0 'OIL' 'WCT' 'GOR' 'THP' ' ' 'FIELD' 'BHP' /",
                     "100 500 1000 /", "100 200 /", "0 /", "0.5 /", "0 /",
                     "1 1 1 1 1500 1600 1700 /", "2 1 1 1 1800 1900 2000 /"})
-                Dim Messages = AsUser(AddressOf fMainForm.ImportVFPTableToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ImportVFPTableToolStripButton.PerformClick,
                     Sub(f)
                         With DirectCast(f, LoadVFPTables)
                             .DatabaseBrowseControl.Text = M.Database.Address
@@ -183,8 +183,7 @@ Public Class ForecastJobTests
                             .OKButton.PerformClick()
                             .CancelButton_Renamed.PerformClick()
                         End With
-                    End Sub)
-                Assert.Equal({$"'{Path.Combine(Folder, "well.vfp")}' successfully imported to 'Tubing A'."}, Messages)
+                    End Sub, Expected:={$"'{Path.Combine(Folder, "well.vfp")}' successfully imported to 'Tubing A'."})
                 M.Database.DatabasePipelineFromLongName("Tubing A", False).Open()
                 Dim Grid = Docked(Of DBPipelineViewer).DBItemDataGridView
                 Assert.Equal({"THP(psi)", "WCT(stb/stb)", "GOR(kscf/stb)", "OTHER", "BHP (psi) at OIL=100 stb", "BHP (psi) at OIL=500 stb", "BHP (psi) at OIL=1000 stb"},

@@ -86,7 +86,7 @@ Public Class ForecastVariantTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Stochastic")
                 Dim Typed As Object = Nothing
-                Assert.Empty(AsUser(AddressOf fMainForm.StochasticToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.StochasticToolStripButton.PerformClick,
                     Sub(f)
                         Dim Grid = CType(f, EditStochasticDataForm).ScenariosDGV
                         ' Typed as a user does in the Base scenario's Reserves cell.
@@ -96,7 +96,7 @@ Public Class ForecastVariantTests
                         Grid.EndEdit()
                         Typed = Grid(1, 0).Value
                         CType(f, EditStochasticDataForm).OKButton.PerformClick()
-                    End Sub))
+                    End Sub)
                 Assert.Equal(0.5, Typed)
                 Assert.Equal(0.5, M.Scenarios(0).ReservesProbability)
                 Assert.True(Double.IsNaN(M.Scenarios(0).RatesProbability))

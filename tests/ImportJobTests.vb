@@ -75,11 +75,11 @@ Public Class ImportJobTests
     ''' the first of three months, W1 at 100 stb/d of oil and 10 of water, W2 at 200 stb/d, producing
     ''' every day (the last column); Import, then No to loading more, which closes the form.
     ''' </summary>
-    Private Function ImportProductionFromExcel(Db As FUTUREDatabase, Historical As Boolean) As List(Of String)
+    Private Sub ImportProductionFromExcel(Db As FUTUREDatabase, Historical As Boolean)
         Dim Book As String = NewWorkbook("Production",
             {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31}, {"W1", Mar, 5900, 590, 590, 0, 0, 0, 59},
             {"W2", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W2", Feb, 6200, 620, 0, 0, 0, 0, 31}, {"W2", Mar, 11800, 1180, 0, 0, 0, 0, 59})
-        Return AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
+        AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
             Sub(f)
                 With CType(f, LoadProductionTableFromExcel)
                     .DatabaseTextBox.Text = Db.Address
@@ -89,15 +89,15 @@ Public Class ImportJobTests
                     .HistoricalCheckBox.Checked = Historical
                     .ImportButton.PerformClick()
                 End With
-            End Sub)
-    End Function
+            End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
+    End Sub
 
     <Fact>
     Public Sub ProductionFromExcelIsStoredAsASpectre()
         TestProgram.Run(
             Sub()
                 Dim Db As FUTUREDatabase = NewDatabase(Folder, "Spectres")
-                Assert.Equal({"Data successfully imported. Would you like to load more data?"}, ImportProductionFromExcel(Db, False))
+                ImportProductionFromExcel(Db, False)
                 Db.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\Production")
                 Assert.Equal(DatabaseRun.RunTypes.Spectre, Spectre.RunType)
@@ -131,7 +131,7 @@ Public Class ImportJobTests
                             .ExcelRangeTextBox.Text = "Data!A1:I2"
                             .ImportButton.PerformClick()
                         End With
-                    End Sub)
+                    End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
                 Db.PauseUntilBackgroundTransactionsExecuted("")
                 Assert.Equal({0.0, 3100.0}, Db.DatabaseRunFromLongName("DB:\Rates").GetDatabaseProfile("W1").Oil.Cumulative)
             End Sub)
@@ -147,7 +147,7 @@ Public Class ImportJobTests
                     {"W1", Jan, 3100.0, 310.0, 0.0, 0.0, 0.0, 0.0, 31.0}, {"W1", Feb, 2800.0, 280.0, 0.0, 0.0, 0.0, 0.0, 28.0},
                     {"W2", Jan, 1550.0, 0.0, 155.0, 0.0, 0.0, 0.0, 31.0})
 
-                Dim Messages = AsUser(AddressOf fMainForm.ProdDataFromDatabaseToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ProdDataFromDatabaseToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, LoadProductionTableFromDatabase)
                             Assert.Equal("EVVEZOFUTUREDOWNLOAD", .SourceDBQueryTextBox.Text)
@@ -156,9 +156,8 @@ Public Class ImportJobTests
                             .RunNameTextBox.Text = "DB:\History"
                             .ImportButton.PerformClick()
                         End With
-                    End Sub)
+                    End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
 
-                Assert.Equal({"Data successfully imported. Would you like to load more data?"}, Messages)
                 Db.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\History")
                 Assert.Equal(DatabaseRun.RunTypes.HistoricalSpectre, Spectre.RunType)
@@ -211,7 +210,7 @@ Public Class ImportJobTests
                     RsmPage({"WOPT", "WOPT"}, {"W1", "W2"}, Oil).Concat(RsmPage({"WWPT", "WWPT"}, {"W1", "W2"}, Water))))
 
                 ' The file given and left, which lists its wells and names the spectre; Select All, Import.
-                Dim Messages = AsUser(AddressOf fMainForm.ProdDataFromRSMToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ProdDataFromRSMToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, LoadRSMData)
                             .DatabaseTextBox.Text = Db.Address
@@ -223,9 +222,8 @@ Public Class ImportJobTests
                             .SelectAllButton.PerformClick()
                             .ImportButton.PerformClick()
                         End With
-                    End Sub)
+                    End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
 
-                Assert.Equal({"Data successfully imported. Would you like to load more data?"}, Messages)
                 Db.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\Base")
                 Dim W1 As DatabaseProductionProfile = Spectre.GetDatabaseProfile("W1")
@@ -247,8 +245,7 @@ Public Class ImportJobTests
     ''' Checks the well-test spectre DB:\Tests: a row a test, the oil rate and FBHP as given, W1's
     ''' cumulative oil interpolated in its history at the test date (100 stb/d from Jan 1) and W3's 0.
     ''' </summary>
-    Private Shared Sub AssertWellTestsStored(Db As FUTUREDatabase, Messages As List(Of String))
-        Assert.Contains("Well 'W3' has test data, but no loaded historical data. ", Messages)
+    Private Shared Sub AssertWellTestsStored(Db As FUTUREDatabase)
         Db.PauseUntilBackgroundTransactionsExecuted("")
         Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\Tests")
         Assert.Equal(DatabaseRun.RunTypes.WellTestSpectre, Spectre.RunType)
@@ -267,7 +264,7 @@ Public Class ImportJobTests
                 ImportProductionFromExcel(Db, True)
                 Dim Source As String = SourceDatabase("EVVEZOFUTUREWELLTESTDOWNLOAD", "Well,DateOfTest,OilRate,WaterRate,TotalGasRate,LiftGasRate,FBHP,FTHP,Choke", WellTests)
 
-                Dim Messages = AsUser(AddressOf fMainForm.WellTestFromDatabaseToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.WellTestFromDatabaseToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, LoadWellTestData)
                             Assert.Equal("EVVEZOFUTUREWELLTESTDOWNLOAD", .QueryNameTextBox.Text)
@@ -277,8 +274,8 @@ Public Class ImportJobTests
                             .HistoricalSpectreBrowseControl.Text = "DB:\Production"
                             .CommandButtonOK.PerformClick()
                         End With
-                    End Sub)
-                AssertWellTestsStored(Db, Messages)
+                    End Sub, Expected:={"Well 'W3' has test data, but no loaded historical data. "})
+                AssertWellTestsStored(Db)
             End Sub)
     End Sub
 
@@ -290,7 +287,7 @@ Public Class ImportJobTests
                 ImportProductionFromExcel(Db, True)
                 Dim Book As String = NewWorkbook("Tests", WellTests)
 
-                Dim Messages = AsUser(AddressOf fMainForm.WelltestFromExcelToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.WelltestFromExcelToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, LoadWellTestFromExcelForm)
                             .ExcelBrowseControl.Text = Book
@@ -300,9 +297,8 @@ Public Class ImportJobTests
                             .HistoricalSpectreBrowseControl.Text = "DB:\Production"
                             .OK_Button.PerformClick()
                         End With
-                    End Sub)
-                Assert.Equal("WellTest data successfully loaded.", Messages.Last)
-                AssertWellTestsStored(Db, Messages)
+                    End Sub, Expected:={"Well 'W3' has test data, but no loaded historical data. ", "WellTest data successfully loaded."})
+                AssertWellTestsStored(Db)
             End Sub)
     End Sub
 
@@ -319,7 +315,7 @@ Public Class ImportJobTests
                     " 1 1 1 1  1000 1100 1200 /", " 2 1 1 1  1500 1600 1700 /", " 1 2 1 1  1200 1300 1400 /", " 2 2 1 1  1700 1800 1900 /"))
 
                 ' OK, then Cancel once it has said so.
-                Dim Messages = AsUser(AddressOf fMainForm.ImportVFPTableToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ImportVFPTableToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, LoadVFPTables)
                             .DatabaseBrowseControl.Text = Db.Address
@@ -328,9 +324,8 @@ Public Class ImportJobTests
                             .OKButton.PerformClick()
                             .CancelButton_Renamed.PerformClick()
                         End With
-                    End Sub)
+                    End Sub, Expected:={$"'{File}' successfully imported to 'DB:\Tubing'."})
 
-                Assert.Equal({$"'{File}' successfully imported to 'DB:\Tubing'."}, Messages)
                 Dim Pipeline As DatabasePipeline = Db.DatabasePipelineFromLongName("DB:\Tubing")
                 Pipeline.BHP_values = Nothing
                 Pipeline.ReadArraysFromDatabase()
@@ -353,7 +348,7 @@ Public Class ImportJobTests
                 End Using
 
                 ' The database, then the file, which names the image; OK, then Cancel once it has said so.
-                Dim Messages = AsUser(AddressOf fMainForm.ImportImageToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ImportImageToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, LoadImage)
                             .DatabaseBrowseControl.Text = Db.Address
@@ -362,9 +357,8 @@ Public Class ImportJobTests
                             .OKButton.PerformClick()
                             .CancelButton_Renamed.PerformClick()
                         End With
-                    End Sub)
+                    End Sub, Expected:={$"'{File}' successfully imported to 'DB:\logo.png'."})
 
-                Assert.Equal({$"'{File}' successfully imported to 'DB:\logo.png'."}, Messages)
                 Dim Stored As DatabaseImage = Db.DatabaseImageFromLongName("DB:\logo.png")
                 Stored.ImageFile = Nothing
                 Assert.Equal(IO.File.ReadAllBytes(File), Stored.ImageFile)
@@ -376,19 +370,19 @@ Public Class ImportJobTests
 
     ''' <summary>
     ''' A Create from Excel job on a new model (NewWell_1 under its head node): the ribbon's Item,
-    ''' the workbook of Rows and their range given, OK.
+    ''' the workbook of Rows and their range given, OK; it says the messages Expected.
     ''' </summary>
-    Private Function CreateFromExcel(Item As ToolStripItem, ParamArray Rows As Object()()) As List(Of String)
+    Private Sub CreateFromExcel(Item As ToolStripItem, Expected As String(), ParamArray Rows As Object()())
         Dim Book As String = NewWorkbook("List", Rows)
-        Return AsUser(AddressOf Item.PerformClick,
+        AsUser(AddressOf Item.PerformClick,
             Sub(f)
                 With CType(f, CreateEntitiesFromExcel)
                     .TextWorkbook.Text = Book
                     .DataBox.Text = $"Data!A1:{ChrW(AscW("A"c) + Rows(0).Length - 1)}{Rows.Length}"
                     .OKButton.PerformClick()
                 End With
-            End Sub)
-    End Function
+            End Sub, Expected:=Expected)
+    End Sub
 
     <Theory>
     <InlineData("Reservoir")>
@@ -398,9 +392,8 @@ Public Class ImportJobTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
                 ' A name in use is refused, and said so.
-                Dim Messages = CreateFromExcel(If(Kind = "Node", fMainForm.CreateFromExcelNodesToolStripMenuItem, fMainForm.CreateFromExcelReservoirsToolStripMenuItem), {"North"}, {"NewWell_1"}, {"South"})
-                Assert.StartsWith($"Successful creation of 2 {Kind}s, but the following could not be created", Messages(0))
-                Assert.Equal("2 entities created or updated.", Messages(1))
+                CreateFromExcel(If(Kind = "Node", fMainForm.CreateFromExcelNodesToolStripMenuItem, fMainForm.CreateFromExcelReservoirsToolStripMenuItem),
+                                {$"Successful creation of 2 {Kind}s, but the following could not be created", "2 entities created or updated."}, {"North"}, {"NewWell_1"}, {"South"})
                 Assert.Equal({Kind, Kind}, {"North", "South"}.Select(Function(n) M.EntityFoundFromName(n).GetType.Name))
                 Assert.IsType(Of Well)(M.EntityFoundFromName("NewWell_1"))
             End Sub)
@@ -411,8 +404,7 @@ Public Class ImportJobTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
-                Dim Messages = CreateFromExcel(fMainForm.CreateFromExcelCurbsToolStripMenuItem, {"Cap 1", "NewWell_1", Jan, Mar, "Export limit"})
-                Assert.Equal({"1 entities created or updated."}, Messages)
+                CreateFromExcel(fMainForm.CreateFromExcelCurbsToolStripMenuItem, {"1 entities created or updated."}, {"Cap 1", "NewWell_1", Jan, Mar, "Export limit"})
                 Dim Curb As Curb = M.CurbFoundFromName("Cap 1")
                 Assert.Same(M.NodeFoundFromName("NewWell_1", True), Curb.EntityForModification)
                 Assert.Equal("Export limit", Curb.Remarks.ToString)
@@ -425,8 +417,7 @@ Public Class ImportJobTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
-                Dim Messages = CreateFromExcel(fMainForm.CreateFromExcelPlannedChangesToolStripMenuItem, {"Workover", "NewWell_1", Feb, "Pump change"})
-                Assert.Equal({"1 entities created or updated."}, Messages)
+                CreateFromExcel(fMainForm.CreateFromExcelPlannedChangesToolStripMenuItem, {"1 entities created or updated."}, {"Workover", "NewWell_1", Feb, "Pump change"})
                 Dim Change As PlannedChange = M.PlannedChangeFoundFromName("Workover")
                 Assert.Same(M.NodeFoundFromName("NewWell_1", True), Change.EntityForModification)
                 Assert.Equal("Pump change", Change.Remarks.ToString)
@@ -440,8 +431,7 @@ Public Class ImportJobTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
                 ' The well ends 30 days after its group (drilling), to which it is linked.
-                Dim Messages = CreateFromExcel(fMainForm.CreateFromExcelActivityGroupsToolStripMenuItem, {"Rig A", "NewWell_1", 30})
-                Assert.Equal({"1 entities created or updated."}, Messages)
+                CreateFromExcel(fMainForm.CreateFromExcelActivityGroupsToolStripMenuItem, {"1 entities created or updated."}, {"Rig A", "NewWell_1", 30})
                 Dim Well As Well = M.NodeFoundFromName("NewWell_1", True)
                 Assert.Same(M.ActivityGroupFoundFromName("Rig A"), Well.ActivityGroup)
                 Assert.All(Well.ScenarioEntities.Cast(Of ActivityProperties),
@@ -455,8 +445,7 @@ Public Class ImportJobTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
                 Dim Area As New Categorisation(M, "Area")
-                Dim Messages = CreateFromExcel(fMainForm.CreateFromExcelCategoryMembershipToolStripMenuItem, {"NewWell_1", "East"}, {"Reservoir 1", "West"})
-                Assert.Equal({"2 entities created or updated."}, Messages)
+                CreateFromExcel(fMainForm.CreateFromExcelCategoryMembershipToolStripMenuItem, {"2 entities created or updated."}, {"NewWell_1", "East"}, {"Reservoir 1", "West"})
                 ' Both categories were made in the categorisation the form offered.
                 Assert.Equal("East", M.NodeFoundFromName("NewWell_1", True).GetCategory(Area).Name)
                 Assert.Equal("West", M.ReservoirFoundFromName("Reservoir 1").GetCategory(Area).Name)
@@ -475,7 +464,7 @@ Public Class ImportJobTests
                 Assert.True(Forecast.UseCompressedProfiles)
 
                 ' The form offers the active model: OK.
-                Dim Messages = AsUser(AddressOf fMainForm.UncompressProfileToolStripButton.PerformClick, Sub(f) CType(f, UncompressProfilesForm).OK_Button.PerformClick())
+                Dim Messages = AsUser(AddressOf fMainForm.UncompressProfileToolStripButton.PerformClick, Sub(f) CType(f, UncompressProfilesForm).OK_Button.PerformClick(), Expected:={" profiles written uncompressed."})
 
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Rows = M.Database.OpenDataTable("SELECT Run, Name, DatePoint, OilPerCalendarDay FROM CumulativesandPressures ORDER BY Name, DatePoint", Nothing).Rows.Cast(Of DataRow).ToList
@@ -503,7 +492,7 @@ Public Class ImportJobTests
 
                 ' The workbook and range with headers, wells, the columns assigned to the well's name and
                 ' its remarks (the headers name neither); Save Template, Cancel.
-                Dim Messages = AsUser(AddressOf fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick,
                     Sub(f)
                         If NameFile(f, Template) Then Return
                         With CType(f, LoadEntityPropsFromExcel)
@@ -520,19 +509,17 @@ Public Class ImportJobTests
                             .CancelButton_Renamed.PerformClick()
                         End With
                     End Sub)
-                Assert.Empty(Messages)
                 Assert.True(File.Exists(Template))
                 Assert.Equal("", Well1.Remarks.ToString)
 
                 ' Again: Load Template, OK, and OK in the table of wells it fills in.
-                Messages = AsUser(AddressOf fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick,
                     Sub(f)
                         If NameFile(f, Template) Then Return
                         If TypeOf f Is TableEditWellSegmentForm Then CType(f, TableEditWellSegmentForm).btnOK.PerformClick() : Return
                         CType(f, LoadEntityPropsFromExcel).LoadTemplateButton.PerformClick()
                         CType(f, LoadEntityPropsFromExcel).OKButton.PerformClick()
                     End Sub)
-                Assert.Empty(Messages)
                 Assert.Equal({"Sand control", "ESP"}, {Well1.Remarks.ToString, Well2.Remarks.ToString})
             End Sub)
     End Sub

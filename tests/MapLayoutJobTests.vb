@@ -86,7 +86,7 @@ Public Class MapLayoutJobTests
                                 .ImageFileBrowseControl.Text = Png
                                 .OKButton.PerformClick()
                             End With
-                        End Sub)
+                        End Sub, Expected:={$"'{Png}' successfully imported to 'DB:\field.png'."})
                 Else
                     Dim Stored As New DatabaseImage(M.Database, "DB:\field.png")
                     Stored.ReadImageFromFile(Png)

@@ -32,14 +32,14 @@ Public Class MapTests
                 Dim Map As EntityMapGUI = MapOf(M)
                 ' The label's form opens once the box is drawn: the user names the label and presses OK.
                 Map.DrawLabelOption.Checked = True
-                Assert.Empty(AsUser(Sub() Drag(Map, New Drawing.PointF(300, 300), New Drawing.PointF(400, 340)),
+                AsUser(Sub() Drag(Map, New Drawing.PointF(300, 300), New Drawing.PointF(400, 340)),
                     Sub(f)
                         With CType(f, EditMapLabelOrContainerForm)
                             .LabelTextBox.Text = "Gathering"
                             .ValidateChildren()
                             .OK_Button.PerformClick()
                         End With
-                    End Sub))
+                    End Sub)
 
                 Dim Label As MapLabel = M.ActiveNetwork.MapModel.MapLabels.Single
                 Assert.Equal("Gathering", Label.Name)
@@ -125,14 +125,14 @@ Public Class MapTests
                 Assert.Equal($"Edit '{M.ActiveNetwork.Name}'", Map.EditMapEntityToolStripMenuItem.Text)
                 Assert.False(Map.AddNewReservoirToolStripMenuItem.Available)
                 ' The network's form opens: the user renames it and presses OK.
-                Assert.Empty(AsUser(AddressOf Map.EditMapEntityToolStripMenuItem.PerformClick,
+                AsUser(AddressOf Map.EditMapEntityToolStripMenuItem.PerformClick,
                     Sub(f)
                         With CType(f, EditNetworkForm)
                             .NetworkNameTextBox.Text = "Gathering"
                             .ValidateChildren()
                             .OK_Button.PerformClick()
                         End With
-                    End Sub))
+                    End Sub)
                 Assert.Equal("Gathering", M.ActiveNetwork.Name)
             End Sub)
     End Sub

@@ -120,7 +120,7 @@ Public Class ModelJobTests
                                .Copy_Button.PerformClick()
                                .Close_Button.PerformClick()
                            End With
-                       End Sub)
+                       End Sub, Expected:={"Successfully read properties from 'DB:\Plan_Upside'."})
                 Assert.Equal(0.8, CType(Target.WellElements.Single()(Target.ActiveScenario), WellProperties).UptimeFactor)
             End Sub)
     End Sub
@@ -135,7 +135,7 @@ Public Class ModelJobTests
                 M.WellElements(0).ApprovalStatus = EntityInModel.ApprovalStates.Submitted
                 M.WellElements(1).ApprovalStatus = EntityInModel.ApprovalStates.Approved
                 Assert.Equal(1, M.WellCountByApprovalStatus(EntityInModel.ApprovalStates.Approved))
-                AsUser(AddressOf fMainForm.ResetApprovalsToolStripButton.PerformClick, Reply:="Yes")
+                AsUser(AddressOf fMainForm.ResetApprovalsToolStripButton.PerformClick, Reply:="Yes", Expected:={"Do you wish to reset the following approvals:"})
                 Assert.All(M.WellElements, Sub(w) Assert.Equal(EntityInModel.ApprovalStates.Working, w.ApprovalStatus))
             End Sub)
     End Sub

@@ -27,7 +27,7 @@ Public Class ModelSettingsTests
                 Dim M As Model = fMainForm.CreateNewModel("Settings")
                 ' Name, currency and gas-to-BOE typed in, then OK; then another name, then Cancel.
                 For Each Pressed In {"OK", "Cancel"}
-                    Dim Boxes = AsUser(Sub() fMainForm.ModelSettingsToolStripButton.PerformClick(),
+                    AsUser(Sub() fMainForm.ModelSettingsToolStripButton.PerformClick(),
                            Sub(f)
                                With DirectCast(f, ModelSettingsForm)
                                    .start_name.Text = "Renamed by " & Pressed
@@ -36,7 +36,6 @@ Public Class ModelSettingsTests
                                    Call If(Pressed = "OK", .start_ok, .start_cancel).PerformClick()
                                End With
                            End Sub)
-                    Assert.Empty(Boxes)
                     Assert.Equal("Renamed by OK", M.Name)
                     Assert.Equal("GBP", M.CurrencyString)
                     Assert.Equal(5.5, M.KscfGasPerBoe, 6)
@@ -69,7 +68,7 @@ Public Class ModelSettingsTests
                 M.HistoricalSpectreID = History.ID
 
                 ' Tools > Anonymize Model, Yes.
-                Assert.Single(AsUser(Sub() fMainForm.AnonymizeModelToolStripButton.PerformClick(), Reply:="Yes"))
+                AsUser(Sub() fMainForm.AnonymizeModelToolStripButton.PerformClick(), Reply:="Yes", Expected:={"Anonymization applies random multipliers"})
                 Assert.StartsWith("Anonymized Model ", M.Name)
                 Assert.False(M.ChangesMadeButNotSaved)
                 Assert.NotNull(M.Database.DatabaseRunFromLongName(M.LongName))

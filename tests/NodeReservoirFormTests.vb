@@ -138,7 +138,7 @@ Public Class NodeReservoirFormTests
                 Dim M As Model = fMainForm.CreateNewModel("Field T")
                 Dim R As Reservoir = M.Reservoirs(0)
                 Dim Shown As String = Nothing
-                Dim Boxes = AsUser(
+                AsUser(
                     Sub() EditInForm(New EditReservoirForm, R,
                                      Sub(Form)
                                          TypeIn(Form.CO2_Text, "0.1")
@@ -146,8 +146,7 @@ Public Class NodeReservoirFormTests
                                          TypeIn(Form.N2_Text, "0.02")
                                          Shown = Form.CO2_Text.Text
                                      End Sub),
-                    Sub(f) Assert.IsType(Of EditReservoirForm)(f))
-                Assert.Equal({"Please enter a valid number."}, Boxes)
+                    Sub(f) Assert.IsType(Of EditReservoirForm)(f), Expected:={"Please enter a valid number."})
                 Assert.Equal("0.1", Shown)
                 Dim Props As ReservoirProperties = R(M.ActiveScenario)
                 Assert.Equal({0.1, 0.02}, {Props.GasComposition.CO2, Props.GasComposition.N2})

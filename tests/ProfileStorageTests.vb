@@ -56,7 +56,7 @@ Public Class ProfileStorageTests
                                .voltsRunBox.Text = "Base"
                                .okbutton.PerformClick()
                            End With
-                       End Sub)
+                       End Sub, Expected:={"Data successfully written to ExportForVOLTS table"})
                 Dim Rows = Forecast.Database.OpenDataTable("SELECT * FROM ExportForVOLTS ORDER BY EntityName, DateAtStartOfMonth", Nothing).Rows.Cast(Of DataRow)
                 ' A row a month for each well, January's oil being its rate times 31 days.
                 For Each W In {("NewWell_1", 500.0), ("NewWell_2", 800.0)}
@@ -87,7 +87,7 @@ Public Class ProfileStorageTests
                                .SpectreTextBox.Text = Spectre.LongName
                                .OK_Button.PerformClick()
                            End With
-                       End Sub)
+                       End Sub, Expected:={$"The GUID of 'DB:\Declines' has been changed from {OldGuid} to "})
                 Assert.NotEqual(OldGuid, Spectre.ID)
                 ' The viewer lists its entities, and their profiles read back under the new GUID.
                 Using Viewer As New SpectreViewer(Spectre)

@@ -76,7 +76,7 @@ Public Class ProjectsApprovalsClipboardTests
 
                 ' The model's window, floated on screen, where the first well is right-clicked:
                 ' the grid's menu offers the table's approval items, and Set to Submitted is pressed.
-                Assert.Empty(AsUser(AddressOf GUI.DisplayDockedFormAsModalFloat,
+                AsUser(AddressOf GUI.DisplayDockedFormAsModalFloat,
                     Sub(f)
                         Grid.CurrentCell = Grid.Rows(0).Cells("Well Element")
                         GUI.BaseModelContextMenuStrip.Show(Grid, New Drawing.Point(5, 5))
@@ -86,7 +86,7 @@ Public Class ProjectsApprovalsClipboardTests
                         Assert.Equal(EntityInModel.ApprovalStates.Working, CType(Grid.Rows(1).Tag, Well).ApprovalStatus)
                         Assert.Equal({EntityInModel.ApprovalColors.Submitted, EntityInModel.ApprovalColors.Working}, {Grid.Rows(0).DefaultCellStyle.BackColor, Grid.Rows(1).DefaultCellStyle.BackColor})
                         GUI.DialogResult = DialogResult.OK
-                    End Sub))
+                    End Sub)
             End Sub)
     End Sub
 

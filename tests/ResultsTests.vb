@@ -101,7 +101,7 @@ Public Class ResultsTests
             Sub()
                 Dim Base As Model = CalculatedModel("Base", 0.5), Head As Model = CalculatedModel("Head", 0.8)
                 Dim Picks As New Queue(Of String)({"Head", "Base"})
-                Assert.Empty(AsUser(AddressOf fMainForm.OilReservesSelectionToolStripMenuItem.PerformClick,
+                AsUser(AddressOf fMainForm.OilReservesSelectionToolStripMenuItem.PerformClick,
                     Sub(f)
                         If NameFile(f, Base.Database.Address) Then Return
                         If TypeOf f Is OpenRunExplorer Then
@@ -118,7 +118,7 @@ Public Class ResultsTests
                             .EntitiesSelection.ChooseListedItems({"NewWell_1", "NewWell_2"})
                             .OK_Button.PerformClick()
                         End With
-                    End Sub))
+                    End Sub)
                 Dim Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
                 Dim Table = CType(Viewer.ReportDataGridView.DataSource, DataTable)
                 Assert.Equal({"NewWell_1", "NewWell_2"}, Table.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))

@@ -44,7 +44,7 @@ Public Class SpreadsheetCalculationTests
 
                 ' The user: Import with the database only (a mistake), then with the workbook typed
                 ' in, then Close.
-                Dim Messages = AsUser(AddressOf fMainForm.ImportSpreadsheetToolStripButton.PerformClick,
+                AsUser(AddressOf fMainForm.ImportSpreadsheetToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, ImportSpreadsheetForCalculationsForm)
                             .DatabaseBrowseControl.Text = Db.Address
@@ -54,11 +54,8 @@ Public Class SpreadsheetCalculationTests
                             .OKButton.PerformClick()
                             .CancelButton_Renamed.PerformClick()
                         End With
-                    End Sub)
+                    End Sub, Expected:={"'' does not exist.", $"'{Workbook}' successfully imported to 'Prices'."})
 
-                Assert.Equal(2, Messages.Count)
-                Assert.StartsWith("'' does not exist.", Messages(0))
-                Assert.Equal($"'{Workbook}' successfully imported to 'Prices'.", Messages(1))
                 Dim Row As DataRow = Db.OpenDataTable("SELECT SpreadsheetID, Name, Description, LoadedFromAddress FROM Spreadsheets", Nothing).Rows.Cast(Of DataRow).Single
                 Assert.Equal({"Prices", "Price deck", "Prices.xlsx"}, {Row("Name"), Row("Description"), Row("LoadedFromAddress")})
                 Dim Stored As DatabaseSpreadsheet = Db.DatabaseSpreadsheetFromId(CStr(Row("SpreadsheetID")))
@@ -81,7 +78,7 @@ Public Class SpreadsheetCalculationTests
 
                 ' The user, in the new calculation's form: Browse, the stored workbook; dates from the
                 ' spreadsheet, Browse, A1:A3; successive rows; an input of 21 in B1, an output from C1; OK.
-                Dim Messages = AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(SpreadsheetCalculation), M, True),
+                AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(SpreadsheetCalculation), M, True),
                     Sub(f)
                         If TypeOf f Is OpenRunExplorer Then
                             With DirectCast(f, OpenRunExplorer)
@@ -110,7 +107,6 @@ Public Class SpreadsheetCalculationTests
                         End If
                     End Sub)
 
-                Assert.Empty(Messages)
                 Dim Calc As SpreadsheetCalculation = M.SpreadsheetCalculations.Single
                 Assert.Equal(Stored.ID, Calc.DbSpreadsheet.ID)
                 Assert.Equal("'Calc'!A1:A3", Calc.DateRange)
@@ -120,8 +116,7 @@ Public Class SpreadsheetCalculationTests
                 M.TimeSteps.EndDate = New Date(2030, 4, 1)
                 M.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
                 Assert.True(M.FileSaveFromGUI(False, False))
-                Dim Ended = AsUser(Sub() M.Calculate(M.DateOfLastComputation), Sub(f) Assert.IsType(Of CalculationProgress)(f))
-                Assert.StartsWith("Model calculations completed. ", Ended.Single)
+                AsUser(Sub() M.Calculate(M.DateOfLastComputation), Sub(f) Assert.IsType(Of CalculationProgress)(f), Expected:={"Model calculations completed. "})
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
                 ' Each step wrote 21 into the next row of the stored workbook's copy and read C = 42 back.
                 Dim Revenue As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.SpreadsheetCalculations.Single.SpreadsheetOutputs.Single.ResultsProfile
@@ -150,8 +145,7 @@ Public Class SpreadsheetCalculationTests
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
                 M.TimeSteps.EndDate = New Date(2030, 7, 1)
                 Assert.True(M.FileSaveFromGUI(False, False))
-                Dim Ended = AsUser(Sub() M.Calculate(M.DateOfLastComputation), Function(f) False)
-                Assert.StartsWith("Model calculations completed. ", Ended.Single)
+                AsUser(Sub() M.Calculate(M.DateOfLastComputation), Function(f) False, Expected:={"Model calculations completed. "})
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Run As ForecastRun = M.ForecastDefinitions(0).ForecastRun
                 Dim Oil As DatabaseProductionProfile = Run.NodeFoundFromName(WG.Name, True, True).ReportingProfile

@@ -15,15 +15,15 @@ Public Class StartPathTests
         Dim Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
         Dim OldConfig As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
         Dim OldSettings = MyFutureUserSettings, OldApp = FutureApp, OldMain = fMainForm
-        Dim Failure As Exception = Nothing, Unexpected As New List(Of String), PinFormShown As Boolean
+        Dim Failure As Exception = Nothing, PinFormShown As Boolean
         ' Mono keeps the user's application data (the settings file) under XDG_CONFIG_HOME: a new user has none.
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
         Dim GuiThread As New Threading.Thread(
             Sub()
                 Dim Main As frmMainV2 = Nothing
-                ' Answers EnterPinForm as the user does; any other dialog fails the test, and a message is noted.
+                ' Answers EnterPinForm as the user does; any other dialog or a message fails the test.
                 Try
-                    Unexpected = AsUser(
+                    AsUser(
                         Sub()
                             Main = New frmMainV2
                             Main.Show()
@@ -73,7 +73,6 @@ Public Class StartPathTests
         Catch ex As IOException
         End Try
         Assert.True(Ended, "Still running after a minute.")
-        Assert.Empty(Unexpected)
         If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
     End Sub
 

@@ -23,7 +23,7 @@ Public Class TableEditTests
     ''' </summary>
     Private Shared Function EditInTable(Of T As Windows.Forms.Form)(entities As List(Of EntityInModel), User As Action(Of T)) As Windows.Forms.DialogResult
         Dim Result As Windows.Forms.DialogResult
-        Assert.Empty(AsUser(Sub() Result = fMainForm.GUIEditEntities(entities, True, False), Sub(f) User(DirectCast(f, T))))
+        AsUser(Sub() Result = fMainForm.GUIEditEntities(entities, True, False), Sub(f) User(DirectCast(f, T)))
         Return Result
     End Function
 

@@ -95,7 +95,7 @@ Friend Module TestProgram
     ''' </summary>
     Friend Function CloseSavingAndReopen(M As Model) As Model
         Dim Db As FUTUREDatabase = M.Database
-        Assert.Single(AsUser(Sub() Assert.True(fMainForm.CloseModel(M, False)), Reply:="Save"))
+        AsUser(Sub() Assert.True(fMainForm.CloseModel(M, False)), Reply:="Save", Expected:={$"Do you want to save the changes to model '{M.Name}'?"})
         fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName(M.Name), False)
         Return FutureApp.Models.Single(Function(x) x.Database Is Db)
     End Function
@@ -105,9 +105,10 @@ Friend Module TestProgram
     ''' the main form owns), each met each time it is shown: a message box or task dialog (not an input box) has
     ''' its message noted and is answered with the button Reply names if it has one, else its default; another dialog
     ''' is posted to Answer, as a click is. A failure of Answer (or no Answer) closes its dialog and
-    ''' fails the test. Returns the messages.
+    ''' fails the test, and so do messages other than Expected: each in turn holds the text expected in its
+    ''' place. Returns the messages.
     ''' </summary>
-    Friend Function AsUser(Act As Action, Optional Answer As Action(Of Form) = Nothing, Optional Reply As String = "No") As List(Of String)
+    Friend Function AsUser(Act As Action, Optional Answer As Action(Of Form) = Nothing, Optional Reply As String = "No", Optional Expected As String() = Nothing) As List(Of String)
         Dim Met As New HashSet(Of Form), Messages As New List(Of String), Failure As Exception = Nothing
         Dim User As New Timer With {.Interval = 100}
         AddHandler User.Tick,
@@ -141,6 +142,9 @@ Friend Module TestProgram
             User.Dispose()
         End Try
         If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+        Expected = If(Expected, {})
+        Assert.True(Messages.Count = Expected.Length AndAlso Messages.Zip(Expected, Function(m, e) m.Contains(e)).All(Function(x) x),
+                    $"Messages expected: {String.Join(" | ", Expected)}; shown: {String.Join(" | ", Messages)}")
         Return Messages
     End Function
 

@@ -96,9 +96,9 @@ Public Class UsersAndSourcesTests
                                       Return Since
                                   End Function
                 LoggedSince()
-                AsUser(Sub() Assert.Null(FutureApp.FutureDatabaseFromAddress(Ftrl)))
+                AsUser(Sub() Assert.Null(FutureApp.FutureDatabaseFromAddress(Ftrl)), Expected:={"SQL Server databases are not available on this machine"})
                 Assert.Contains("SQL Server databases are not available on this machine", LoggedSince())
-                AsUser(Sub() Assert.Null(FutureApp.GenericDatabaseFromAddress(Mdb)))
+                AsUser(Sub() Assert.Null(FutureApp.GenericDatabaseFromAddress(Mdb)), Expected:={".udl databases are not available on this machine"})
                 Assert.Contains(".udl databases are not available on this machine", LoggedSince())
             End Sub)
     End Sub

@@ -62,7 +62,7 @@ Public Class WellHistoryFitTests
                     .RunNameTextBox.Text = "WFHist"
                     .ImportButton.PerformClick()
                 End With
-            End Sub)
+            End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
         M.HistoricalSpectreID = M.Database.DatabaseRunFromLongName("WFHist", True).ID
         Return M
     End Function

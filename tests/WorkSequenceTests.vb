@@ -38,7 +38,7 @@ Public Class WorkSequenceTests
                 ' The user: Import in the edit form, the workbook given in its dialog, OK there once (the
                 ' dialog is done with it), then OK.
                 Dim added As WorkSequence = Nothing
-                Assert.Empty(AsUser(Sub() added = fMainForm.GUIAddNewEntity(GetType(WorkSequence), model, True),
+                AsUser(Sub() added = fMainForm.GUIAddNewEntity(GetType(WorkSequence), model, True),
                     Sub(f)
                         If TypeOf f Is EditWorkSequenceForm Then
                             DirectCast(f, EditWorkSequenceForm).ImportButton.PerformClick()
@@ -50,7 +50,7 @@ Public Class WorkSequenceTests
                             .OKButton.PerformClick()
                             Assert.Equal(DialogResult.OK, .DialogResult)
                         End With
-                    End Sub))
+                    End Sub)
                 Assert.Equal({added}, model.WorkSequences)
                 Dim items = DirectCast(added.EntityInActiveScenario, WorkSequenceProperties).WorkItems
                 Assert.Equal({"Drill", "Complete"}, items.Select(Function(i) i.Name))
