@@ -6,7 +6,7 @@ Imports FUTURE
 ''' The forecasting and results jobs as a user does them: a variant and a roll-up defined in the
 ''' Forecasts window and kept through save and reopen, a calculation cancelled from its progress
 ''' window, the reserves reports checked against the wells' declines by hand, a forecast's time
-''' steps merged and saved as a new spectre from its viewer, and an imported VFP table viewed.
+''' steps merged and saved as a new spectre from its viewer.
 ''' </summary>
 <Collection("GUI")>
 Public Class ForecastJobTests
@@ -157,40 +157,6 @@ Public Class ForecastJobTests
                     Dim i As Integer = Array.IndexOf(Original.Dates.ToArray, CDate(Row("Date")))
                     Assert.Equal(Original.Oil.Cumulative(i), CDbl(Row("OilCumulative")), 6)
                 Next
-            End Sub)
-    End Sub
-
-    ''' <summary>
-    ''' A VFPPROD table of two tubing-head pressures and three oil rates imported with Import > VFP
-    ''' Table (Import, its message, Close), then opened: the viewer lists a row a pressure with
-    ''' its bottom-hole pressures.
-    ''' </summary>
-    <Fact>
-    Public Sub ImportedVfpTableIsShownInThePipelineViewer()
-        RunInProgram(
-            Sub(Folder)
-                Dim M As Model = NewModelInNewDatabase(Folder, "Field F")
-                File.WriteAllLines(Path.Combine(Folder, "well.vfp"), {
-                    "VFPPROD", "-- table datum FLO WFR GFR THP ALQ UNITS", "1 2000.0 'OIL' 'WCT' 'GOR' 'THP' ' ' 'FIELD' 'BHP' /",
-                    "100 500 1000 /", "100 200 /", "0 /", "0.5 /", "0 /",
-                    "1 1 1 1 1500 1600 1700 /", "2 1 1 1 1800 1900 2000 /"})
-                Dim Messages = AsUser(AddressOf fMainForm.ImportVFPTableToolStripButton.PerformClick,
-                    Sub(f)
-                        With DirectCast(f, LoadVFPTables)
-                            .DatabaseBrowseControl.Text = M.Database.Address
-                            .VFPFileNameTextBox.Text = Path.Combine(Folder, "well.vfp")
-                            .PipelineBrowseControl.Text = "Tubing A"
-                            .OKButton.PerformClick()
-                            .CancelButton_Renamed.PerformClick()
-                        End With
-                    End Sub)
-                Assert.Equal({$"'{Path.Combine(Folder, "well.vfp")}' successfully imported to 'Tubing A'."}, Messages)
-                M.Database.DatabasePipelineFromLongName("Tubing A", False).Open()
-                Dim Grid = Docked(Of DBPipelineViewer).DBItemDataGridView
-                Assert.Equal({"THP(psi)", "WCT(stb/stb)", "GOR(kscf/stb)", "OTHER", "BHP (psi) at OIL=100 stb", "BHP (psi) at OIL=500 stb", "BHP (psi) at OIL=1000 stb"},
-                             Grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText.Replace(Environment.NewLine, "")))
-                Assert.Equal({"100 0 0.5 0 1500 1600 1700", "200 0 0.5 0 1800 1900 2000"},
-                             Grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))))
             End Sub)
     End Sub
 

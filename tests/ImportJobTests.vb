@@ -331,13 +331,13 @@ Public Class ImportJobTests
                     End Sub)
 
                 Assert.Equal({$"'{File}' successfully imported to 'DB:\Tubing'."}, Messages)
-                Dim Pipeline As DatabasePipeline = Db.DatabasePipelineFromLongName("DB:\Tubing")
-                Pipeline.BHP_values = Nothing
-                Pipeline.ReadArraysFromDatabase()
-                Assert.Equal({100.0, 500, 1000}, Pipeline.FLO_values)
-                Assert.Equal({0, 0.5}, Pipeline.WFR_values)
-                Assert.Equal({1000.0, 1100, 1200, 1500, 1600, 1700, 1200, 1300, 1400, 1700, 1800, 1900}, Pipeline.BHP_values)
-                Assert.Equal({"LIQ", "WCT", "GOR"}, {Pipeline.FLO_defn, Pipeline.WFR_defn, Pipeline.GFR_defn})
+                ' Opened (as the explorer opens it), the viewer lists a row a THP and water cut with its BHPs.
+                Db.DatabasePipelineFromLongName("DB:\Tubing").Open()
+                Dim Grid = CType(fMainForm.ReportsDockPage.ActiveDockedControl, DBPipelineViewer).DBItemDataGridView
+                Assert.Equal({"THP(psi)", "WCT(stb/stb)", "GOR(kscf/stb)", "OTHER", "BHP (psi) at LIQ=100 stb", "BHP (psi) at LIQ=500 stb", "BHP (psi) at LIQ=1000 stb"},
+                             Grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText.Replace(Environment.NewLine, "")))
+                Assert.Equal({"100 0 1000 0 1000 1100 1200", "200 0 1000 0 1500 1600 1700", "100 0.5 1000 0 1200 1300 1400", "200 0.5 1000 0 1700 1800 1900"},
+                             Grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))))
             End Sub)
     End Sub
 
