@@ -64,8 +64,7 @@ Public Class ResultsTests
     End Sub
 
     ''' <summary>
-    ''' Tools > View Session Log > Session Log after a calculation: the log dialog as the ribbon's
-    ''' handler opens it, read once on screen.
+    ''' Tools > View Session Log > Session Log after a calculation: the log dialog read once on screen.
     ''' </summary>
     <Fact>
     Public Sub SessionLogListsTheEntriesOfACalculation()
@@ -73,14 +72,11 @@ Public Class ResultsTests
             Sub()
                 CalculatedModel("Logged", 0.5)
                 Dim Entries As List(Of (Text As String, Run As Object, Logged As Object, TimeStep As Object)) = Nothing
-                Using Log As New LogOfCurrentSession
-                    Log.ReadLog(False)
-                    AddHandler Log.Shown, Sub()
-                                              Entries = Log.LogDataGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) (CStr(r.Cells("TextOfEntry").Value), r.Cells("RunName").Value, r.Cells("DateTimeOfEntry").Value, r.Cells("TimeStepStart").Value)).ToList
-                                              Log.Close()
-                                          End Sub
-                    Log.ShowDialog(fMainForm)
-                End Using
+                AsUser(AddressOf fMainForm.SessionLogToolStripMenuItem.PerformClick,
+                       Sub(Log)
+                           Entries = CType(Log, LogOfCurrentSession).LogDataGridView.Rows.Cast(Of DataGridViewRow).Select(Function(r) (CStr(r.Cells("TextOfEntry").Value), r.Cells("RunName").Value, r.Cells("DateTimeOfEntry").Value, r.Cells("TimeStepStart").Value)).ToList
+                           Log.Close()
+                       End Sub)
                 Dim Ended = Entries.Single(Function(e) e.Text = "Forecast 'Logged_BaseCase' calculation completed.")
                 Assert.Equal("Logged_BaseCase", Ended.Run)
                 ' Typed as the log's table gives them, so the grid's date formats apply.
@@ -134,17 +130,17 @@ Public Class ResultsTests
     End Sub
 
     ''' <summary>
-    ''' Results > Impact of Activity Report, as the ribbon's handler builds it for the model's run:
-    ''' the planned change halving the head node's uptime takes off what the wells then give.
+    ''' Results > Impact of Activity Report on the model, opened: the planned change halving the
+    ''' head node's uptime takes off what the wells then give.
     ''' </summary>
     <Fact>
     Public Sub ImpactReportShowsTheInitialImpactOfAnActivity()
         TestProgram.Run(
             Sub()
                 Dim M As Model = CalculatedModel("Impacts", 0.5)
-                Dim Viewer As New ReportViewer(M.DatabaseRunOpenedFrom, ReportViewer.DisplayFluids.Oil, ReportViewer.ReportTypes.ActivityImpacts)
-                Assert.True(Viewer.IsDataPresent)
-                Viewer.UpdateDisplayedReport()
+                fMainForm.OpenDatabaseRun(M.DatabaseRunOpenedFrom, False)
+                Assert.Empty(AsUser(AddressOf fMainForm.ImpactOfActivityReportToolStripButton.PerformClick))
+                Dim Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
                 Dim Impact As DataRow = CType(Viewer.ReportDataGridView.DataSource, DataTable).Rows.Cast(Of DataRow).Single
                 Assert.Equal({"Head Node", "Facilities mod 1", "PlannedChange"}, {Impact(0), Impact(1), Impact(2)})
                 Assert.Equal(New Date(2031, 1, 1), Impact("Start Date"))
@@ -152,7 +148,6 @@ Public Class ResultsTests
                 Dim Head As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.NodeFoundFromName("Head Node", False, True).ReportingProfile
                 Dim Step2031 As Integer = Array.IndexOf(Head.Dates, New Date(2031, 1, 1))
                 Assert.Equal(-Head.Oil.RatePerCalendarDay(Step2031), CDbl(Impact(7)), 6)
-                Viewer.Dispose()
             End Sub)
     End Sub
 
