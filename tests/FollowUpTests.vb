@@ -16,16 +16,6 @@ Public Class FollowUpTests
         TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
 
-    ''' <summary>Types Text into the grid's cell as a user does; returns whether it was taken.</summary>
-    Private Shared Function TypeInto(Cell As Windows.Forms.DataGridViewCell, Text As String) As Boolean
-        Dim Grid = Cell.DataGridView
-        Grid.CurrentCell = Cell
-        Grid.BeginEdit(True)
-        Grid.EditingControl.Text = Text
-        TypeInto = Grid.EndEdit()
-        Grid.CancelEdit()
-    End Function
-
     <Fact>
     Public Sub TheWellsTableJumpsToAColumnGroupAndRefusesTextInAFractionCellWithAMessage()
         TestProgram.Run(
@@ -48,7 +38,7 @@ Public Class FollowUpTests
                         Table.ToolStrip1.Items("CumulativesButton").PerformClick()
                         ShownAt = Grid.GetColumnDisplayRectangle(FirstColumn, False).X
                         RowHeaders = Grid.RowHeadersWidth
-                        Taken = TypeInto(Grid(Grid.Columns("Well Uptime").Index, 0), "abc")
+                        Taken = TypeIn(Grid(Grid.Columns("Well Uptime").Index, 0), "abc")
                         Table.btnCancel.PerformClick()
                     End Sub)
                 Assert.True(FirstColumn > 5)
@@ -69,7 +59,7 @@ Public Class FollowUpTests
                 Dim Boxes = AsUser(Sub() fMainForm.GUIEditEntities(Reservoirs, True, False),
                     Sub(f)
                         With CType(f, TableEditReservoirForm)
-                            Taken = TypeInto(.DGVEditTable(.DGVEditTable.Columns("MatBalSTOIIP").Index, 0), "abc")
+                            Taken = TypeIn(.DGVEditTable(.DGVEditTable.Columns("MatBalSTOIIP").Index, 0), "abc")
                             .BtnCancel.PerformClick()
                         End With
                     End Sub)

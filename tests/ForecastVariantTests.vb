@@ -90,10 +90,7 @@ Public Class ForecastVariantTests
                     Sub(f)
                         Dim Grid = CType(f, EditStochasticDataForm).ScenariosDGV
                         ' Typed as a user does in the Base scenario's Reserves cell.
-                        Grid.CurrentCell = Grid(1, 0)
-                        Grid.BeginEdit(True)
-                        Grid.EditingControl.Text = "0.5"
-                        Grid.EndEdit()
+                        TypeIn(Grid(1, 0), "0.5")
                         Typed = Grid(1, 0).Value
                         CType(f, EditStochasticDataForm).OKButton.PerformClick()
                     End Sub))

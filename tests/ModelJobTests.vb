@@ -217,9 +217,7 @@ Public Class ModelJobTests
                            Dim Grid As DataGridView = CType(f, CheckAgainstHistoricals).sdgvMergedData
                            Dim Rows = Function() Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) Convert.ToString(r.Cells("NamesFromModel").Value) & "|" & Convert.ToString(r.Cells("NamesFromHist").Value)).ToList
                            Before.AddRange(Rows())
-                           Grid.CurrentCell = Grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) Convert.ToString(r.Cells("NamesFromModel").Value) = "NewWell_2").Cells("NamesFromModel")
-                           Grid.BeginEdit(True)
-                           Grid.EditingControl.Text = "P-2"
+                           TypeIn(Grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) Convert.ToString(r.Cells("NamesFromModel").Value) = "NewWell_2").Cells("NamesFromModel"), "P-2")
                            Grid.CurrentCell = Grid.CurrentRow.Cells("NamesFromHist")
                            f.BeginInvoke(New MethodInvoker(Sub()
                                                                After.AddRange(Rows())
@@ -238,15 +236,12 @@ Public Class ModelJobTests
             Sub()
                 Dim W As Well = fMainForm.CreateNewModel("Cancelled").WellElements.Single
                 ' Compare to Historicals (none here): the well's name typed over in the column
-                ' headed by the model's name, the next cell clicked, Cancel.
+                ' headed by the model's name, Cancel.
                 Dim Typed As String = Nothing
                 AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
                        Sub(f)
                            With CType(f, CheckAgainstHistoricals)
-                               .sdgvMergedData.CurrentCell = .sdgvMergedData(0, 0)
-                               .sdgvMergedData.BeginEdit(True)
-                               .sdgvMergedData.EditingControl.Text = "P-1"
-                               .sdgvMergedData.CurrentCell = .sdgvMergedData(2, 0)
+                               TypeIn(.sdgvMergedData(0, 0), "P-1")
                                Typed = .sdgvMergedData.Columns(0).HeaderText & "|" & W.Name
                                .Cancel_Button.PerformClick()
                            End With

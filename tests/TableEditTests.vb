@@ -27,15 +27,6 @@ Public Class TableEditTests
         Return Result
     End Function
 
-    ''' <summary>Types Text into the grid's cell as a user does: select it, edit, leave it.</summary>
-    Private Shared Sub TypeInto(Cell As Windows.Forms.DataGridViewCell, Text As String)
-        Dim Grid = Cell.DataGridView
-        Grid.CurrentCell = Cell
-        Grid.BeginEdit(True)
-        Grid.EditingControl.Text = Text
-        Grid.EndEdit()
-    End Sub
-
     <Fact>
     Public Sub AValueTypedInTheWellsTableIsKeptAfterOK()
         TestProgram.Run(
@@ -49,7 +40,7 @@ Public Class TableEditTests
                         For Each Row As Windows.Forms.DataGridViewRow In Table.DGVEditTable.Rows
                             Names.Add(CStr(Row.Cells("Well Name").Value))
                         Next
-                        TypeInto(Table.DGVEditTable.Rows(Names.IndexOf(Well2.Name)).Cells("Well Uptime"), "0.9")
+                        TypeIn(Table.DGVEditTable.Rows(Names.IndexOf(Well2.Name)).Cells("Well Uptime"), "0.9")
                         Table.btnOK.PerformClick()
                     End Sub)
 

@@ -165,6 +165,19 @@ Friend Module TestProgram
     End Sub
 
     ''' <summary>
+    ''' Types Text into the grid's cell as a user does: the cell chosen, edited and left. Returns
+    ''' whether the grid took it; one refused is given up.
+    ''' </summary>
+    Friend Function TypeIn(Cell As DataGridViewCell, Text As String) As Boolean
+        Dim Grid = Cell.DataGridView
+        Grid.CurrentCell = Cell
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = Text
+        TypeIn = Grid.EndEdit()
+        Grid.CancelEdit()
+    End Function
+
+    ''' <summary>
     ''' If f is a file dialog (Mono's is a form), names File there and presses its Save or Open.
     ''' Returns whether it was.
     ''' </summary>
