@@ -59,7 +59,11 @@ Public MustInherit Class DeclineModel
     Private m_bc As Double = 1
     Public Area As Double
     Public MovableHCIIP As Double = 1000000.0
-    Public UseDefaultBc As Boolean = True
+    ''' <summary>
+    ''' True once the edit forms' b box is left without a number (the forms then keep the box's
+    ''' text); a b set through bc, as the box's bh does on a C-curve, makes it False again.
+    ''' </summary>
+    Public UseDefaultBc As Boolean
     Private m_PredictionStartOption As ParameterSpecification = ParameterSpecification.UserSpecified
     ' Current point
     Private m_CumHydrocarbon As Double
@@ -110,6 +114,7 @@ Public MustInherit Class DeclineModel
         End Get
         Set(value As Double)
             If m_Equation = DeclineEquation.ftHyperbolic Then m_bh = Math.Min(0.999, Math.Max(0.001, value)) Else m_bc = value
+            UseDefaultBc = False
         End Set
     End Property
     ''' <summary>
