@@ -114,21 +114,40 @@ Public Class WellDeclineTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Wells with a typed b (C-curve 5 and 1, hyperbolic 0.3; each box emptied first) opened one
+    ''' after the other through Dialog Edit, before and after the model is saved, closed and
+    ''' reopened: each shows its own b, which leaving the box keeps (issue 60).
+    ''' </summary>
     <Fact>
-    Public Sub HyperbolicBIsKeptWhenTheModelIsReopened()
+    Public Sub TypedBIsShownForEachWellWhenOpenedAgain()
         TestProgram.Run(
             Sub()
-                Dim M As Model = fMainForm.CreateNewModel("Hyperbolic")
-                Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Hyperbolic.ftrs")))
-                Dim Name As String = AddWellThroughForm(M,
-                    Sub(F)
-                        F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
-                        F.optionHyperbolicRate.PerformClick()
-                        TypeIn(F.b_rateTextBox, "0.3")
-                    End Sub).Name
-                Dim Reopened As Model = CloseSavingAndReopen(M)
-                Dim Props As WellProperties = Reopened.WellElements.Single(Function(w) w.Name = Name)(Reopened.ActiveScenario)
-                Assert.Equal(0.3, Props.ProductionModel.OilWaterDeclineModel.RateModel.bh, 6)
+                Dim M As Model = fMainForm.CreateNewModel("TypedB")
+                Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "TypedB.ftrs")))
+                For Each b In {"5", "1", "0.3"}
+                    AddWellThroughForm(M,
+                        Sub(F)
+                            F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
+                            If b = "0.3" Then F.optionHyperbolicRate.PerformClick() Else F.optionCcurveRate.PerformClick()
+                            TypeIn(F.b_rateTextBox, "")
+                            TypeIn(F.b_rateTextBox, b)
+                        End Sub, "W" & b)
+                Next
+                For Each Reopen In {False, True}
+                    If Reopen Then M = CloseSavingAndReopen(M)
+                    For Each b In {"0.3", "5", "1", "5"}
+                        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {M.NodeFoundFromName("W" & b, True, True)}, False, False),
+                            Sub(f)
+                                With CType(f, EditWellForm)
+                                    .SSTab1.SelectedTab = ._SSTab1_OilDeclineTabPage
+                                    Assert.Equal(b, .b_rateTextBox.Text)
+                                    TypeIn(.b_rateTextBox, b)
+                                    .OK_Button.PerformClick()
+                                End With
+                            End Sub)
+                    Next
+                Next
             End Sub)
     End Sub
 
