@@ -70,12 +70,8 @@ Public Class ExplorerTests
         TestProgram.Run(
             Sub()
                 ' Without its window, so the calculation ends without a message.
-                Dim M As New Model(False)
-                M.SetUpScenarioNetworkEtcForNewRun()
-                M.SetDatabase(NewDatabase(m_Folder, "Reserves"))
-                M.FolderID = "1"
-                Dim W2 As New Well(M.Networks(0).HeadNode, M.Reservoirs(0), "NewWell_2")
-                TestProgram.Calculate(M, 10)
+                Dim M As Model = TwoWellModel()
+                TestProgram.Calculate(M, 10, Path.Combine(m_Folder, "Reserves.ftrs"))
                 Dim File As String = m_Folder & "/reports/wells.xlsx"
                 IO.Directory.CreateDirectory(Path.GetDirectoryName(File))
 

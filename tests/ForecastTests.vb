@@ -20,63 +20,12 @@ Public Class ForecastTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>
-    ''' A new model as frmMainV2.CreateNewModel makes it: base scenario, network, reservoir and a
-    ''' well, in the database for new runs.
-    ''' </summary>
-    Private Shared Function NewModel() As Model
-        Dim M As New Model(False)
-        M.SetUpScenarioNetworkEtcForNewRun()
-        M.SetDatabase(FutureApp.DBForNewRuns)
-        M.FolderID = "1"
-        Return M
-    End Function
-
-    ''' <summary>
-    ''' A new model with a manifold node under the head node carrying two wells, each with an
-    ''' exponential oil decline typed in as EditWellForm takes it (rate at prediction start,
-    ''' nominal decline per year).
-    ''' </summary>
-    Private Function NewModelWithTwoDecliningWells(Rate1 As Double, Decline1 As Double, Rate2 As Double, Decline2 As Double) As Model
-        Dim M As Model = NewModel()
-        M.UserInputsDeclineRateNotUR = True
-        Dim Net As Network = M.Networks(0)
-        Dim Manifold As New Node(M, "Manifold", True) With {.ParentNode = Net.HeadNode}
-        Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
-        Well1.ParentNode = Manifold
-        Dim Well2 As New Well(Manifold, M.Reservoirs(0), "NewWell_2")
-        For Each W In {(Well1, Rate1, Decline1), (Well2, Rate2, Decline2)}
-            Dim Props As WellProperties = W.Item1(M.ActiveScenario)
-            With Props.ProductionModel.OilWaterDeclineModel.RateModel
-                .Equation = DeclineModel.DeclineEquation.ftExponential
-                .SetParametersFrom_D_and_dQ_dX(W.Item3 / DAYS_PER_YEAR, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
-            End With
-        Next
-        Return M
-    End Function
-
-    ''' <summary>
-    ''' What the Calculate dialog (finalform) does on OK: dates and output option, save into the
-    ''' chosen database, then Calculate. Returns the forecast run of the first forecast.
-    ''' </summary>
-    Private Function RunForecast(M As Model, Years As Integer) As ForecastRun
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2030 + Years, 1, 1)
-        M.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
-        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Forecasts.ftrs")))
-        M.Calculate(M.DateOfLastComputation)
-        Assert.False(M.ErrorEncounteredDuringCalculation)
-        ' The database is in this test's folder, deleted afterwards: its queued writes must end first.
-        M.Database.PauseUntilBackgroundTransactionsExecuted("")
-        Return M.ForecastDefinitions(0).ForecastRun
-    End Function
-
     <Fact>
     Public Sub ForecastOfWellsOnExponentialDeclinesFollowsTheDeclineEquation()
-        Dim M As Model = NewModelWithTwoDecliningWells(800, 0.25, 600, 0.5)
+        Dim M As Model = TwoWellModel(Rate1:=800, PerYear1:=0.25, Rate2:=600, PerYear2:=0.5)
         ' The second well is given an abandonment oil rate, as EditWellForm stores it.
         CType(M.NodeFoundFromName("NewWell_2", True, True)(M.ActiveScenario), WellProperties).TopChoke.AbandonmentOilRate = 100
-        Dim Run As ForecastRun = RunForecast(M, 5)
+        Dim Run As ForecastRun = Calculate(M, 5, Path.Combine(Folder, "Forecasts.ftrs"))
 
         Dim Total(59) As Double
         For Each W In {("NewWell_1", 800.0, 0.25), ("NewWell_2", 600.0, 0.5)}
@@ -96,9 +45,9 @@ Public Class ForecastTests
         Assert.Equal(800 * Math.Exp(-0.25 * (P1.Dates(59) - P1.Dates(0)).TotalDays / DAYS_PER_YEAR), P1.Oil.RatePerCalendarDay(59), 8.0)
         Dim P2 As DatabaseProductionProfile = Run.NodeFoundFromName("NewWell_2", True, True).ReportingProfile
         Assert.Equal(43, Enumerable.Range(0, 60).Count(Function(i) P2.Oil.RatePerCalendarDay(i) > 0))
-        Dim Manifold As DatabaseProductionProfile = Run.NodeFoundFromName("Manifold", False, True).ReportingProfile
+        Dim Head As DatabaseProductionProfile = Run.NodeFoundFromName("Head Node", False, True).ReportingProfile
         For i = 0 To 59
-            Assert.Equal(Total(i), Manifold.Oil.RatePerCalendarDay(i), 6)
+            Assert.Equal(Total(i), Head.Oil.RatePerCalendarDay(i), 6)
         Next
     End Sub
 
@@ -111,7 +60,7 @@ Public Class ForecastTests
     <InlineData(DeclineModel.DeclineEquation.ftHyperbolic, 0.5)>
     <InlineData(DeclineModel.DeclineEquation.ftHarmonic, 1.0)>
     Public Sub DeclineEquationsGiveArpsRatesCumulativesAndURs(Equation As DeclineModel.DeclineEquation, b As Double)
-        Dim M As Model = NewModel()
+        Dim M As Model = TwoWellModel()
         M.TimeSteps.StartDate = New Date(2030, 1, 1)
         M.TimeSteps.EndDate = New Date(2032, 1, 1)
         Dim Props As WellProperties = M.NodeFoundFromName("NewWell_1", True, True)(M.ActiveScenario)
@@ -133,16 +82,15 @@ Public Class ForecastTests
 
     <Fact>
     Public Sub NodeMaximumOilRateCapsTheWellsTotal()
-        Dim M As Model = NewModelWithTwoDecliningWells(800, 0.25, 600, 0.5)
-        Dim Manifold As Node = M.NodeFoundFromName("Manifold", False, True)
+        Dim M As Model = TwoWellModel(Rate1:=800, PerYear1:=0.25, Rate2:=600, PerYear2:=0.5)
         ' As EditNodeForm's maximum oil rate box stores it.
-        CType(Manifold(M.ActiveScenario), NodeProperties).OilConstraint = 1000
-        Dim Run As ForecastRun = RunForecast(M, 3)
+        CType(M.ActiveNetwork.HeadNode(M.ActiveScenario), NodeProperties).OilConstraint = 1000
+        Dim Run As ForecastRun = Calculate(M, 3, Path.Combine(Folder, "Forecasts.ftrs"))
 
         Dim Wells = {("NewWell_1", 800.0, 0.25), ("NewWell_2", 600.0, 0.5)}
-        Dim Total As DatabaseProductionProfile = Run.NodeFoundFromName("Manifold", False, True).ReportingProfile
+        Dim Total As DatabaseProductionProfile = Run.NodeFoundFromName("Head Node", False, True).ReportingProfile
         For i = 0 To Total.UpperBound - 1
-            ' The manifold takes what the wells can give (each from its decline), up to 1000.
+            ' The head node takes what the wells can give (each from its decline), up to 1000.
             Dim Potential As Double = 0
             For Each W In Wells
                 Dim P As DatabaseProductionProfile = Run.NodeFoundFromName(W.Item1, True, True).ReportingProfile

@@ -211,10 +211,11 @@ Friend Module TestProgram
     End Function
 
     ''' <summary>
-    ''' M (a new model in the database for new runs if Nothing) given NewWell_2 beside NewWell_1,
-    ''' the two on exponential declines of 20% a year from 500 and 800 stb/d.
+    ''' M (a new model in the database for new runs if Nothing) given NewWell_2 beside NewWell_1
+    ''' under its head node, the two on exponential declines of 20% a year from 500 and 800 stb/d
+    ''' (or of PerYear1 from Rate1 and PerYear2 from Rate2).
     ''' </summary>
-    Friend Function TwoWellModel(Optional M As Model = Nothing) As Model
+    Friend Function TwoWellModel(Optional M As Model = Nothing, Optional Rate1 As Double = 500, Optional PerYear1 As Double = 0.2, Optional Rate2 As Double = 800, Optional PerYear2 As Double = 0.2) As Model
         If M Is Nothing Then
             M = New Model(False)
             M.SetUpScenarioNetworkEtcForNewRun()
@@ -222,18 +223,19 @@ Friend Module TestProgram
             M.FolderID = "1"
         End If
         Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
-        For Each W In {(Well1, 500.0), (New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2"), 800.0)}
+        For Each W In {(Well1, Rate1, PerYear1), (New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2"), Rate2, PerYear2)}
             Dim Props As WellProperties = W.Item1(M.ActiveScenario)
-            Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(0.2 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
+            Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(W.Item3 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
         Next
         Return M
     End Function
 
     ''' <summary>
     ''' What the Calculate dialog does on OK, without its closing message: monthly from 2030 for
-    ''' Years, to the database and memory, saved (into File, if given) and calculated.
+    ''' Years, to the database and memory, saved (into File, if given) and calculated. Returns the
+    ''' forecast run of the first forecast.
     ''' </summary>
-    Friend Sub Calculate(M As Model, Years As Integer, Optional File As String = "")
+    Friend Function Calculate(M As Model, Years As Integer, Optional File As String = "") As ForecastRun
         M.TimeSteps.StartDate = New Date(2030, 1, 1)
         M.TimeSteps.EndDate = New Date(2030 + Years, 1, 1)
         M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
@@ -242,7 +244,8 @@ Friend Module TestProgram
         M.Calculate(M.DateOfLastComputation)
         Assert.False(M.ErrorEncounteredDuringCalculation)
         M.Database.PauseUntilBackgroundTransactionsExecuted("")
-    End Sub
+        Return M.ForecastDefinitions(0).ForecastRun
+    End Function
 
     Friend Sub Start()
         If m_Thread IsNot Nothing Then Return

@@ -21,22 +21,6 @@ Public Class WellDeclineTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>
-    ''' What the Calculate dialog does on OK, for five years monthly; returns the well's profile.
-    ''' </summary>
-    Private Function Forecast(M As Model, WellName As String) As DatabaseProductionProfile
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2035, 1, 1)
-        M.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
-        ' Run as without the GUI, so no message box reports the end of the calculation.
-        M.UseGUIs = False
-        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Wells.ftrs")))
-        M.Calculate(M.DateOfLastComputation)
-        Assert.False(M.ErrorEncounteredDuringCalculation)
-        M.Database.PauseUntilBackgroundTransactionsExecuted("")
-        Return M.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(WellName, True, True).ReportingProfile
-    End Function
-
     <Fact>
     Public Sub UserSpecifiedGorIsUsedInTheForecast()
         TestProgram.Run(
@@ -47,7 +31,7 @@ Public Class WellDeclineTests
                         TypeIn(F.gorAtStartTextBox, "0.8")
                         TypeIn(F.gorAtEndTextBox, "0.8")
                     End Sub)
-                Dim P As DatabaseProductionProfile = Forecast(M, Props.Name)
+                Dim P As DatabaseProductionProfile = Calculate(M, 5, Path.Combine(Folder, "Wells.ftrs")).NodeFoundFromName(Props.Name, True, True).ReportingProfile
                 For i = 0 To 59
                     Assert.True(P.Oil.RatePerCalendarDay(i) > 0)
                     Assert.Equal(0.8 * P.Oil.RatePerCalendarDay(i), P.ProdGas.RatePerCalendarDay(i), 6)
@@ -73,7 +57,7 @@ Public Class WellDeclineTests
                         TypeIn(F.WgrAtStartTextBox, "5")
                         TypeIn(F.WgrAtEndTextBox, "5")
                     End Sub)
-                Dim P As DatabaseProductionProfile = Forecast(M, Props.Name)
+                Dim P As DatabaseProductionProfile = Calculate(M, 5, Path.Combine(Folder, "Wells.ftrs")).NodeFoundFromName(Props.Name, True, True).ReportingProfile
                 For i = 0 To 59
                     ' Exponential: the rate falls linearly with the gas produced, from 5000 kscf/d to 0 at 10 Bscf.
                     Assert.Equal(5000 * (1 - P.ProdGas.Cumulative(i) / 10000000.0), P.ProdGas.RatePerCalendarDay(i), 6)
@@ -106,7 +90,7 @@ Public Class WellDeclineTests
                         Next
                     End Sub)
                 ' The forecast follows the curve until 3 MM stb are produced (day 1628), then the well stops.
-                Dim P As DatabaseProductionProfile = Forecast(M, Props.Name)
+                Dim P As DatabaseProductionProfile = Calculate(M, 5, Path.Combine(Folder, "Wells.ftrs")).NodeFoundFromName(Props.Name, True, True).ReportingProfile
                 For i = 0 To 59
                     Assert.Equal(If(P.Oil.Cumulative(i) < 3000000.0, Curve(1, P.Oil.Cumulative(i)), 0), P.Oil.RatePerCalendarDay(i), 6)
                 Next
@@ -208,9 +192,9 @@ Public Class WellDeclineTests
                             Next
                         End Sub))
                 Next
-                Forecast(M, Wells(0).Name)
+                Dim Run As ForecastRun = Calculate(M, 5, Path.Combine(Folder, "Wells.ftrs"))
                 For Each Pt In Points
-                    Dim P As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(Wells(Pt.Well).Name, True, True).ReportingProfile
+                    Dim P As DatabaseProductionProfile = Run.NodeFoundFromName(Wells(Pt.Well).Name, True, True).ReportingProfile
                     Dim Month As Integer = (Pt.At.Year - 2030) * 12 + Pt.At.Month - 1
                     Dim Rate As Double = {P.Oil, Nothing, P.Water, P.Liquid}(Pt.Line).RatePerCalendarDay(Month)
                     ' Monthly steps take each month's rate at its start, 1.5% off the curve a year on.
