@@ -85,10 +85,8 @@ Public Class AdminJobTests
                 Dim M As Model = SavedModel("Shared")
                 Dim Run As DatabaseRun = M(False)
                 Assert.True(fMainForm.CloseModel(M, False))
-                Dim Browser As EvvezoBrowser = fMainForm.FindExplorerInMDI(Run.Database.Address).ExplorerEvvezoBrowser
-                ' Its windows made, as on screen, and the model's row selected.
-                Assert.All({Browser, Browser.TreeView, Browser.ListView}, Sub(c) Assert.NotEqual(IntPtr.Zero, c.Handle))
-                Browser.ReloadData()
+                ' Its explorer, and the model's row selected.
+                Dim Browser As EvvezoBrowser = Explorer(Run.Database.Address)
                 Browser.GetItemByName("Shared").Selected = True
                 AsUser(AddressOf Browser.RunPrivilegeToolStripMenuItem.PerformClick,
                     Sub(f)

@@ -21,18 +21,6 @@ Public Class DatabaseJobTests
         TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
 
-    ''' <summary>A new .ftrs of this test's folder shown in its explorer, as Open Database shows it.</summary>
-    Private Function NewExplorer(Name As String) As EvvezoBrowser
-        Dim Address As String = NewDatabase(m_Folder, Name).Address
-        Dim Browser As EvvezoBrowser = fMainForm.FindExplorerInMDI(Address).ExplorerEvvezoBrowser
-        ' Its windows made, as on screen, so that it reloads when its database changes.
-        For Each Shown As Control In {Browser, Browser.TreeView, Browser.ListView}
-            Assert.NotEqual(IntPtr.Zero, Shown.Handle)
-        Next
-        Browser.ReloadData()
-        Return Browser
-    End Function
-
     ''' <summary>A model saved in the browser's database folder, shown in its list.</summary>
     Private Shared Function SavedModel(Browser As EvvezoBrowser, Name As String, Optional FolderID As String = "1") As Model
         Dim M As Model = fMainForm.CreateNewModel(Name, Browser.Database, FolderID)
@@ -49,10 +37,6 @@ Public Class DatabaseJobTests
         Browser.ListView.FocusedItem = Row
     End Sub
 
-    Private Shared Function ListNames(Browser As EvvezoBrowser) As IEnumerable(Of String)
-        Return Browser.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(n) n)
-    End Function
-
     Private Shared Function Column(Db As FUTUREDatabase, Sql As String) As List(Of String)
         Return Db.OpenDataTable(Sql, Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
     End Function
@@ -61,7 +45,7 @@ Public Class DatabaseJobTests
     Public Sub NewFolderAndNewModelFromTheExplorersMenuAreWrittenToTheDatabase()
         TestProgram.Run(
             Sub()
-                Dim Browser As EvvezoBrowser = NewExplorer("Fields")
+                Dim Browser As EvvezoBrowser = Explorer(NewDatabase(m_Folder, "Fields").Address)
                 Browser.FolderLVToolStripMenuItem.PerformClick()
                 Assert.Contains("New Folder", ListNames(Browser))
                 Dim FolderID As String = Column(Browser.Database, "SELECT FolderID FROM FutureFolders WHERE FolderName = 'New Folder'").Single
@@ -84,7 +68,7 @@ Public Class DatabaseJobTests
             Sub()
                 ' Paste reports what earlier tests' closing wrote to the session log: cleared first.
                 FutureApp.ErrorEncounteredAndReportedOnlyToLog = False
-                Dim Browser As EvvezoBrowser = NewExplorer("Source"), Other As EvvezoBrowser = NewExplorer("Target")
+                Dim Browser As EvvezoBrowser = Explorer(NewDatabase(m_Folder, "Source").Address), Other As EvvezoBrowser = Explorer(NewDatabase(m_Folder, "Target").Address)
                 SavedModel(Browser, "Field A")
                 Dim Sub1 As New Folder(Browser.Database.HeadFolder, "Archive")
                 Browser.Database.RaiseGuiNeedsUpdatingEvent(Nothing)
@@ -110,7 +94,7 @@ Public Class DatabaseJobTests
     Public Sub DeleteAnsweredNoKeepsTheModelAndYesRemovesIt()
         TestProgram.Run(
             Sub()
-                Dim Browser As EvvezoBrowser = NewExplorer("Deletions")
+                Dim Browser As EvvezoBrowser = Explorer(NewDatabase(m_Folder, "Deletions").Address)
                 fMainForm.CloseModel(SavedModel(Browser, "Old Plan"), False)
                 For Each Answer In {"No", "Yes"}
                     SelectRow(Browser, "Old Plan")
@@ -126,7 +110,7 @@ Public Class DatabaseJobTests
     Public Sub OldestOfThreeSavedVersionsOpensRestoredUnderANewName()
         TestProgram.Run(
             Sub()
-                Dim Browser As EvvezoBrowser = NewExplorer("Versions")
+                Dim Browser As EvvezoBrowser = Explorer(NewDatabase(m_Folder, "Versions").Address)
                 Dim M As Model = SavedModel(Browser, "Plan")
                 For Saves = 2 To 3
                     M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
@@ -161,7 +145,7 @@ Public Class DatabaseJobTests
     Public Sub FolderRenamedInItsLabelAndAModelInItCopiedAsPath()
         TestProgram.Run(
             Sub()
-                Dim Browser As EvvezoBrowser = NewExplorer("Paths")
+                Dim Browser As EvvezoBrowser = Explorer(NewDatabase(m_Folder, "Paths").Address)
                 Dim Renamed As New Folder(Browser.Database.HeadFolder, "")
                 Browser.ReloadData()
 
@@ -186,7 +170,7 @@ Public Class DatabaseJobTests
     Public Sub MaintenanceRunFromTheRibbonRemovesRowsOfARunThatIsGone()
         TestProgram.Run(
             Sub()
-                Dim Browser As EvvezoBrowser = NewExplorer("Upkeep")
+                Dim Browser As EvvezoBrowser = Explorer(NewDatabase(m_Folder, "Upkeep").Address)
                 fMainForm.CloseModel(SavedModel(Browser, "Kept"), False)
                 fMainForm.CloseModel(SavedModel(Browser, "Gone"), False)
                 Dim Db As FUTUREDatabase = Browser.Database
@@ -211,7 +195,7 @@ Public Class DatabaseJobTests
     Public Sub MergedSpectreTimeStepsLastTenDaysOrMore()
         TestProgram.Run(
             Sub()
-                Dim Browser As EvvezoBrowser = NewExplorer("Spectres")
+                Dim Browser As EvvezoBrowser = Explorer(NewDatabase(m_Folder, "Spectres").Address)
                 ' A spectre written as an import writes it: steps of 3, 4, 7, 7, 10 and 10 days, at
                 ' 10 bbl/d to Jan 15 and 20 bbl/d after.
                 Dim Weekly As New DatabaseRun(Browser.Database, "DB:\Weekly")

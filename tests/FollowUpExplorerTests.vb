@@ -19,20 +19,6 @@ Public Class FollowUpExplorerTests
         TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
 
-    ''' <summary>The explorer of that address, its windows made as on screen, as Open Database shows it.</summary>
-    Private Shared Function Explorer(Address As String) As EvvezoBrowser
-        Dim Browser As EvvezoBrowser = fMainForm.FindExplorerInMDI(Address).ExplorerEvvezoBrowser
-        For Each Shown As Control In {Browser, Browser.TreeView, Browser.ListView}
-            Assert.NotEqual(IntPtr.Zero, Shown.Handle)
-        Next
-        Browser.ReloadData()
-        Return Browser
-    End Function
-
-    Private Shared Function ListNames(Browser As EvvezoBrowser) As IEnumerable(Of String)
-        Return Browser.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(n) n)
-    End Function
-
     <Fact>
     Public Sub FolderMadeThroughOneSpellingOfTheAddressIsListedThroughTheOther()
         TestProgram.Run(

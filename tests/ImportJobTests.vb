@@ -115,8 +115,7 @@ Public Class ImportJobTests
             Sub()
                 Dim Db As FUTUREDatabase = NewDatabase(Folder, "Explored")
                 Dim Book As String = NewWorkbook("Rates", {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31})
-                Dim Browser As EvvezoBrowser = fMainForm.FindExplorerInMDI(Db.Address).ExplorerEvvezoBrowser
-                Assert.NotEqual(IntPtr.Zero, Browser.Handle)
+                Dim Browser As EvvezoBrowser = Explorer(Db.Address)
                 ' Spectre > From Excel on the list's menu: a name, then the import form given the database and the name.
                 AsUser(AddressOf Browser.FromExcelToolStripMenuItem1.PerformClick,
                     Sub(f)

@@ -90,6 +90,22 @@ Friend Module TestProgram
     End Function
 
     ''' <summary>
+    ''' The explorer of the database at Address as Open Database shows it: its windows made, as on
+    ''' screen, so that it reloads when its database changes.
+    ''' </summary>
+    Friend Function Explorer(Address As String) As EvvezoBrowser
+        Dim Browser As EvvezoBrowser = fMainForm.FindExplorerInMDI(Address).ExplorerEvvezoBrowser
+        Assert.All({Browser, Browser.TreeView, Browser.ListView}, Sub(c) Assert.NotEqual(IntPtr.Zero, c.Handle))
+        Browser.ReloadData()
+        Return Browser
+    End Function
+
+    ''' <summary>The names in the explorer's list, in order.</summary>
+    Friend Function ListNames(Browser As EvvezoBrowser) As IEnumerable(Of String)
+        Return Browser.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(n) n)
+    End Function
+
+    ''' <summary>
     ''' Closes the model as the ribbon's Close does, answering Save when asked to save the
     ''' changes, and opens it again from its database.
     ''' </summary>
