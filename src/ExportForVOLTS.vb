@@ -406,15 +406,15 @@ Private Sub okButton_Click(ByVal eventSender As System.Object, ByVal eventArgs A
 
                     sqlInsert.ChangeValue("DateAtStartOfMonth", dateVal)
 
-                    Dim oil As Double
-                    Dim liftGas As Double
-                    Dim prodGas As Double
-                    Dim injGas As Double
-                    Dim prodWater As Double
-                    Dim injWater As Double
+                    Dim oil As Double = 0
+                    Dim liftGas As Double = 0
+                    Dim prodGas As Double = 0
+                    Dim injGas As Double = 0
+                    Dim prodWater As Double = 0
+                    Dim injWater As Double = 0
 
                     Dim oil2 As Double
-                    Dim liftGas2 As Double
+                    Dim liftGas2 As Double = 0
                     Dim prodGas2 As Double
                     Dim injGas2 As Double
                     Dim prodWater2 As Double

@@ -67,6 +67,29 @@ Public Class ProfileStorageTests
                 Next
                 ' The well-less node, after the Head Node by name, has nothing: not the Head Node's last month.
                 Assert.Equal(Enumerable.Repeat(0.0, 24), Rows.Where(Function(r) CStr(r("EntityName")) = "Manifold").Select(Function(r) CDbl(r("Oil"))))
+
+                ' NewWell_2 moved under the node, Save As Moved, calculated: the difference of the forecast and Moved's
+                ' gives the node its own 0 minus NewWell_2's oil, not with the Head Node's last month added in.
+                Dim M As Model = FutureApp.Models.Single
+                M.NodeFoundFromName("NewWell_2", True, True).ParentNode = M.NodeFoundFromName("Manifold", True, True)
+                AsUser(Sub() Assert.True(M.FileSaveFromGUI(False, True)),
+                       Sub(f)
+                           DirectCast(f, frmSaveAsExplorer).NameTextBox.Text = "Moved"
+                           DirectCast(f, frmSaveAsExplorer).OK_Button.PerformClick()
+                       End Sub)
+                Dim Moved As DatabaseRun = M.Database.DatabaseRunFromId(Calculate(M, 2).ID)
+                AsUser(Sub() fMainForm.VOLTSToolStripMenuItem.PerformClick(),
+                       Sub(f)
+                           With DirectCast(f, ExportForVOLTS)
+                               .dbBox.Text = Forecast.Database.Address
+                               .differenceOption.Checked = True
+                               .futureRunBox.Text = Forecast.LongName
+                               .futureRunBox2.Text = Moved.LongName
+                               .voltsRunBox.Text = "Moved"
+                               .okbutton.PerformClick()
+                           End With
+                       End Sub, Expected:={"Data successfully written to ExportForVOLTS table"})
+                Assert.Equal(-800.0 * 31, CDbl(Forecast.Database.OpenDataTable("SELECT Oil FROM ExportForVOLTS WHERE EntityName = 'Manifold' ORDER BY DateAtStartOfMonth", Nothing).Rows(0)("Oil")), 6)
             End Sub)
     End Sub
 
