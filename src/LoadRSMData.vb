@@ -210,7 +210,7 @@ Friend Class LoadRSMData
                 Dim inColumn As Boolean
 
                 For columnCounter = 11 To 15
-                    lineFromRSM = reader.ReadLine()
+                    lineFromRSM = If(reader.ReadLine(), "")
 
                     ' The gaps between successive field starts, and between successive whitespace
                     ' starts, must agree across all five sampled lines, because the expected

@@ -197,12 +197,13 @@ Public Class ImportJobTests
             Sub()
                 Dim Db As FUTUREDatabase = NewDatabase(Folder, "Spectres")
                 ' Six monthly dates; page 1 holds the oil of W1 (100 stb/d) and W2 (200), page 2 the water of W1 (10),
-                ' or one page holds both, its data running to the end of the file.
-                Dim Oil(5, 1), Water(5, 1), Both(5, 3) As Double
+                ' or one page holds both for four dates, its data running to the end of the file at line 13.
+                Dim Dates As Integer = If(OnePage, 4, 6)
+                Dim Oil(5, 1), Water(5, 1), Both(3, 3) As Double
                 For r = 1 To 5
                     Dim Days As Double = (Jan.AddMonths(r) - Jan).TotalDays
                     Oil(r, 0) = 100 * Days : Oil(r, 1) = 200 * Days : Water(r, 0) = 10 * Days
-                    Both(r, 0) = Oil(r, 0) : Both(r, 1) = Oil(r, 1) : Both(r, 2) = Water(r, 0)
+                    If r < 4 Then Both(r, 0) = Oil(r, 0) : Both(r, 1) = Oil(r, 1) : Both(r, 2) = Water(r, 0)
                 Next
                 Dim File As String = Path.Combine(Folder, "Base.RSM")
                 IO.File.WriteAllLines(File, If(OnePage, RsmPage({"WOPT", "WOPT", "WWPT", "WWPT"}, {"W1", "W2", "W1", "W2"}, Both),
@@ -226,10 +227,10 @@ Public Class ImportJobTests
                 Db.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Spectre As DatabaseRun = Db.DatabaseRunFromLongName("DB:\Base")
                 Dim W1 As DatabaseProductionProfile = Spectre.GetDatabaseProfile("W1")
-                Assert.Equal(Enumerable.Range(0, 6).Select(Function(m) Jan.AddMonths(m)), W1.Dates)
-                Assert.Equal(Enumerable.Range(0, 6).Select(Function(r) Oil(r, 0)), W1.Oil.Cumulative)
-                Assert.Equal(Enumerable.Range(0, 6).Select(Function(r) Water(r, 0)), W1.Water.Cumulative)
-                Assert.Equal(Oil(5, 1), Spectre.GetDatabaseProfile("W2").Oil.Cumulative(5))
+                Assert.Equal(Enumerable.Range(0, Dates).Select(Function(m) Jan.AddMonths(m)), W1.Dates)
+                Assert.Equal(Enumerable.Range(0, Dates).Select(Function(r) Oil(r, 0)), W1.Oil.Cumulative)
+                Assert.Equal(Enumerable.Range(0, Dates).Select(Function(r) Water(r, 0)), W1.Water.Cumulative)
+                Assert.Equal(Oil(Dates - 1, 1), Spectre.GetDatabaseProfile("W2").Oil.Cumulative(Dates - 1))
             End Sub)
     End Sub
 
