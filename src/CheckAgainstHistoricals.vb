@@ -41,6 +41,7 @@ Public Class CheckAgainstHistoricals
         Try
             If m_parentModel IsNot Nothing Then
                 ' OK keeps the renames; only Cancel undoes them.
+                m_parentModel.ChangesMadeButNotSaved = True
                 m_parentModel.RaiseUserActionCompletedEvent(Me)
             End If
             Me.Close()
