@@ -246,10 +246,10 @@ Public Class SpreadsheetCalculation
 
     ''' <summary>
     ''' The dates in DateRange for FromExcelRange (cells holding no date are skipped), otherwise the
-    ''' report dates of the forecast run.
+    ''' calculation steps of the forecast run.
     ''' </summary>
     Friend Function DatesForWriteAndRead() As Date()
-        If DatesForWriteRead <> DatesForWriteReadOptions.FromExcelRange Then Return ParentModel.MeAsForecastRun.ReportStepArray
+        If DatesForWriteRead <> DatesForWriteReadOptions.FromExcelRange Then Return ParentModel.MeAsForecastRun.TimeStepArray
         Dim dates As New List(Of Date)
         Dim rng As SpreadsheetGear.IRange = Me(DateRange, False)
         For r As Integer = 0 To rng.RowCount - 1
