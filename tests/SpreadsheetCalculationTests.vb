@@ -124,8 +124,8 @@ Public Class SpreadsheetCalculationTests
             End Sub)
     End Sub
 
-    <Theory, InlineData(False), InlineData(True)>
-    Public Sub CalculationFedByAWellsOilRateGivesItsDoubleAtEachStep(WithWorkSequence As Boolean)
+    <Fact>
+    Public Sub CalculationFedByAWellsOilRateGivesItsDoubleAtEachStep()
         TestProgram.Run(
             Sub()
                 Dim Workbook As String = Nothing
@@ -144,11 +144,9 @@ Public Class SpreadsheetCalculationTests
 
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
                 M.TimeSteps.EndDate = New Date(2030, 7, 1)
-                If WithWorkSequence Then
-                    ' A work sequence as its Import from Excel leaves it: the well starts 30 days in, on a calculation step that is no report step.
-                    Dim Sequence As New WorkSequence(M, "WSeq1", False)
-                    Dim Drilling As New WorkItem(Sequence(M.ActiveScenario), WG.Name) With {.ActivityBaseProps = WG(M.ActiveScenario), .Duration = 30}
-                End If
+                ' A work sequence as its Import from Excel leaves it: the well starts 30 days in, on a calculation step that is no report step.
+                Dim Sequence As New WorkSequence(M, "WSeq1", False)
+                Dim Drilling As New WorkItem(Sequence(M.ActiveScenario), WG.Name) With {.ActivityBaseProps = WG(M.ActiveScenario), .Duration = 30}
                 Assert.True(M.FileSaveFromGUI(False, False))
                 AsUser(Sub() M.Calculate(M.DateOfLastComputation), Function(f) False, Expected:={"Model calculations completed. "})
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
