@@ -211,6 +211,9 @@ Public Class WellDeclineTests
                             Next
                         End Sub))
                 Next
+                ' At the start, the rates typed: WL's 3000 stb/d of liquid at 20% water; WGS's 5000 kscf/d of gas
+                ' at 20 stb/MMscf of condensate and 5 of water.
+                Assert.Equal({2400.0, 600, 3000, 100, 25, 125}, Points.Where(Function(p) p.Well <> 1 AndAlso p.At = Points(0).At).Select(Function(p) Math.Round(p.Rate, 6)))
                 Dim Run As ForecastRun = Calculate(M, 5, Path.Combine(Folder, "Wells.ftrs"))
                 For Each Pt In Points
                     Dim P As DatabaseProductionProfile = Run.NodeFoundFromName(Wells(Pt.Well).Name, True, True).ReportingProfile
