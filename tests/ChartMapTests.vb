@@ -59,8 +59,7 @@ Public Class ChartMapTests
                 Net.ActiveNode = CType(fMainForm.GUIAddNewEntity(GetType(Node), M, False), Node)
                 fMainForm.GUIAddNewEntity(GetType(Node), M, False)
 
-                Dim Map As NetworkMap = fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single
-                Dim Page = Map.mapGUI.MainMap
+                Dim Page = MapOf(M).MainMap
                 Assert.Equal(3, Net.NonBaseNodes.Count)
                 Assert.Equal(Net.NonBaseNodes.Select(Function(n) n.Name).OrderBy(Function(n) n),
                              Page.Nodes.OfType(Of NodePictogram).Select(Function(p) p.PrimaryEntityRepresented.Name).OrderBy(Function(n) n))

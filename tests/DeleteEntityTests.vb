@@ -23,11 +23,12 @@ Public Class DeleteEntityTests
         Dim Table = CType(ModelGUI.ActiveView, MACTableForm)
         Dim Grid = If(TypeOf Entity Is Well, Table.WellsDGV, Table.NodesDGV)
         Table.TabControl1.SelectedTab = If(TypeOf Entity Is Well, Table.WellsTabPage, Table.NodesTabPage)
+        ' Its window made, as on screen, before the user's click selects the name.
+        Assert.NotEqual(IntPtr.Zero, Grid.Handle)
         Grid.ClearSelection()
         Dim Row = Grid.Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) r.Tag Is Entity)
         Row.Cells.Cast(Of Windows.Forms.DataGridViewCell).First(Function(c) CStr(c.Value) = Entity.Name).Selected = True
-        GetType(Windows.Forms.ToolStripDropDown).GetMethod("OnOpening", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
-            Invoke(ModelGUI.BaseModelContextMenuStrip, {New ComponentModel.CancelEventArgs})
+        ModelGUI.BaseModelContextMenuStrip.Show(Grid, New Drawing.Point(5, 5))
         ModelGUI.DeleteMenuItem.PerformClick()
     End Sub
 

@@ -141,7 +141,7 @@ Public Class ExportJobTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Mapped")
                 fMainForm.GetModelGUI(M).DisplayMapView(M.ActiveNetwork)
-                Dim Map As EntityMapGUI = fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single.mapGUI
+                Dim Map As EntityMapGUI = MapOf(M)
                 Dim Shown As Drawing.RectangleF = If(ViewOnly, Map.TabbedDiagramView1.Viewport, Map.MainMap.Bounds)
                 Dim File As String = Path.Combine(Folder, "map.png")
                 AsUser(AddressOf If(ViewOnly, fMainForm.ExportViewToolStripButton, fMainForm.ExportMapToolStripButton).PerformClick, Sub(f) NameFile(f, File), Expected:={"'Production Network 1' map successfully exported to"})

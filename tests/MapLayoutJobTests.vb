@@ -28,10 +28,6 @@ Public Class MapLayoutJobTests
         Return M
     End Function
 
-    Private Shared Function MapOf(M As Model) As EntityMapGUI
-        Return fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single.mapGUI
-    End Function
-
     ''' <summary>A node added under the head node, placed at (X, Y) on the map.</summary>
     Private Shared Function NodePlacedAt(M As Model, X As Single, Y As Single) As Node
         M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode

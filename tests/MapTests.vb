@@ -9,19 +9,9 @@ Imports FUTURE
 <Collection("GUI")>
 Public Class MapTests
 
-    ''' <summary>The map of the model's network, as its map tab shows it.</summary>
-    Private Shared Function MapOf(M As Model) As EntityMapGUI
-        Return fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single.mapGUI
-    End Function
-
     ''' <summary>The left button pressed at From (a point of the page), dragged and let go at [To].</summary>
     Private Shared Sub Drag(Map As EntityMapGUI, From As Drawing.PointF, [To] As Drawing.PointF)
-        Dim View = Map.TabbedDiagramView1
-        For Each Mouse In {("OnMouseDown", From), ("OnMouseMove", [To]), ("OnMouseUp", [To])}
-            Dim At As Drawing.Point = View.DocToClient(Mouse.Item2)
-            GetType(Control).GetMethod(Mouse.Item1, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(MouseEventArgs)}, Nothing).
-                Invoke(View, {New MouseEventArgs(MouseButtons.Left, 1, At.X, At.Y, 0)})
-        Next
+        DragMouse(Map.TabbedDiagramView1, Map.TabbedDiagramView1.DocToClient(From), Map.TabbedDiagramView1.DocToClient([To]))
     End Sub
 
     <Fact>
@@ -120,8 +110,7 @@ Public Class MapTests
                 Dim M As Model = fMainForm.CreateNewModel("MapMenu")
                 Dim Map As EntityMapGUI = MapOf(M)
                 ' The right click on the map: the menu opens for this network map.
-                GetType(ToolStripDropDown).GetMethod("OnOpening", BindingFlags.Instance Or BindingFlags.NonPublic).
-                    Invoke(Map.MapContextMenuStrip, {New System.ComponentModel.CancelEventArgs})
+                Map.MapContextMenuStrip.Show(Map.TabbedDiagramView1, New Drawing.Point(5, 5))
                 Assert.Equal($"Edit '{M.ActiveNetwork.Name}'", Map.EditMapEntityToolStripMenuItem.Text)
                 Assert.False(Map.AddNewReservoirToolStripMenuItem.Available)
                 ' The network's form opens: the user renames it and presses OK.

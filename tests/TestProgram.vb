@@ -198,6 +198,30 @@ Friend Module TestProgram
     End Function
 
     ''' <summary>
+    ''' The left button pressed on C at the first point (of its client area), the mouse moved
+    ''' through the others and let go at the last.
+    ''' </summary>
+    Friend Sub DragMouse(C As Control, ParamArray Points As Drawing.Point())
+        For i = 0 To Points.Length
+            Dim At As Drawing.Point = Points(Math.Min(i, Points.Length - 1))
+            GetType(Control).GetMethod(If(i = 0, "OnMouseDown", If(i < Points.Length, "OnMouseMove", "OnMouseUp")), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
+                Invoke(C, {New MouseEventArgs(MouseButtons.Left, 1, At.X, At.Y, 0)})
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Drags point 2 (the decline point) of the chart's first line 20 pixels left and up with the
+    ''' mouse; returns where it was dropped, in the line's values.
+    ''' </summary>
+    Friend Function DragDeclinePoint(Chart As InteractiveChartForm) As (X As Double, Y As Double)
+        Chart.Chart1.Refresh()
+        Dim Points = Chart.AdjustableLines(0).AdjustablePointsSeries
+        Dim X = CInt(Points.GetHorizAxis.CalcPosValue(Points.XValues(2))), Y = CInt(Points.GetVertAxis.CalcPosValue(Points.YValues(2)))
+        DragMouse(Chart.Chart1, New Drawing.Point(X, Y), New Drawing.Point(X - 10, Y - 10), New Drawing.Point(X - 20, Y - 20))
+        Return (Points.GetHorizAxis.CalcPosPoint(X - 20), Points.GetVertAxis.CalcPosPoint(Y - 20))
+    End Function
+
+    ''' <summary>
     ''' If f is a file dialog (Mono's is a form), names File there and presses its Save or Open.
     ''' Returns whether it was.
     ''' </summary>
@@ -244,6 +268,11 @@ Friend Module TestProgram
             Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(W.Item3 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
         Next
         Return M
+    End Function
+
+    ''' <summary>The map of the model's network, as its map tab shows it.</summary>
+    Friend Function MapOf(M As Model) As EntityMapGUI
+        Return fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single.mapGUI
     End Function
 
     ''' <summary>

@@ -148,9 +148,9 @@ Public Class WellDeclineTests
                         TypeIn(F.urOrDeclineGasRateTextBox, "10")
                         F.SSTab1.SelectedTab = F.ChartsTabPage
                         F.EnlargeButton3.PerformClick()
-                        Dim Chart = WellHistoryFitTests.Descendants(F).OfType(Of InteractivePZChartForm).Single
+                        Dim Chart As InteractivePZChartForm = GetControls(F, GetType(InteractivePZChartForm)).Single
                         Assert.Equal({"ProdGas_Base", "OGR_Base", "WGR_Base"}, Chart.AdjustableLines.Select(Function(l) l.Title))
-                        Dropped = WellHistoryFitTests.DragDeclinePoint(Chart)
+                        Dropped = DragDeclinePoint(Chart)
                         Assert.NotEqual(5000.0, CDbl(F.GasRateAtDeclineStartTextBox.Text))
                     End Sub)
                 ' The gas decline now runs through the dropped point.

@@ -141,7 +141,7 @@ Public Class WellHistoryFitTests
                         F.SSTab1.SelectedTab = F.ChartsTabPage
                         F.EnlargeButton2.PerformClick()
                         ' The decline point (800,000 stb at 200 stb/d) dragged 20 pixels left and up.
-                        Dim Dropped = DragDeclinePoint(Descendants(F).OfType(Of InteractiveOilRateCumChartForm).Single)
+                        Dim Dropped = DragDeclinePoint(GetControls(F, GetType(InteractiveOilRateCumChartForm)).Single)
                         Cum = Dropped.X : Rate = Dropped.Y
                         ' The decline now runs through the dropped point, and the form shows its new start rate.
                         Assert.NotEqual(1000.0, CDbl(F.OilRateAtDeclineStartTextBox.Text))
@@ -150,28 +150,5 @@ Public Class WellHistoryFitTests
                 Assert.NotEqual(1000.0, Props.ProductionModel.ChartOilRateFromCumulative(0))
             End Sub)
     End Sub
-
-    ''' <summary>
-    ''' Drags point 2 (the decline point) of the chart's first line 20 pixels left and up with the
-    ''' mouse; returns where it was dropped, in the line's values.
-    ''' </summary>
-    Friend Shared Function DragDeclinePoint(Chart As InteractiveChartForm) As (X As Double, Y As Double)
-        Chart.Chart1.Refresh()
-        Dim Points = Chart.AdjustableLines(0).AdjustablePointsSeries
-        Dim X = CInt(Points.GetHorizAxis.CalcPosValue(Points.XValues(2))), Y = CInt(Points.GetVertAxis.CalcPosValue(Points.YValues(2)))
-        For Each E In {("OnMouseDown", X, Y), ("OnMouseMove", X - 10, Y - 10), ("OnMouseMove", X - 20, Y - 20), ("OnMouseUp", X - 20, Y - 20)}
-            GetType(Control).GetMethod(E.Item1, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Chart.Chart1, {New MouseEventArgs(MouseButtons.Left, 1, E.Item2, E.Item3, 0)})
-        Next
-        Return (Points.GetHorizAxis.CalcPosPoint(X - 20), Points.GetVertAxis.CalcPosPoint(Y - 20))
-    End Function
-
-    Friend Shared Iterator Function Descendants(C As Control) As IEnumerable(Of Control)
-        For Each Child As Control In C.Controls
-            Yield Child
-            For Each D In Descendants(Child)
-                Yield D
-            Next
-        Next
-    End Function
 
 End Class
