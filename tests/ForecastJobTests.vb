@@ -38,10 +38,7 @@ Public Class ForecastJobTests
                             .btnOk.PerformClick()
                         End With
                     End Sub)
-                Assert.True(M.FileSaveFromGUI(False, False))
-                Assert.True(fMainForm.CloseModel(M, False))
-                fMainForm.OpenDatabaseRun(M.Database.Folders("1").DatabaseRunFromName(M.Name), False)
-                Dim Opened As Model = FutureApp.Models.Single(Function(x) x.Database Is M.Database)
+                Dim Opened As Model = CloseSavingAndReopen(M)
                 Assert.Equal({"BaseCase roll-up", "BaseCase_Copy", "BaseCase_Copy_Copy variant of BaseCase_Copy"},
                              Opened.ForecastDefinitions.Select(Function(d) d.Name & If(d.IsRollup, " roll-up", "") & If(d.IsVariantForecast, " variant of " & d.ParentStandardForecast.Name, "")))
             End Sub)

@@ -57,11 +57,7 @@ Public Class NodeReservoirFormTests
                                TypeIn(Form._pf1_maxrates_3, "600")
                                TypeIn(Form.powerBaseLoadTextBox, "100")
                            End Sub)
-                Assert.True(M.FileSaveFromGUI(False, False))
-                Assert.True(fMainForm.CloseModel(M, False))
-
-                fMainForm.OpenDatabaseRun(M.Database.Folders("1").DatabaseRunFromName("Field N"), False)
-                Dim Opened As Model = FutureApp.Models.Single(Function(x) x.Database Is M.Database)
+                Dim Opened As Model = CloseSavingAndReopen(M)
                 Dim Shown As String() = Nothing
                 EditInForm(New EditNodeForm, Opened.NodeFoundFromName(Manifold.Name, False, True),
                            Sub(Form) Shown = {Form._pf1_maxrates_1.Text, Form._pf1_maxrates_3.Text, Form.powerBaseLoadTextBox.Text})
