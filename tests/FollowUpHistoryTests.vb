@@ -30,20 +30,7 @@ Public Class FollowUpHistoryTests
         M.TimeSteps.EndDate = #6/1/2025#
         M.WellElements.Single.Name = "WF_1"
         Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Hist.ftrs")))
-        Dim History As New DatabaseRun(M.Database, "History")
-        History.SetRunTypetoHistoricalSpectre()
-        For Each W In {("WF_1", 1000.0), ("WF_2", 600.0)}
-            Dim Profile As New DatabaseProductionProfile With {.EntityName = W.Item1, .EntityType = "Well", .ParentRun = History}
-            Profile.DatesArray = {#1/1/2020#, #2/1/2020#, #3/1/2020#, #4/1/2020#}
-            Profile.Oil.Cumulative = {0, W.Item2, 2 * W.Item2, 3 * W.Item2}
-            Profile.UpdateDatesOfFirstAndLastData()
-            Profile.WriteToDatabaseRunWithTimeStepMerging(History, 0)
-        Next
-        History.SetStartDate(#1/1/2020#)
-        History.SetEndDate(#4/1/2020#)
-        History.WriteSpectrePropertiesToDB("Two wells", "Test")
-        History.SubmitProfilesWriteCompleteCommand()
-        Return (M, History)
+        Return (M, HistoricalSpectre(M.Database, ("WF_1", 1000.0), ("WF_2", 600.0)))
     End Function
 
     <Fact>

@@ -195,15 +195,7 @@ Public Class ModelJobTests
         TestProgram.Run(
             Sub()
                 Dim Db As FUTUREDatabase = NewDatabase(m_Folder, "History")
-                Dim Historicals As New DatabaseRun(Db, "DB:\History")
-                Historicals.SetRunTypetoHistoricalSpectre()
-                For Each Name In {"NewWell_1", "P-2"}
-                    Dim Profile As New DatabaseProductionProfile With {.EntityName = Name, .EntityType = "Well", .DatesArray = {#1/1/2030#, #2/1/2030#}}
-                    Profile.Oil.Cumulative = {0, 310}
-                    Profile.WriteToDatabaseRunWithTimeStepMerging(Historicals, 0)
-                Next
-                Historicals.WriteSpectrePropertiesToDB("history", "test")
-                Historicals.SubmitProfilesWriteCompleteCommand()
+                Dim Historicals As DatabaseRun = HistoricalSpectre(Db, ("NewWell_1", 310.0), ("P-2", 310.0))
                 Dim M As Model = fMainForm.CreateNewModel("Checked", Db, "1")
                 M.ActiveNetwork.ActiveNode = M.ActiveNetwork.HeadNode
                 Dim Renamed As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, False)

@@ -52,19 +52,7 @@ Public Class ModelSettingsTests
                 Dim Well1 As Well = M.WellElements.Single
                 Dim Well2 As New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2")
                 Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Anonymize.ftrs")))
-                Dim History As New DatabaseRun(M.Database, "History")
-                History.SetRunTypetoHistoricalSpectre()
-                For Each W In {(Well1, 1000.0), (Well2, 2000.0)}
-                    Dim Profile As New DatabaseProductionProfile With {.EntityName = W.Item1.Name, .EntityType = "Well", .ParentRun = History}
-                    Profile.DatesArray = {#1/1/2020#, #2/1/2020#, #3/1/2020#, #4/1/2020#}
-                    Profile.Oil.Cumulative = {0, W.Item2, 2 * W.Item2, 3 * W.Item2}
-                    Profile.UpdateDatesOfFirstAndLastData()
-                    Profile.WriteToDatabaseRunWithTimeStepMerging(History, 0)
-                Next
-                History.SetStartDate(#1/1/2020#)
-                History.SetEndDate(#4/1/2020#)
-                History.WriteSpectrePropertiesToDB("Two wells", "Test")
-                History.SubmitProfilesWriteCompleteCommand()
+                Dim History As DatabaseRun = HistoricalSpectre(M.Database, (Well1.Name, 1000.0), (Well2.Name, 2000.0))
                 M.HistoricalSpectreID = History.ID
 
                 ' Tools > Anonymize Model, Yes.

@@ -251,6 +251,27 @@ Friend Module TestProgram
     End Function
 
     ''' <summary>
+    ''' A historical spectre "History" in Db of the wells, each producing its stb a month from
+    ''' January to April 2020, as an import writes it.
+    ''' </summary>
+    Friend Function HistoricalSpectre(Db As FUTUREDatabase, ParamArray Wells As (Name As String, PerMonth As Double)()) As DatabaseRun
+        Dim History As New DatabaseRun(Db, "History")
+        History.SetRunTypetoHistoricalSpectre()
+        For Each W In Wells
+            Dim Profile As New DatabaseProductionProfile With {.EntityName = W.Name, .EntityType = "Well", .ParentRun = History}
+            Profile.DatesArray = {#1/1/2020#, #2/1/2020#, #3/1/2020#, #4/1/2020#}
+            Profile.Oil.Cumulative = {0, W.PerMonth, 2 * W.PerMonth, 3 * W.PerMonth}
+            Profile.UpdateDatesOfFirstAndLastData()
+            Profile.WriteToDatabaseRunWithTimeStepMerging(History, 0)
+        Next
+        History.SetStartDate(#1/1/2020#)
+        History.SetEndDate(#4/1/2020#)
+        History.WriteSpectrePropertiesToDB("Two wells", "Test")
+        History.SubmitProfilesWriteCompleteCommand()
+        Return History
+    End Function
+
+    ''' <summary>
     ''' M (a new model in the database for new runs if Nothing) given NewWell_2 beside NewWell_1
     ''' under its head node, the two on exponential declines of 20% a year from 500 and 800 stb/d
     ''' (or of PerYear1 from Rate1 and PerYear2 from Rate2).
