@@ -198,6 +198,30 @@ Friend Module TestProgram
     End Function
 
     ''' <summary>
+    ''' The left button pressed on C at the first point (of its client area), the mouse moved
+    ''' through the others and let go at the last.
+    ''' </summary>
+    Friend Sub DragMouse(C As Control, ParamArray Points As Drawing.Point())
+        For i = 0 To Points.Length
+            Dim At As Drawing.Point = Points(Math.Min(i, Points.Length - 1))
+            GetType(Control).GetMethod(If(i = 0, "OnMouseDown", If(i < Points.Length, "OnMouseMove", "OnMouseUp")), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
+                Invoke(C, {New MouseEventArgs(MouseButtons.Left, 1, At.X, At.Y, 0)})
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Drags point 2 (the decline point) of the chart's first line 20 pixels left and up with the
+    ''' mouse; returns where it was dropped, in the line's values.
+    ''' </summary>
+    Friend Function DragDeclinePoint(Chart As InteractiveChartForm) As (X As Double, Y As Double)
+        Chart.Chart1.Refresh()
+        Dim Points = Chart.AdjustableLines(0).AdjustablePointsSeries
+        Dim X = CInt(Points.GetHorizAxis.CalcPosValue(Points.XValues(2))), Y = CInt(Points.GetVertAxis.CalcPosValue(Points.YValues(2)))
+        DragMouse(Chart.Chart1, New Drawing.Point(X, Y), New Drawing.Point(X - 10, Y - 10), New Drawing.Point(X - 20, Y - 20))
+        Return (Points.GetHorizAxis.CalcPosPoint(X - 20), Points.GetVertAxis.CalcPosPoint(Y - 20))
+    End Function
+
+    ''' <summary>
     ''' If f is a file dialog (Mono's is a form), names File there and presses its Save or Open.
     ''' Returns whether it was.
     ''' </summary>
@@ -227,6 +251,27 @@ Friend Module TestProgram
     End Function
 
     ''' <summary>
+    ''' A historical spectre "History" in Db of the wells, each producing its stb a month from
+    ''' January to April 2020, as an import writes it.
+    ''' </summary>
+    Friend Function HistoricalSpectre(Db As FUTUREDatabase, ParamArray Wells As (Name As String, PerMonth As Double)()) As DatabaseRun
+        Dim History As New DatabaseRun(Db, "History")
+        History.SetRunTypetoHistoricalSpectre()
+        For Each W In Wells
+            Dim Profile As New DatabaseProductionProfile With {.EntityName = W.Name, .EntityType = "Well", .ParentRun = History}
+            Profile.DatesArray = {#1/1/2020#, #2/1/2020#, #3/1/2020#, #4/1/2020#}
+            Profile.Oil.Cumulative = {0, W.PerMonth, 2 * W.PerMonth, 3 * W.PerMonth}
+            Profile.UpdateDatesOfFirstAndLastData()
+            Profile.WriteToDatabaseRunWithTimeStepMerging(History, 0)
+        Next
+        History.SetStartDate(#1/1/2020#)
+        History.SetEndDate(#4/1/2020#)
+        History.WriteSpectrePropertiesToDB("Two wells", "Test")
+        History.SubmitProfilesWriteCompleteCommand()
+        Return History
+    End Function
+
+    ''' <summary>
     ''' M (a new model in the database for new runs if Nothing) given NewWell_2 beside NewWell_1
     ''' under its head node, the two on exponential declines of 20% a year from 500 and 800 stb/d
     ''' (or of PerYear1 from Rate1 and PerYear2 from Rate2).
@@ -244,6 +289,11 @@ Friend Module TestProgram
             Props.ProductionModel.OilWaterDeclineModel.RateModel.SetParametersFrom_D_and_dQ_dX(W.Item3 / 365.25, Props.CumOilAtPredStart, W.Item2, Props.CumOilAtPredStart)
         Next
         Return M
+    End Function
+
+    ''' <summary>The map of the model's network, as its map tab shows it.</summary>
+    Friend Function MapOf(M As Model) As EntityMapGUI
+        Return fMainForm.GetModelGUI(M).GetModelViews.OfType(Of NetworkMap).Single.mapGUI
     End Function
 
     ''' <summary>
