@@ -35,27 +35,13 @@ Public Class AggregateImportTests
         End Using
     End Sub
 
-    Private Function Workbook(Name As String, ParamArray Rows As Object()()) As String
-        Dim File = Path.Combine(Folder, Name)
-        Using Engine As New Syncfusion.XlsIO.ExcelEngine
-            Dim Book = Engine.Excel.Workbooks.Create({"Sheet1"})
-            For r = 0 To Rows.Length - 1
-                For c = 0 To Rows(r).Length - 1
-                    If TypeOf Rows(r)(c) Is String Then Book.Worksheets(0).SetText(r + 1, c + 1, CStr(Rows(r)(c))) Else Book.Worksheets(0).SetNumber(r + 1, c + 1, CDbl(Rows(r)(c)))
-                Next
-            Next
-            Book.SaveAs(File)
-        End Using
-        Return File
-    End Function
-
     <Fact>
     Public Sub WellsSheetWithThreeColumnsShowsTheFormsOwnMessage()
         TestProgram.Run(
             Sub()
                 Dim Model = fMainForm.CreateNewModel("Wells")
                 Dim Wells = Model.WellElements.Count
-                CreateWellsFromRange(Workbook("wells.xlsx", {"W-1", "Res A", "Pad A"}, {"W-2", "Res A", "Pad A"}), "Sheet1!A1:C2", "You need to select five columns of data in Excel")
+                CreateWellsFromRange(NewWorkbook(Folder, "wells", {"W-1", "Res A", "Pad A"}, {"W-2", "Res A", "Pad A"}), "Sheet1!A1:C2", "You need to select five columns of data in Excel")
                 Assert.Equal(Wells, Model.WellElements.Count)
             End Sub)
     End Sub
@@ -66,10 +52,10 @@ Public Class AggregateImportTests
             Sub()
                 Dim Db = NewDatabase(Folder, "Aggregates"), Address = Db.Address
                 Dim Model = fMainForm.CreateNewModel("Field", Db, "1")
-                CreateWellsFromRange(Workbook("wells.xlsx", {"WELL_A", "Res_A", "Pad_1", 0, 0}, {"WELL_B", "Res_B", "Pad_1", 0, 0}), "Sheet1!A1:E2", "2 entities created or updated.")
+                CreateWellsFromRange(NewWorkbook(Folder, "wells", {"WELL_A", "Res_A", "Pad_1", 0, 0}, {"WELL_B", "Res_B", "Pad_1", 0, 0}), "Sheet1!A1:E2", "2 entities created or updated.")
 
                 ' Import > Prod Data from Excel: two months of each well into the historical spectre History.
-                Dim Production = Workbook("production.xlsx",
+                Dim Production = NewWorkbook(Folder, "production",
                     {"WELL_A", New Date(2029, 1, 1).ToOADate, 100, 50, 10, 0, 0, 0, 31}, {"WELL_A", New Date(2029, 2, 1).ToOADate, 90, 45, 12, 0, 0, 0, 28},
                     {"WELL_B", New Date(2029, 1, 1).ToOADate, 200, 80, 20, 0, 0, 0, 31}, {"WELL_B", New Date(2029, 2, 1).ToOADate, 180, 70, 25, 0, 0, 0, 28})
                 Using Import As New LoadProductionTableFromExcel

@@ -38,18 +38,9 @@ Public Class ExcelTests
         TestProgram.Run(
             Sub()
                 Dim model = fMainForm.CreateNewModel("Import")
-                Dim file = Path.Combine(m_Folder, "wells.xlsx")
-                Using engine As New Syncfusion.XlsIO.ExcelEngine
-                    Dim book = engine.Excel.Workbooks.Create({"Wells"})
-                    With book.Worksheets(0)
-                        .SetText(1, 1, "W-1") : .SetText(1, 2, "Reservoir 1") : .SetText(1, 3, "Pad A")
-                        .SetNumber(1, 4, New Date(2031, 6, 1).ToOADate) : .SetNumber(1, 5, 0)
-                        .SetText(2, 1, "W-2") : .SetText(2, 2, "Res B") : .SetText(2, 3, "Pad A") : .SetNumber(2, 5, 1)
-                    End With
-                    book.SaveAs(file)
-                End Using
+                Dim file = NewWorkbook(m_Folder, "wells", {"W-1", "Reservoir 1", "Pad A", New Date(2031, 6, 1), 0}, {"W-2", "Res B", "Pad A", Nothing, 1})
 
-                Dim table = ExcelUtilities.GetDataTableFromXLSIORange(file, "Wells!A1:E2",
+                Dim table = ExcelUtilities.GetDataTableFromXLSIORange(file, "Sheet1!A1:E2",
                     Syncfusion.XlsIO.ExcelExportDataTableOptions.ComputedFormulaValues Or Syncfusion.XlsIO.ExcelExportDataTableOptions.DefaultStyleColumnTypes)
                 Dim created As List(Of EntityInModel)
                 Using dialog As New WellsFromSheet

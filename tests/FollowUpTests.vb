@@ -74,17 +74,7 @@ Public Class FollowUpTests
                 fMainForm.GUIAddNewEntity(GetType(Well), M, False)
                 ' Well names in a column headed as the wells table heads them; uptimes under a
                 ' heading the user assigns; a third well that the model doesn't have yet.
-                Dim File = IO.Path.Combine(m_Folder, "uptimes.xlsx")
-                Using Engine As New Syncfusion.XlsIO.ExcelEngine
-                    Dim Book = Engine.Excel.Workbooks.Create({"Wells"})
-                    With Book.Worksheets(0)
-                        .SetText(1, 1, "Well Name") : .SetText(1, 2, "Uptime")
-                        .SetText(2, 1, "NewWell_1") : .SetNumber(2, 2, 0.8)
-                        .SetText(3, 1, "NewWell_2") : .SetNumber(3, 2, 0.7)
-                        .SetText(4, 1, "NewWell_3") : .SetNumber(4, 2, 0.6)
-                    End With
-                    Book.SaveAs(File)
-                End Using
+                Dim File = NewWorkbook(m_Folder, "uptimes", {"Well Name", "Uptime"}, {"NewWell_1", 0.8}, {"NewWell_2", 0.7}, {"NewWell_3", 0.6})
 
                 Dim Mapped As String = "", Preview As (Rows As Integer, Columns As Integer)
                 AsUser(Sub() fMainForm.ImportPropertiesFromExcelToolStripButton.PerformClick(),
@@ -93,7 +83,7 @@ Public Class FollowUpTests
                         Dim Dialog = CType(f, LoadEntityPropsFromExcel)
                         Dialog.ExcelFileTextBox.Text = File
                         Dialog.ExcelFileTextBox.DataBindings(0).WriteValue()
-                        Dialog.ExcelRangeTextBox.Text = "Wells!A1:B4"
+                        Dialog.ExcelRangeTextBox.Text = "Sheet1!A1:B4"
                         Dialog.ExcelRangeTextBox.DataBindings(0).WriteValue()
                         Dialog.HeadersCheckBox.Checked = True
                         Dialog.EntityTypeComboBox.SelectedIndex = Dialog.EntityTypeComboBox.Items.IndexOf(GetType(Well))

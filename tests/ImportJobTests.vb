@@ -20,28 +20,6 @@ Public Class ImportJobTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>A workbook of one sheet "Data" holding Rows from A1: text, numbers, dates as numbers.</summary>
-    Private Function NewWorkbook(Name As String, ParamArray Rows As Object()()) As String
-        Dim File As String = Path.Combine(Folder, Name & ".xlsx")
-        Using Engine As New Syncfusion.XlsIO.ExcelEngine
-            Dim Book = Engine.Excel.Workbooks.Create({"Data"})
-            For r = 0 To Rows.Length - 1
-                For c = 0 To Rows(r).Length - 1
-                    Dim Value As Object = Rows(r)(c)
-                    If TypeOf Value Is String Then
-                        Book.Worksheets(0).SetText(r + 1, c + 1, CStr(Value))
-                    ElseIf TypeOf Value Is Date Then
-                        Book.Worksheets(0).SetNumber(r + 1, c + 1, CDate(Value).ToOADate)
-                    ElseIf Value IsNot Nothing Then
-                        Book.Worksheets(0).SetNumber(r + 1, c + 1, CDbl(Value))
-                    End If
-                Next
-            Next
-            Book.SaveAs(File)
-        End Using
-        Return File
-    End Function
-
     ''' <summary>
     ''' Another .ftrs database holding Table with Rows under the comma-separated Columns (each typed
     ''' as the first row's value), as a production database holds a query for FUTURES.
@@ -76,7 +54,7 @@ Public Class ImportJobTests
     ''' every day (the last column); Import, then No to loading more, which closes the form.
     ''' </summary>
     Private Sub ImportProductionFromExcel(Db As FUTUREDatabase, Historical As Boolean)
-        Dim Book As String = NewWorkbook("Production",
+        Dim Book As String = NewWorkbook(Folder, "Production",
             {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31}, {"W1", Mar, 5900, 590, 590, 0, 0, 0, 59},
             {"W2", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W2", Feb, 6200, 620, 0, 0, 0, 0, 31}, {"W2", Mar, 11800, 1180, 0, 0, 0, 0, 59})
         AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
@@ -85,7 +63,7 @@ Public Class ImportJobTests
                     .DatabaseTextBox.Text = Db.Address
                     .RunNameTextBox.Text = "DB:\Production"
                     .ExcelFileTextBox.Text = Book
-                    .ExcelRangeTextBox.Text = "Data!A1:I6"
+                    .ExcelRangeTextBox.Text = "Sheet1!A1:I6"
                     .HistoricalCheckBox.Checked = Historical
                     .ImportButton.PerformClick()
                 End With
@@ -114,7 +92,7 @@ Public Class ImportJobTests
         TestProgram.Run(
             Sub()
                 Dim Db As FUTUREDatabase = NewDatabase(Folder, "Explored")
-                Dim Book As String = NewWorkbook("Rates", {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31})
+                Dim Book As String = NewWorkbook(Folder, "Rates", {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31})
                 Dim Browser As EvvezoBrowser = Explorer(Db.Address)
                 ' Spectre > From Excel on the list's menu: a name, then the import form given the database and the name.
                 AsUser(AddressOf Browser.FromExcelToolStripMenuItem1.PerformClick,
@@ -127,7 +105,7 @@ Public Class ImportJobTests
                         With CType(f, LoadProductionTableFromExcel)
                             Assert.Equal(Db.Address, .DatabaseTextBox.Text)
                             .ExcelFileTextBox.Text = Book
-                            .ExcelRangeTextBox.Text = "Data!A1:I2"
+                            .ExcelRangeTextBox.Text = "Sheet1!A1:I2"
                             .ImportButton.PerformClick()
                         End With
                     End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
@@ -285,13 +263,13 @@ Public Class ImportJobTests
             Sub()
                 Dim Db As FUTUREDatabase = NewDatabase(Folder, "Spectres")
                 ImportProductionFromExcel(Db, True)
-                Dim Book As String = NewWorkbook("Tests", WellTests)
+                Dim Book As String = NewWorkbook(Folder, "Tests", WellTests)
 
                 AsUser(AddressOf fMainForm.WelltestFromExcelToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, LoadWellTestFromExcelForm)
                             .ExcelBrowseControl.Text = Book
-                            .ExcelRangeTextBox.Text = "Data!A1:I3"
+                            .ExcelRangeTextBox.Text = "Sheet1!A1:I3"
                             .DatabaseBrowseControl.Text = Db.Address
                             .WelltestBrowseControl.Text = "DB:\Tests"
                             .HistoricalSpectreBrowseControl.Text = "DB:\Production"
@@ -373,12 +351,12 @@ Public Class ImportJobTests
     ''' the workbook of Rows and their range given, OK; it says the messages Expected.
     ''' </summary>
     Private Sub CreateFromExcel(Item As ToolStripItem, Expected As String(), ParamArray Rows As Object()())
-        Dim Book As String = NewWorkbook("List", Rows)
+        Dim Book As String = NewWorkbook(Folder, "List", Rows)
         AsUser(AddressOf Item.PerformClick,
             Sub(f)
                 With CType(f, CreateEntitiesFromExcel)
                     .TextWorkbook.Text = Book
-                    .DataBox.Text = $"Data!A1:{ChrW(AscW("A"c) + Rows(0).Length - 1)}{Rows.Length}"
+                    .DataBox.Text = $"Sheet1!A1:{ChrW(AscW("A"c) + Rows(0).Length - 1)}{Rows.Length}"
                     .OKButton.PerformClick()
                 End With
             End Sub, Expected:=Expected)
@@ -487,7 +465,7 @@ Public Class ImportJobTests
                 Dim M As Model = fMainForm.CreateNewModel("Import")
                 Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True)
                 Dim Well2 As Well = fMainForm.GUIAddNewEntity(GetType(Well), M, False)
-                Dim Book As String = NewWorkbook("Remarks", {"Well", "Note"}, {Well1.Name, "Sand control"}, {Well2.Name, "ESP"})
+                Dim Book As String = NewWorkbook(Folder, "Remarks", {"Well", "Note"}, {Well1.Name, "Sand control"}, {Well2.Name, "ESP"})
                 Dim Template As String = Path.Combine(Folder, "Remarks.xml")
 
                 ' The workbook and range with headers, wells, the columns assigned to the well's name and
@@ -497,7 +475,7 @@ Public Class ImportJobTests
                         If NameFile(f, Template) Then Return
                         With CType(f, LoadEntityPropsFromExcel)
                             .ExcelFileTextBox.Text = Book
-                            .ExcelRangeTextBox.Text = "Data!A1:B3"
+                            .ExcelRangeTextBox.Text = "Sheet1!A1:B3"
                             .HeadersCheckBox.Checked = True
                             .ValidateChildren()
                             .EntityTypeComboBox.SelectedItem = GetType(Well)

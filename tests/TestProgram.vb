@@ -90,6 +90,31 @@ Friend Module TestProgram
     End Function
 
     ''' <summary>
+    ''' A new workbook Name in Folder, its one sheet Sheet1 holding Rows from A1: text, numbers,
+    ''' dates as numbers, Nothing left empty. Returns its file.
+    ''' </summary>
+    Friend Function NewWorkbook(Folder As String, Name As String, ParamArray Rows As Object()()) As String
+        Dim File As String = Path.Combine(Folder, Name & ".xlsx")
+        Using Engine As New Syncfusion.XlsIO.ExcelEngine
+            Dim Book = Engine.Excel.Workbooks.Create({"Sheet1"})
+            For r = 0 To Rows.Length - 1
+                For c = 0 To Rows(r).Length - 1
+                    Dim Value As Object = Rows(r)(c)
+                    If TypeOf Value Is String Then
+                        Book.Worksheets(0).SetText(r + 1, c + 1, CStr(Value))
+                    ElseIf TypeOf Value Is Date Then
+                        Book.Worksheets(0).SetNumber(r + 1, c + 1, CDate(Value).ToOADate)
+                    ElseIf Value IsNot Nothing Then
+                        Book.Worksheets(0).SetNumber(r + 1, c + 1, CDbl(Value))
+                    End If
+                Next
+            Next
+            Book.SaveAs(File)
+        End Using
+        Return File
+    End Function
+
+    ''' <summary>
     ''' The explorer of the database at Address as Open Database shows it: its windows made, as on
     ''' screen, so that it reloads when its database changes.
     ''' </summary>

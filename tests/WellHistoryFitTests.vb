@@ -33,30 +33,20 @@ Public Class WellHistoryFitTests
         M.TimeSteps.StartDate = New Date(2026, 12, 1)
         M.TimeSteps.EndDate = New Date(2031, 12, 1)
         Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Fit.ftrs")))
-        Dim File = Path.Combine(Folder, "hist.xlsx")
-        Using Engine As New Syncfusion.XlsIO.ExcelEngine
-            Dim Book = Engine.Excel.Workbooks.Create({"Hist"})
-            Dim Row As Integer = 0
-            For Each W In {("WF_1", 1000.0), ("WF_2", 600.0)}
-                For i = 0 To 23
-                    Row += 1
-                    With Book.Worksheets(0)
-                        .SetText(Row, 1, W.Item1) : .SetNumber(Row, 2, New Date(2024, 12, 1).AddMonths(i).ToOADate)
-                        ' Oil, gas, water, lift gas, injected gas and water (rates), uptime.
-                        Dim Oil = W.Item2 * Math.Exp(-0.1 * i / 12), Fo = 1 - 0.5 * Cum(W.Item2, i) / 1000000.0
-                        For Each C In {(3, Oil), (4, 0.0), (5, Oil * (1 - Fo) / Fo), (6, 0.0), (7, 0.0), (8, 0.0), (9, 1.0)}
-                            .SetNumber(Row, C.Item1, C.Item2)
-                        Next
-                    End With
-                Next
+        Dim Rows As New List(Of Object())
+        For Each W In {("WF_1", 1000.0), ("WF_2", 600.0)}
+            For i = 0 To 23
+                ' Oil, gas, water, lift gas, injected gas and water (rates), uptime.
+                Dim Oil = W.Item2 * Math.Exp(-0.1 * i / 12), Fo = 1 - 0.5 * Cum(W.Item2, i) / 1000000.0
+                Rows.Add({W.Item1, New Date(2024, 12, 1).AddMonths(i), Oil, 0.0, Oil * (1 - Fo) / Fo, 0.0, 0.0, 0.0, 1.0})
             Next
-            Book.SaveAs(File)
-        End Using
+        Next
+        Dim File = NewWorkbook(Folder, "hist", Rows.ToArray)
         AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
             Sub(f)
                 With CType(f, LoadProductionTableFromExcel)
                     .ExcelFileTextBox.Text = File
-                    .ExcelRangeTextBox.Text = "Hist!A1:I48"
+                    .ExcelRangeTextBox.Text = "Sheet1!A1:I48"
                     .optionRate.Checked = True
                     .HistoricalCheckBox.Checked = True
                     .RunNameTextBox.Text = "WFHist"

@@ -25,15 +25,7 @@ Public Class WorkSequenceTests
         TestProgram.Run(
             Sub()
                 Dim model = fMainForm.CreateNewModel("Sequences")
-                Dim file = Path.Combine(m_Folder, "schedule.xlsx")
-                Using engine As New Syncfusion.XlsIO.ExcelEngine
-                    Dim book = engine.Excel.Workbooks.Create({"Sheet1"})
-                    With book.Worksheets(0)
-                        .SetText(2, 1, "Drill") : .SetNumber(2, 3, 10)
-                        .SetText(3, 1, "Complete") : .SetNumber(3, 3, 5)
-                    End With
-                    book.SaveAs(file)
-                End Using
+                Dim file = NewWorkbook(m_Folder, "schedule", {}, {"Drill", Nothing, 10}, {"Complete", Nothing, 5})
 
                 ' The user: Import in the edit form, the workbook given in its dialog, OK there once (the
                 ' dialog is done with it), then OK.
