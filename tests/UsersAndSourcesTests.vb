@@ -36,8 +36,7 @@ Public Class UsersAndSourcesTests
     Public Sub PrivilegesWrittenAreReadBackAsStored()
         TestProgram.Run(
             Sub()
-                Dim Address = Path.Combine(Folder, "Users.ftrs")
-                FutureApp.CreateFtrsDatabase(Address)
+                Dim Address = NewDatabase(Folder, "Users").Address
                 Using Form As New frmUsersAndAdmins
                     Shown(Form, Address)
                     ' The user's own row made administrator; alice and bob added as New user... adds them, with ticks.
