@@ -16,12 +16,16 @@ Public Class StartPathTests
         Dim OldConfig As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
         Dim OldSettings = MyFutureUserSettings, OldApp = FutureApp, OldMain = fMainForm
         Dim Failure As Exception = Nothing, PinFormShown As Boolean
-        ' Mono keeps the user's application data (the settings file) under XDG_CONFIG_HOME: a new user has none.
+        Dim Address As String = Path.Combine(Folder, "Start.ftrs")
+        ' Mono keeps the user's application data (the settings file) under XDG_CONFIG_HOME: a new user has
+        ' none, only a Desktop (where Mono's file dialogs open).
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
+        IO.Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "user-dirs.dirs"), $"XDG_DESKTOP_DIR=""{Folder}""")
         Dim GuiThread As New Threading.Thread(
             Sub()
                 Dim Main As frmMainV2 = Nothing
-                ' Answers EnterPinForm as the user does; any other dialog or a message fails the test.
+                ' Answers EnterPinForm and New FTRS's file dialog as the user does; any other dialog or a message fails the test.
                 Try
                     AsUser(
                         Sub()
@@ -34,10 +38,8 @@ Public Class StartPathTests
                             Assert.True(Main.Visible)
                             Assert.Equal({"File", "Home", "Map Layout", "Results", "Import", "Tools", "Help"}, Main.RibbonControlAdv1.Header.MainItems.Cast(Of ToolStripItem).Select(Function(t) t.Text))
 
-                            ' New FTRS: what its handler does once its file dialog gives the address.
-                            Dim Address As String = Path.Combine(Folder, "Start.ftrs")
-                            FutureApp.CreateFtrsDatabase(Address)
-                            Main.OpenDBExplorer(Address)
+                            ' New FTRS, the address named in its file dialog.
+                            Main.NewFTRSButton.PerformClick()
                             Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
                             Dim Made As Model = Main.CreateNewModel("Start Model", Db, "1")
                             Assert.Same(Made, Main.GetActiveModel(True))
@@ -48,6 +50,7 @@ Public Class StartPathTests
                             Assert.Contains("Start Model", Runs)
                         End Sub,
                         Sub(f)
+                            If NameFile(f, Address) Then Return
                             PinFormShown = True
                             With DirectCast(f, EnterPinForm)
                                 .CommunityLicenceRadioButton.Checked = True
