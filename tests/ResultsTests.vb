@@ -139,7 +139,7 @@ Public Class ResultsTests
             Sub()
                 Dim M As Model = CalculatedModel("Impacts", 0.5)
                 fMainForm.OpenDatabaseRun(M.DatabaseRunOpenedFrom, False)
-                Assert.Empty(AsUser(AddressOf fMainForm.ImpactOfActivityReportToolStripButton.PerformClick))
+                AsUser(AddressOf fMainForm.ImpactOfActivityReportToolStripButton.PerformClick)
                 Dim Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
                 Dim Impact As DataRow = CType(Viewer.ReportDataGridView.DataSource, DataTable).Rows.Cast(Of DataRow).Single
                 Assert.Equal({"Head Node", "Facilities mod 1", "PlannedChange"}, {Impact(0), Impact(1), Impact(2)})

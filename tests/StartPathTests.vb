@@ -39,7 +39,7 @@ Public Class StartPathTests
                             Assert.Equal({"File", "Home", "Map Layout", "Results", "Import", "Tools", "Help"}, Main.RibbonControlAdv1.Header.MainItems.Cast(Of ToolStripItem).Select(Function(t) t.Text))
 
                             ' New FTRS, the address named in its file dialog.
-                            Main.NewFTRSButton.PerformClick()
+                            Main.NewFTRSToolStripButton.PerformClick()
                             Dim Db As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(Address)
                             Dim Made As Model = Main.CreateNewModel("Start Model", Db, "1")
                             Assert.Same(Made, Main.GetActiveModel(True))
