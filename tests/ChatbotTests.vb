@@ -3,7 +3,7 @@ Imports FUTURE
 
 ''' <summary>
 ''' FormChatbotAI asks the AI service named in the settings (here the stand-in of stubs/AIService,
-''' started on a free 127.0.0.1 port) and returns its answer.
+''' started on a free 127.0.0.1 port) and adds its answer to the transcript.
 ''' </summary>
 <Collection("GUI")>
 Public Class ChatbotTests
@@ -22,10 +22,19 @@ Public Class ChatbotTests
                     Sub(Folder)
                         MyFutureUserSettings.AIServiceAddress = "http://127.0.0.1:" & Port & "/v1"
                         MyFutureUserSettings.AIServiceKey = "any"
-                        Using Chat As New FormChatbotAI
-                            Dim Ask = GetType(FormChatbotAI).GetMethod("Ask", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                            Assert.Equal("This is a local stand-in for the AI service, not an AI model, so it has no answer. " &
-                                         "The question it was asked: What does a decline curve give?", Ask.Invoke(Chat, {"What does a decline curve give?"}))
+                        ' Help > Chat Bot; the question typed, Ask, and the answer waited for (the window the
+                        ' main form owns is met there as a dialog).
+                        fMainForm.ChatBotToolStripButton.PerformClick()
+                        Using Chat As FormChatbotAI = fMainForm.OwnedForms.OfType(Of FormChatbotAI).Single
+                            TypeIn(Chat.QuestionTextBox, "What does a decline curve give?")
+                            AsUser(Sub()
+                                       Press(Chat, "Ask")
+                                       Do Until Chat.SendButton.Enabled
+                                           Windows.Forms.Application.DoEvents()
+                                       Loop
+                                   End Sub, Sub(f) Assert.Same(Chat, f))
+                            Assert.EndsWith("FUTURES assistant: This is a local stand-in for the AI service, not an AI model, so it has no answer. " &
+                                            "The question it was asked: What does a decline curve give?" & Environment.NewLine & Environment.NewLine, Chat.TranscriptTextBox.Text)
                         End Using
                     End Sub)
             Finally
