@@ -23,16 +23,15 @@ Public Class AggregateImportTests
 
     ''' <summary>Import > Create from Excel > Wells on the range, as the user gives it and presses OK; the message Said is shown.</summary>
     Private Shared Sub CreateWellsFromRange(Workbook As String, Range As String, Said As String)
-        Using Dialog As New CreateWellsFromExcel
-            AsUser(Sub() Dialog.ShowDialog(fMainForm),
-                   Sub(f)
-                       Dialog.TextWorkbook.Text = Workbook
-                       Dialog.DataBox.Text = Range
-                       ' A refused list leaves the dialog open: the user then cancels it.
-                       Dialog.OKButton.PerformClick()
-                       If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
-                   End Sub, Expected:={Said})
-        End Using
+        AsUser(AddressOf fMainForm.CreateFromExcelWellsToolStripMenuItem.PerformClick,
+               Sub(f)
+                   Dim Dialog = CType(f, CreateWellsFromExcel)
+                   Dialog.TextWorkbook.Text = Workbook
+                   Dialog.DataBox.Text = Range
+                   ' A refused list leaves the dialog open: the user then cancels it.
+                   Dialog.OKButton.PerformClick()
+                   If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
+               End Sub, Expected:={Said})
     End Sub
 
     <Fact>
@@ -58,18 +57,18 @@ Public Class AggregateImportTests
                 Dim Production = NewWorkbook(Folder, "production",
                     {"WELL_A", New Date(2029, 1, 1).ToOADate, 100, 50, 10, 0, 0, 0, 31}, {"WELL_A", New Date(2029, 2, 1).ToOADate, 90, 45, 12, 0, 0, 0, 28},
                     {"WELL_B", New Date(2029, 1, 1).ToOADate, 200, 80, 20, 0, 0, 0, 31}, {"WELL_B", New Date(2029, 2, 1).ToOADate, 180, 70, 25, 0, 0, 0, 28})
-                Using Import As New LoadProductionTableFromExcel
-                    AsUser(Sub() Import.ShowDialog(fMainForm),
-                           Sub(f)
-                               Import.DatabaseTextBox.Text = Address
-                               Import.RunNameTextBox.Text = "History"
-                               Import.HistoricalCheckBox.Checked = True
-                               Import.ExcelFileTextBox.Text = Production
-                               Import.ExcelRangeTextBox.Text = "Sheet1!A1:I4"
-                               Import.optionTimePeriod.Checked = True
-                               Import.ImportButton.PerformClick()
-                           End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
-                End Using
+                AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
+                       Sub(f)
+                           With CType(f, LoadProductionTableFromExcel)
+                               .DatabaseTextBox.Text = Address
+                               .RunNameTextBox.Text = "History"
+                               .HistoricalCheckBox.Checked = True
+                               .ExcelFileTextBox.Text = Production
+                               .ExcelRangeTextBox.Text = "Sheet1!A1:I4"
+                               .optionTimePeriod.Checked = True
+                               .ImportButton.PerformClick()
+                           End With
+                       End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
                 Dim History = Db.Folders("1").DatabaseRunFromName("History")
                 Model.HistoricalSpectreID = History.ID
 
