@@ -20,14 +20,6 @@ Public Class ProjectsApprovalsClipboardTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>
-    ''' Shows the dialog and, once on screen, runs Press in it as the user's clicks.
-    ''' </summary>
-    Private Shared Sub ShowAndPress(Dialog As Form, Press As Action)
-        AddHandler Dialog.Shown, Sub() Press()
-        Dialog.ShowDialog(fMainForm)
-    End Sub
-
     <Fact>
     Public Sub ProjectsAddedAndAssignedAreSavedOnCloseAndReadOnReopen()
         TestProgram.Run(
@@ -35,26 +27,26 @@ Public Class ProjectsApprovalsClipboardTests
                 Dim M As Model = NewModelInNewDatabase(Folder, "Projects")
                 Assert.True(M.FileSaveFromGUI(False, False))
 
-                Using Projects As New EditProjectsListForm(M)
-                    ShowAndPress(Projects,
-                        Sub()
+                AsUser(AddressOf fMainForm.ProjectsToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, EditProjectsListForm)
                             For Each Name In {"Infill", "Gas lift"}
-                                Projects.NameTextBox.Text = Name
-                                Projects.AddButton.PerformClick()
+                                .NameTextBox.Text = Name
+                                .AddButton.PerformClick()
                             Next
-                            Projects.Close_Button.PerformClick()
-                        End Sub)
-                End Using
+                            .Close_Button.PerformClick()
+                        End With
+                    End Sub)
                 M = CloseSavingAndReopen(M)
                 Assert.Equal({"Infill", "Gas lift"}, M.Projects.Select(Function(p) p.Name))
 
-                Using Assign As New AssignWellsAndModsToProjectsForm(M)
-                    ShowAndPress(Assign,
-                        Sub()
-                            Assign.AssignmentsGrid.Rows(0).Cells(Assign.ProjectColumn.Index).Value = "Gas lift"
-                            Assign.OK_Button.PerformClick()
-                        End Sub)
-                End Using
+                AsUser(AddressOf fMainForm.AssignToProjectToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, AssignWellsAndModsToProjectsForm)
+                            .AssignmentsGrid.Rows(0).Cells(.ProjectColumn.Index).Value = "Gas lift"
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub)
                 Assert.Equal("Gas lift", fMainForm.GetModelGUI(M).GetModelViews.OfType(Of MACTableForm).Single.WellsDGV.Rows(0).Cells("Project").Value)
                 M = CloseSavingAndReopen(M)
                 Assert.Equal("Gas lift", M.WellElements.First.Project.Name)
