@@ -358,6 +358,8 @@ Friend Module TestProgram
                     MyFutureUserSettings.IsUsingCommunityLicence = True
                     FutureApp = New FUTUREApplication()
                     FutureApp.ReadLicenceLevelFromSettings()
+                    ' As the main form's Load makes it: the list of recent databases that Open Database adds to.
+                    GetType(frmMainV2).GetProperty("m_MRUDatabases", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(fMainForm, New MenuItemsMRUList(MyFutureUserSettings.GetMRU("Databases"), fMainForm.OpenDatabaseToolStripDropDownButton, False))
                     Dim Invoker As New Control
                     Invoker.CreateControl()
                     If Invoker.Handle <> IntPtr.Zero Then m_Thread = Invoker

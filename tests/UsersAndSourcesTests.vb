@@ -24,12 +24,23 @@ Public Class UsersAndSourcesTests
     ' The grid's privilege columns, in the order of the table's columns.
     Private Shared ReadOnly Columns As String() = {"clmAdministrator", "clmApprover", "clmEndorser", "clmSubmitWells", "clmSubmitNodes", "clmSubmitMods", "clmCalculate"}
 
-    ''' <summary>Tools > Users and Admins on the database: the check boxes each user's row shows.</summary>
-    Private Shared Function Shown(Form As frmUsersAndAdmins, Address As String) As Dictionary(Of String, Object())
-        Form.Show()
-        Form.dbBox.Text = Address
-        Return Form.dgvUsers.Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CStr(r.Cells("clmUserName").Value),
-                                                                       Function(r) Columns.Select(Function(c) r.Cells(c).FormattedValue).ToArray)
+    ''' <summary>
+    ''' Tools > Users and Admins, the database's address typed: returns the check boxes each user's
+    ''' row shows; Edit (if given) then changes the grid and OK is pressed, else Cancel.
+    ''' </summary>
+    Private Shared Function Shown(Address As String, Optional Edit As Action(Of DataGridView) = Nothing) As Dictionary(Of String, Object())
+        Dim Ticks As Dictionary(Of String, Object()) = Nothing
+        AsUser(AddressOf fMainForm.UsersAndAdminsToolStripButton.PerformClick,
+               Sub(f)
+                   With CType(f, frmUsersAndAdmins)
+                       TypeIn(.dbBox, Address)
+                       Ticks = .dgvUsers.Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CStr(r.Cells("clmUserName").Value),
+                                                                                   Function(r) Columns.Select(Function(c) r.Cells(c).FormattedValue).ToArray)
+                       Edit?.Invoke(.dgvUsers)
+                       If Edit Is Nothing Then .cancelButton_Renamed.PerformClick() Else .okButton.PerformClick()
+                   End With
+               End Sub)
+        Return Ticks
     End Function
 
     <Fact>
@@ -37,38 +48,31 @@ Public Class UsersAndSourcesTests
         TestProgram.Run(
             Sub()
                 Dim Address = NewDatabase(Folder, "Users").Address
-                Using Form As New frmUsersAndAdmins
-                    Shown(Form, Address)
-                    ' The user's own row made administrator; alice and bob added as New user... adds them, with ticks.
-                    With Form.dgvUsers
-                        .Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("clmUserName").Value) = FutureApp.UserName).Cells("clmAdministrator").Value = True
-                        For Each U In {("alice", "clmApprover", "clmSubmitWells"), ("bob", "clmEndorser", "clmCalculate")}
-                            Dim Row = .Rows.Add()
-                            .Item("clmUserName", Row).Value = U.Item1
-                            .Item(U.Item2, Row).Value = True
-                            .Item(U.Item3, Row).Value = True
-                        Next
-                    End With
-                    Form.okButton.PerformClick()
-                End Using
+                ' The user's own row made administrator; alice and bob added as New user... adds them, with ticks.
+                Shown(Address,
+                    Sub(Grid)
+                        With Grid
+                            .Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("clmUserName").Value) = FutureApp.UserName).Cells("clmAdministrator").Value = True
+                            For Each U In {("alice", "clmApprover", "clmSubmitWells"), ("bob", "clmEndorser", "clmCalculate")}
+                                Dim Row = .Rows.Add()
+                                .Item("clmUserName", Row).Value = U.Item1
+                                .Item(U.Item2, Row).Value = True
+                                .Item(U.Item3, Row).Value = True
+                            Next
+                        End With
+                    End Sub)
                 Dim Db = FutureApp.FutureDatabaseFromAddress(Address)
                 Dim Stored = Db.OpenDataTable("SELECT * FROM UserWindowsIDs ORDER BY FutureUser", Nothing).Rows.Cast(Of DataRow).ToDictionary(Function(r) CStr(r("FutureUser")))
                 Assert.Equal(-1L, CLng(Stored("alice")("Approver")))
 
                 ' Opened again, the form shows them ticked; bob's Calculate unticked keeps the rest.
-                Using Form As New frmUsersAndAdmins
-                    Dim Ticks = Shown(Form, Address)
-                    Assert.Equal(New Object() {False, True, False, True, False, False, False}, Ticks("alice"))
-                    Assert.Equal(New Object() {False, False, True, False, False, False, True}, Ticks("bob"))
-                    Assert.Equal(True, Ticks(FutureApp.UserName)(0))
-                    Form.dgvUsers.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("clmUserName").Value) = "bob").Cells("clmCalculate").Value = False
-                    Form.okButton.PerformClick()
-                End Using
-                Using Form As New frmUsersAndAdmins
-                    Dim Ticks = Shown(Form, Address)
-                    Assert.Equal(New Object() {False, True, False, True, False, False, False}, Ticks("alice"))
-                    Assert.Equal(New Object() {False, False, True, False, False, False, False}, Ticks("bob"))
-                End Using
+                Dim Ticks = Shown(Address, Sub(Grid) Grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("clmUserName").Value) = "bob").Cells("clmCalculate").Value = False)
+                Assert.Equal(New Object() {False, True, False, True, False, False, False}, Ticks("alice"))
+                Assert.Equal(New Object() {False, False, True, False, False, False, True}, Ticks("bob"))
+                Assert.Equal(True, Ticks(FutureApp.UserName)(0))
+                Ticks = Shown(Address)
+                Assert.Equal(New Object() {False, True, False, True, False, False, False}, Ticks("alice"))
+                Assert.Equal(New Object() {False, False, True, False, False, False, False}, Ticks("bob"))
             End Sub)
     End Sub
 
@@ -82,8 +86,9 @@ Public Class UsersAndSourcesTests
                     .UserName = "planner", .DatabasePassword = "x", .Port = 1}.WriteToFile()
                 File.WriteAllText(Mdb, "")
 
-                ' Opened as File > Open Database and Prod Data from Database open them; their messages
-                ' answered. The message logged says plainly the source can't be opened here: no
+                ' Opened with File > Open Database, their messages answered: the error, the explorer's
+                ' (only logged for the .mdb, the fourth error in ten seconds) and that it could not be
+                ' opened. The message logged says plainly the source can't be opened here: no
                 ' connection was tried. Read are the entries logged since the last read: background
                 ' maintenance of a database closed earlier may log its own at any time.
                 Dim Seen = 0
@@ -95,10 +100,11 @@ Public Class UsersAndSourcesTests
                                       Return Since
                                   End Function
                 LoggedSince()
-                AsUser(Sub() Assert.Null(FutureApp.FutureDatabaseFromAddress(Ftrl)), Expected:={"SQL Server databases are not available on this machine"})
-                Assert.Contains("SQL Server databases are not available on this machine", LoggedSince())
-                AsUser(Sub() Assert.Null(FutureApp.GenericDatabaseFromAddress(Mdb)), Expected:={".udl databases are not available on this machine"})
-                Assert.Contains(".udl databases are not available on this machine", LoggedSince())
+                For Each Source In {(Ftrl, {"SQL Server databases are not available on this machine", $"Unable to open database '{Ftrl}'"}), (Mdb, {".udl databases are not available on this machine"})}
+                    AsUser(AddressOf fMainForm.OpenDatabaseBrowseToolStripMenuItem.PerformClick, Sub(f) Assert.True(NameFile(f, Source.Item1)),
+                           Expected:=Source.Item2.Concat({$"'{Source.Item1}' could not be opened."}).ToArray)
+                    Assert.Contains(Source.Item2(0), LoggedSince())
+                Next
             End Sub)
     End Sub
 
