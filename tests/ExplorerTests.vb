@@ -29,12 +29,14 @@ Public Class ExplorerTests
                 Assert.True(M.FileSaveFromGUI(False, False))
                 Dim Run As DatabaseRun = M.Database.Folders("1").DatabaseRunFromName("Alpha")
 
-                Using Props As New DBItemPropertiesWindow(Run)
-                    Props.Show()
-                    Props.NameTextBox.Text = "Delta"
-                    Props.OK_Button.PerformClick()
-                    Assert.Equal(DialogResult.OK, Props.DialogResult)
-                End Using
+                ' In its explorer, the model's row selected and Properties pressed: the name typed, OK.
+                Dim Browser As EvvezoBrowser = Explorer(M.Database.Address)
+                Browser.GetItemByName("Alpha").Selected = True
+                AsUser(AddressOf Browser.PropertiesToolStripMenuItem.PerformClick,
+                       Sub(f)
+                           TypeIn(CType(f, DBItemPropertiesWindow).NameTextBox, "Delta")
+                           CType(f, DBItemPropertiesWindow).OK_Button.PerformClick()
+                       End Sub)
 
                 Dim Rows = M.Database.OpenDataTable("SELECT RunName, RunType, ScenarioName FROM Runs ORDER BY RunName", Nothing).Rows.Cast(Of DataRow)
                 Assert.Equal({"Delta|Model|", "Delta_Base|Scenario|Base", "Delta_High|Scenario|High"},
@@ -54,14 +56,19 @@ Public Class ExplorerTests
                 FutureApp.DBForUndoChanges.CheckIfFoldersAndRunsNeedRefreshing(False)
                 Assert.Contains("Searched Field", FutureApp.DBForUndoChanges.DatabaseRuns.Values.Select(Function(r) r.Name))
 
-                Using Search As New SearchRunForm
-                    Search.Show()
-                    Search.SearchTextBox.Text = "searched"
-                    Search.SearchButton.PerformClick()
-                    Dim Found = Search.ResultsListView.Items.Cast(Of ListViewItem).Where(Function(i) i.Text.EndsWith("\Searched Field"))
-                    Assert.Equal({M.Database.Address}, Found.Select(Function(i) i.SubItems(3).Text))
-                    Assert.DoesNotContain(FutureApp.DBForUndoChanges.Address, Search.ResultsListView.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(3).Text))
-                End Using
+                Dim Listed As List(Of ListViewItem) = Nothing
+                AsUser(AddressOf fMainForm.SearchForModelToolStripButton.PerformClick,
+                       Sub(f)
+                           With CType(f, SearchRunForm)
+                               TypeIn(.SearchTextBox, "searched")
+                               .SearchButton.PerformClick()
+                               Listed = .ResultsListView.Items.Cast(Of ListViewItem).ToList
+                               .Close_Button.PerformClick()
+                           End With
+                       End Sub)
+                Dim Found = Listed.Where(Function(i) i.Text.EndsWith("\Searched Field"))
+                Assert.Equal({M.Database.Address}, Found.Select(Function(i) i.SubItems(3).Text))
+                Assert.DoesNotContain(FutureApp.DBForUndoChanges.Address, Listed.Select(Function(i) i.SubItems(3).Text))
             End Sub)
     End Sub
 
@@ -75,10 +82,11 @@ Public Class ExplorerTests
                 Dim File As String = m_Folder & "/reports/wells.xlsx"
                 IO.Directory.CreateDirectory(Path.GetDirectoryName(File))
 
-                ' The user: the file name typed in the Save As dialog, Save; then OK to the message.
-                Using Viewer As New ReportViewer(M(False), ReportViewer.DisplayFluids.Oil, ReportViewer.ReportTypes.ByWell)
-                    Viewer.UpdateDisplayedReport()
-                    Viewer.ShowOnMainForm(fMainForm.ReportsDockPage)
+                ' Results > Oil Reserves > By Well on the model, opened; the user: the file name typed in
+                ' the Save As dialog, Save; then OK to the message.
+                fMainForm.OpenDatabaseRun(M(False), False)
+                AsUser(AddressOf fMainForm.OilReservesByWellToolStripMenuItem.PerformClick)
+                Using Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
                     Dim Grid = CType(Viewer.ReportDataGridView.DataSource, DataTable).Rows.Cast(Of DataRow).ToList
                     Assert.Equal(2, Grid.Count)
                     ' Clicked as a user clicks it; the viewer's dock is not on screen in the tests.
