@@ -156,7 +156,7 @@ Public Class AdminJobTests
 
     ''' <summary>
     ''' Tools > Options: oil cut ticked for the decline charts, OK; the settings file read again
-    ''' holds it, and a well's BSW chart draws the oil cut.
+    ''' holds it, and a new well's form draws the oil cut on its BSW chart.
     ''' </summary>
     <Fact>
     Public Sub OptionIsSavedToTheSettingsFileAndUsed()
@@ -169,11 +169,13 @@ Public Class AdminJobTests
                             CType(f, frmOptions).OK_Button.PerformClick()
                         End Sub)
                     Assert.True(FuturesUserSettings.ReadFromFile().UseOilCutInsteadOfWaterCutInDeclineChart)
-                    Dim M As Model = fMainForm.CreateNewModel("Cut")
-                    Using Chart As New InteractiveBSWCumChartForm
-                        Chart.SetModelEntity(M.NodeFoundFromName("NewWell_1", True, True))
-                        Assert.Contains("OC_Base", Chart.Chart1.Series.Cast(Of Steema.TeeChart.Styles.Series).Select(Function(s) s.Title))
-                    End Using
+                    Dim Titles As List(Of String) = Nothing
+                    AddWellThroughForm(fMainForm.CreateNewModel("Cut"),
+                        Sub(F)
+                            F.SSTab1.SelectedTab = F.ChartsTabPage
+                            Titles = CType(F.Controls.Find("InteractiveBSWCumChartForm", True).Single, InteractiveBSWCumChartForm).Chart1.Series.Cast(Of Steema.TeeChart.Styles.Series).Select(Function(s) s.Title).ToList
+                        End Sub)
+                    Assert.Contains("OC_Base", Titles)
                 Finally
                     MyFutureUserSettings.UseOilCutInsteadOfWaterCutInDeclineChart = False
                     MyFutureUserSettings.Save()
