@@ -12,25 +12,16 @@ Imports FUTURE
 Public Class NodeReservoirFormTests
 
     ''' <summary>
-    ''' As frmMainV2.GUIEditEntities opens an edit form: the entity set on it and the form shown
-    ''' modal; once shown, Edit fills it and OK is pressed.
+    ''' The entity edited in its form as a double-click opens it (frmMainV2.GUIEditEntities, which
+    ''' keeps its forms for the next edit): Edit fills it and OK is pressed; the messages Expected
+    ''' are shown on the way.
     ''' </summary>
-    Private Shared Sub EditInForm(Of F As EditRunEntityForm)(Form As F, Entity As EntityInModel, Edit As Action(Of F))
-        Dim Problem As Exception = Nothing
-        Form.GUIEntities.Add(Entity)
-        Form.SetModelEntity(Entity)
-        AddHandler Form.Shown,
-            Sub()
-                Try
-                    Edit(Form)
-                Catch ex As Exception
-                    Problem = ex
-                End Try
-                Form.OK_Button.PerformClick()
-            End Sub
-        Form.ShowDialog(fMainForm)
-        Form.Dispose()
-        If Problem IsNot Nothing Then Throw Problem
+    Private Shared Sub EditInForm(Of F As EditRunEntityForm)(Entity As EntityInModel, Edit As Action(Of F), ParamArray Expected As String())
+        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {Entity}, False, False),
+               Sub(Form)
+                   Edit(CType(Form, F))
+                   CType(Form, F).OK_Button.PerformClick()
+               End Sub, Expected:=Expected)
     End Sub
 
     ''' <summary>
@@ -51,7 +42,7 @@ Public Class NodeReservoirFormTests
             Sub(Folder)
                 Dim Manifold As Node = Nothing
                 Dim M As Model = NewModelWithNodeAndWell(Folder, Manifold)
-                EditInForm(New EditNodeForm, Manifold,
+                EditInForm(Of EditNodeForm)(Manifold,
                            Sub(Form)
                                TypeIn(Form._pf1_maxrates_1, "5000")
                                TypeIn(Form._pf1_maxrates_3, "600")
@@ -59,7 +50,7 @@ Public Class NodeReservoirFormTests
                            End Sub)
                 Dim Opened As Model = CloseSavingAndReopen(M)
                 Dim Shown As String() = Nothing
-                EditInForm(New EditNodeForm, Opened.NodeFoundFromName(Manifold.Name, False, True),
+                EditInForm(Of EditNodeForm)(Opened.NodeFoundFromName(Manifold.Name, False, True),
                            Sub(Form) Shown = {Form._pf1_maxrates_1.Text, Form._pf1_maxrates_3.Text, Form.powerBaseLoadTextBox.Text})
                 Assert.Equal({"5000", "600", "100"}, Shown)
 
@@ -79,7 +70,7 @@ Public Class NodeReservoirFormTests
                 Dim NewNode As Node = Nothing
                 Dim M As Model = NewModelWithNodeAndWell(Folder, NewNode)
                 Dim Enabled As Boolean
-                EditInForm(New EditNodeForm, NewNode,
+                EditInForm(Of EditNodeForm)(NewNode,
                            Sub(Form)
                                Form.TabControl1.SelectedTab = Form.PressureTabPage
                                Form.CalculatePressuresCheckBox.Checked = True
@@ -106,7 +97,7 @@ Public Class NodeReservoirFormTests
             Sub(Folder)
                 Dim M As Model = fMainForm.CreateNewModel("Field R")
                 Dim R As Reservoir = M.Reservoirs(0)
-                EditInForm(New EditReservoirForm, R,
+                EditInForm(Of EditReservoirForm)(R,
                            Sub(Form)
                                TypeIn(Form.SpecGrav_Text, "0.7")
                                Form.CorrelationButton.PerformClick()
@@ -134,15 +125,13 @@ Public Class NodeReservoirFormTests
                 Dim M As Model = fMainForm.CreateNewModel("Field T")
                 Dim R As Reservoir = M.Reservoirs(0)
                 Dim Shown As String = Nothing
-                AsUser(
-                    Sub() EditInForm(New EditReservoirForm, R,
-                                     Sub(Form)
-                                         TypeIn(Form.CO2_Text, "0.1")
-                                         TypeIn(Form.CO2_Text, "abc")
-                                         TypeIn(Form.N2_Text, "0.02")
-                                         Shown = Form.CO2_Text.Text
-                                     End Sub),
-                    Sub(f) Assert.IsType(Of EditReservoirForm)(f), Expected:={"Please enter a valid number."})
+                EditInForm(Of EditReservoirForm)(R,
+                           Sub(Form)
+                               TypeIn(Form.CO2_Text, "0.1")
+                               TypeIn(Form.CO2_Text, "abc")
+                               TypeIn(Form.N2_Text, "0.02")
+                               Shown = Form.CO2_Text.Text
+                           End Sub, "Please enter a valid number.")
                 Assert.Equal("0.1", Shown)
                 Dim Props As ReservoirProperties = R(M.ActiveScenario)
                 Assert.Equal({0.1, 0.02}, {Props.GasComposition.CO2, Props.GasComposition.N2})
