@@ -29,7 +29,9 @@ Public Class ChatbotTests
                             TypeIn(Chat.QuestionTextBox, "What does a decline curve give?")
                             AsUser(Sub()
                                        Press(Chat, "Ask")
-                                       Do Until Chat.SendButton.Enabled
+                                       ' Waited for no longer than the test's minute, so that a lost answer fails this test only.
+                                       Dim Asked As Date = Date.Now
+                                       Do Until Chat.SendButton.Enabled OrElse Date.Now > Asked.AddSeconds(50)
                                            Windows.Forms.Application.DoEvents()
                                        Loop
                                    End Sub, Sub(f) Assert.Same(Chat, f))
