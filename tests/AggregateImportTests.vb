@@ -57,18 +57,7 @@ Public Class AggregateImportTests
                 Dim Production = NewWorkbook(Folder, "production",
                     {"WELL_A", New Date(2029, 1, 1).ToOADate, 100, 50, 10, 0, 0, 0, 31}, {"WELL_A", New Date(2029, 2, 1).ToOADate, 90, 45, 12, 0, 0, 0, 28},
                     {"WELL_B", New Date(2029, 1, 1).ToOADate, 200, 80, 20, 0, 0, 0, 31}, {"WELL_B", New Date(2029, 2, 1).ToOADate, 180, 70, 25, 0, 0, 0, 28})
-                AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
-                       Sub(f)
-                           With CType(f, LoadProductionTableFromExcel)
-                               .DatabaseTextBox.Text = Address
-                               .RunNameTextBox.Text = "History"
-                               .HistoricalCheckBox.Checked = True
-                               .ExcelFileTextBox.Text = Production
-                               .ExcelRangeTextBox.Text = "Sheet1!A1:I4"
-                               .optionTimePeriod.Checked = True
-                               .ImportButton.PerformClick()
-                           End With
-                       End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
+                ImportProdDataFromExcel(Address, "History", Production, "Sheet1!A1:I4", True, Function(f) f.optionTimePeriod)
                 Dim History = Db.Folders("1").DatabaseRunFromName("History")
                 Model.HistoricalSpectreID = History.ID
 

@@ -57,17 +57,7 @@ Public Class ImportJobTests
         Dim Book As String = NewWorkbook(Folder, "Production",
             {"W1", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W1", Feb, 3100, 310, 310, 0, 0, 0, 31}, {"W1", Mar, 5900, 590, 590, 0, 0, 0, 59},
             {"W2", Jan, 0, 0, 0, 0, 0, 0, 0}, {"W2", Feb, 6200, 620, 0, 0, 0, 0, 31}, {"W2", Mar, 11800, 1180, 0, 0, 0, 0, 59})
-        AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
-            Sub(f)
-                With CType(f, LoadProductionTableFromExcel)
-                    .DatabaseTextBox.Text = Db.Address
-                    .RunNameTextBox.Text = "DB:\Production"
-                    .ExcelFileTextBox.Text = Book
-                    .ExcelRangeTextBox.Text = "Sheet1!A1:I6"
-                    .HistoricalCheckBox.Checked = Historical
-                    .ImportButton.PerformClick()
-                End With
-            End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
+        ImportProdDataFromExcel(Db.Address, "DB:\Production", Book, "Sheet1!A1:I6", Historical)
     End Sub
 
     <Fact>

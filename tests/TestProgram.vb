@@ -260,6 +260,26 @@ Friend Module TestProgram
     End Function
 
     ''' <summary>
+    ''' Import > Prod Data from Excel: Range of Book into spectre RunName of the database at Address,
+    ''' historical or not, read as the option Kind picks (the form's default, cumulatives, if none);
+    ''' No to loading more.
+    ''' </summary>
+    Friend Sub ImportProdDataFromExcel(Address As String, RunName As String, Book As String, Range As String, Historical As Boolean, Optional Kind As Func(Of LoadProductionTableFromExcel, RadioButton) = Nothing)
+        AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
+            Sub(f)
+                With CType(f, LoadProductionTableFromExcel)
+                    .DatabaseTextBox.Text = Address
+                    .RunNameTextBox.Text = RunName
+                    .ExcelFileTextBox.Text = Book
+                    .ExcelRangeTextBox.Text = Range
+                    .HistoricalCheckBox.Checked = Historical
+                    If Kind IsNot Nothing Then Kind(CType(f, LoadProductionTableFromExcel)).Checked = True
+                    .ImportButton.PerformClick()
+                End With
+            End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
+    End Sub
+
+    ''' <summary>
     ''' Adds a well to M as the ribbon's Add New > Well Element does: in its EditWellForm, Name (if
     ''' given) is typed into the name box and left, Edit runs, then OK. Returns the well's properties.
     ''' </summary>

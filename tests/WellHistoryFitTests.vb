@@ -41,17 +41,7 @@ Public Class WellHistoryFitTests
             Next
         Next
         Dim File = NewWorkbook(Folder, "hist", Rows.ToArray)
-        AsUser(AddressOf fMainForm.ProdDataFromExcelToolStripButton.PerformClick,
-            Sub(f)
-                With CType(f, LoadProductionTableFromExcel)
-                    .ExcelFileTextBox.Text = File
-                    .ExcelRangeTextBox.Text = "Sheet1!A1:I48"
-                    .optionRate.Checked = True
-                    .HistoricalCheckBox.Checked = True
-                    .RunNameTextBox.Text = "WFHist"
-                    .ImportButton.PerformClick()
-                End With
-            End Sub, Expected:={"Data successfully imported. Would you like to load more data?"})
+        ImportProdDataFromExcel(M.Database.Address, "WFHist", File, "Sheet1!A1:I48", True, Function(f) f.optionRate)
         M.HistoricalSpectreID = M.Database.DatabaseRunFromLongName("WFHist", True).ID
         Return M
     End Function
