@@ -137,8 +137,6 @@ Friend Module TestProgram
     Friend Function CloseSavingAndReopen(M As Model) As Model
         Dim Db As FUTUREDatabase = M.Database
         AsUser(Sub() Assert.True(fMainForm.CloseModel(M, False)), Reply:="Save", Expected:={$"Do you want to save the changes to model '{M.Name}'?"})
-        ' As a user waits when told the model is still being written.
-        Db.PauseUntilBackgroundTransactionsExecuted("")
         fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName(M.Name), False)
         Return FutureApp.Models.Single(Function(x) x.Database Is Db)
     End Function
