@@ -32,6 +32,8 @@ Friend Module TestProgram
         If Not Done.AsyncWaitHandle.WaitOne(60000) Then
             ' The forms left open, by type and text (a message box's by its message, which Mono keeps in msgbox_text).
             Dim Open = Application.OpenForms.Cast(Of Form).Select(Function(f) $"{f.GetType.Name} ""{f.Text}"" {f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)}")
+            ' Closed, the modal dialogs leave the program's thread to the next test.
+            m_Thread.BeginInvoke(New MethodInvoker(Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(Sub(f) f.Close())))
             Assert.True(False, "Still running after a minute: a modal dialog is open. Open forms: " & String.Join("; ", Open))
         End If
         If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
