@@ -23,6 +23,8 @@ Friend Module TestProgram
         Dim Failure As Exception = Nothing
         Dim Done As IAsyncResult = m_Thread.BeginInvoke(New MethodInvoker(
             Sub()
+                ' As at the program's start, no error box was shown in the last 10 s (it shows at most three in 10 s).
+                Array.Clear(CType(GetType(Utilities).GetField("m_TimesOfLastThreeErrorsWithMsgBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Array), 0, 3)
                 Try
                     Body()
                 Catch ex As Exception
