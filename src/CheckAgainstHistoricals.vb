@@ -263,6 +263,9 @@ Public Class CheckAgainstHistoricals
 
             With sdgvMergedData
                 .ColumnCount = 3
+                .Columns(0).Name = ColNames.ModelNames
+                .Columns(1).Name = ColNames.MergedNames
+                .Columns(2).Name = ColNames.HistNames
                 FormatTheDataGridView()
                 .Columns(0).HeaderText = "Open Run Not Found"
                 .Columns(2).HeaderText = "Historical Data Not Found"
