@@ -228,6 +228,8 @@ Public Class ModelJobTests
     Public Sub WellRenamedInTheHistoricalsCheckIsRestoredByCancel()
         TestProgram.Run(
             Sub()
+                ' With no model open, Compare to Historicals opens too; Cancel.
+                AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick, Sub(f) CType(f, CheckAgainstHistoricals).Cancel_Button.PerformClick())
                 Dim W As Well = fMainForm.CreateNewModel("Cancelled").WellElements.Single
                 ' Compare to Historicals (none here): the well's name typed over in the column
                 ' headed by the model's name, Cancel.
