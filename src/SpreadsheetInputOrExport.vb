@@ -82,7 +82,11 @@ Public MustInherit Class SpreadsheetInputOrExport
                 cells(0, 0).Value = ParentCalculation.CurrentDate
             Case Else
                 If SourceEntity Is Nothing Then Throw New ApplicationException("'" & Name & "' needs a source entity for input type " & InputType.ToString & ".")
-                Dim values() As Double = ProfileValues(SourceEntity.ReportingProfile)
+                ' Dates from a range are written at the end of each calculation step, before the
+                ' reporting profiles take the step in: the results profile holds it, by step dates.
+                Dim Profile As DatabaseProductionProfile = SourceEntity.ReportingProfile
+                If ParentCalculation.DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange Then Profile = SourceEntity.ResultsProfile : Profile.DatesArray = ParentModel.MeAsForecastRun.TimeStepArray
+                Dim values() As Double = ProfileValues(Profile)
                 For i As Integer = 0 To values.GetUpperBound(0)
                     If ParentCalculation.Uses_A_RowOfDates Then cells(i, 0).Value = values(i) Else cells(0, i).Value = values(i)
                 Next
