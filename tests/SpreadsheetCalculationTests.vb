@@ -141,6 +141,10 @@ Public Class SpreadsheetCalculationTests
                 Dim Calc As New SpreadsheetCalculation(M, "Calc1") With {.DbSpreadsheetId = Stored.ID}
                 Dim Rate As New SpreadsheetInput(Calc, "Rate") With {.ExcelRange = "Calc!B2", .InputType = SpreadsheetInputOrExport.InputTypes.OilRate, .SourceEntityName = WG.Name}
                 Dim Doubled As New SpreadsheetOutput(Calc, "DoubleOut") With {.ExcelRange = "Calc!C2"}
+                ' A second one with "Use dates from Spreadsheet Range", which writes and reads at the end of each calculation step.
+                Dim ByRange As New SpreadsheetCalculation(M, "Calc2") With {.DbSpreadsheetId = Stored.ID, .DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange, .DateRange = "Calc!A1:A3"}
+                Dim RangeRate As New SpreadsheetInput(ByRange, "Rate2") With {.ExcelRange = "Calc!B3", .InputType = SpreadsheetInputOrExport.InputTypes.OilRate, .SourceEntityName = WG.Name}
+                Dim RangeDoubled As New SpreadsheetOutput(ByRange, "DoubleOut2") With {.ExcelRange = "Calc!C3"}
 
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
                 M.TimeSteps.EndDate = New Date(2030, 7, 1)
@@ -152,11 +156,16 @@ Public Class SpreadsheetCalculationTests
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Run As ForecastRun = M.ForecastDefinitions(0).ForecastRun
                 Dim Oil As DatabaseProductionProfile = Run.NodeFoundFromName(WG.Name, True, True).ReportingProfile
-                Dim Out As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single.GetReportingProfile
+                Dim Out As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single(Function(o) o.Name = "DoubleOut").GetReportingProfile
                 Assert.True(Oil.Oil.RatePerCalendarDay(0) > 0)
                 Assert.Equal(Oil.DatesArray, Out.DatesArray)
                 For i = 0 To 5
                     Assert.Equal(2 * Oil.Oil.RatePerCalendarDay(i), Out.Oil.RatePerCalendarDay(i), 6)
+                Next
+                ' Its point dated at a step's start holds that step's rate (from the second month on, the steps are the report periods).
+                Dim ByStep As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single(Function(o) o.Name = "DoubleOut2").ResultsProfile
+                For i = 1 To 5
+                    Assert.Equal(2 * Oil.Oil.RatePerCalendarDay(i), ByStep.Oil.Array(Array.IndexOf(ByStep.Dates, Oil.Dates(i))), 6)
                 Next
             End Sub)
     End Sub
