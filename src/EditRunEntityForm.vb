@@ -20,6 +20,8 @@ Friend Class EditRunEntityForm
         InitializeComponent()
 
         FormTools.ApplyOSFontFiltered(Me, NextEntityButton, PreviousEntityButton)
+        ' Mono's button sets its DialogResult before its Click handler runs, and Mono's setter closes the dialog at once; there DeleteButton_Click sets OK itself.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then DeleteButton.DialogResult = DialogResult.None
 
         m_GUIEntities = New List(Of EntityInModel)
     End Sub
@@ -256,9 +258,9 @@ Friend Class EditRunEntityForm
 
     Protected Overrides Sub ActOnGuiNeedsUpdating(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            ' Does nothing once a close is under way, meaning DialogResult is no longer None, or
-            ' once the form is disposed.
-            If Me.IsDisposed = True Or Me.DialogResult <> Windows.Forms.DialogResult.None Then Exit Sub
+            ' Does nothing once a close is under way, meaning DialogResult is no longer None, once
+            ' the form is disposed, or once its entity is deleted (Delete keeps the result None on Mono).
+            If Me.IsDisposed = True Or Me.DialogResult <> Windows.Forms.DialogResult.None OrElse MyModelEntity.IsDeleted Then Exit Sub
 
             '2021 - rather than closing, we want to continue to show the form, but read in whatever the user has changed.
             Call ReadFormDataFromEntity()
@@ -536,6 +538,8 @@ Friend Class EditRunEntityForm
                 If currentIndex >= Me.GUIEntities.Count Then currentIndex = 0
                 Me.SetModelEntity(Me.GUIEntities(currentIndex))
                 Me.DialogResult = DialogResult.None
+            Else
+                Me.DialogResult = DialogResult.OK
             End If
 
             entityToDelete = Nothing

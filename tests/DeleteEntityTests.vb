@@ -1,6 +1,7 @@
 ''' <summary>
-''' Deleting wells and nodes as a user does: from the approval table's context menu, and with Home >
-''' Delete Empty Entities, answering Yes to each question the program asks.
+''' Deleting wells and nodes as a user does: from the approval table's context menu, from the edit
+''' form Dialog Edit opens, and with Home > Delete Empty Entities, answering Yes to each question the
+''' program asks.
 ''' </summary>
 <Collection("GUI")>
 Public Class DeleteEntityTests
@@ -70,6 +71,36 @@ Public Class DeleteEntityTests
                 Assert.Equal(Windows.Forms.DialogResult.OK, fMainForm.GUIEditSpecificEntity(NodeA, False))
                 Assert.DoesNotContain(W, CType(fMainForm.GetModelGUI(M).ActiveView, MACTableForm).WellsDGV.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) r.Tag))
             End Sub, "Do you wish to delete 1 Node(s) with 1 sub-node(s) or well(s)?", "Do you wish to delete 1 Well(s)?")
+    End Sub
+
+    ''' <summary>
+    ''' Dialog Edit > Well Element, both wells picked in the Select form and Edit pressed: the edit
+    ''' form's Delete deletes the first well and shows the second, and Delete again deletes the last
+    ''' and closes the form with OK.
+    ''' </summary>
+    <Fact>
+    Public Sub DeleteInTheEditFormMovesToTheNextWellAndClosesAfterTheLast()
+        RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("DialogModel")
+                fMainForm.GUIAddNewEntity(GetType(Well), M, False)
+                AsUser(AddressOf fMainForm.EditWellElementToolStripMenuItem.PerformClick,
+                    Sub(f)
+                        If TypeOf f Is SelectWellForm Then
+                            CType(f, SelectWellForm).SelectAllButton.PerformClick()
+                            CType(f, SelectWellForm).OKButton.PerformClick()
+                            Return
+                        End If
+                        With CType(f, EditWellForm)
+                            .DeleteButton.PerformClick()
+                            Assert.True(.Visible)
+                            Assert.Equal("NewWell_2", .GUIEntities.Single.Name)
+                            .DeleteButton.PerformClick()
+                            Assert.Equal(Windows.Forms.DialogResult.OK, .DialogResult)
+                        End With
+                    End Sub, "Yes", {"Do you wish to delete 'NewWell_1'?", "Do you wish to delete 'NewWell_2'?"})
+                Assert.Equal({"Head Node"}, M.ActiveNetwork.Nodes.Select(Function(n) n.Name))
+            End Sub)
     End Sub
 
     ''' <summary>
