@@ -199,6 +199,8 @@ Friend Class SelectEntityForm
         Me._initializing = True
         InitializeComponent()
         FormTools.ApplyOSFont(Me)
+        ' On Mono the button's result would close the dialog before OKButton_Click could keep it open (see EditRunEntityForm.New).
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then OKButton.DialogResult = DialogResult.None
         ' Add any initialization after the InitializeComponent() call.
         _initializing = False
         Me._selectedEntities = New List(Of EntityInModel)
