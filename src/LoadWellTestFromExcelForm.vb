@@ -25,6 +25,8 @@ Public Class LoadWellTestFromExcelForm
         ' to None to keep the dialog open after a failure.
         CancelButton.DialogResult = DialogResult.Cancel
         OK_Button.DialogResult = DialogResult.OK
+        ' On Mono the button's result would close the dialog before OkButton_Click could keep it open (see EditRunEntityForm.New).
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then OK_Button.DialogResult = DialogResult.None
         ExcelBrowseControl.Initialize("ExcelImportFiles", ftrBrowserMode.Open, "")
         DatabaseBrowseControl.Initialize("Databases", ftrBrowserMode.Open, "")
         WelltestBrowseControl.Initialize(ftrBrowserMode.SaveAs, "", FUTUREDatabase.RecentFolderTypes.SaveSpectre, EvvezoBrowser.TypesToOpen.Spectres, False)
@@ -60,6 +62,7 @@ Public Class LoadWellTestFromExcelForm
         Try
             If Me.LoadWellTestData(errorMessage) Then
                 EvvezoTaskDialog.EvvezoMessageBox.Show("WellTest data successfully loaded.")
+                Me.DialogResult = DialogResult.OK
             Else
                 EvvezoTaskDialog.EvvezoMessageBox.Show(errorMessage, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 UpdateStatusLabel("")
