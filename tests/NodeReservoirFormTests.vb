@@ -82,12 +82,17 @@ Public Class NodeReservoirFormTests
                 Assert.Equal(NodeProperties.PressureCalcTypes.Linear, Props.PressureCalcType)
                 Assert.Equal(50.0, Props.BhpConstant_Fixed)
 
-                ' Calculated into the database, the node is listed for Results > View FPR Chart.
+                ' Calculated into the database, the node is chosen in Results > View FPR Chart, OK:
+                ' its curves open in the charts dock.
                 TestProgram.Calculate(M, 1)
-                Using Fpr As New FPRSelectionForm
-                    Dim Listed = Fpr.EntitiesSelection.Controls.OfType(Of DataGridView).Single.Rows.Cast(Of DataGridViewRow)
-                    Assert.Contains(NewNode.Name, Listed.Select(Function(r) CStr(r.Cells(2).Value)))
-                End Using
+                AsUser(AddressOf fMainForm.ViewFPRChartToolStripButton.PerformClick,
+                       Sub(f)
+                           CType(f, FPRSelectionForm).EntitiesSelection.ChooseListedItems({NewNode.Name})
+                           CType(f, FPRSelectionForm).OK_Button.PerformClick()
+                       End Sub)
+                Dim Chart = CType(fMainForm.ChartsDockPage.ActiveDockedControl, frmFutureFPRChart)
+                Dim Oil = Chart.ChartsInForm.Single(Function(c) c.Parent.Text = "Oil").ListOfLegendSeries.Select(Function(l) l.ChartSeries)
+                Assert.Contains(Oil, Function(s) s.Title.EndsWith("_" & NewNode.Name) AndAlso s.Count > 0)
             End Sub)
     End Sub
 
