@@ -39,27 +39,37 @@ Public Class ResultsTests
     End Function
 
     ''' <summary>
-    ''' Charts opened as View Profiles' OK opens them, each while the Models tab is in front: a chart
-    ''' loads as the dock shows it, and its legend filter shows its series only if it is on screen
-    ''' then, so its own tab of the Charts tab must be in front by then. (The main form is not on
-    ''' screen in the tests, so what is read is which control is in front as the dock shows it.)
+    ''' Results > View Profiles Chart, each time while the Models tab is in front: the run and an
+    ''' entity, OK. A chart loads as the dock shows it, and its legend filter shows its series only
+    ''' if it is on screen then, so its own tab of the Charts tab must be in front by then. (The main
+    ''' form is not on screen in the tests, so what is read is which control is in front as the dock
+    ''' shows it.)
     ''' </summary>
     <Fact>
     Public Sub SecondChartIsInFrontOnItsOwnTabWhenShown()
         TestProgram.Run(
             Sub()
                 Dim Run As DatabaseRun = CalculatedModel("Charted", 0.5).DatabaseRunOpenedFrom
-                Dim InFrontWhenShown As New List(Of Boolean)
+                Dim Shown As New List(Of (Chart As Control, InFront As Boolean))
+                ' The dock puts each chart in a new tab page and shows it there at once.
+                Dim Tabs = fMainForm.ChartsDockPage.Controls.OfType(Of TabControl).Single
+                Dim Added As ControlEventHandler = Sub(s, Page) AddHandler Page.Control.ControlAdded, Sub(p, Chart) Shown.Add((Chart.Control, fMainForm.ActiveDockedControl Is Chart.Control))
+                AddHandler Tabs.ControlAdded, Added
                 For Each Entity In {"NewWell_1", "NewWell_2"}
                     fMainForm.ActiveDock = fMainForm.ModelsDockPage
-                    Dim Chart As New frmFutureProfileChart
-                    Assert.True(Chart.AddProfilesForOneEntity(Run, Entity))
-                    ' The dock puts the chart in its tab page and shows it there at once.
-                    AddHandler Chart.ParentChanged, Sub() If Chart.Parent IsNot Nothing Then InFrontWhenShown.Add(fMainForm.ActiveDockedControl Is Chart)
-                    Chart.ShowOnMainForm(fMainForm.ChartsDockPage)
+                    AsUser(AddressOf fMainForm.ViewProfilesChartToolStripButton.PerformClick,
+                        Sub(f)
+                            With CType(f, frmProfileOnScreen)
+                                .DatabaseBrowseControl.Text = Run.Database.Address
+                                .ModelBrowseControl.Text = Run.LongName
+                                .EntityListTable1.ChooseListedItems({Entity})
+                                .OKbutton.PerformClick()
+                            End With
+                        End Sub)
                 Next
-                Assert.Equal({True, True}, InFrontWhenShown)
-                Assert.Equal(2, fMainForm.ChartsDockPage.GetDockedControls.Count)
+                RemoveHandler Tabs.ControlAdded, Added
+                Assert.Equal({True, True}, Shown.Select(Function(c) c.InFront))
+                Assert.Equal({"NewWell_1", "NewWell_2"}, Shown.Select(Function(c) CType(c.Chart, frmFutureProfileChart).ChartsInForm(0).ListOfLegendSeries(0).EntityName))
             End Sub)
     End Sub
 
