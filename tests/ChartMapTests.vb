@@ -3,47 +3,40 @@ Imports System.Windows.Forms
 Imports FUTURE
 
 ''' <summary>
-''' The chart and map windows, run headless under Xvfb: a profile chart filled as the Results
-''' ribbon fills it and shown as the well and table forms show it (the docked way needs the main
-''' form on screen), and the network map of a model as its map tab shows it.
+''' The chart and map windows, run headless under Xvfb: a well's table profile charted from the
+''' View Chart of its form, and the network map of a model as its map tab shows it.
 ''' </summary>
 <Collection("GUI")>
 Public Class ChartMapTests
 
     <Fact>
-    Public Sub ProfileChartHoldsTheProfileAndExportsAJpeg()
+    Public Sub WellFormsViewChartShowsTheTableProfilesRates()
         RunInProgram(
             Sub(Folder)
-                ' A monthly oil profile over three months, as read from a database run.
-                Dim Profile As New DatabaseProductionProfile With {.EntityName = "W1", .EntityType = "Well", .ParentRun = New DatabaseRun(FutureApp.DBForNewRuns, "History")}
-                Profile.DatesArray = {#1/1/2030#, #2/1/2030#, #3/1/2030#}
-                Profile.Oil.Cumulative = {0, 3100, 5900}
-
-                Dim Jpeg As String = Path.Combine(Folder, "chart.jpg")
-                Dim Rates As Double() = Nothing, Problem As Exception = Nothing
-                Using Chart As New frmFutureProfileChart With {.SingleTypeOfEntities = GetType(Well)}
-                    Assert.True(Chart.AddProfilesForOneEntity(Profile))
-                    ' Once on screen, the chart's values are read and it is exported and closed.
-                    AddHandler Chart.Shown,
-                        Sub()
-                            Try
-                                Dim RatesChart = Chart.ChartsInForm.Single(Function(c) c.Parent.Text = "Cal Day Rates")
-                                Dim Oil = RatesChart.Series.Cast(Of Steema.TeeChart.Styles.Series).Single(Function(s) s.Title = "Oil")
-                                Rates = Enumerable.Range(0, Oil.Count).Select(Function(i) Oil.YValues(i)).ToArray
-                                RatesChart.Export.Image.JPEG.Save(Jpeg)
-                            Catch ex As Exception
-                                Problem = ex
-                            Finally
-                                Chart.Close()
-                            End Try
-                        End Sub
-                    Chart.ShowAsModalDialog(fMainForm)
-                End Using
-                If Problem IsNot Nothing Then Throw Problem
-                Assert.Equal({100.0, 100.0, 0.0}, Rates)
-                Using Img = Drawing.Image.FromFile(Jpeg)
-                    Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg, Img.RawFormat)
-                End Using
+                ' The well's oil, 3100 stb a month from January to April 2020, in a spectre of its database.
+                Dim M As Model = NewModelInNewDatabase(Folder, "Charted")
+                HistoricalSpectre(M.Database, ("NewWell_1", 3100))
+                Dim Rates As Double() = Nothing
+                ' The well's form as a double-click opens it: a table from the spectre, View Chart, Cancel.
+                AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {M.NodeFoundFromName("NewWell_1", True, True)}, False, False),
+                    Sub(f)
+                        If TypeOf f Is EditWellForm Then
+                            With CType(f, EditWellForm)
+                                .wf2_opt_table.PerformClick()
+                                .SSTab1.SelectedTab = .TableTabPage
+                                .tableRunNameBox.Text = "DB:\History"
+                                .viewChartButton.PerformClick()
+                                .Cancel_Button.PerformClick()
+                            End With
+                        Else
+                            ' The chart, on screen: its calendar-day oil rates are read and it is closed.
+                            Dim RatesChart = CType(f, frmFutureProfileChart).ChartsInForm.Single(Function(c) c.Parent.Text = "Cal Day Rates")
+                            Dim Oil = RatesChart.Series.Cast(Of Steema.TeeChart.Styles.Series).Single(Function(s) s.Title = "Oil")
+                            Rates = Enumerable.Range(0, Oil.Count).Select(Function(i) Oil.YValues(i)).ToArray
+                            f.Close()
+                        End If
+                    End Sub)
+                Assert.Equal({100.0, 3100 / 29, 100.0, 0.0}, Rates)
             End Sub)
     End Sub
 
