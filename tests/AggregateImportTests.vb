@@ -46,6 +46,26 @@ Public Class AggregateImportTests
     End Sub
 
     <Fact>
+    Public Sub WellsListedInASheetAreCreatedInTheActiveModel()
+        TestProgram.Run(
+            Sub()
+                Dim Model = fMainForm.CreateNewModel("Import")
+                CreateWellsFromRange(NewWorkbook(Folder, "wells", {"W-1", "Reservoir 1", "Pad A", New Date(2031, 6, 1), 0}, {"W-2", "Res B", "Pad A", Nothing, 1}), "Sheet1!A1:E2", "2 entities created or updated.")
+                Dim W1 As Well = Model.NodeFoundFromName("W-1", True, True), W2 As Well = Model.NodeFoundFromName("W-2", True, True)
+                ' An existing reservoir is reused; a missing reservoir and node are made, the node under the head node.
+                Assert.Same(Model.ReservoirFoundFromName("Reservoir 1"), W1.ParentReservoir)
+                Assert.Equal("Res B", W2.ParentReservoir.Name)
+                Assert.Same(W1.ParentNode, W2.ParentNode)
+                Assert.Same(Model.ActiveNetwork.HeadNode, W1.ParentNode.ParentNode)
+                ' The date column gives the termination date (none if empty), and a status of 0 disables the well.
+                Dim P1 As WellProperties = W1(Model.ActiveScenario), P2 As WellProperties = W2(Model.ActiveScenario)
+                Assert.Equal({New Date(2031, 6, 1), New Date(1900, 1, 1)}, {P1.TerminationDate, P2.TerminationDate})
+                Assert.Equal(NodeStates.Disabled, P1.Status)
+                Assert.NotEqual(NodeStates.Disabled, P2.Status)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AggregatesOfTwoWellsInTwoReservoirsUnderOneNodeAreTheirNamedSums()
         TestProgram.Run(
             Sub()
