@@ -20,7 +20,7 @@ Public Class SpreadsheetCalculationTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>A new .ftrs database, and a workbook: dates in A1:A3 of sheet Calc, C = B * 2.</summary>
+    ''' <summary>A new .ftrs database, and a workbook: dates in A1:A3 of sheet Calc, C = B * 2, M = N.</summary>
     Private Function NewDatabaseAndWorkbook(ByRef Workbook As String) As FUTUREDatabase
         Workbook = Path.Combine(Folder, "Prices.xlsx")
         Dim Book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
@@ -30,6 +30,7 @@ Public Class SpreadsheetCalculationTests
                 .Cells("A" & (i + 1)).Value = New Date(2030, i + 1, 1).ToOADate
             Next
             .Cells("C1:C4").Formula = "=B1*2"
+            .Cells("M1:M4").Formula = "=N1"
         End With
         Book.SaveAs(Workbook, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
         Return NewDatabase(Folder, "Calculations")
@@ -77,7 +78,8 @@ Public Class SpreadsheetCalculationTests
                 Dim M As Model = fMainForm.CreateNewModel("Linked", Db, "1")
 
                 ' The user, in the new calculation's form: Browse, the stored workbook; dates from the
-                ' spreadsheet, Browse, A1:A3; successive rows; an input of 21 in B1, an output from C1; OK.
+                ' spreadsheet, Browse, A1:A3; successive rows; an input of 21 in B1 and the step's date in N1,
+                ' an output from C1; OK.
                 AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(SpreadsheetCalculation), M, True),
                     Sub(f)
                         If TypeOf f Is OpenRunExplorer Then
@@ -101,6 +103,7 @@ Public Class SpreadsheetCalculationTests
                                 .DatesRangeBrowseButton.PerformClick()
                                 .SuccessiveRowsRadioButton.Checked = True
                                 .SdgvWriteInput.Rows.Add("Price", "'Calc'!B1", "Constant", "", 21, "")
+                                .SdgvWriteInput.Rows.Add("Date", "'Calc'!N1", "StepDate", "", "", "")
                                 .SdgvReadOutput.Rows.Add("Revenue", "'Calc'!C1:M1", "ProfileRatesPerCalendarDay", "")
                                 .OK_Button.PerformClick()
                             End With
@@ -121,6 +124,8 @@ Public Class SpreadsheetCalculationTests
                 ' Each step wrote 21 into the next row of the stored workbook's copy and read C = 42 back.
                 Dim Revenue As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.SpreadsheetCalculations.Single.SpreadsheetOutputs.Single.ResultsProfile
                 Assert.Equal({42.0, 42.0}, {Revenue.Oil.RatePerCalendarDay(1), Revenue.Oil.RatePerCalendarDay(2)})
+                ' And its date into N, read back through M.
+                Assert.Equal({1, 2, 3}.Select(Function(Month) New Date(2030, Month, 1).ToOADate), {1, 2, 3}.Select(Function(i) Revenue.ActiveWells(i)))
             End Sub)
     End Sub
 
