@@ -112,10 +112,9 @@ Public Class ProfileStorageTests
                            End With
                        End Sub, Expected:={$"The GUID of 'DB:\Declines' has been changed from {OldGuid} to "})
                 Assert.NotEqual(OldGuid, Spectre.ID)
-                ' The viewer lists its entities, and their profiles read back under the new GUID.
-                Using Viewer As New SpectreViewer(Spectre)
-                    Assert.Contains("NewWell_2", Viewer.EntitiesListBox.Items.Cast(Of Object).Select(Function(i) CStr(i)))
-                End Using
+                ' Opened, its viewer lists its entities in the reports dock, and their profiles read back under the new GUID.
+                fMainForm.OpenDatabaseRun(Spectre, False)
+                Assert.Contains("NewWell_2", CType(fMainForm.ReportsDockPage.ActiveDockedControl, SpectreViewer).EntitiesListBox.Items.Cast(Of Object).Select(Function(i) CStr(i)))
                 Assert.Equal(800.0, Spectre.GetDatabaseProfile("NewWell_2").Oil.RatePerCalendarDay(0), 6)
             End Sub)
     End Sub
