@@ -67,7 +67,12 @@ Public Class MapTests
                 Map.DisplayedMap.Selection.Clear()
                 Map.DisplayedMap.Selection.AddItem(Drawn)
 
-                Map.ApplyShapeToSelectedItems("Ellipse")
+                ' The map item's menu, Item Shape: the ellipse picked (as its swatch's click picks it), OK.
+                AsUser(AddressOf Map.ItemShapeToolStripMenuItem.PerformClick,
+                    Sub(f)
+                        CType(f, ShapeDialog).SelectedShapeID = "Ellipse"
+                        Press(f, "OK")
+                    End Sub)
                 Assert.Equal("Ellipse", N.PictogramProps.ShapeID)
                 Assert.Equal("Ellipse", Drawn.Shape.Id)
             End Sub)
