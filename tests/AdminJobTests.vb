@@ -87,7 +87,7 @@ Public Class AdminJobTests
                 Assert.True(fMainForm.CloseModel(M, False))
                 ' Its explorer, and the model's row selected.
                 Dim Browser As EvvezoBrowser = Explorer(Run.Database.Address)
-                Browser.GetItemByName("Shared").Selected = True
+                SelectRow(Browser, "Shared")
                 AsUser(AddressOf Browser.RunPrivilegeToolStripMenuItem.PerformClick,
                     Sub(f)
                         With CType(f, frmPermissionsForDbRun)

@@ -29,14 +29,6 @@ Public Class DatabaseJobTests
         Return M
     End Function
 
-    ''' <summary>Selects the list's row of that name, as the user's click does.</summary>
-    Private Shared Sub SelectRow(Browser As EvvezoBrowser, Name As String)
-        Browser.ListView.SelectedItems.Clear()
-        Dim Row As ListViewItem = Browser.GetItemByName(Name)
-        Row.Selected = True
-        Browser.ListView.FocusedItem = Row
-    End Sub
-
     Private Shared Function Column(Db As FUTUREDatabase, Sql As String) As List(Of String)
         Return Db.OpenDataTable(Sql, Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
     End Function

@@ -68,12 +68,6 @@ Public Class ExcelTests
             End Sub)
     End Sub
 
-    Private Shared Function NewModel() As Model
-        Dim m As New Model(False)
-        m.SetUpScenarioNetworkEtcForNewRun()
-        Return m
-    End Function
-
     ' The steps of the ribbon's Export Profiles to Excel (ResampleDataAndResultsForm's Save To Excel):
     ' get or create the workbook, find or create the sheet, import the arrays, format the dates, save.
     <Fact>
@@ -129,7 +123,7 @@ Public Class ExcelTests
         End With
         book.SaveAs(file, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
 
-        Dim run As New ForecastRun(NewModel().ForecastDefinitions(0))
+        Dim run As New ForecastRun(TwoWellModel().ForecastDefinitions(0))
         Dim calc As New SpreadsheetCalculation(run, "Calc1") With {
             .DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange,
             .DateRange = "'Calc Sheet'!A1:A3", .UsesSuccessiveRowsOrColumns = True}
@@ -166,7 +160,7 @@ Public Class ExcelTests
         End With
         book.SaveAs(file, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
 
-        Dim run As New ForecastRun(NewModel().ForecastDefinitions(0))
+        Dim run As New ForecastRun(TwoWellModel().ForecastDefinitions(0))
         Dim calc As New SpreadsheetCalculation(run, "Calc1") With {
             .DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange,
             .DateRange = "A1:B1", .UsesSuccessiveRowsOrColumns = True, .Uses_A_RowOfDates = True}

@@ -31,7 +31,7 @@ Public Class ExplorerTests
 
                 ' In its explorer, the model's row selected and Properties pressed: the name typed, OK.
                 Dim Browser As EvvezoBrowser = Explorer(M.Database.Address)
-                Browser.GetItemByName("Alpha").Selected = True
+                SelectRow(Browser, "Alpha")
                 AsUser(AddressOf Browser.PropertiesToolStripMenuItem.PerformClick,
                        Sub(f)
                            TypeIn(CType(f, DBItemPropertiesWindow).NameTextBox, "Delta")
@@ -86,11 +86,10 @@ Public Class ExplorerTests
                 ' the Save As dialog, Save; then OK to the message.
                 fMainForm.OpenDatabaseRun(M(False), False)
                 AsUser(AddressOf fMainForm.OilReservesByWellToolStripMenuItem.PerformClick)
-                Using Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
+                Using Viewer = Docked(Of ReportViewer)()
                     Dim Grid = CType(Viewer.ReportDataGridView.DataSource, DataTable).Rows.Cast(Of DataRow).ToList
                     Assert.Equal(2, Grid.Count)
-                    ' Clicked as a user clicks it; the viewer's dock is not on screen in the tests.
-                    AsUser(Sub() GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.ExportButton, {EventArgs.Empty}),
+                    AsUser(Sub() ClickOn(Viewer.ExportButton),
                            Sub(f) Assert.True(NameFile(f, File)), Expected:={$"Data successfully written to '{File}'"})
 
                     Assert.Equal(m_Folder & "/reports", FutureApp.ExportDirectory)

@@ -67,13 +67,7 @@ Public Class FollowUpHistoryTests
                 Dim W As Well = M.WellElements.Single
                 Assert.Equal(3000.0, W.ParentReservoir.HistoricalProductionProfile.Oil.Cumulative(3), 6)
                 ' WF_1 renamed WF_2 in its edit form, and OK.
-                AsUser(Sub() fMainForm.GUIEditSpecificEntity(W, False),
-                       Sub(f)
-                           With DirectCast(f, EditWellForm)
-                               TypeIn(.wf1_name, "WF_2")
-                               .OK_Button.PerformClick()
-                           End With
-                       End Sub)
+                EditInForm(Of EditWellForm)(W, Sub(F) TypeIn(F.wf1_name, "WF_2"))
                 Assert.Equal("WF_2", W.Name)
                 Assert.Equal(1800.0, W.CumOilAtPredStart, 6)
                 Assert.Equal(1800.0, W.ParentReservoir.HistoricalProductionProfile.Oil.Cumulative(3), 6)

@@ -13,10 +13,6 @@ Public Class ForecastJobTests
 
     Private Const DAYS_PER_YEAR As Double = 365.25
 
-    Private Shared Function Docked(Of T As FutureGUIDockableControl)() As T
-        Return fMainForm.ReportsDockPage.GetDockedControls.OfType(Of T).Last
-    End Function
-
     ''' <summary>
     ''' Add/Edit Forecasts: two forecasts added, the first set as a roll-up and the third as a
     ''' variant of the second, OK; saved, closed and opened again, the model has them so.
@@ -138,7 +134,7 @@ Public Class ForecastJobTests
                 Dim Original As DatabaseProductionProfile = Forecast.GetDatabaseProfile("NewWell_1")
                 fMainForm.OpenDatabaseRun(Forecast, False)
                 Dim Viewer = Docked(Of SpectreViewer)()
-                AsUser(Sub() GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Viewer.MergeAndSaveAsButton, {EventArgs.Empty}),
+                AsUser(Sub() ClickOn(Viewer.MergeAndSaveAsButton),
                     Sub(f)
                         If TypeOf f Is frmSaveAsExplorer Then DirectCast(f, frmSaveAsExplorer).OK_Button.PerformClick() : Return
                         Assert.StartsWith("Specify Minimum Timestep", f.Text)

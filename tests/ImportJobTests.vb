@@ -296,7 +296,7 @@ Public Class ImportJobTests
 
                 ' Opened (as the explorer opens it), the viewer lists a row a THP and water cut with its BHPs.
                 Db.DatabasePipelineFromLongName("DB:\Tubing").Open()
-                Dim Grid = CType(fMainForm.ReportsDockPage.ActiveDockedControl, DBPipelineViewer).DBItemDataGridView
+                Dim Grid = Docked(Of DBPipelineViewer).DBItemDataGridView
                 Assert.Equal({"THP(psi)", "WCT(stb/stb)", "GOR(kscf/stb)", "OTHER", "BHP (psi) at LIQ=100 stb", "BHP (psi) at LIQ=500 stb", "BHP (psi) at LIQ=1000 stb"},
                              Grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText.Replace(Environment.NewLine, "")))
                 Assert.Equal({"100 0 1000 0 1000 1100 1200", "200 0 1000 0 1500 1600 1700", "100 0.5 1000 0 1200 1300 1400", "200 0.5 1000 0 1700 1800 1900"},

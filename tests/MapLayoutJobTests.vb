@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports FUTURE
 
@@ -46,7 +45,7 @@ Public Class MapLayoutJobTests
                     Sub(f)
                         With CType(f, EvvezoExtendedColorDialog)
                             Dim Swatch = .PalettePanel.Controls.Cast(Of Control).First(Function(c) c.BackColor.ToArgb = Drawing.Color.LightBlue.ToArgb)
-                            GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Swatch, {EventArgs.Empty})
+                            ClickOn(Swatch)
                             .OK_Button.PerformClick()
                         End With
                     End Sub)

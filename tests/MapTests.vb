@@ -49,7 +49,7 @@ Public Class MapTests
                 Assert.False(Map.DisplayedMap.ShowGrid)
                 ' The user's click on the box in Map Layout: the check box ticks itself and is clicked.
                 Dim Box As CheckBox = CType(fMainForm.ShowGridlinesToolStripCheckBox.Control, CheckBox)
-                GetType(CheckBox).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Box, {EventArgs.Empty})
+                ClickOn(Box)
                 Assert.True(fMainForm.ShowGridlinesToolStripCheckBox.Checked)
                 Assert.True(Map.DisplayedMap.ShowGrid)
             End Sub)

@@ -21,17 +21,6 @@ Public Class ModelJobTests
         TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
 
-    ''' <summary>Renames the well in its edit form as a double-click opens it: the name typed, the box left, OK.</summary>
-    Private Shared Sub RenameInForm(W As Well, NewName As String)
-        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {W}, False, False),
-               Sub(f)
-                   With CType(f, EditWellForm)
-                       TypeIn(.wf1_name, NewName)
-                       .OK_Button.PerformClick()
-                   End With
-               End Sub)
-    End Sub
-
     <Fact>
     Public Sub SavedAsIntoAnotherDatabaseTheModelReopensFromIt()
         TestProgram.Run(
@@ -67,7 +56,7 @@ Public Class ModelJobTests
                 Dim M As Model = fMainForm.CreateNewModel("Edits")
                 Dim W As Well = M.WellElements.Single
                 For Each NewName In {"A-1", "A-2", "A-3"}
-                    RenameInForm(W, NewName)
+                    EditInForm(Of EditWellForm)(W, Sub(F) TypeIn(F.wf1_name, NewName))
                 Next
                 Assert.Equal("A-3", W.Name)
                 fMainForm.UndoToolStripButton.PerformClick()

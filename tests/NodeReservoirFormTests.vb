@@ -12,19 +12,6 @@ Imports FUTURE
 Public Class NodeReservoirFormTests
 
     ''' <summary>
-    ''' The entity edited in its form as a double-click opens it (frmMainV2.GUIEditEntities, which
-    ''' keeps its forms for the next edit): Edit fills it and OK is pressed; the messages Expected
-    ''' are shown on the way.
-    ''' </summary>
-    Private Shared Sub EditInForm(Of F As EditRunEntityForm)(Entity As EntityInModel, Edit As Action(Of F), ParamArray Expected As String())
-        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {Entity}, False, False),
-               Sub(Form)
-                   Edit(CType(Form, F))
-                   CType(Form, F).OK_Button.PerformClick()
-               End Sub, Expected:=Expected)
-    End Sub
-
-    ''' <summary>
     ''' A model in a new .ftrs database with a node under the head node and a new well under the
     ''' node, added as the ribbon adds them.
     ''' </summary>

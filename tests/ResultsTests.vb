@@ -115,7 +115,7 @@ Public Class ResultsTests
                             .OK_Button.PerformClick()
                         End With
                     End Sub)
-                Dim Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
+                Dim Viewer = Docked(Of ReportViewer)()
                 Dim Table = CType(Viewer.ReportDataGridView.DataSource, DataTable)
                 Assert.Equal({"NewWell_1", "NewWell_2"}, Table.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
                 For Each Row As DataRow In Table.Rows
@@ -140,7 +140,7 @@ Public Class ResultsTests
                 Dim M As Model = CalculatedModel("Impacts", 0.5)
                 fMainForm.OpenDatabaseRun(M.DatabaseRunOpenedFrom, False)
                 AsUser(AddressOf fMainForm.ImpactOfActivityReportToolStripButton.PerformClick)
-                Dim Viewer = CType(fMainForm.ReportsDockPage.ActiveDockedControl, ReportViewer)
+                Dim Viewer = Docked(Of ReportViewer)()
                 Dim Impact As DataRow = CType(Viewer.ReportDataGridView.DataSource, DataTable).Rows.Cast(Of DataRow).Single
                 Assert.Equal({"Head Node", "Facilities mod 1", "PlannedChange"}, {Impact(0), Impact(1), Impact(2)})
                 Assert.Equal(New Date(2031, 1, 1), Impact("Start Date"))

@@ -403,4 +403,35 @@ Friend Module TestProgram
         If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
     End Sub
 
+    ''' <summary>C clicked as a user clicks it, where it is not on screen (the docks and the ribbon's check boxes are not, in the tests).</summary>
+    Friend Sub ClickOn(C As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(C, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
+    ''' The entity edited in its form as a double-click opens it (frmMainV2.GUIEditEntities, which
+    ''' keeps its forms for the next edit): Edit fills it and OK is pressed; the messages Expected
+    ''' are shown on the way.
+    ''' </summary>
+    Friend Sub EditInForm(Of F As EditRunEntityForm)(Entity As EntityInModel, Edit As Action(Of F), ParamArray Expected As String())
+        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {Entity}, False, False),
+               Sub(Form)
+                   Edit(CType(Form, F))
+                   CType(Form, F).OK_Button.PerformClick()
+               End Sub, Expected:=Expected)
+    End Sub
+
+    ''' <summary>Selects the explorer list's row of that name, as the user's click does.</summary>
+    Friend Sub SelectRow(Browser As EvvezoBrowser, Name As String)
+        Browser.ListView.SelectedItems.Clear()
+        Dim Row As ListViewItem = Browser.GetItemByName(Name)
+        Row.Selected = True
+        Browser.ListView.FocusedItem = Row
+    End Sub
+
+    ''' <summary>The viewer in front in the reports dock, where a report or a database item opens.</summary>
+    Friend Function Docked(Of T As FutureGUIDockableControl)() As T
+        Return CType(fMainForm.ReportsDockPage.ActiveDockedControl, T)
+    End Function
+
 End Module

@@ -121,14 +121,11 @@ Public Class WellDeclineTests
                 For Each Reopen In {False, True}
                     If Reopen Then M = CloseSavingAndReopen(M)
                     For Each b In {"0.3", "5", "1", "5"}
-                        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {M.NodeFoundFromName("W" & b, True, True)}, False, False),
-                            Sub(f)
-                                With CType(f, EditWellForm)
-                                    .SSTab1.SelectedTab = ._SSTab1_OilDeclineTabPage
-                                    Assert.Equal(b, .b_rateTextBox.Text)
-                                    TypeIn(.b_rateTextBox, b)
-                                    .OK_Button.PerformClick()
-                                End With
+                        EditInForm(Of EditWellForm)(M.NodeFoundFromName("W" & b, True, True),
+                            Sub(F)
+                                F.SSTab1.SelectedTab = F._SSTab1_OilDeclineTabPage
+                                Assert.Equal(b, F.b_rateTextBox.Text)
+                                TypeIn(F.b_rateTextBox, b)
                             End Sub)
                     Next
                 Next
