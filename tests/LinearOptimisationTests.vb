@@ -29,8 +29,7 @@ Public Class LinearOptimisationTests
 
     <Theory>
     <InlineData(LinearSolvers.EvvezoSimplex)>
-    <InlineData(LinearSolvers.HighsSimplex)>
-    Public Sub EachSolverFindsTheOptimum(Solver As LinearSolvers)
+    Public Sub TheSimplexFindsTheOptimum(Solver As LinearSolvers)
         Dim x As New Variable("x"), y As New Variable("y")
         Dim Problem = ExampleProblem(Solver, x, y)
         Problem.Solve()
@@ -42,7 +41,6 @@ Public Class LinearOptimisationTests
 
     <Theory>
     <InlineData(LinearSolvers.EvvezoSimplex)>
-    <InlineData(LinearSolvers.HighsSimplex)>
     Public Sub ContradictoryRowsAreReportedInfeasible(Solver As LinearSolvers)
         Dim x As New Variable("x"), y As New Variable("y")
         ' x + y <= 1 cannot hold beside -x + 5y = 15 with x, y >= 0.

@@ -44,6 +44,8 @@ Public Class NodeReservoirFormTests
                 ' The new well could give 1000 stb/day of liquid; the node takes 600 of it, and uses
                 ' its base load of power.
                 TestProgram.Calculate(Opened, 1)
+                ' Saved again for the calculation, the opened model replaced its run.
+                Assert.Equal({"Field N"}, Opened.Database.Folders("1").DbRuns.Where(Function(r) r.RunType = DatabaseRun.RunTypes.Model).Select(Function(r) r.Name))
                 Dim Profile As DatabaseProductionProfile = Opened.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(Manifold.Name, False, True).ReportingProfile
                 Assert.Equal(600, Profile.Liquid.RatePerCalendarDay(0), 6)
                 Assert.Equal(100, Profile.PowerUsed.RatePerCalendarDay(0), 6)

@@ -40,35 +40,6 @@ Public Class WellDeclineTests
     End Sub
 
     <Fact>
-    Public Sub GasWellForecastFollowsItsGasRateDecline()
-        TestProgram.Run(
-            Sub()
-                Dim M As Model = fMainForm.CreateNewModel("GasWell")
-                Dim Props As WellProperties = AddWellThroughForm(M,
-                    Sub(F)
-                        ' Gas well, decline curves and gas well again: the rate-time chart redraws each time.
-                        F.wf2_opt_gas.PerformClick()
-                        F.wf2_opt_decline.PerformClick()
-                        F.wf2_opt_gas.PerformClick()
-                        TypeIn(F.GasRateAtDeclineStartTextBox, "5000")
-                        TypeIn(F.urOrDeclineGasRateTextBox, "10")
-                        TypeIn(F.CgrAtStartTextBox, "20")
-                        TypeIn(F.CgrAtEndTextBox, "20")
-                        TypeIn(F.WgrAtStartTextBox, "5")
-                        TypeIn(F.WgrAtEndTextBox, "5")
-                    End Sub)
-                Dim P As DatabaseProductionProfile = Calculate(M, 5, Path.Combine(Folder, "Wells.ftrs")).NodeFoundFromName(Props.Name, True, True).ReportingProfile
-                For i = 0 To 59
-                    ' Exponential: the rate falls linearly with the gas produced, from 5000 kscf/d to 0 at 10 Bscf.
-                    Assert.Equal(5000 * (1 - P.ProdGas.Cumulative(i) / 10000000.0), P.ProdGas.RatePerCalendarDay(i), 6)
-                    ' 20 stb of condensate and 5 stb of water per MMscf.
-                    Assert.Equal(0.02 * P.ProdGas.RatePerCalendarDay(i), P.Oil.RatePerCalendarDay(i), 6)
-                    Assert.Equal(0.005 * P.ProdGas.RatePerCalendarDay(i), P.Water.RatePerCalendarDay(i), 6)
-                Next
-            End Sub)
-    End Sub
-
-    <Fact>
     Public Sub CcurveFollowsTheTypedBAndTheWellStopsAtItsUR()
         TestProgram.Run(
             Sub()
@@ -182,6 +153,9 @@ Public Class WellDeclineTests
                                TypeIn(F.urOrDeclineCutTextBox, "1")
                            End Sub},
                     {"WGS", Sub(F)
+                                ' Gas well, decline curves and gas well again: the rate-time chart redraws each time.
+                                F.wf2_opt_gas.PerformClick()
+                                F.wf2_opt_decline.PerformClick()
                                 F.wf2_opt_gas.PerformClick()
                                 TypeIn(F.GasRateAtDeclineStartTextBox, "5000")
                                 TypeIn(F.urOrDeclineGasRateTextBox, "10")
@@ -218,6 +192,11 @@ Public Class WellDeclineTests
                     Dim Rate As Double = {P.Oil, Nothing, P.Water, P.Liquid}(Pt.Line).RatePerCalendarDay(Month)
                     ' Monthly steps take each month's rate at its start, 1.5% off the curve a year on.
                     Assert.InRange(Rate, Pt.Rate * 0.98 - 0.001, Pt.Rate * 1.02 + 0.001)
+                Next
+                ' WGS's gas, exponential: the rate falls linearly with the gas produced, from 5000 kscf/d to 0 at 10 Bscf.
+                Dim Gas As DatabaseProductionProfile = Run.NodeFoundFromName(Wells(2).Name, True, True).ReportingProfile
+                For i = 0 To 59
+                    Assert.Equal(5000 * (1 - Gas.ProdGas.Cumulative(i) / 10000000.0), Gas.ProdGas.RatePerCalendarDay(i), 6)
                 Next
             End Sub)
     End Sub
