@@ -2,8 +2,7 @@ Imports System.IO
 Imports FUTURE
 
 ''' <summary>
-''' The Excel jobs: exporting profiles to a workbook, and a spreadsheet calculation that writes
-''' inputs and reads its formula results back.
+''' The Excel jobs: exporting profiles to a workbook, and a spreadsheet calculation with a row of dates.
 ''' </summary>
 Public Class ExcelTests
     Implements IDisposable
@@ -18,12 +17,6 @@ Public Class ExcelTests
     Public Sub Dispose() Implements IDisposable.Dispose
         TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
-
-    Private Shared Function NewModel() As Model
-        Dim m As New Model(False)
-        m.SetUpScenarioNetworkEtcForNewRun()
-        Return m
-    End Function
 
     ''' <summary>
     ''' Results > Export Profiles to Excel on a calculated model: its database and run, a well, Save
@@ -71,7 +64,7 @@ Public Class ExcelTests
         End With
         book.SaveAs(file, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
 
-        Dim run As New ForecastRun(NewModel().ForecastDefinitions(0))
+        Dim run As New ForecastRun(TwoWellModel().ForecastDefinitions(0))
         Dim calc As New SpreadsheetCalculation(run, "Calc1") With {
             .DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange,
             .DateRange = "A1:B1", .UsesSuccessiveRowsOrColumns = True, .Uses_A_RowOfDates = True}

@@ -12,19 +12,6 @@ Imports FUTURE
 Public Class NodeReservoirFormTests
 
     ''' <summary>
-    ''' The entity edited in its form as a double-click opens it (frmMainV2.GUIEditEntities, which
-    ''' keeps its forms for the next edit): Edit fills it and OK is pressed; the messages Expected
-    ''' are shown on the way.
-    ''' </summary>
-    Private Shared Sub EditInForm(Of F As EditRunEntityForm)(Entity As EntityInModel, Edit As Action(Of F), ParamArray Expected As String())
-        AsUser(Sub() fMainForm.GUIEditEntities(New List(Of EntityInModel) From {Entity}, False, False),
-               Sub(Form)
-                   Edit(CType(Form, F))
-                   CType(Form, F).OK_Button.PerformClick()
-               End Sub, Expected:=Expected)
-    End Sub
-
-    ''' <summary>
     ''' A model in a new .ftrs database with a node under the head node and a new well under the
     ''' node, added as the ribbon adds them.
     ''' </summary>
@@ -57,6 +44,8 @@ Public Class NodeReservoirFormTests
                 ' The new well could give 1000 stb/day of liquid; the node takes 600 of it, and uses
                 ' its base load of power.
                 TestProgram.Calculate(Opened, 1)
+                ' Saved again for the calculation, the opened model replaced its run.
+                Assert.Equal({"Field N"}, Opened.Database.Folders("1").DbRuns.Where(Function(r) r.RunType = DatabaseRun.RunTypes.Model).Select(Function(r) r.Name))
                 Dim Profile As DatabaseProductionProfile = Opened.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(Manifold.Name, False, True).ReportingProfile
                 Assert.Equal(600, Profile.Liquid.RatePerCalendarDay(0), 6)
                 Assert.Equal(100, Profile.PowerUsed.RatePerCalendarDay(0), 6)
