@@ -60,10 +60,16 @@ Public MustInherit Class DeclineModel
     Public Area As Double
     Public MovableHCIIP As Double = 1000000.0
     ''' <summary>
-    ''' True once the edit forms' b box is left without a number (the forms then keep the box's
-    ''' text); a b set through bc, as the box's bh does on a C-curve, makes it False again.
+    ''' Always False: a b box left without a number leaves the decline its own b, which the edit
+    ''' forms then show (they keep the box's text, which may be another well's b, only when True).
     ''' </summary>
-    Public UseDefaultBc As Boolean
+    Public Property UseDefaultBc As Boolean
+        Get
+            Return False
+        End Get
+        Set(value As Boolean)
+        End Set
+    End Property
     Private m_PredictionStartOption As ParameterSpecification = ParameterSpecification.UserSpecified
     ' Current point
     Private m_CumHydrocarbon As Double
@@ -114,7 +120,6 @@ Public MustInherit Class DeclineModel
         End Get
         Set(value As Double)
             If m_Equation = DeclineEquation.ftHyperbolic Then m_bh = Math.Min(0.999, Math.Max(0.001, value)) Else m_bc = value
-            UseDefaultBc = False
         End Set
     End Property
     ''' <summary>
@@ -196,7 +201,9 @@ Public MustInherit Class DeclineModel
             Return m_TechnicalUR
         End Get
         Set(value As Double)
-            If m_Equation = DeclineEquation.ftCcurve Then MovableHCIIP = value Else m_TechnicalUR = value
+            ' A C-curve's UR is MovableHCIIP, also when given before the equation (as the database's load does).
+            If m_Equation <> DeclineEquation.ftCcurve Then m_TechnicalUR = value
+            MovableHCIIP = value
             OnParametersChanged()
         End Set
     End Property
@@ -749,8 +756,8 @@ Public MustInherit Class DeclineModel
     End Sub
     ''' <summary>
     ''' Sets the plateau value and TechnicalUR so that the curve passes through (Q1, Rate1) and
-    ''' (Q2, Rate2), by bisection on TechnicalUR. A rate on a C-curve takes Q2 as MovableHCIIP and
-    ''' passes through (Q1, Rate1).
+    ''' (Q2, Rate2), by bisection on TechnicalUR. A C-curve takes Q2 as MovableHCIIP; a rate on one
+    ''' also passes through (Q1, Rate1).
     ''' </summary>
     Public Sub Set_Plateau_dQ_dXandTechURFromTwoPointsIn_Q_and_dQ_dX(ByVal Q1 As Double, ByVal Rate1 As Double, ByVal Q2 As Double, ByVal Rate2 As Double)
         If m_Equation = DeclineEquation.ftCcurve AndAlso TypeOf Me Is DeclineModel_Rate AndAlso Rate1 > 0 AndAlso Q2 > 0 Then
@@ -760,6 +767,7 @@ Public MustInherit Class DeclineModel
             OnParametersChanged()
             Exit Sub
         End If
+        If m_Equation = DeclineEquation.ftCcurve AndAlso Q2 > 0 Then MovableHCIIP = Q2
         If m_Equation = DeclineEquation.ftCcurve OrElse Q1 = Q2 OrElse Rate1 <= 0 Then Exit Sub
         If Q2 < Q1 Then
             Dim t As Double = Q1 : Q1 = Q2 : Q2 = t
@@ -817,7 +825,6 @@ Public MustInherit Class DeclineModel
             ac = .ac : m_bc = .m_bc : cc = .cc
             Area = .Area
             MovableHCIIP = .MovableHCIIP
-            UseDefaultBc = .UseDefaultBc
             m_PredictionStartOption = .m_PredictionStartOption
             m_CumHydrocarbon = .m_CumHydrocarbon
             m_dQ_dX = .m_dQ_dX
