@@ -73,13 +73,15 @@ Public Class WellDeclineTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("CcurveB")
+                Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Wells.ftrs")))
                 ' 2000 * (1 + e^a) / (1 + e^(a + b Np/UR)), a = -2, UR 3 MM stb.
                 Dim Curve = Function(b As Double, Np As Double) 2000 * (1 + Math.Exp(-2)) / (1 + Math.Exp(-2 + b * Np / 3000000.0))
-                Dim Props As WellProperties = AddWellThroughForm(M,
+                AddWellThroughForm(M,
                     Sub(F)
                         TypeIn(F.OilRateAtDeclineStartTextBox, "2000")
                         TypeIn(F.urOrDeclineRateTextBox, "3")
-                        ' The water cut reaches 100% only at 100 MM stb.
+                        ' A C-curve water cut on a UR of 100 MM stb, a = 0 and b = 1: WOR = e^(Np/100 MM).
+                        F.optionCcurveCut.PerformClick()
                         TypeIn(F.urOrDeclineCutTextBox, "100")
                         F.optionCcurveRate.PerformClick()
                         Assert.Equal("2000", F.OilRateAtDeclineStartTextBox.Text)
@@ -88,20 +90,23 @@ Public Class WellDeclineTests
                             TypeIn(F.b_rateTextBox, CStr(b))
                             Assert.Equal(Curve(b, 1000000.0), F.DataWellSegment.ProductionModel.ChartOilRateFromCumulative(1000000.0), 6)
                         Next
-                    End Sub)
-                ' The forecast follows the curve until 3 MM stb are produced (day 1628), then the well stops.
-                Dim P As DatabaseProductionProfile = Calculate(M, 5, Path.Combine(Folder, "Wells.ftrs")).NodeFoundFromName(Props.Name, True, True).ReportingProfile
+                    End Sub, "WC")
+                ' Saved, closed and opened again (issue 71), the model's forecast follows the curves the form
+                ' showed: the oil rate's until 3 MM stb are produced (day 1628), then the well stops.
+                Dim P As DatabaseProductionProfile = Calculate(CloseSavingAndReopen(M), 5).NodeFoundFromName("WC", True, True).ReportingProfile
                 For i = 0 To 59
                     Assert.Equal(If(P.Oil.Cumulative(i) < 3000000.0, Curve(1, P.Oil.Cumulative(i)), 0), P.Oil.RatePerCalendarDay(i), 6)
+                    Assert.Equal(P.Oil.RatePerCalendarDay(i) * Math.Exp(P.Oil.Cumulative(i) / 100000000.0), P.Water.RatePerCalendarDay(i), 6)
                 Next
                 Assert.Equal(0.0, P.Oil.RatePerCalendarDay(59))
             End Sub)
     End Sub
 
     ''' <summary>
-    ''' Wells with a typed b (C-curve 5 and 1, hyperbolic 0.3; each box emptied first) opened one
-    ''' after the other through Dialog Edit, before and after the model is saved, closed and
-    ''' reopened: each shows its own b, which leaving the box keeps (issue 60).
+    ''' Wells with a typed b (C-curve 5 and 1, hyperbolic 0.3; each box emptied first, and left with
+    ''' "abc" after it, with no message) opened one after the other through Dialog Edit, before and
+    ''' after the model is saved, closed and reopened: each shows its own b, which leaving the box
+    ''' keeps (issues 60 and 71).
     ''' </summary>
     <Fact>
     Public Sub TypedBIsShownForEachWellWhenOpenedAgain()
@@ -116,6 +121,7 @@ Public Class WellDeclineTests
                             If b = "0.3" Then F.optionHyperbolicRate.PerformClick() Else F.optionCcurveRate.PerformClick()
                             TypeIn(F.b_rateTextBox, "")
                             TypeIn(F.b_rateTextBox, b)
+                            TypeIn(F.b_rateTextBox, "abc")
                         End Sub, "W" & b)
                 Next
                 For Each Reopen In {False, True}
