@@ -27,6 +27,7 @@ Public Class StartPathTests
                 Dim Main As frmMainV2 = Nothing
                 ' Answers EnterPinForm and New FTRS's file dialog as the user does; any other dialog or a message fails the test.
                 Try
+                    ClearErrorBoxes()
                     AsUser(
                         Sub()
                             Main = New frmMainV2

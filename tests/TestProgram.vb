@@ -23,9 +23,8 @@ Friend Module TestProgram
         Dim Failure As Exception = Nothing
         Dim Done As IAsyncResult = m_Thread.BeginInvoke(New MethodInvoker(
             Sub()
-                ' As at the program's start, no error box was shown in the last 10 s (it shows at most three in 10 s).
-                Array.Clear(CType(GetType(Utilities).GetField("m_TimesOfLastThreeErrorsWithMsgBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Array), 0, 3)
                 Try
+                    ClearErrorBoxes()
                     Body()
                 Catch ex As Exception
                     Failure = ex
@@ -38,7 +37,13 @@ Friend Module TestProgram
             m_Thread.BeginInvoke(New MethodInvoker(Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(Sub(f) f.Close())))
             Assert.True(False, "Still running after a minute: a modal dialog is open. Open forms: " & String.Join("; ", Open))
         End If
+        m_Thread.EndInvoke(Done)
         If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
+    End Sub
+
+    ''' <summary>As at the program's start, no error box was shown in the last 10 s (it shows at most three in 10 s).</summary>
+    Friend Sub ClearErrorBoxes()
+        Array.Clear(CType(GetType(Utilities).GetField("m_TimesOfLastThreeErrorsWithMsgBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Array), 0, 3)
     End Sub
 
     ''' <summary>

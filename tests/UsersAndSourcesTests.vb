@@ -76,35 +76,33 @@ Public Class UsersAndSourcesTests
             End Sub)
     End Sub
 
-    <Fact>
-    Public Sub FailedFtrlAndMdbOpensLogThatTheSourceIsNotAvailableHere()
+    <Theory>
+    <InlineData("Server.ftrl", "SQL Server databases are not available on this machine")>
+    <InlineData("Production.mdb", ".udl databases are not available on this machine")>
+    Public Sub FailedFtrlAndMdbOpensLogThatTheSourceIsNotAvailableHere(Name As String, NotAvailable As String)
         TestProgram.Run(
             Sub()
-                Dim Ftrl = Path.Combine(Folder, "Server.ftrl"), Mdb = Path.Combine(Folder, "Production.mdb")
-                Call New FtrlContent With {.FileAddress = Ftrl, .FilePassword = GenericDatabase.FtrlFilePassword,
-                    .DatabaseType = DatabaseType.ftMicrosoftSQLServer, .ServerName = "127.0.0.1", .DatabaseName = "Fields",
-                    .UserName = "planner", .DatabasePassword = "x", .Port = 1}.WriteToFile()
-                File.WriteAllText(Mdb, "")
+                Dim Source = Path.Combine(Folder, Name)
+                If Name.EndsWith(".ftrl") Then
+                    Call New FtrlContent With {.FileAddress = Source, .FilePassword = GenericDatabase.FtrlFilePassword,
+                        .DatabaseType = DatabaseType.ftMicrosoftSQLServer, .ServerName = "127.0.0.1", .DatabaseName = "Fields",
+                        .UserName = "planner", .DatabasePassword = "x", .Port = 1}.WriteToFile()
+                Else
+                    File.WriteAllText(Source, "")
+                End If
 
-                ' Opened with File > Open Database, their messages answered: the error, the explorer's
-                ' (only logged for the .mdb, the fourth error in ten seconds) and that it could not be
-                ' opened. The message logged says plainly the source can't be opened here: no
-                ' connection was tried. Read are the entries logged since the last read: background
+                ' Opened with File > Open Database, its messages answered: the error, the explorer's
+                ' and that it could not be opened. The message logged says plainly the source can't be
+                ' opened here: no connection was tried. Read are the entries logged since: background
                 ' maintenance of a database closed earlier may log its own at any time.
-                Dim Seen = 0
-                Dim LoggedSince = Function()
-                                      FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
-                                      Dim Texts = FutureApp.DBForUndoChanges.OpenDataTable("SELECT TextOfEntry FROM LogEntries ORDER BY rowid", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
-                                      Dim Since = String.Join(vbLf, Texts.Skip(Seen))
-                                      Seen = Texts.Count
-                                      Return Since
-                                  End Function
-                LoggedSince()
-                For Each Source In {(Ftrl, {"SQL Server databases are not available on this machine", $"Unable to open database '{Ftrl}'"}), (Mdb, {".udl databases are not available on this machine"})}
-                    AsUser(AddressOf fMainForm.OpenDatabaseBrowseToolStripMenuItem.PerformClick, Sub(f) Assert.True(NameFile(f, Source.Item1)),
-                           Expected:=Source.Item2.Concat({$"'{Source.Item1}' could not be opened."}).ToArray)
-                    Assert.Contains(Source.Item2(0), LoggedSince())
-                Next
+                Dim Logged = Function()
+                                 FutureApp.DBForUndoChanges.PauseUntilBackgroundTransactionsExecuted("")
+                                 Return FutureApp.DBForUndoChanges.OpenDataTable("SELECT TextOfEntry FROM LogEntries ORDER BY rowid", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList
+                             End Function
+                Dim Seen = Logged().Count
+                AsUser(AddressOf fMainForm.OpenDatabaseBrowseToolStripMenuItem.PerformClick, Sub(f) Assert.True(NameFile(f, Source)),
+                       Expected:={NotAvailable, $"Unable to open database '{Source}'", $"'{Source}' could not be opened."})
+                Assert.Contains(NotAvailable, String.Join(vbLf, Logged().Skip(Seen)))
             End Sub)
     End Sub
 
