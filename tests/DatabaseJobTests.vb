@@ -173,7 +173,7 @@ Public Class DatabaseJobTests
                 Dim Kept As Integer = Column(Db, "SELECT Well FROM GUIWells WHERE Run IN (SELECT Run FROM Runs)").Count
 
                 ' Run Maintenance Now: the database's file given in its dialog, Open.
-                AsUser(AddressOf fMainForm.RunMaintenanceNowToolStripButton.PerformClick, Sub(f) NameFile(f, Db.Address))
+                AsUser(AddressOf fMainForm.RunMaintenanceNowToolStripButton.PerformClick, Sub(f) Assert.True(NameFile(f, Db.Address)))
                 Dim Waited As Stopwatch = Stopwatch.StartNew
                 While Column(Db, Orphans).Count > 0 AndAlso Waited.ElapsedMilliseconds < 10000
                     Threading.Thread.Sleep(200)

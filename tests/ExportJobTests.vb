@@ -144,7 +144,7 @@ Public Class ExportJobTests
                 Dim Map As EntityMapGUI = MapOf(M)
                 Dim Shown As Drawing.RectangleF = If(ViewOnly, Map.TabbedDiagramView1.Viewport, Map.MainMap.Bounds)
                 Dim File As String = Path.Combine(Folder, "map.png")
-                AsUser(AddressOf If(ViewOnly, fMainForm.ExportViewToolStripButton, fMainForm.ExportMapToolStripButton).PerformClick, Sub(f) NameFile(f, File), Expected:={"'Production Network 1' map successfully exported to"})
+                AsUser(AddressOf If(ViewOnly, fMainForm.ExportViewToolStripButton, fMainForm.ExportMapToolStripButton).PerformClick, Sub(f) Assert.True(NameFile(f, File)), Expected:={"'Production Network 1' map successfully exported to"})
                 Using Img = Drawing.Image.FromFile(File)
                     Assert.Equal(Drawing.Imaging.ImageFormat.Png, Img.RawFormat)
                     Dim Scale As Single = Map.MainMap.PixelsPerUnit

@@ -432,12 +432,11 @@ Public Class ImportJobTests
                 Assert.True(Forecast.UseCompressedProfiles)
 
                 ' The form offers the active model: OK.
-                Dim Messages = AsUser(AddressOf fMainForm.UncompressProfileToolStripButton.PerformClick, Sub(f) CType(f, UncompressProfilesForm).OK_Button.PerformClick(), Expected:={" profiles written uncompressed."})
+                AsUser(AddressOf fMainForm.UncompressProfileToolStripButton.PerformClick, Sub(f) CType(f, UncompressProfilesForm).OK_Button.PerformClick(), Expected:={"4 profiles written uncompressed."})
 
                 M.Database.PauseUntilBackgroundTransactionsExecuted("")
                 Dim Rows = M.Database.OpenDataTable("SELECT Run, Name, DatePoint, OilPerCalendarDay FROM CumulativesandPressures ORDER BY Name, DatePoint", Nothing).Rows.Cast(Of DataRow).ToList
-                Dim Names = Rows.Select(Function(r) CStr(r("Name"))).Distinct.ToList
-                Assert.Equal({$"{Names.Count} profiles written uncompressed."}, Messages)
+                Assert.Equal({"Head Node", "NewWell_1", "NewWell_2", "Reservoir 1"}, Rows.Select(Function(r) CStr(r("Name"))).Distinct)
                 Assert.All(Rows, Sub(r) Assert.Equal(Forecast.ID, CStr(r("Run"))))
                 Dim Well = Rows.Where(Function(r) CStr(r("Name")) = "NewWell_1").ToList
                 Assert.Equal(Forecast.GetDatabaseProfile("NewWell_1").Dates, Well.Select(Function(r) CDate(r("DatePoint"))))

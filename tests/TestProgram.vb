@@ -153,12 +153,13 @@ Friend Module TestProgram
     ''' <summary>
     ''' Runs Act as a user at the dialogs it opens (modal ones, and the calculation's progress window
     ''' the main form owns), each met each time it is shown: a message box or task dialog (not an input box) has
-    ''' its message noted and is answered with the button Reply names if it has one, else its default; another dialog
+    ''' its message noted and is answered with the button Reply names (a box without it fails the test), or if
+    ''' none is named with No if it has one, else its default; another dialog
     ''' is posted to Answer, as a click is. A failure of Answer (or no Answer) closes its dialog and
     ''' fails the test, and so do messages other than Expected: each in turn holds the text expected in its
     ''' place. Returns the messages.
     ''' </summary>
-    Friend Function AsUser(Act As Action, Optional Answer As Action(Of Form) = Nothing, Optional Reply As String = "No", Optional Expected As String() = Nothing) As List(Of String)
+    Friend Function AsUser(Act As Action, Optional Answer As Action(Of Form) = Nothing, Optional Reply As String = Nothing, Optional Expected As String() = Nothing) As List(Of String)
         Dim Met As New HashSet(Of Form), Messages As New List(Of String), Failure As Exception = Nothing
         Dim User As New Timer With {.Interval = 100}
         AddHandler User.Tick,
@@ -171,7 +172,14 @@ Friend Module TestProgram
                     If Painted IsNot Nothing OrElse f.GetType Is GetType(Form) AndAlso GetControls(f, GetType(TextBox)).Count = 0 Then
                         Messages.Add(If(Painted?.GetValue(f), String.Join(" ", GetControls(f, GetType(Label)).Select(Function(l) l.Text))))
                         Dim Buttons = GetControls(f, GetType(Button)).Cast(Of Button)
-                        f.BeginInvoke(New MethodInvoker(AddressOf If(Buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = Reply), If(TryCast(f.AcceptButton, Button), Buttons.First)).PerformClick))
+                        Dim Pressed = Buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = If(Reply, "No"))
+                        If Reply Is Nothing Then Pressed = If(Pressed, If(TryCast(f.AcceptButton, Button), Buttons.First))
+                        If Pressed Is Nothing Then
+                            Failure = If(Failure, New Xunit.Sdk.XunitException($"No {Reply} on the box: {Messages.Last}"))
+                            f.Close()
+                        Else
+                            f.BeginInvoke(New MethodInvoker(AddressOf Pressed.PerformClick))
+                        End If
                     Else
                         f.BeginInvoke(New MethodInvoker(
                             Sub()
