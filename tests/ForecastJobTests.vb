@@ -48,18 +48,8 @@ Public Class ForecastJobTests
     Public Sub CalculationIsCancelledFromItsProgressWindow()
         RunInProgram(
             Sub(Folder)
-                Dim M As Model = NewModelInNewDatabase(Folder, "Field F"), Progress As CalculationProgress = Nothing
-                M.TimeSteps.StartDate = New Date(2030, 1, 1)
-                M.TimeSteps.EndDate = New Date(2230, 1, 1)
-                Assert.True(M.FileSaveFromGUI(False, False))
-                AsUser(Sub() M.Calculate(M.DateOfLastComputation),
-                    Sub(f)
-                        Progress = DirectCast(f, CalculationProgress)
-                        Progress.cancelBtn.PerformClick()
-                    End Sub)
-                M.Database.PauseUntilBackgroundTransactionsExecuted("")
-                Dim Run As ForecastRun = M.ForecastDefinitions(0).ForecastRun
-                Assert.True(Progress.IsDisposed)
+                Dim Run As ForecastRun = Calculate(NewModelInNewDatabase(Folder, "Field F"), 200, Cancel:=True)
+                Assert.Empty(Application.OpenForms.OfType(Of CalculationProgress))
                 Assert.InRange(Run.CurrentTimeStepIndex, 1, Run.NumberOfCalculationSteps - 1)
             End Sub)
     End Sub

@@ -21,63 +21,89 @@ Public Class ForecastVariantTests
 
     <Fact>
     Public Sub VariantIgnoringTheNodeCapAndItsDifferenceForecastHoldTheirOwnProfiles()
-        Dim M As Model = TwoWellModel()
-        ' The head node is capped at 1200 stb/d (as EditNodeForm stores it); the variant ignores
-        ' node constraints (as ForecastsForm's OK sets a child row), and the difference forecast
-        ' takes it from the standard forecast (as DifferenceForecastsForm's OK).
-        CType(M.Networks(0).HeadNode(M.ActiveScenario), NodeProperties).OilConstraint = 1200
-        Dim Standard As ForecastDefinition = M.ForecastDefinitions(0)
-        Dim Uncapped As New ForecastDefinition(M, "Uncapped") With {.IgnoreNodeConstraints = True, .ParentStandardForecast = Standard}
-        Dim Difference As New DifferenceForecast(M, "Difference") With {.MinuendForecastName = Standard.Name, .SubtrahendForecastName = Uncapped.Name, .Enabled = True}
-        Calculate(M, 2, Path.Combine(Folder, "Variants.ftrs"))
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Variants"))
+                ' The head node is capped at 1200 stb/d (as EditNodeForm stores it); the variant ignores
+                ' node constraints (as ForecastsForm's OK sets a child row).
+                CType(M.Networks(0).HeadNode(M.ActiveScenario), NodeProperties).OilConstraint = 1200
+                Dim Standard As ForecastDefinition = M.ForecastDefinitions(0)
+                Dim Uncapped As New ForecastDefinition(M, "Uncapped") With {.IgnoreNodeConstraints = True, .ParentStandardForecast = Standard}
+                ' Home > Difference Forecasts: a row of the standard forecast minus the variant, enabled, OK.
+                AsUser(AddressOf fMainForm.DifferenceForecastToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, DifferenceForecastsForm)
+                            .DifferencesGrid.Rows.Add("Difference", Standard.Name, Uncapped.Name, True)
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub)
+                Calculate(M, 2, Path.Combine(Folder, "Variants.ftrs"))
 
-        Dim DifferenceRun As DatabaseRun = M.Database.DatabaseRunFromId(Difference.RunId)
-        For Each W In {("NewWell_1", 500.0), ("NewWell_2", 800.0)}
-            Dim Capped As DatabaseProductionProfile = Standard.ForecastRun.NodeFoundFromName(W.Item1, True, True).ReportingProfile
-            Dim Free As DatabaseProductionProfile = Uncapped.ForecastRun.NodeFoundFromName(W.Item1, True, True).ReportingProfile
-            Dim Written As New DatabaseProductionProfile(DifferenceRun, W.Item1)
-            Assert.Equal(24, Free.UpperBound)
-            For i = 0 To 23
-                ' Uncapped, each well follows its decline: q = qi - D.Np.
-                Assert.Equal(W.Item2 - 0.2 / 365.25 * (Free.Oil.Cumulative(i) - Free.Oil.Cumulative(0)), Free.Oil.RatePerCalendarDay(i), 6)
-                Assert.Equal(Capped.Oil.RatePerCalendarDay(i) - Free.Oil.RatePerCalendarDay(i), Written.Oil.RatePerCalendarDay(i), 6)
-                Assert.Equal(Capped.Oil.Cumulative(i + 1) - Free.Oil.Cumulative(i + 1), Written.Oil.Cumulative(i + 1), 3)
-            Next
-            Assert.Equal(W.Item2, Free.Oil.RatePerCalendarDay(0), 6)
-        Next
-        ' The cap takes 100 of the 1300 stb/d the wells give at first.
-        Dim Total As New DatabaseProductionProfile(DifferenceRun, "Head Node")
-        Assert.Equal(-100, Total.Oil.RatePerCalendarDay(0), 6)
+                Dim DifferenceRun As DatabaseRun = M.Database.DatabaseRunFromId(M.DifferenceForecasts.Single.RunId)
+                Dim Potential(23) As Double
+                For Each W In {("NewWell_1", 500.0), ("NewWell_2", 800.0)}
+                    Dim Capped As DatabaseProductionProfile = Standard.ForecastRun.NodeFoundFromName(W.Item1, True, True).ReportingProfile
+                    Dim Free As DatabaseProductionProfile = Uncapped.ForecastRun.NodeFoundFromName(W.Item1, True, True).ReportingProfile
+                    Dim Written As New DatabaseProductionProfile(DifferenceRun, W.Item1)
+                    Assert.Equal(24, Free.UpperBound)
+                    For i = 0 To 23
+                        ' Uncapped, each well follows its decline: q = qi - D.Np.
+                        Assert.Equal(W.Item2 - 0.2 / 365.25 * (Free.Oil.Cumulative(i) - Free.Oil.Cumulative(0)), Free.Oil.RatePerCalendarDay(i), 6)
+                        Assert.Equal(Capped.Oil.RatePerCalendarDay(i) - Free.Oil.RatePerCalendarDay(i), Written.Oil.RatePerCalendarDay(i), 6)
+                        Assert.Equal(Capped.Oil.Cumulative(i + 1) - Free.Oil.Cumulative(i + 1), Written.Oil.Cumulative(i + 1), 3)
+                        Potential(i) += W.Item2 - 0.2 / 365.25 * (Capped.Oil.Cumulative(i) - Capped.Oil.Cumulative(0))
+                    Next
+                    Assert.Equal(W.Item2, Free.Oil.RatePerCalendarDay(0), 6)
+                Next
+                ' Capped, the head node takes what the wells can give (each from its decline), up to 1200:
+                ' the cap holds at first (1300 available, 100 taken) and the decline goes below it later.
+                Dim Head As DatabaseProductionProfile = Standard.ForecastRun.NodeFoundFromName("Head Node", False, True).ReportingProfile
+                For i = 0 To 23
+                    Assert.Equal(Math.Min(1200, Potential(i)), Head.Oil.RatePerCalendarDay(i), 4)
+                Next
+                Assert.True(Head.Oil.RatePerCalendarDay(23) < 1200)
+                Assert.Equal(-100, New DatabaseProductionProfile(DifferenceRun, "Head Node").Oil.RatePerCalendarDay(0), 6)
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub SpreadsheetExportsWriteEachWellsRateAtTheDatesOfTheWorkbook()
-        Dim M As Model = TwoWellModel()
-        Dim File As String = Path.Combine(Folder, "export.xlsx")
-        Dim Book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
-        For i = 0 To 2
-            Book.Worksheets(0).Cells(i, 0).Value = New Date(2030, 1 + 5 * i, 1).ToOADate
-        Next
-        Book.SaveAs(File, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
-        ' Two exports as EditSpreadsheetExportForm's OK makes them, and the Calculate dialog's
-        ' "Carry out Spreadsheet Exports" ticked.
-        For Each W In {("NewWell_1", "B1:B3"), ("NewWell_2", "C1:C3")}
-            Dim Export As New SpreadsheetExport(M.ForecastDefinitions(0), "Export " & W.Item1) With {
-                .SourceEntity = M.EntityWithProfileFoundFromName(W.Item1), .InputType = SpreadsheetInputOrExport.InputTypes.OilRate,
-                .SpreadsheetAddress = File, .DateRange = "A1:A3", .ExcelRange = W.Item2}
-        Next
-        M.ExecuteSpreadsheetExportsFlag = True
-        Calculate(M, 2, Path.Combine(Folder, "Variants.ftrs"))
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Exports"))
+                Dim File As String = Path.Combine(Folder, "export.xlsx")
+                Dim Book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
+                For i = 0 To 2
+                    Book.Worksheets(0).Cells(i, 0).Value = New Date(2030, 1 + 5 * i, 1).ToOADate
+                Next
+                Book.SaveAs(File, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
+                ' Home > Spreadsheet Exports: two rows added, each set to its well's oil rate to the
+                ' workbook at the dates of A1:A3, OK; calculated with "Carry out Spreadsheet Exports" ticked.
+                AsUser(AddressOf fMainForm.SpreadsheetExportsToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, EditSpreadsheetExportForm)
+                            For Each W In {("NewWell_1", "B1:B3"), ("NewWell_2", "C1:C3")}
+                                .AddSSEButton.PerformClick()
+                                Dim Row = .SdgvSpreadsheetExports.Rows(.SdgvSpreadsheetExports.RowCount - 1)
+                                For Each Cell In {("SSEEntityColumn", W.Item1), ("SSEDataTypeColumn", "OilRate"), ("SSEExcelFileColumn", File), ("SSEDateRangeColumn", "A1:A3"), ("SSEDestinationRangeColumn", W.Item2)}
+                                    Row.Cells(Cell.Item1).Value = Cell.Item2
+                                Next
+                            Next
+                            .btnOK.PerformClick()
+                        End With
+                    End Sub)
+                Calculate(M, 2, Path.Combine(Folder, "Variants.ftrs"), Exports:=True)
 
-        Dim Cells = SpreadsheetGear.Factory.GetWorkbook(File).Worksheets(0).Cells
-        For Each W In {("NewWell_1", 1), ("NewWell_2", 2)}
-            Dim Profile As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(W.Item1, True, True).ReportingProfile
-            For i = 0 To 2
-                ' The dates are 2030-01-01, 2030-06-01 and 2030-11-01: report steps 0, 5 and 10.
-                Assert.Equal(Profile.Oil.RatePerCalendarDay(5 * i), CDbl(Cells(i, W.Item2).Value), 6)
-            Next
-        Next
-        Assert.Equal(500.0, CDbl(Cells("B1").Value), 6)
+                Dim Cells = SpreadsheetGear.Factory.GetWorkbook(File).Worksheets(0).Cells
+                For Each W In {("NewWell_1", 1), ("NewWell_2", 2)}
+                    Dim Profile As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.NodeFoundFromName(W.Item1, True, True).ReportingProfile
+                    For i = 0 To 2
+                        ' The dates are 2030-01-01, 2030-06-01 and 2030-11-01: report steps 0, 5 and 10.
+                        Assert.Equal(Profile.Oil.RatePerCalendarDay(5 * i), CDbl(Cells(i, W.Item2).Value), 6)
+                    Next
+                Next
+                Assert.Equal(500.0, CDbl(Cells("B1").Value), 6)
+            End Sub)
     End Sub
 
     <Fact>

@@ -114,13 +114,8 @@ Public Class SpreadsheetCalculationTests
                 Assert.Equal(Stored.ID, Calc.DbSpreadsheet.ID)
                 Assert.Equal("'Calc'!A1:A3", Calc.DateRange)
 
-                ' Calculated as the Calculate dialog does, over three months.
-                M.TimeSteps.StartDate = New Date(2030, 1, 1)
-                M.TimeSteps.EndDate = New Date(2030, 4, 1)
-                M.ForecastOutputOption = Model.ForecastOutputOptions.OnlyToMemory
-                Assert.True(M.FileSaveFromGUI(False, False))
-                AsUser(Sub() M.Calculate(M.DateOfLastComputation), Sub(f) Assert.IsType(Of CalculationProgress)(f), Expected:={"Model calculations completed. "})
-                M.Database.PauseUntilBackgroundTransactionsExecuted("")
+                ' Calculated over three months.
+                Calculate(M, 0.25)
                 ' Each step wrote 21 into the next row of the stored workbook's copy and read C = 42 back.
                 Dim Revenue As DatabaseProductionProfile = M.ForecastDefinitions(0).ForecastRun.SpreadsheetCalculations.Single.SpreadsheetOutputs.Single.ResultsProfile
                 Assert.Equal({42.0, 42.0}, {Revenue.Oil.RatePerCalendarDay(1), Revenue.Oil.RatePerCalendarDay(2)})
@@ -152,14 +147,10 @@ Public Class SpreadsheetCalculationTests
                 Dim RangeDoubled As New SpreadsheetOutput(ByRange, "DoubleOut2") With {.ExcelRange = "Calc!C3"}
 
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
-                M.TimeSteps.EndDate = New Date(2030, 7, 1)
                 ' A work sequence as its Import from Excel leaves it: the well starts 30 days in, on a calculation step that is no report step.
                 Dim Sequence As New WorkSequence(M, "WSeq1", False)
                 Dim Drilling As New WorkItem(Sequence(M.ActiveScenario), WG.Name) With {.ActivityBaseProps = WG(M.ActiveScenario), .Duration = 30}
-                Assert.True(M.FileSaveFromGUI(False, False))
-                AsUser(Sub() M.Calculate(M.DateOfLastComputation), Function(f) False, Expected:={"Model calculations completed. "})
-                M.Database.PauseUntilBackgroundTransactionsExecuted("")
-                Dim Run As ForecastRun = M.ForecastDefinitions(0).ForecastRun
+                Dim Run As ForecastRun = Calculate(M, 0.5)
                 Dim Oil As DatabaseProductionProfile = Run.NodeFoundFromName(WG.Name, True, True).ReportingProfile
                 Dim Out As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single(Function(o) o.Name = "DoubleOut").GetReportingProfile
                 Assert.True(Oil.Oil.RatePerCalendarDay(0) > 0)

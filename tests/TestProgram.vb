@@ -359,18 +359,28 @@ Friend Module TestProgram
     End Function
 
     ''' <summary>
-    ''' What the Calculate dialog does on OK, without its closing message: monthly from 2030 for
-    ''' Years, to the database and memory, saved (into File, if given) and calculated. Returns the
-    ''' forecast run of the first forecast.
+    ''' Home > Save with Calculation on M (a model not shown: the dialog the button opens, for M),
+    ''' filled as a user does: monthly from 2030 for Years, to the database and memory, spreadsheet
+    ''' exports ticked if Exports, OK; File named when the save asks for a database; Cancel pressed
+    ''' in the progress window if Cancel. Uncancelled, a model shown ends with "Model calculations
+    ''' completed.", and none has problems. Returns the forecast run of the first forecast.
     ''' </summary>
-    Friend Function Calculate(M As Model, Years As Integer, Optional File As String = "") As ForecastRun
-        M.TimeSteps.StartDate = New Date(2030, 1, 1)
-        M.TimeSteps.EndDate = New Date(2030 + Years, 1, 1)
-        M.ForecastOutputOption = Model.ForecastOutputOptions.ToDatabaseAndMemory
-        M.UseGUIs = False
-        Assert.True(M.FileSaveFromGUI(False, False, File))
-        M.Calculate(M.DateOfLastComputation)
-        Assert.False(M.ErrorEncounteredDuringCalculation)
+    Friend Function Calculate(M As Model, Years As Double, Optional File As String = "", Optional Exports As Boolean = False, Optional Cancel As Boolean = False) As ForecastRun
+        AsUser(If(M Is FutureApp.ActiveModel, New Action(AddressOf fMainForm.SaveWithCalcOnHomeTabToolStripButton.PerformClick), Sub() fMainForm.ShowCalculateModelDialog(M)),
+            Sub(f)
+                If TypeOf f Is CalculationProgress Then
+                    If Cancel Then Press(f, "Cancel")
+                ElseIf Not NameFile(f, File) Then
+                    With CType(f, finalform)
+                        .StartDateTimePicker.Value = New Date(2030, 1, 1)
+                        .EndDateTimePicker.Value = New Date(2030, 1, 1).AddMonths(CInt(Years * 12))
+                        .ToDatabaseAndMemoryRadioButton.Checked = True
+                        .SpreadsheetExportsCheckBox.Checked = Exports
+                        .final_ok.PerformClick()
+                    End With
+                End If
+            End Sub, Expected:=If(M.UseGUIs And Not Cancel, {"Model calculations completed. "}, {}))
+        Assert.False(Not Cancel And (M.ErrorEncounteredDuringCalculation Or M.ProblemsEncounteredDuringCalculation Or M.MinorProblemsEncounteredDuringCalculations))
         M.Database.PauseUntilBackgroundTransactionsExecuted("")
         Return M.ForecastDefinitions(0).ForecastRun
     End Function
