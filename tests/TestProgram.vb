@@ -141,12 +141,15 @@ Friend Module TestProgram
 
     ''' <summary>
     ''' Closes the model as the ribbon's Close does, answering Save when asked to save the
-    ''' changes, and opens it again from its database.
+    ''' changes, and opens it again from its database as the explorer's Open does (which tells a
+    ''' model still being written).
     ''' </summary>
     Friend Function CloseSavingAndReopen(M As Model) As Model
-        Dim Db As FUTUREDatabase = M.Database
-        AsUser(Sub() Assert.True(fMainForm.CloseModel(M, False)), Reply:="Save", Expected:={$"Do you want to save the changes to model '{M.Name}'?"})
-        fMainForm.OpenDatabaseRun(Db.Folders("1").DatabaseRunFromName(M.Name), False)
+        Dim Db As FUTUREDatabase = M.Database, Name As String = M.Name
+        AsUser(Sub()
+                   Assert.True(fMainForm.CloseModel(M, False))
+                   Db.Folders("1").DatabaseRunFromName(Name).Open()
+               End Sub, Reply:="Save", Expected:={$"Do you want to save the changes to model '{Name}'?"})
         Return FutureApp.Models.Single(Function(x) x.Database Is Db)
     End Function
 
