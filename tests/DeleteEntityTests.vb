@@ -86,11 +86,7 @@ Public Class DeleteEntityTests
                 fMainForm.GUIAddNewEntity(GetType(Well), M, False)
                 AsUser(AddressOf fMainForm.EditWellElementToolStripMenuItem.PerformClick,
                     Sub(f)
-                        If TypeOf f Is SelectWellForm Then
-                            CType(f, SelectWellForm).SelectAllButton.PerformClick()
-                            CType(f, SelectWellForm).OKButton.PerformClick()
-                            Return
-                        End If
+                        If PickedAll(f) Then Return
                         With CType(f, EditWellForm)
                             .DeleteButton.PerformClick()
                             Assert.True(.Visible)

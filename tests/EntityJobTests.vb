@@ -63,17 +63,13 @@ Public Class EntityJobTests
                 fMainForm.GUIAddNewEntity(GetType(Reservoir), M, False)
                 AsUser(AddressOf fMainForm.EditReservoirToolStripMenuItem.PerformClick,
                     Sub(f)
-                        If TypeOf f Is SelectReservoirForm Then
-                            DirectCast(f, SelectReservoirForm).SelectAllButton.PerformClick()
-                            DirectCast(f, SelectReservoirForm).OKButton.PerformClick()
-                        Else
-                            With DirectCast(f, EditReservoirForm)
-                                TypeIn(.res_name, "North")
-                                .NextEntityButton.PerformClick()
-                                TypeIn(.res_name, "South")
-                                .OK_Button.PerformClick()
-                            End With
-                        End If
+                        If PickedAll(f) Then Return
+                        With DirectCast(f, EditReservoirForm)
+                            TypeIn(.res_name, "North")
+                            .NextEntityButton.PerformClick()
+                            TypeIn(.res_name, "South")
+                            .OK_Button.PerformClick()
+                        End With
                     End Sub)
                 Assert.Equal({"North", "South"}, M.Reservoirs.Select(Function(r) r.Name))
             End Sub)

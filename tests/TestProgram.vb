@@ -460,4 +460,13 @@ Friend Module TestProgram
         Return CType(fMainForm.ReportsDockPage.ActiveDockedControl, T)
     End Function
 
+    ''' <summary>Dialog Edit's Select form met: every entity picked and Edit pressed. False for another form.</summary>
+    Friend Function PickedAll(Form As Form) As Boolean
+        Dim Selection = TryCast(Form, SelectEntityForm)
+        If Selection Is Nothing Then Return False
+        Selection.SelectAllButton.PerformClick()
+        Selection.OKButton.PerformClick()
+        Return True
+    End Function
+
 End Module
