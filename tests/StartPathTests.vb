@@ -12,6 +12,10 @@ Public Class StartPathTests
 
     <Fact>
     Public Sub NewUserPicksCommunityLicenceThenSavesANewModelInANewFtrsDatabase()
+        ' The program's thread is started first, as the program's own start makes its first control on the thread
+        ' that keeps its windows: Mono's Windows Forms SynchronizationContext posts each Await's continuation to the
+        ' thread of the process's first control, and this test's thread ends (the chat bot's answer never came back).
+        TestProgram.Start()
         Dim Folder As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
         Dim OldConfig As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
         Dim OldSettings = MyFutureUserSettings, OldApp = FutureApp, OldMain = fMainForm

@@ -390,9 +390,6 @@ Friend Module TestProgram
 
     Friend Sub Start()
         If m_Thread IsNot Nothing Then Return
-        ' Mono's pool adds threads slowly: late in the suite, the chat bot's request (a pool task that waits on
-        ' pool-run I/O) was seen waiting on it for a minute.
-        Threading.ThreadPool.SetMinThreads(32, 32)
         Dim Running = Process.GetProcesses.Select(Function(p) CStr(p.Id)).ToList
         For Each Old In If(IO.Directory.Exists(Path.GetDirectoryName(Folder)), IO.Directory.GetDirectories(Path.GetDirectoryName(Folder)), {})
             If Old = Folder OrElse Not Running.Contains(Path.GetFileName(Old)) Then IO.Directory.Delete(Old, True)
