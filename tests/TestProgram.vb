@@ -74,6 +74,9 @@ Friend Module TestProgram
                 For Each M As Model In FutureApp.Models.ToList
                     M.Delete()
                     fMainForm.CloseModel(M, False)
+                    ' Read from its database, it reads its wells' historicals on a thread, which
+                    ' ends once it is deleted; its database is closed after.
+                    CType(GetType(Model).GetField("m_ThreadForReadingWellHistoricals", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(M), Threading.Thread)?.Join()
                 Next
                 For Each Db In FutureApp.FutureDatabasesInUse.Where(Function(d) d.Address.StartsWith(TestFolder)).ToList
                     Db.PauseUntilBackgroundTransactionsExecuted("")
