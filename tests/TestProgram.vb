@@ -151,12 +151,7 @@ Friend Module TestProgram
         Dim Db As FUTUREDatabase = M.Database, Name As String = M.Name
         AsUser(Sub()
                    Assert.True(fMainForm.CloseModel(M, False))
-                   ' As Open tells a user when the model is still being written: wait (here up to 20 s), then open.
-                   Dim Saved As DatabaseRun = Db.Folders("1").DatabaseRunFromName(Name), Closed As Date = Date.Now
-                   Do Until Saved.PropertiesWriteCompleted OrElse Date.Now > Closed.AddSeconds(20)
-                       Threading.Thread.Sleep(100) : Application.DoEvents()
-                   Loop
-                   Saved.Open()
+                   Db.Folders("1").DatabaseRunFromName(Name).Open()
                End Sub, Reply:="Save", Expected:={$"Do you want to save the changes to model '{Name}'?"})
         Return FutureApp.Models.Single(Function(x) x.Database Is Db)
     End Function
