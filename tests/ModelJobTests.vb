@@ -208,8 +208,8 @@ Public Class ModelJobTests
                 Assert.Equal({"NewWell_1|NewWell_1", "NewWell_2|", "|P-2"}, Before)
                 Assert.Equal({"NewWell_1|NewWell_1", "P-2|P-2"}, After)
                 Assert.Equal("P-2", Renamed.Name)
-                ' Kept by OK, the rename is a change: Close asks to save it.
-                AsUser(Sub() Assert.True(fMainForm.CloseModel(M, False)), Expected:={"Do you want to save the changes to model 'Checked'?"})
+                ' Kept by OK, the rename is a change: Close asks to save it, and the model reopens with it.
+                Assert.Equal({"NewWell_1", "P-2"}, CloseSavingAndReopen(M).WellElements.Select(Function(w) w.Name))
             End Sub)
     End Sub
 

@@ -92,7 +92,15 @@ Friend Module TestProgram
     ''' <summary>A new .ftrs database Name in Folder, as File > New FTRS makes it.</summary>
     Friend Function NewDatabase(Folder As String, Name As String) As FUTUREDatabase
         Dim Address As String = Path.Combine(Folder, Name & ".ftrs")
-        FutureApp.CreateFtrsDatabase(Address)
+        ' A new database is maintained at its first opening, on a thread of its own while batch writing is on; its removal of data
+        ' whose model has no row in Runs yet would take the parts of a model whose first save came sooner than a user's does. With
+        ' batch writing off it ends before the database is handed on.
+        FutureApp.DisableBatchWritingToAllDatabases = True
+        Try
+            FutureApp.CreateFtrsDatabase(Address)
+        Finally
+            FutureApp.DisableBatchWritingToAllDatabases = False
+        End Try
         Return FutureApp.FutureDatabaseFromAddress(Address)
     End Function
 
