@@ -24,11 +24,21 @@ Public Class ForecastVariantTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Variants"))
-                ' The head node is capped at 1200 stb/d (as EditNodeForm stores it); the variant ignores
-                ' node constraints (as ForecastsForm's OK sets a child row).
+                ' The head node is capped at 1200 stb/d (as EditNodeForm stores it). Home > Forecasts: a row
+                ' added, named Uncapped, set as a variant of the one above, "Ignore normal node constraints" ticked, OK.
                 CType(M.Networks(0).HeadNode(M.ActiveScenario), NodeProperties).OilConstraint = 1200
-                Dim Standard As ForecastDefinition = M.ForecastDefinitions(0)
-                Dim Uncapped As New ForecastDefinition(M, "Uncapped") With {.IgnoreNodeConstraints = True, .ParentStandardForecast = Standard}
+                AsUser(AddressOf fMainForm.ForecastsToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, ForecastsForm)
+                            .addItemButton.PerformClick()
+                            Assert.True(TypeIn(.dgvForecasts.Rows(1).Cells(0), "Uncapped"))
+                            .VariantRadioButton.Checked = True
+                            .dgvForecasts.Rows(1).Cells("IgnoreNodeConstraints").Value = True
+                            .btnOk.PerformClick()
+                        End With
+                    End Sub)
+                Dim Standard As ForecastDefinition = M.ForecastDefinitions(0), Uncapped As ForecastDefinition = M.ForecastDefinitions(1)
+                Assert.Equal({"Uncapped", "True", Standard.Name}, {Uncapped.Name, Uncapped.IgnoreNodeConstraints.ToString, Uncapped.ParentStandardForecast.Name})
                 ' Home > Difference Forecasts: a row of the standard forecast minus the variant, enabled, OK.
                 AsUser(AddressOf fMainForm.DifferenceForecastToolStripButton.PerformClick,
                     Sub(f)
