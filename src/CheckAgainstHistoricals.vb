@@ -13,7 +13,7 @@ Public Class CheckAgainstHistoricals
     Private m_DTMerged As DataTable
     Private m_DTfromModel As DataTable
     Private m_DTfromHistorical As DataTable
-    Private m_BSforDataTable As BindingSource
+    Private m_BSforDataTable As New BindingSource
 
     Friend Sub UndoAllUserEdits()
         ' Undoes newest first, stopping at the count recorded when the dialog opened, so edits

@@ -217,8 +217,16 @@ Public Class ModelJobTests
     Public Sub WellRenamedInTheHistoricalsCheckIsRestoredByCancel()
         TestProgram.Run(
             Sub()
-                ' With no model open, Compare to Historicals opens too; Cancel.
-                AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick, Sub(f) CType(f, CheckAgainstHistoricals).Cancel_Button.PerformClick())
+                ' With no model open, Compare to Historicals opens too: its three options pressed (no error box), Cancel.
+                AsUser(AddressOf fMainForm.CompareNamesToHistoricalToolStripButton.PerformClick,
+                       Sub(f)
+                           With CType(f, CheckAgainstHistoricals)
+                               For Each Opt In {.ShowDiffOption, .ShowSameOption, .ShowAllOption}
+                                   Opt.PerformClick()
+                               Next
+                               .Cancel_Button.PerformClick()
+                           End With
+                       End Sub)
                 Dim W As Well = fMainForm.CreateNewModel("Cancelled").WellElements.Single
                 ' Compare to Historicals (none here): the well's name typed over in the column
                 ' headed by the model's name, Cancel.
