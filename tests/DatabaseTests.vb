@@ -20,13 +20,21 @@ Public Class DatabaseTests
 
     <Fact>
     Public Sub FtrlLoginReadsBackOnlyWithItsPasswordAndFromItsPlace()
-        ' As DbLoginSpecificationForm's OK button writes it, restricted to its location.
+        ' File > New FTRL: the file named, the login typed in, restricted to its location, OK; No to the Database Explorer.
         Dim Address As String = Path.Combine(Folder, "Server.ftrl")
-        Dim Written As New FtrlContent With {.FileAddress = Address, .FilePassword = GenericDatabase.FtrlFilePassword,
-            .DatabaseType = DatabaseType.ftMicrosoftSQLServer, .ServerName = "127.0.0.1", .DatabaseName = "Fields",
-            .UserName = "planner", .DatabasePassword = "s3<&>t;x", .Port = 1433}
-        Written.RequiredFileUncName = Utilities.UNCPath(Address)
-        Written.WriteToFile()
+        TestProgram.Run(Sub() AsUser(AddressOf fMainForm.NewFTRLToolStripButton.PerformClick,
+                                     Sub(f)
+                                         If NameFile(f, Address) Then Return
+                                         With CType(f, DbLoginSpecificationForm)
+                                             TypeIn(.ServerTextBox, "127.0.0.1")
+                                             TypeIn(.PortTextBox, "1433")
+                                             TypeIn(.DatabaseTextBox, "Fields")
+                                             TypeIn(.UserTextBox, "planner")
+                                             TypeIn(.PasswordTextBox, "s3<&>t;x")
+                                             .RestrictLocationCheckBox.Checked = True
+                                             .OK_Button.PerformClick()
+                                         End With
+                                     End Sub, Expected:={"Is this a FUTURES database?"}))
 
         Dim Read As New FtrlContent With {.FileAddress = Address, .FilePassword = GenericDatabase.FtrlFilePassword}
         Assert.True(Read.ReadFromFile())
