@@ -21,26 +21,13 @@ Public Class AggregateImportTests
         TestProgram.CloseWhatWasOpened(Folder)
     End Sub
 
-    ''' <summary>Import > Create from Excel > Wells on the range, as the user gives it and presses OK; the message Said is shown.</summary>
-    Private Shared Sub CreateWellsFromRange(Workbook As String, Range As String, Said As String)
-        AsUser(AddressOf fMainForm.CreateFromExcelWellsToolStripMenuItem.PerformClick,
-               Sub(f)
-                   Dim Dialog = CType(f, CreateWellsFromExcel)
-                   Dialog.TextWorkbook.Text = Workbook
-                   Dialog.DataBox.Text = Range
-                   ' A refused list leaves the dialog open: the user then cancels it.
-                   Dialog.OKButton.PerformClick()
-                   If Dialog.Visible Then Dialog.CancelButton_Renamed.PerformClick()
-               End Sub, Expected:={Said})
-    End Sub
-
     <Fact>
     Public Sub WellsSheetWithThreeColumnsShowsTheFormsOwnMessage()
         TestProgram.Run(
             Sub()
                 Dim Model = fMainForm.CreateNewModel("Wells")
                 Dim Wells = Model.WellElements.Count
-                CreateWellsFromRange(NewWorkbook(Folder, "wells", {"W-1", "Res A", "Pad A"}, {"W-2", "Res A", "Pad A"}), "Sheet1!A1:C2", "You need to select five columns of data in Excel")
+                CreateFromExcel(fMainForm.CreateFromExcelWellsToolStripMenuItem, Folder, {"You need to select five columns of data in Excel"}, {"W-1", "Res A", "Pad A"}, {"W-2", "Res A", "Pad A"})
                 Assert.Equal(Wells, Model.WellElements.Count)
             End Sub)
     End Sub
@@ -50,7 +37,7 @@ Public Class AggregateImportTests
         TestProgram.Run(
             Sub()
                 Dim Model = fMainForm.CreateNewModel("Import")
-                CreateWellsFromRange(NewWorkbook(Folder, "wells", {"W-1", "Reservoir 1", "Pad A", New Date(2031, 6, 1), 0}, {"W-2", "Res B", "Pad A", Nothing, 1}), "Sheet1!A1:E2", "2 entities created or updated.")
+                CreateFromExcel(fMainForm.CreateFromExcelWellsToolStripMenuItem, Folder, {"2 entities created or updated."}, {"W-1", "Reservoir 1", "Pad A", New Date(2031, 6, 1), 0}, {"W-2", "Res B", "Pad A", Nothing, 1})
                 Dim W1 As Well = Model.NodeFoundFromName("W-1", True, True), W2 As Well = Model.NodeFoundFromName("W-2", True, True)
                 ' An existing reservoir is reused; a missing reservoir and node are made, the node under the head node.
                 Assert.Same(Model.ReservoirFoundFromName("Reservoir 1"), W1.ParentReservoir)
@@ -71,7 +58,7 @@ Public Class AggregateImportTests
             Sub()
                 Dim Db = NewDatabase(Folder, "Aggregates"), Address = Db.Address
                 Dim Model = fMainForm.CreateNewModel("Field", Db, "1")
-                CreateWellsFromRange(NewWorkbook(Folder, "wells", {"WELL_A", "Res_A", "Pad_1", 0, 0}, {"WELL_B", "Res_B", "Pad_1", 0, 0}), "Sheet1!A1:E2", "2 entities created or updated.")
+                CreateFromExcel(fMainForm.CreateFromExcelWellsToolStripMenuItem, Folder, {"2 entities created or updated."}, {"WELL_A", "Res_A", "Pad_1", 0, 0}, {"WELL_B", "Res_B", "Pad_1", 0, 0})
 
                 ' Import > Prod Data from Excel: two months of each well into the historical spectre History.
                 Dim Production = NewWorkbook(Folder, "production",

@@ -20,16 +20,7 @@ Public Class DeleteEntityTests
     ''' </summary>
     Private Shared Sub DeleteFromTable(M As Model, Entity As EntityInModel)
         Dim ModelGUI As ModelMainGUIControl = fMainForm.GetModelGUI(M)
-        ModelGUI.DisplayApprovalsView()
-        Dim Table = CType(ModelGUI.ActiveView, MACTableForm)
-        Dim Grid = If(TypeOf Entity Is Well, Table.WellsDGV, Table.NodesDGV)
-        Table.TabControl1.SelectedTab = If(TypeOf Entity Is Well, Table.WellsTabPage, Table.NodesTabPage)
-        ' Its window made, as on screen, before the user's click selects the name.
-        Assert.NotEqual(IntPtr.Zero, Grid.Handle)
-        Grid.ClearSelection()
-        Dim Row = Grid.Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) r.Tag Is Entity)
-        Row.Cells.Cast(Of Windows.Forms.DataGridViewCell).First(Function(c) CStr(c.Value) = Entity.Name).Selected = True
-        ModelGUI.BaseModelContextMenuStrip.Show(Grid, New Drawing.Point(5, 5))
+        ModelGUI.BaseModelContextMenuStrip.Show(SelectInApprovals(M, Entity), New Drawing.Point(5, 5))
         ModelGUI.DeleteMenuItem.PerformClick()
     End Sub
 

@@ -23,9 +23,8 @@ Public Class FollowUpTests
                 Dim M = fMainForm.CreateNewModel("Jump")
                 Dim Wells As New List(Of EntityInModel)(M.WellElements)
                 Dim FirstColumn As Integer, ShownAt As Integer = -1, RowHeaders As Integer, Taken As Boolean = True
-                AsUser(Sub() fMainForm.GUIEditEntities(Wells, True, False),
-                    Sub(f)
-                        Dim Table = CType(f, TableEditWellSegmentForm)
+                EditInTable(Of TableEditWellSegmentForm)(Wells,
+                    Sub(Table)
                         Dim Grid = Table.DGVEditTable
                         ' The user clicks once the table is drawn (Mono lays out the grid's scroll bars as it paints).
                         Dim Drawn As Boolean
@@ -40,7 +39,7 @@ Public Class FollowUpTests
                         RowHeaders = Grid.RowHeadersWidth
                         Taken = TypeIn(Grid(Grid.Columns("Well Uptime").Index, 0), "abc")
                         Table.btnCancel.PerformClick()
-                    End Sub, Expected:={"Please enter a valid fraction between 0 and 1."})
+                    End Sub, "Please enter a valid fraction between 0 and 1.")
                 Assert.True(FirstColumn > 5)
                 ' The group's first column is now the first shown, just right of the row headers.
                 Assert.InRange(ShownAt, RowHeaders, RowHeaders + 1)
@@ -55,13 +54,11 @@ Public Class FollowUpTests
                 Dim M = fMainForm.CreateNewModel("Typed text")
                 Dim Reservoirs As New List(Of EntityInModel)(M.Reservoirs)
                 Dim Taken As Boolean = True
-                AsUser(Sub() fMainForm.GUIEditEntities(Reservoirs, True, False),
-                    Sub(f)
-                        With CType(f, TableEditReservoirForm)
-                            Taken = TypeIn(.DGVEditTable(.DGVEditTable.Columns("MatBalSTOIIP").Index, 0), "abc")
-                            .BtnCancel.PerformClick()
-                        End With
-                    End Sub, Expected:={"Please enter a valid number."})
+                EditInTable(Of TableEditReservoirForm)(Reservoirs,
+                    Sub(Table)
+                        Taken = TypeIn(Table.DGVEditTable(Table.DGVEditTable.Columns("MatBalSTOIIP").Index, 0), "abc")
+                        Table.BtnCancel.PerformClick()
+                    End Sub, "Please enter a valid number.")
                 Assert.False(Taken)
             End Sub)
     End Sub

@@ -336,22 +336,6 @@ Public Class ImportJobTests
             End Sub)
     End Sub
 
-    ''' <summary>
-    ''' A Create from Excel job on a new model (NewWell_1 under its head node): the ribbon's Item,
-    ''' the workbook of Rows and their range given, OK; it says the messages Expected.
-    ''' </summary>
-    Private Sub CreateFromExcel(Item As ToolStripItem, Expected As String(), ParamArray Rows As Object()())
-        Dim Book As String = NewWorkbook(Folder, "List", Rows)
-        AsUser(AddressOf Item.PerformClick,
-            Sub(f)
-                With CType(f, CreateEntitiesFromExcel)
-                    .TextWorkbook.Text = Book
-                    .DataBox.Text = $"Sheet1!A1:{ChrW(AscW("A"c) + Rows(0).Length - 1)}{Rows.Length}"
-                    .OKButton.PerformClick()
-                End With
-            End Sub, Expected:=Expected)
-    End Sub
-
     <Theory>
     <InlineData("Reservoir")>
     <InlineData("Node")>
@@ -360,7 +344,7 @@ Public Class ImportJobTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
                 ' A name in use is refused, and said so.
-                CreateFromExcel(If(Kind = "Node", fMainForm.CreateFromExcelNodesToolStripMenuItem, fMainForm.CreateFromExcelReservoirsToolStripMenuItem),
+                CreateFromExcel(If(Kind = "Node", fMainForm.CreateFromExcelNodesToolStripMenuItem, fMainForm.CreateFromExcelReservoirsToolStripMenuItem), Folder,
                                 {$"Successful creation of 2 {Kind}s, but the following could not be created", "2 entities created or updated."}, {"North"}, {"NewWell_1"}, {"South"})
                 Assert.Equal({Kind, Kind}, {"North", "South"}.Select(Function(n) M.EntityFoundFromName(n).GetType.Name))
                 Assert.IsType(Of Well)(M.EntityFoundFromName("NewWell_1"))
@@ -372,7 +356,7 @@ Public Class ImportJobTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
-                CreateFromExcel(fMainForm.CreateFromExcelCurbsToolStripMenuItem, {"1 entities created or updated."}, {"Cap 1", "NewWell_1", Jan, Mar, "Export limit"})
+                CreateFromExcel(fMainForm.CreateFromExcelCurbsToolStripMenuItem, Folder, {"1 entities created or updated."}, {"Cap 1", "NewWell_1", Jan, Mar, "Export limit"})
                 Dim Curb As Curb = M.CurbFoundFromName("Cap 1")
                 Assert.Same(M.NodeFoundFromName("NewWell_1", True), Curb.EntityForModification)
                 Assert.Equal("Export limit", Curb.Remarks.ToString)
@@ -385,7 +369,7 @@ Public Class ImportJobTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
-                CreateFromExcel(fMainForm.CreateFromExcelPlannedChangesToolStripMenuItem, {"1 entities created or updated."}, {"Workover", "NewWell_1", Feb, "Pump change"})
+                CreateFromExcel(fMainForm.CreateFromExcelPlannedChangesToolStripMenuItem, Folder, {"1 entities created or updated."}, {"Workover", "NewWell_1", Feb, "Pump change"})
                 Dim Change As PlannedChange = M.PlannedChangeFoundFromName("Workover")
                 Assert.Same(M.NodeFoundFromName("NewWell_1", True), Change.EntityForModification)
                 Assert.Equal("Pump change", Change.Remarks.ToString)
@@ -399,7 +383,7 @@ Public Class ImportJobTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
                 ' The well ends 30 days after its group (drilling), to which it is linked.
-                CreateFromExcel(fMainForm.CreateFromExcelActivityGroupsToolStripMenuItem, {"1 entities created or updated."}, {"Rig A", "NewWell_1", 30})
+                CreateFromExcel(fMainForm.CreateFromExcelActivityGroupsToolStripMenuItem, Folder, {"1 entities created or updated."}, {"Rig A", "NewWell_1", 30})
                 Dim Well As Well = M.NodeFoundFromName("NewWell_1", True)
                 Assert.Same(M.ActivityGroupFoundFromName("Rig A"), Well.ActivityGroup)
                 Assert.All(Well.ScenarioEntities.Cast(Of ActivityProperties),
@@ -413,7 +397,7 @@ Public Class ImportJobTests
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Import")
                 Dim Area As New Categorisation(M, "Area")
-                CreateFromExcel(fMainForm.CreateFromExcelCategoryMembershipToolStripMenuItem, {"2 entities created or updated."}, {"NewWell_1", "East"}, {"Reservoir 1", "West"})
+                CreateFromExcel(fMainForm.CreateFromExcelCategoryMembershipToolStripMenuItem, Folder, {"2 entities created or updated."}, {"NewWell_1", "East"}, {"Reservoir 1", "West"})
                 ' Both categories were made in the categorisation the form offered.
                 Assert.Equal("East", M.NodeFoundFromName("NewWell_1", True).GetCategory(Area).Name)
                 Assert.Equal("West", M.ReservoirFoundFromName("Reservoir 1").GetCategory(Area).Name)

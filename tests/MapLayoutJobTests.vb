@@ -89,7 +89,7 @@ Public Class MapLayoutJobTests
                     AsUser(AddressOf fMainForm.SelectImageFromDatabaseToolStripMenuItem.PerformClick,
                         Sub(f)
                             With CType(f, OpenRunExplorer)
-                                .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "field.png").Selected = True
+                                SelectRow(.OpenRunEvvezoBrowser, "field.png")
                                 .OK_Button.PerformClick()
                             End With
                         End Sub)
@@ -138,7 +138,7 @@ Public Class MapLayoutJobTests
                 AsUser(AddressOf fMainForm.ReadNetworkLayoutToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, OpenRunExplorer)
-                            .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "Laid Out").Selected = True
+                            SelectRow(.OpenRunEvvezoBrowser, "Laid Out")
                             .OK_Button.PerformClick()
                         End With
                     End Sub)

@@ -114,7 +114,7 @@ Public Class ProfileStorageTests
                 Assert.NotEqual(OldGuid, Spectre.ID)
                 ' Opened, its viewer lists its entities in the reports dock, and their profiles read back under the new GUID.
                 fMainForm.OpenDatabaseRun(Spectre, False)
-                Assert.Contains("NewWell_2", CType(fMainForm.ReportsDockPage.ActiveDockedControl, SpectreViewer).EntitiesListBox.Items.Cast(Of Object).Select(Function(i) CStr(i)))
+                Assert.Contains("NewWell_2", Docked(Of SpectreViewer).EntitiesListBox.Items.Cast(Of Object).Select(Function(i) CStr(i)))
                 Assert.Equal(800.0, Spectre.GetDatabaseProfile("NewWell_2").Oil.RatePerCalendarDay(0), 6)
             End Sub)
     End Sub

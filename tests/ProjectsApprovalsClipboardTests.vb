@@ -70,8 +70,7 @@ Public Class ProjectsApprovalsClipboardTests
                 ' the grid's menu offers the table's approval items, and Set to Submitted is pressed.
                 AsUser(AddressOf GUI.DisplayDockedFormAsModalFloat,
                     Sub(f)
-                        Grid.CurrentCell = Grid.Rows(0).Cells("Well Element")
-                        GUI.BaseModelContextMenuStrip.Show(Grid, New Drawing.Point(5, 5))
+                        GUI.BaseModelContextMenuStrip.Show(SelectInApprovals(M, Grid.Rows(0).Tag), New Drawing.Point(5, 5))
                         GUI.BaseModelContextMenuStrip.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Set to Submitted").PerformClick()
                         GUI.BaseModelContextMenuStrip.Close()
                         Assert.Equal(EntityInModel.ApprovalStates.Submitted, CType(Grid.Rows(0).Tag, Well).ApprovalStatus)
@@ -99,10 +98,10 @@ Public Class ProjectsApprovalsClipboardTests
                 Assert.False(Target.ChangesMadeButNotSaved)
 
                 ' In the source's approvals table the node is selected and the ribbon's Copy pressed.
-                SelectNodeRow(Source, "Manifold")
+                SelectInApprovals(Source, Manifold)
                 fMainForm.CopyToolStripMenuItem.PerformClick()
                 ' In the target's, the head node is selected and the ribbon's Paste pressed.
-                SelectNodeRow(Target, "Head Node")
+                SelectInApprovals(Target, Target.ActiveNetwork.HeadNode)
                 fMainForm.PasteToolStripMenuItem.PerformClick()
 
                 Dim Pasted As Node = Target.NodeFoundFromName("Manifold", False, False)
@@ -112,19 +111,6 @@ Public Class ProjectsApprovalsClipboardTests
                 ' Pasted into, the model asks to be saved when it is closed.
                 Assert.True(Target.ChangesMadeButNotSaved)
             End Sub)
-    End Sub
-
-    ''' <summary>
-    ''' Makes the model's window the active one and selects the node's row on the approvals
-    ''' table's Nodes tab, as the user's clicks do.
-    ''' </summary>
-    Private Shared Sub SelectNodeRow(M As Model, NodeName As String)
-        Dim GUI As ModelMainGUIControl = fMainForm.GetModelGUI(M)
-        fMainForm.ActiveDockedControl = GUI
-        Dim Table As MACTableForm = GUI.GetModelViews.OfType(Of MACTableForm).Single
-        Table.TabControl1.SelectedTab = Table.NodesTabPage
-        Dim Row As DataGridViewRow = Table.NodesDGV.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.Tag, Node).Name = NodeName)
-        Table.NodesDGV.CurrentCell = Row.Cells("Node")
     End Sub
 
 End Class

@@ -112,8 +112,7 @@ Public Class ResultsTests
                         If NameFile(f, Base.Database.Address) Then Return
                         If TypeOf f Is OpenRunExplorer Then
                             With CType(f, OpenRunExplorer)
-                                .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = Picks.Peek).Selected = True
-                                Picks.Dequeue()
+                                SelectRow(.OpenRunEvvezoBrowser, Picks.Dequeue)
                                 .OK_Button.PerformClick()
                             End With
                             Return

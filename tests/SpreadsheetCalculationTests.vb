@@ -84,7 +84,7 @@ Public Class SpreadsheetCalculationTests
                     Sub(f)
                         If TypeOf f Is OpenRunExplorer Then
                             With DirectCast(f, OpenRunExplorer)
-                                .OpenRunEvvezoBrowser.ListView.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "Prices").Selected = True
+                                SelectRow(.OpenRunEvvezoBrowser, "Prices")
                                 .OK_Button.PerformClick()
                             End With
                         ElseIf TypeOf f Is ExcelViewer Then

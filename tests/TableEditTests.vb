@@ -16,17 +16,6 @@ Public Class TableEditTests
         TestProgram.CloseWhatWasOpened(m_Folder)
     End Sub
 
-    ''' <summary>
-    ''' Opens the table of the entities as the ribbon does and, once the table of type T is shown,
-    ''' lets User work in it (User presses OK). Returns the table's result; a failure of User
-    ''' closes the table and fails the test, as does a message.
-    ''' </summary>
-    Private Shared Function EditInTable(Of T As Windows.Forms.Form)(entities As List(Of EntityInModel), User As Action(Of T)) As Windows.Forms.DialogResult
-        Dim Result As Windows.Forms.DialogResult
-        AsUser(Sub() Result = fMainForm.GUIEditEntities(entities, True, False), Sub(f) User(DirectCast(f, T)))
-        Return Result
-    End Function
-
     <Fact>
     Public Sub AValueTypedInTheWellsTableIsKeptAfterOK()
         TestProgram.Run(

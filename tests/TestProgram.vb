@@ -477,4 +477,50 @@ Friend Module TestProgram
         Return True
     End Function
 
+    ''' <summary>
+    ''' A Create from Excel job, the ribbon's Item: a workbook in Folder of Rows and their range given,
+    ''' OK (a list refused leaves the form open, and the user cancels it); it says the messages Expected.
+    ''' </summary>
+    Friend Sub CreateFromExcel(Item As ToolStripItem, Folder As String, Expected As String(), ParamArray Rows As Object()())
+        Dim Book As String = NewWorkbook(Folder, "List", Rows)
+        AsUser(AddressOf Item.PerformClick,
+            Sub(f)
+                With CType(f, CreateEntitiesFromExcel)
+                    .TextWorkbook.Text = Book
+                    .DataBox.Text = $"Sheet1!A1:{ChrW(AscW("A"c) + Rows(0).Length - 1)}{Rows.Length}"
+                    .OKButton.PerformClick()
+                    If .Visible Then .CancelButton_Renamed.PerformClick()
+                End With
+            End Sub, Expected:=Expected)
+    End Sub
+
+    ''' <summary>
+    ''' M's window made the active one and Entity's name selected on its approvals table's Wells or
+    ''' Nodes tab, as the user's click does. Returns the tab's grid.
+    ''' </summary>
+    Friend Function SelectInApprovals(M As Model, Entity As EntityInModel) As EvvezoDataGridView
+        Dim GUI As ModelMainGUIControl = fMainForm.GetModelGUI(M)
+        fMainForm.ActiveDockedControl = GUI
+        GUI.DisplayApprovalsView()
+        Dim Table As MACTableForm = GUI.GetModelViews.OfType(Of MACTableForm).Single
+        Dim Grid = If(TypeOf Entity Is Well, Table.WellsDGV, Table.NodesDGV)
+        Table.TabControl1.SelectedTab = If(TypeOf Entity Is Well, Table.WellsTabPage, Table.NodesTabPage)
+        ' Its window made, as on screen, before the click.
+        Assert.NotEqual(IntPtr.Zero, Grid.Handle)
+        Grid.ClearSelection()
+        Grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Tag Is Entity).Cells.Cast(Of DataGridViewCell).First(Function(c) CStr(c.Value) = Entity.Name).Selected = True
+        Return Grid
+    End Function
+
+    ''' <summary>
+    ''' The entities' table opened as the ribbon's Table Edit does (frmMainV2.GUIEditEntities with the
+    ''' table view): once the table of type T is shown, User works in it and closes it; the messages
+    ''' Expected are shown on the way. Returns the table's result.
+    ''' </summary>
+    Friend Function EditInTable(Of T As Form)(Entities As List(Of EntityInModel), User As Action(Of T), ParamArray Expected As String()) As DialogResult
+        Dim Result As DialogResult
+        AsUser(Sub() Result = fMainForm.GUIEditEntities(Entities, True, False), Sub(f) User(CType(f, T)), Expected:=Expected)
+        Return Result
+    End Function
+
 End Module
