@@ -78,7 +78,7 @@ Public Class ExplorerTests
             Sub()
                 ' Without its window, so the calculation ends without a message.
                 Dim M As Model = TwoWellModel()
-                TestProgram.Calculate(M, 10, Path.Combine(m_Folder, "Reserves.ftrs"))
+                TestProgram.Calculate(M, 10, NewDatabase(m_Folder, "Reserves").Address)
                 Dim File As String = m_Folder & "/reports/wells.xlsx"
                 IO.Directory.CreateDirectory(Path.GetDirectoryName(File))
 

@@ -29,7 +29,7 @@ Public Class FollowUpHistoryTests
         M.TimeSteps.StartDate = #6/1/2020#
         M.TimeSteps.EndDate = #6/1/2025#
         M.WellElements.Single.Name = "WF_1"
-        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Hist.ftrs")))
+        Assert.True(M.FileSaveFromGUI(False, False, NewDatabase(Folder, "Hist").Address))
         Return (M, HistoricalSpectre(M.Database, ("WF_1", 1000.0), ("WF_2", 600.0)))
     End Function
 

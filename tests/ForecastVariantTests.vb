@@ -47,7 +47,7 @@ Public Class ForecastVariantTests
                             .OK_Button.PerformClick()
                         End With
                     End Sub)
-                Calculate(M, 2, Path.Combine(Folder, "Variants.ftrs"))
+                Calculate(M, 2, NewDatabase(Folder, "Variants").Address)
 
                 Dim DifferenceRun As DatabaseRun = M.Database.DatabaseRunFromId(M.DifferenceForecasts.Single.RunId)
                 Dim Potential(23) As Double

@@ -51,7 +51,7 @@ Public Class ModelSettingsTests
                 Dim M As Model = fMainForm.CreateNewModel("Source")
                 Dim Well1 As Well = M.WellElements.Single
                 Dim Well2 As New Well(Well1.ParentNode, M.Reservoirs(0), "NewWell_2")
-                Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Anonymize.ftrs")))
+                Assert.True(M.FileSaveFromGUI(False, False, NewDatabase(Folder, "Anonymize").Address))
                 Dim History As DatabaseRun = HistoricalSpectre(M.Database, (Well1.Name, 1000.0), (Well2.Name, 2000.0))
                 M.HistoricalSpectreID = History.ID
 

@@ -29,7 +29,7 @@ Public Class ProfileStorageTests
         Dim M As Model = TwoWellModel()
         M.UseCompressedProfiles = Compressed
         Dim Empty As New Node(M, "Manifold", True) With {.ParentNode = M.ActiveNetwork.HeadNode}
-        Calculate(M, 2, Path.Combine(Folder, "Profiles.ftrs"))
+        Calculate(M, 2, NewDatabase(Folder, "Profiles").Address)
         Return M.Database.DatabaseRunFromId(M.ForecastDefinitions(0).ForecastRun.ID)
     End Function
 

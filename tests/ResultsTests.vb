@@ -14,7 +14,7 @@ Public Class ResultsTests
 
     Public Sub New()
         IO.Directory.CreateDirectory(Folder)
-        TestProgram.Start()
+        TestProgram.Run(Sub() NewDatabase(Folder, "Results"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -31,7 +31,7 @@ Public Class WellHistoryFitTests
         Dim M As Model = fMainForm.CreateNewModel("Fit")
         M.TimeSteps.StartDate = New Date(2026, 12, 1)
         M.TimeSteps.EndDate = New Date(2031, 12, 1)
-        Assert.True(M.FileSaveFromGUI(False, False, Path.Combine(Folder, "Fit.ftrs")))
+        Assert.True(M.FileSaveFromGUI(False, False, NewDatabase(Folder, "Fit").Address))
         Dim Rows As New List(Of Object())
         For Each W In {("WF_1", 1000.0), ("WF_2", 600.0)}
             For i = 0 To 23
