@@ -27,7 +27,7 @@ Public Class ExcelTests
         TestProgram.Run(
             Sub()
                 Dim Model As Model = TwoWellModel()
-                Dim Run As ForecastRun = Calculate(Model, 1, Path.Combine(m_Folder, "Export.ftrs"))
+                Dim Run As ForecastRun = Calculate(Model, 1, NewDatabase(m_Folder, "Export").Address)
                 Dim File = Path.Combine(m_Folder, "export.xlsx")
                 AsUser(AddressOf fMainForm.ExportProfilesToExcelToolStripButton.PerformClick,
                     Sub(f)
