@@ -86,6 +86,14 @@ Public MustInherit Class SpreadsheetInputOrExport
                 ' reporting profiles take the step in: the results profile holds it, by step dates.
                 Dim Profile As DatabaseProductionProfile = SourceEntity.ReportingProfile
                 If ParentCalculation.DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange Then Profile = SourceEntity.ResultsProfile : Profile.DatesArray = ParentModel.MeAsForecastRun.TimeStepArray
+                ' An entity summing its wells fills no results profile: its members' are summed instead.
+                If ParentCalculation.DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange AndAlso SourceEntity.UsesSumOfWellsForProfiles Then
+                    Profile = New DatabaseProductionProfile
+                    For Each Member As KeyValuePair(Of Node, DoubleFluidSet) In SourceEntity.WeightedNodes.InternalDictionary
+                        Member.Key.ResultsProfile.DatesArray = ParentModel.MeAsForecastRun.TimeStepArray
+                        Profile.AddAnotherProfileToMe(Member.Key.ResultsProfile, Member.Value.Oil)
+                    Next
+                End If
                 Dim values() As Double = ProfileValues(Profile)
                 For i As Integer = 0 To values.GetUpperBound(0)
                     If ParentCalculation.Uses_A_RowOfDates Then cells(i, 0).Value = values(i) Else cells(0, i).Value = values(i)

@@ -81,21 +81,33 @@ Public Class ForecastVariantTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Exports"))
+                ' Add New > Reporting Group: both wells picked in its members' table, left, OK.
+                AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(ReportingGroup), M),
+                    Sub(f)
+                        With CType(f, EditReportingGroupForm)
+                            .MembersDataGridView.Focus()
+                            For Each W In {"NewWell_1", "NewWell_2"}
+                                Assert.True(TypeIn(.MembersDataGridView.Rows(.MembersDataGridView.RowCount - 1).Cells(0), W))
+                            Next
+                            .RemarksTextBox.Focus()
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub)
                 Dim File As String = Path.Combine(Folder, "export.xlsx")
                 Dim Book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
                 For i = 0 To 2
                     Book.Worksheets(0).Cells(i, 0).Value = New Date(2030, 1 + 5 * i, 1).ToOADate
                 Next
                 Book.SaveAs(File, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
-                ' Home > Spreadsheet Exports: two rows added, each set to its well's oil rate to the
+                ' Home > Spreadsheet Exports: a row added for each well's and the group's oil rate to the
                 ' workbook at the dates of A1:A3, OK; calculated with "Carry out Spreadsheet Exports" ticked.
                 AsUser(AddressOf fMainForm.SpreadsheetExportsToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, EditSpreadsheetExportForm)
-                            For Each W In {("NewWell_1", "B1:B3"), ("NewWell_2", "C1:C3")}
+                            For Each W In {("NewWell_1", "A1:A3", "B1:B3"), ("NewWell_2", "A1:A3", "C1:C3"), ("ReportingGroup_1", "A1:A3", "D1:D3")}
                                 .AddSSEButton.PerformClick()
                                 Dim Row = .SdgvSpreadsheetExports.Rows(.SdgvSpreadsheetExports.RowCount - 1)
-                                For Each Cell In {("SSEEntityColumn", W.Item1), ("SSEDataTypeColumn", "OilRate"), ("SSEExcelFileColumn", File), ("SSEDateRangeColumn", "A1:A3"), ("SSEDestinationRangeColumn", W.Item2)}
+                                For Each Cell In {("SSEEntityColumn", W.Item1), ("SSEDataTypeColumn", "OilRate"), ("SSEExcelFileColumn", File), ("SSEDateRangeColumn", W.Item2), ("SSEDestinationRangeColumn", W.Item3)}
                                     Row.Cells(Cell.Item1).Value = Cell.Item2
                                 Next
                             Next
@@ -111,6 +123,10 @@ Public Class ForecastVariantTests
                         ' The dates are 2030-01-01, 2030-06-01 and 2030-11-01: report steps 0, 5 and 10.
                         Assert.Equal(Profile.Oil.RatePerCalendarDay(5 * i), CDbl(Cells(i, W.Item2).Value), 6)
                     Next
+                Next
+                For i = 0 To 2
+                    ' The group writes the sum of its wells.
+                    Assert.Equal(CDbl(Cells(i, 1).Value) + CDbl(Cells(i, 2).Value), CDbl(Cells(i, 3).Value), 6)
                 Next
                 Assert.Equal(500.0, CDbl(Cells("B1").Value), 6)
             End Sub)

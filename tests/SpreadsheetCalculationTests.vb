@@ -134,7 +134,7 @@ Public Class SpreadsheetCalculationTests
                 Stored.SetExcelFile(New FileInfo(Workbook))
                 Stored.WritePropertiesToDatabase()
                 Db.AddOrUpdateDatabaseSpreadsheetsDictionary(Stored)
-                Dim M As Model = fMainForm.CreateNewModel("Fed", Db, "1")
+                Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Fed", Db, "1"))
                 Dim WG = M.WellElements.First
 
                 ' As the calculation's form leaves it: the well's oil rate into B2, C2 read back, default layout.
@@ -145,6 +145,11 @@ Public Class SpreadsheetCalculationTests
                 Dim ByRange As New SpreadsheetCalculation(M, "Calc2") With {.DbSpreadsheetId = Stored.ID, .DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange, .DateRange = "Calc!A1:A3"}
                 Dim RangeRate As New SpreadsheetInput(ByRange, "Rate2") With {.ExcelRange = "Calc!B3", .InputType = SpreadsheetInputOrExport.InputTypes.OilRate, .SourceEntityName = WG.Name}
                 Dim RangeDoubled As New SpreadsheetOutput(ByRange, "DoubleOut2") With {.ExcelRange = "Calc!C3"}
+                ' And into B4 the oil rate of a reporting group of both wells, as its form leaves it, C4 read back.
+                Dim Group As New ReportingGroup(M, "Group")
+                For Each W In M.WellElements : Group.AddOrUpdateEntity(W, 1) : Next
+                Dim GroupRate As New SpreadsheetInput(ByRange, "Rate3") With {.ExcelRange = "Calc!B4", .InputType = SpreadsheetInputOrExport.InputTypes.OilRate, .SourceEntityName = Group.Name}
+                Dim GroupDoubled As New SpreadsheetOutput(ByRange, "DoubleOut3") With {.ExcelRange = "Calc!C4"}
 
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
                 ' A work sequence as its Import from Excel leaves it: the well starts 30 days in, on a calculation step that is no report step.
@@ -158,10 +163,13 @@ Public Class SpreadsheetCalculationTests
                 For i = 0 To 5
                     Assert.Equal(2 * Oil.Oil.RatePerCalendarDay(i), Out.Oil.RatePerCalendarDay(i), 6)
                 Next
-                ' Its point dated at a step's start holds that step's rate (from the second month on, the steps are the report periods).
+                ' Its point dated at a step's start holds that step's rate (from the second month on, the steps are the report periods); the group's, its wells' sum.
                 Dim ByStep As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single(Function(o) o.Name = "DoubleOut2").ResultsProfile
+                Dim ByGroup As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single(Function(o) o.Name = "DoubleOut3").ResultsProfile
+                Dim Oil2 As DatabaseProductionProfile = Run.NodeFoundFromName("NewWell_2", True, True).ReportingProfile
                 For i = 1 To 5
                     Assert.Equal(2 * Oil.Oil.RatePerCalendarDay(i), ByStep.Oil.Array(Array.IndexOf(ByStep.Dates, Oil.Dates(i))), 6)
+                    Assert.Equal(2 * (Oil.Oil.RatePerCalendarDay(i) + Oil2.Oil.RatePerCalendarDay(i)), ByGroup.Oil.Array(Array.IndexOf(ByGroup.Dates, Oil.Dates(i))), 6)
                 Next
             End Sub)
     End Sub
