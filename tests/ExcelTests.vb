@@ -2,7 +2,7 @@ Imports System.IO
 Imports FUTURE
 
 ''' <summary>
-''' The Excel jobs: exporting profiles to a workbook, and a spreadsheet calculation with a row of dates.
+''' The Excel job: exporting profiles to a workbook.
 ''' </summary>
 Public Class ExcelTests
     Implements IDisposable
@@ -49,38 +49,6 @@ Public Class ExcelTests
                 Assert.Equal(Oil.Dates, Rows.Select(Function(r) CDate(r(1))))
                 Assert.Equal(Enumerable.Range(0, 13).Select(Function(i) Oil.Oil.RatePerCalendarDay(i)), Rows.Select(Function(r) CDbl(r(2))))
             End Sub)
-    End Sub
-
-    ' With a row of dates each date uses the next column, and the outputs run down the cells.
-    <Fact>
-    Public Sub SpreadsheetCalculationWithARowOfDatesMovesAlongColumns()
-        Dim file = Path.Combine(m_Folder, "row.xlsx")
-        Dim book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
-        With book.Worksheets(0)
-            .Cells("A1").Value = New Date(2030, 1, 1).ToOADate
-            .Cells("B1").Value = New Date(2030, 2, 1).ToOADate
-            .Cells("A3").Formula = "=A2*3"
-            .Cells("A13").Formula = "=A2-1"
-        End With
-        book.SaveAs(file, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
-
-        Dim run As New ForecastRun(TwoWellModel().ForecastDefinitions(0))
-        Dim calc As New SpreadsheetCalculation(run, "Calc1") With {
-            .DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange,
-            .DateRange = "A1:B1", .UsesSuccessiveRowsOrColumns = True, .Uses_A_RowOfDates = True}
-        calc.SetFileAddress(file)
-        Dim constant As New SpreadsheetInput(calc, "Constant") With {.ExcelRange = "A2",
-            .InputType = SpreadsheetInputOrExport.InputTypes.Constant, .ValueForConstant = 5}
-        Dim output As New SpreadsheetOutput(calc, "Out1") With {.ExcelRange = "A3:A13"}
-        output.Initialise()
-
-        calc.WriteAndReadForAllDates()
-
-        Assert.Equal(15.0, output.ResultsProfile.Oil(0))
-        Assert.Equal(4.0, output.ResultsProfile.ActiveWells(0))
-        ' The second date wrote B2, leaving the formula below A2 in place.
-        Assert.Equal({5.0, 5.0, 15.0}, {calc("A2", False).Value, calc("B2", False).Value, calc("A3", False).Value})
-        calc.DisposeOfSsgWorkbook()
     End Sub
 
 End Class

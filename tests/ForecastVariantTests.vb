@@ -96,15 +96,18 @@ Public Class ForecastVariantTests
                 Dim File As String = Path.Combine(Folder, "export.xlsx")
                 Dim Book = SpreadsheetGear.Factory.GetWorkbookSet.Workbooks.Add
                 For i = 0 To 2
+                    ' The dates down A1:A3, and along A5:C5.
                     Book.Worksheets(0).Cells(i, 0).Value = New Date(2030, 1 + 5 * i, 1).ToOADate
+                    Book.Worksheets(0).Cells(4, i).Value = New Date(2030, 1 + 5 * i, 1).ToOADate
                 Next
                 Book.SaveAs(File, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
                 ' Home > Spreadsheet Exports: a row added for each well's and the group's oil rate to the
-                ' workbook at the dates of A1:A3, OK; calculated with "Carry out Spreadsheet Exports" ticked.
+                ' workbook at the dates of A1:A3, and for NewWell_1's at the row of dates A5:C5 to A6:C6, OK;
+                ' calculated with "Carry out Spreadsheet Exports" ticked.
                 AsUser(AddressOf fMainForm.SpreadsheetExportsToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, EditSpreadsheetExportForm)
-                            For Each W In {("NewWell_1", "A1:A3", "B1:B3"), ("NewWell_2", "A1:A3", "C1:C3"), ("ReportingGroup_1", "A1:A3", "D1:D3")}
+                            For Each W In {("NewWell_1", "A1:A3", "B1:B3"), ("NewWell_2", "A1:A3", "C1:C3"), ("ReportingGroup_1", "A1:A3", "D1:D3"), ("NewWell_1", "A5:C5", "A6:C6")}
                                 .AddSSEButton.PerformClick()
                                 Dim Row = .SdgvSpreadsheetExports.Rows(.SdgvSpreadsheetExports.RowCount - 1)
                                 For Each Cell In {("SSEEntityColumn", W.Item1), ("SSEDataTypeColumn", "OilRate"), ("SSEExcelFileColumn", File), ("SSEDateRangeColumn", W.Item2), ("SSEDestinationRangeColumn", W.Item3)}
@@ -125,8 +128,9 @@ Public Class ForecastVariantTests
                     Next
                 Next
                 For i = 0 To 2
-                    ' The group writes the sum of its wells.
+                    ' The group writes the sum of its wells; the row of dates writes NewWell_1's rates along row 6.
                     Assert.Equal(CDbl(Cells(i, 1).Value) + CDbl(Cells(i, 2).Value), CDbl(Cells(i, 3).Value), 6)
+                    Assert.Equal(CDbl(Cells(i, 1).Value), CDbl(Cells(5, i).Value), 6)
                 Next
                 Assert.Equal(500.0, CDbl(Cells("B1").Value), 6)
             End Sub)
