@@ -85,14 +85,17 @@ Public MustInherit Class SpreadsheetInputOrExport
                 ' Dates from a range are written at the end of each calculation step, before the
                 ' reporting profiles take the step in: the results profile holds it, by step dates.
                 Dim Profile As DatabaseProductionProfile = SourceEntity.ReportingProfile
-                If ParentCalculation.DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange Then Profile = SourceEntity.ResultsProfile : Profile.DatesArray = ParentModel.MeAsForecastRun.TimeStepArray
-                ' An entity summing its wells fills no results profile: its members' are summed instead.
-                If ParentCalculation.DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange AndAlso SourceEntity.UsesSumOfWellsForProfiles Then
-                    Profile = New DatabaseProductionProfile
-                    For Each Member As KeyValuePair(Of Node, DoubleFluidSet) In SourceEntity.WeightedNodes.InternalDictionary
-                        Member.Key.ResultsProfile.DatesArray = ParentModel.MeAsForecastRun.TimeStepArray
-                        Profile.AddAnotherProfileToMe(Member.Key.ResultsProfile, Member.Value.Oil)
-                    Next
+                If ParentCalculation.DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange Then
+                    If SourceEntity.UsesSumOfWellsForProfiles Then
+                        ' An entity summing its wells fills no results profile: its members' are summed instead.
+                        Profile = New DatabaseProductionProfile
+                        For Each Member As KeyValuePair(Of Node, DoubleFluidSet) In SourceEntity.WeightedNodes.InternalDictionary
+                            Member.Key.ResultsProfile.DatesArray = ParentModel.MeAsForecastRun.TimeStepArray
+                            Profile.AddAnotherProfileToMe(Member.Key.ResultsProfile, Member.Value.Oil)
+                        Next
+                    Else
+                        Profile = SourceEntity.ResultsProfile : Profile.DatesArray = ParentModel.MeAsForecastRun.TimeStepArray
+                    End If
                 End If
                 Dim values() As Double = ProfileValues(Profile)
                 For i As Integer = 0 To values.GetUpperBound(0)
