@@ -427,6 +427,14 @@ Public Class ForecastRun
             ReportingGroupOld.CopySettingsTo(ReportingGroup)
         Next
 
+        'category memberships, once every member is copied
+        For Each CategoryOld As Category In ParentModel.Categories
+            For Each MemberOld As EntityInModelWithForecastProfile In CategoryOld.EntitiesWithMyValue
+                Dim Member As EntityInModelWithForecastProfile = EntityWithProfileFoundFromName(MemberOld.Name)
+                If Member IsNot Nothing Then Member.SetCategory(CategoryFoundFromName(CategoryOld.Name))
+            Next
+        Next
+
         'curbs that are not proforma curbs
         For Each CurbOld As Curb In ParentModel.Curbs
             ' Only curbs on aggregate entities are copied here. Their target is found by name in

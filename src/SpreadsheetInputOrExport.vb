@@ -88,7 +88,7 @@ Public MustInherit Class SpreadsheetInputOrExport
                 If ParentCalculation.DatesForWriteRead = SpreadsheetCalculation.DatesForWriteReadOptions.FromExcelRange Then
                     If SourceEntity.UsesSumOfWellsForProfiles Then
                         ' An entity summing its wells fills no results profile: its members' are summed instead.
-                        Profile = New DatabaseProductionProfile
+                        Profile = New DatabaseProductionProfile With {.DatesArray = ParentModel.MeAsForecastRun.TimeStepArray}
                         For Each Member As KeyValuePair(Of Node, DoubleFluidSet) In SourceEntity.WeightedNodes.InternalDictionary
                             Member.Key.ResultsProfile.DatesArray = ParentModel.MeAsForecastRun.TimeStepArray
                             Profile.AddAnotherProfileToMe(Member.Key.ResultsProfile, Member.Value.Oil)

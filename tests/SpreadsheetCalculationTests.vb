@@ -29,7 +29,7 @@ Public Class SpreadsheetCalculationTests
             For i = 0 To 2
                 .Cells("A" & (i + 1)).Value = New Date(2030, i + 1, 1).ToOADate
             Next
-            .Cells("C1:C4").Formula = "=B1*2"
+            .Cells("C1:C6").Formula = "=B1*2"
             .Cells("M1:M4").Formula = "=N1"
         End With
         Book.SaveAs(Workbook, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
@@ -150,6 +150,22 @@ Public Class SpreadsheetCalculationTests
                 For Each W In M.WellElements : Group.AddOrUpdateEntity(W, 1) : Next
                 Dim GroupRate As New SpreadsheetInput(ByRange, "Rate3") With {.ExcelRange = "Calc!B4", .InputType = SpreadsheetInputOrExport.InputTypes.OilRate, .SourceEntityName = Group.Name}
                 Dim GroupDoubled As New SpreadsheetOutput(ByRange, "DoubleOut3") With {.ExcelRange = "Calc!C4"}
+                ' Into B5 and B6 those of categories CatAll and Empty, typed in a new categorisation's form; both wells put in CatAll with Create from Excel.
+                AsUser(Sub() fMainForm.GUIAddNewEntity(GetType(Categorisation), M),
+                    Sub(f)
+                        With CType(f, EditCategorisationForm)
+                            .CategoriesDataGridView.Focus()
+                            TypeIn(.CategoriesDataGridView.Rows(0).Cells(0), "CatAll")
+                            TypeIn(.CategoriesDataGridView.Rows(1).Cells(0), "Empty")
+                            TypeIn(.CategorisationNameTextBox, "Area")
+                            .OK_Button.PerformClick()
+                        End With
+                    End Sub)
+                CreateFromExcel(fMainForm.CreateFromExcelCategoryMembershipToolStripMenuItem, Folder, {"2 entities created or updated."}, {"NewWell_1", "CatAll"}, {"NewWell_2", "CatAll"})
+                For Each Source In {("CatAll", 5), ("Empty", 6)}
+                    Dim CategoryRate As New SpreadsheetInput(ByRange, "Rate" & Source.Item2) With {.ExcelRange = "Calc!B" & Source.Item2, .InputType = SpreadsheetInputOrExport.InputTypes.OilRate, .SourceEntityName = Source.Item1}
+                    Dim CategoryDoubled As New SpreadsheetOutput(ByRange, "DoubleOut" & Source.Item2) With {.ExcelRange = "Calc!C" & Source.Item2}
+                Next
 
                 M.TimeSteps.StartDate = New Date(2030, 1, 1)
                 ' A work sequence as its Import from Excel leaves it: the well starts 30 days in, on a calculation step that is no report step.
@@ -163,13 +179,17 @@ Public Class SpreadsheetCalculationTests
                 For i = 0 To 5
                     Assert.Equal(2 * Oil.Oil.RatePerCalendarDay(i), Out.Oil.RatePerCalendarDay(i), 6)
                 Next
-                ' Its point dated at a step's start holds that step's rate (from the second month on, the steps are the report periods); the group's, its wells' sum.
+                ' Its point dated at a step's start holds that step's rate (from the second month on, the steps are the report periods); the group's and CatAll's, its wells' sum; Empty's, 0.
                 Dim ByStep As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single(Function(o) o.Name = "DoubleOut2").ResultsProfile
                 Dim ByGroup As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single(Function(o) o.Name = "DoubleOut3").ResultsProfile
+                Dim ByCategory As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single(Function(o) o.Name = "DoubleOut5").ResultsProfile
+                Dim ByEmpty As DatabaseProductionProfile = Run.SpreadsheetOutputs.Single(Function(o) o.Name = "DoubleOut6").ResultsProfile
                 Dim Oil2 As DatabaseProductionProfile = Run.NodeFoundFromName("NewWell_2", True, True).ReportingProfile
                 For i = 1 To 5
                     Assert.Equal(2 * Oil.Oil.RatePerCalendarDay(i), ByStep.Oil.Array(Array.IndexOf(ByStep.Dates, Oil.Dates(i))), 6)
                     Assert.Equal(2 * (Oil.Oil.RatePerCalendarDay(i) + Oil2.Oil.RatePerCalendarDay(i)), ByGroup.Oil.Array(Array.IndexOf(ByGroup.Dates, Oil.Dates(i))), 6)
+                    Assert.Equal(2 * (Oil.Oil.RatePerCalendarDay(i) + Oil2.Oil.RatePerCalendarDay(i)), ByCategory.Oil.Array(Array.IndexOf(ByCategory.Dates, Oil.Dates(i))), 6)
+                    Assert.Equal(0, ByEmpty.Oil.Array(Array.IndexOf(ByEmpty.Dates, Oil.Dates(i))))
                 Next
             End Sub)
     End Sub
