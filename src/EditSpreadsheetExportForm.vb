@@ -35,6 +35,9 @@ Public Class EditSpreadsheetExportForm
                 ' of row 0.
                 SdgvSpreadsheetExports.Rows.Add()
                 If m_Run.SpreadsheetExports.Count > 1 Then SdgvSpreadsheetExports.Rows.AddCopies(0, m_Run.SpreadsheetExports.Count - 1)
+                ' Mono's copies keep row 0's selected cell (painted blank); only the current cell stays selected.
+                SdgvSpreadsheetExports.ClearSelection()
+                SdgvSpreadsheetExports.CurrentCell.Selected = True
                 For NewRowIndex As Integer = 0 To m_Run.SpreadsheetExports.Count - 1
                     Try
                         Call ReadRowDataFromEntity(SdgvSpreadsheetExports.Rows(NewRowIndex), m_Run.SpreadsheetExports(NewRowIndex))

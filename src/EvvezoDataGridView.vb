@@ -316,8 +316,11 @@ Public Class EvvezoDataGridView
         Dim currentColumn As Integer = If(CurrentCell IsNot Nothing, CurrentCell.ColumnIndex, 0)
         For Each i In rowIndices
             Dim row As DataGridViewRow = Rows(i)
+            Dim values = row.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value).ToArray
             Rows.RemoveAt(i)
             Rows.Insert(i + direction, row)
+            ' A grid that fills its added rows (RowsAdded) gets the moved row's own values back.
+            row.SetValues(values)
         Next
         ClearSelection()
         CurrentCell = Item(currentColumn, selected(0).Y + direction)

@@ -133,6 +133,17 @@ Public Class ForecastVariantTests
                     Assert.Equal(CDbl(Cells(i, 1).Value), CDbl(Cells(5, i).Value), 6)
                 Next
                 Assert.Equal(500.0, CDbl(Cells("B1").Value), 6)
+                ' Home > Spreadsheet Exports again, twice: Move Down, then Delete, pressed before any click
+                ' moves or removes the current row only (Export_1, NewWell_1's), OK.
+                For Each Pressed In {"Move Down", "Delete"}
+                    AsUser(AddressOf fMainForm.SpreadsheetExportsToolStripButton.PerformClick,
+                        Sub(f)
+                            Press(f, Pressed)
+                            CType(f, EditSpreadsheetExportForm).btnOK.PerformClick()
+                        End Sub)
+                    If Pressed.StartsWith("Move") Then Assert.Equal("NewWell_1", M.SpreadsheetExports.Single(Function(E) E.Name = "Export_1").SourceEntityName)
+                Next
+                Assert.Equal({"Export_1_Copy-1", "Export_1_Copy-2", "Export_1_Copy-3"}, M.SpreadsheetExports.Select(Function(E) E.Name))
             End Sub)
     End Sub
 
