@@ -146,6 +146,7 @@ Friend Module ADONETUtilities
             dataSheet.Range.Interior.Color() = SpreadsheetGear.Drawing.Color.GetSpreadsheetGearColor(System.Drawing.Color.Aqua)
             dataSheet.Name = newSheetName
             oShape = dataSheet.Shapes.AddChart(0, 0, 800, 550)
+            oShape.Name = newSheetName
             xlChart = oShape.Chart
             xlChart.PlotArea.Format.Fill.ForeColor.RGB = SpreadsheetGear.Drawing.Color.GetSpreadsheetGearColor(System.Drawing.Color.LightGray)
             xlChart.PlotArea.Format.Fill.Solid()
