@@ -97,6 +97,7 @@ Public MustInherit Class ActivityProperties
         m_PowerConstraint = ConstraintDefaultValue
         m_GhgConstraint = ConstraintDefaultValue
         m_WaterCutConstraint = ConstraintDefaultValue
+        m_TGLRConstraint = ConstraintDefaultValue
         m_TGORConstraint = ConstraintDefaultValue
         m_PGORConstraint = ConstraintDefaultValue
     End Sub
