@@ -195,8 +195,9 @@ Public Class AdjustablePoint
         Dim FunctionY(LineLength) As Double
         Dim PlotX(LineLength) As Double
         Dim PlotY(LineLength) As Double
-        Dim FnXisLog As Boolean = ParentLine.FunctionX_DisplayedOnLogScale
-        Dim FnYisLog As Boolean = ParentLine.FunctionY_DisplayedOnLogScale
+        ' These flags describe the plot axes, so they follow the axis swap.
+        Dim FnXisLog As Boolean = If(ParentLine.PlotXYisFunctionYX, ParentLine.FunctionY_DisplayedOnLogScale, ParentLine.FunctionX_DisplayedOnLogScale)
+        Dim FnYisLog As Boolean = If(ParentLine.PlotXYisFunctionYX, ParentLine.FunctionX_DisplayedOnLogScale, ParentLine.FunctionY_DisplayedOnLogScale)
         PlotX(Me.Index) = ParentLine.AdjustablePointsSeries.XValues(Me.Index)
         PlotY(Me.Index) = ParentLine.AdjustablePointsSeries.YValues(Me.Index)
         Dim PlotXdragAmount As Double
@@ -363,10 +364,10 @@ Public Class AdjustablePoint
         If Not Me.IsWithinVisableAreaOnChart Then
             Dim SecondNearestAdjPt As AdjustablePoint
             Dim IdxInXorder As Integer = Me.IndexInXorder
-            If IdxInXorder > 0 AndAlso ParentLine.AdjustablePoints(IdxInXorder - 1).IsWithinVisableAreaOnChart Then
-                SecondNearestAdjPt = ParentLine.AdjustablePoints(Me.IndexInXorder - 1)
-            ElseIf IdxInXorder < ParentLine.AdjustablePoints.Count - 1 AndAlso ParentLine.AdjustablePoints(IdxInXorder + 1).IsWithinVisableAreaOnChart Then
-                SecondNearestAdjPt = ParentLine.AdjustablePoints(IdxInXorder + 1)
+            If IdxInXorder > 0 AndAlso PointAtXorder(IdxInXorder - 1).IsWithinVisableAreaOnChart Then
+                SecondNearestAdjPt = PointAtXorder(IdxInXorder - 1)
+            ElseIf IdxInXorder < ParentLine.AdjustablePoints.Count - 1 AndAlso PointAtXorder(IdxInXorder + 1).IsWithinVisableAreaOnChart Then
+                SecondNearestAdjPt = PointAtXorder(IdxInXorder + 1)
             End If
             If SecondNearestAdjPt IsNot Nothing Then
                 ' The start X is kept so each step is measured from the original position, not
@@ -379,4 +380,10 @@ Public Class AdjustablePoint
             End If
         End If
     End Sub
+    Private Function PointAtXorder(Rank As Integer) As AdjustablePoint
+        For Each adjPoint As AdjustablePoint In ParentLine.AdjustablePoints
+            If adjPoint.IndexInXorder = Rank Then Return adjPoint
+        Next
+        Return Nothing
+    End Function
 End Class
