@@ -156,9 +156,12 @@ Public Class CalculateInflowPerformanceParameters
         ' LogTerm = ln(re/rw) - 0.75 + skin. Here ln(656.168/0.3333) ≈ 7.585, so LogTerm ≈ 6.835 +
         ' skin.
         Dim LogTerm = Log(re / rw) - 0.75 + skin
-        ' Clamped so that a skin below about -6.84 never makes A or the PI negative.
-        If LogTerm < 0.0 Then
-            LogTerm = 0.0
+        ' A skin below about -6.84 makes LogTerm zero or negative, so A or the PI cannot be found.
+        If Not (LogTerm > 0.0) Then
+            ResultsLabel.Text = "Nothing (skin is too negative to give a valid result)"
+            m_ConversionSuccessful = False
+            OK_Button.Enabled = False
+            Exit Sub
         End If
 
         If Well_Properties.InflowEquation = WellProperties.InflowEquationTypes.GasPseudoPressure Then
@@ -235,7 +238,7 @@ Public Class CalculateInflowPerformanceParameters
 
         ' A NaN fails every comparison, so blank or non-numeric entries end up here. Lift gas is
         ' not tested because a blank lift gas box was already set to zero.
-        If Not ((refPressureGui > 0.0) And (ProdGasRateGui >= 0.0) And (oilRateGui >= 0.0) And (resPressureGui > 0.0)) Then
+        If Not ((refPressureGui > 0.0) And (ProdGasRateGui >= 0.0) And (oilRateGui >= 0.0) And (resPressureGui > 0.0) And Not Double.IsNaN(WaterRateGui)) Then
             ResultsLabel.Text = "Nothing (you need to supply values to all relevant parameters)"
             m_ConversionSuccessful = False
             OK_Button.Enabled = False
