@@ -149,6 +149,7 @@ Public Class LegendFilter
         If EntityList.Count < 1 OrElse ForecastList.Count < 1 Then
             'If there are no distinct choices for a filter, then
             'make the legend filter not visible. 
+            ShowAll()
             Me.Visible = False
             Return
         End If
@@ -237,6 +238,11 @@ Public Class LegendFilter
             Next
             chart.InitializeLegend(True)
         Next
+    End Sub
+
+    Protected Overrides Sub OnVisibleChanged(e As EventArgs)
+        MyBase.OnVisibleChanged(e)
+        UpdateCharts()
     End Sub
 
     Private Sub UpdateCharts()
