@@ -64,6 +64,8 @@ Friend Class SteemaSeriesImage
         If s.GetType Is GetType(FastLine) Then
 
             With CType(s, FastLine)
+                m_ColoredImage?.Dispose()
+                m_GrayImage?.Dispose()
                 m_ColoredImage = GetLineImage(.LinePen)
                 m_GrayImage = GetLineImage(.LinePen, Color.Gray)
                 m_seriesType = GetType(FastLine)
@@ -71,6 +73,8 @@ Friend Class SteemaSeriesImage
             End With
         ElseIf s.GetType Is GetType(Points) Then
             With CType(s, Points)
+                m_ColoredImage?.Dispose()
+                m_GrayImage?.Dispose()
                 m_ColoredImage = GetSymbolImage(.Pointer)
                 m_GrayImage = GetSymbolImage(.Pointer, Color.Gray)
                 m_seriesType = GetType(Points)
@@ -265,7 +269,7 @@ Friend Class SteemaSeriesImage
         Dim result As Boolean = False
         If m_PointerStyle <> steemaPointer.Style Then
             result = True
-        ElseIf m_ColoredImage?.Size <> New Size(steemaPointer.HorizSize * 2, steemaPointer.VertSize * 2) Then
+        ElseIf m_ColoredImage?.Size <> New Size(steemaPointer.HorizSize * 2 + 2, steemaPointer.VertSize * 2 + 2) Then
             result = True
         ElseIf IsPenUpdateNeeded(steemaPointer.Pen) Then
             result = True
