@@ -33,6 +33,9 @@ Namespace Charting
             MyBase.Dispose(disposing)
             If disposing Then
                 ' The chart reference is dropped only after the base class has finished disposing.
+                If m_Chart IsNot Nothing Then
+                    RemoveHandler m_Chart.Resize, AddressOf ResizeHandler
+                End If
                 m_Chart = Nothing
             End If
         End Sub
@@ -77,7 +80,7 @@ Namespace Charting
 
                     Width = totalWidth
                     Height = PreferredViewHeight
-                    Left = .Right - (totalWidth + extraMargin)
+                    Left = .Width - (totalWidth + extraMargin)
                 End With
 
             Else
