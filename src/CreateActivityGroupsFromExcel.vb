@@ -76,7 +76,7 @@ Partial Class CreateActivityGroupsFromExcel
                             TheActivityGroupProject = Nothing
                         End If
 
-                        Dim OffsetBetweenEndOfGroupAndEndOfActivity As Double
+                        Dim OffsetBetweenEndOfGroupAndEndOfActivity As Double = 0
                         ' An empty or non-numeric lag cell leaves the offset at 0, so the group
                         ' ends on the activity's termination date.
                         If IsNumeric(dataArray(iRow, 2)) Then OffsetBetweenEndOfGroupAndEndOfActivity = CDbl(dataArray(iRow, 2))
