@@ -74,7 +74,7 @@ Partial Class CreatePlannedChangesFromExcel
                     Else
                         ' Each failed row is logged with its reason. The user then sees only one
                         ' summary box that points to the log.
-                        Utilities.WriteToLog("Unable to create planned change '" & EName & "' - " & ErrorMessage, False, FutureApp.ActiveModel, Utilities.LogEntry.EntryTypes.Invalid_Input)
+                        Utilities.WriteToLog("Unable to create planned change '" & ChangeName & "' - " & ErrorMessage, False, FutureApp.ActiveModel, Utilities.LogEntry.EntryTypes.Invalid_Input)
                     End If
                 End If
             Next
