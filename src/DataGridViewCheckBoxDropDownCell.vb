@@ -64,13 +64,13 @@ Public Class DataGridViewCheckBoxDropDownCell
 
         ' Unchecked is tested first, so if both column values are equal the cell paints as
         ' unchecked.
-        If IsUnchecked Then
+        If Me.GetValue(rowIndex) Is Nothing OrElse Object.Equals(Me.GetValue(rowIndex), OwningCheckboxDropDownColumn.UncheckedValue) Then
             applyCheckColors = False
             drawCheckBox = True
             state = CheckBoxState.UncheckedNormal
             'do not paint the text of the value
             paintParts = paintParts And Not DataGridViewPaintParts.ContentForeground
-        ElseIf IsChecked Then
+        ElseIf Object.Equals(Me.GetValue(rowIndex), OwningCheckboxDropDownColumn.CheckedValue) Then
             applyCheckColors = True
             drawCheckBox = True
             state = CheckBoxState.CheckedNormal
@@ -117,7 +117,7 @@ Public Class DataGridViewCheckBoxDropDownCell
         Dim bounds As Rectangle
         ' These bounds are relative to the cell, unlike Paint, which adds cellBounds. The
         ' CheckedNormal glyph size is used for both states.
-        If IsChecked OrElse IsUnchecked Then
+        If Me.GetValue(rowIndex) Is Nothing OrElse Object.Equals(Me.GetValue(rowIndex), OwningCheckboxDropDownColumn.CheckedValue) OrElse Object.Equals(Me.GetValue(rowIndex), OwningCheckboxDropDownColumn.UncheckedValue) Then
             'the content is the checkbox centered in the cell
             Dim cellSize As Size = Me.GetSize(rowIndex)
             Dim glyphLocation As New Point()
