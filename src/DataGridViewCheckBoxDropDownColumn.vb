@@ -52,8 +52,8 @@ Public Class DataGridViewCheckBoxDropDownColumn
         'call the base implementation and store the result in a local variable typed as this instance's type
 
         'copy relevant properties
-        dataGridViewColumn.UncheckedValue = UncheckedValue
-        dataGridViewColumn.CheckedValue = CheckedValue
+        dataGridViewColumn.m_UncheckedValue = m_UncheckedValue
+        dataGridViewColumn.m_CheckedValue = m_CheckedValue
         dataGridViewColumn.BackgroundColorOnCheck = BackgroundColorOnCheck
         dataGridViewColumn.SelectionBackgroundColorOnCheck = SelectionBackgroundColorOnCheck
 
