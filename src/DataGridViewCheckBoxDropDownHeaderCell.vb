@@ -31,7 +31,9 @@ Public Class DataGridViewCheckBoxDropDownHeaderCell
             ' Without a check colour the header paints normally below.
             If Not checkColumn.BackgroundColorOnCheck.IsEmpty Then
                 'set background color of entire header
-                graphics.FillRectangle(New SolidBrush(checkColumn.BackgroundColorOnCheck), clipBounds)
+                Using backBrush As New SolidBrush(checkColumn.BackgroundColorOnCheck)
+                    graphics.FillRectangle(backBrush, cellBounds)
+                End Using
                 'paint everything except the background
                 paintParts = DataGridViewPaintParts.Border Or
                              DataGridViewPaintParts.ContentBackground Or
