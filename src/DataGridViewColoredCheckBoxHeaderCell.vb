@@ -25,7 +25,9 @@ Public Class DataGridViewColoredCheckBoxHeaderCell
             ' Without a check colour the header paints normally below.
             If Not coloredColumn.BackgroundColorOnCheck.IsEmpty Then
                 'set background color of entire header
-                graphics.FillRectangle(New SolidBrush(coloredColumn.BackgroundColorOnCheck), clipBounds)
+                Using backBrush As New SolidBrush(coloredColumn.BackgroundColorOnCheck)
+                    graphics.FillRectangle(backBrush, cellBounds)
+                End Using
                 'paint everything except the background
                 paintParts = DataGridViewPaintParts.Border Or
                              DataGridViewPaintParts.ContentBackground Or
