@@ -187,12 +187,15 @@ Public Class DataGridViewColumnGroup
                 vsRenderer.DrawText(e.Graphics, columnHeaderRect, Me.HeaderText, False, TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter Or TextFormatFlags.SingleLine Or TextFormatFlags.ExpandTabs)
             Else
                 ' Classic style column header.
-                e.Graphics.FillRectangle(New System.Drawing.SolidBrush(Parent.ColumnHeadersDefaultCellStyle.BackColor), columnHeaderRect)
+                Using backBrush As New System.Drawing.SolidBrush(Parent.ColumnHeadersDefaultCellStyle.BackColor)
+                    e.Graphics.FillRectangle(backBrush, columnHeaderRect)
+                End Using
                 ' Draw text.
-                Dim strFormat As StringFormat = New StringFormat
-                strFormat.Alignment = StringAlignment.Center
-                strFormat.LineAlignment = StringAlignment.Center
-                e.Graphics.DrawString(Me.HeaderText, Me.Parent.ColumnHeadersDefaultCellStyle.Font, New System.Drawing.SolidBrush(Me.Parent.ColumnHeadersDefaultCellStyle.ForeColor), columnHeaderRect, strFormat)
+                Using strFormat As StringFormat = New StringFormat, textBrush As New System.Drawing.SolidBrush(Me.Parent.ColumnHeadersDefaultCellStyle.ForeColor)
+                    strFormat.Alignment = StringAlignment.Center
+                    strFormat.LineAlignment = StringAlignment.Center
+                    e.Graphics.DrawString(Me.HeaderText, Me.Parent.ColumnHeadersDefaultCellStyle.Font, textBrush, columnHeaderRect, strFormat)
+                End Using
             End If
         End If
     End Sub
