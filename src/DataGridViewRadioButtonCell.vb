@@ -25,10 +25,10 @@ Public Class DataGridViewRadioButtonCell
 
     Protected Overrides Sub Paint(graphics As Graphics, clipBounds As Rectangle, cellBounds As Rectangle, rowIndex As Integer, elementState As DataGridViewElementStates, value As Object, formattedValue As Object, errorText As String, cellStyle As DataGridViewCellStyle, advancedBorderStyle As DataGridViewAdvancedBorderStyle, paintParts As DataGridViewPaintParts)
 
-        ' Toggle the content parts so that the base class does not draw 
+        ' Clear the content parts so that the base class does not draw 
         ' its check box glyph. 
-        paintParts = paintParts Xor DataGridViewPaintParts.ContentBackground
-        paintParts = paintParts Xor DataGridViewPaintParts.ContentForeground
+        paintParts = paintParts And Not DataGridViewPaintParts.ContentBackground
+        paintParts = paintParts And Not DataGridViewPaintParts.ContentForeground
         MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, elementState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts)
 
         Dim drawLocation As New Point()
