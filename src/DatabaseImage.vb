@@ -60,7 +60,11 @@ Public Class DatabaseImage
         If ImagesDataTable.Rows.Count > 0 Then
             'The other properties that are stored in the database are read separately so we don't
             'need to read all the image files when initially opening a database with lots of images
-            ImageFile = CType(ImagesDataTable.Rows.Item(0).Item("ImageFile"), Byte())
+            If IsDBNull(ImagesDataTable.Rows.Item(0).Item("ImageFile")) Then
+                ImageFile = Nothing
+            Else
+                ImageFile = CType(ImagesDataTable.Rows.Item(0).Item("ImageFile"), Byte())
+            End If
         Else
             ImageFile = Nothing
         End If
@@ -181,12 +185,13 @@ Public Class DatabaseImage
 
         Dim imCallBack As Image.GetThumbnailImageAbort
         imCallBack = New Image.GetThumbnailImageAbort(AddressOf ThumbnailCallback) 'https://docs.microsoft.com/en-us/dotnet/api/system.drawing.image.getthumbnailimage?view=netframework-4.8
-        Dim sourceImage As Image = GetImage()
-        If sourceImage IsNot Nothing Then
-            Return sourceImage.GetThumbnailImage(width, height, imCallBack, IntPtr.Zero)
-        Else
-            Return Nothing
-        End If
+        Using sourceImage As Image = GetImage()
+            If sourceImage IsNot Nothing Then
+                Return sourceImage.GetThumbnailImage(width, height, imCallBack, IntPtr.Zero)
+            Else
+                Return Nothing
+            End If
+        End Using
 
     End Function
 
