@@ -176,7 +176,7 @@ Public Class DatabasePaymentsProfile
         End If
         ' Summing by DatePoint merges all entities (when grouped) and all payments on the same
         ' date into one entry.
-        sql = sql & " GROUP BY DatePoint"
+        sql = sql & " GROUP BY DatePoint ORDER BY DatePoint"
 
         dt = ParentSet.ParentRun.Database.OpenDataTable(sql, Nothing)
 
