@@ -284,7 +284,7 @@ Public Class DatabasePipeline
                 WriteToLog("Warning - FUTURES can read only VFPPROD files whose fixed pressure variable is 'THP'", False, Nothing, LogEntry.EntryTypes.Information)
             End If
             WFR_defn = ChooseText(True, linebuffer, "WOR", "WCT", "WGR")
-            GFR_defn = ChooseText(True, linebuffer, "GOR", "GLR", "OGR", "LGR")
+            GFR_defn = ChooseText(True, linebuffer.Replace("IGLR", "").Replace("TGLR", ""), "GOR", "GLR", "OGR", "LGR")
         ElseIf TableType = VFPTableTypes.Inj Then
             FLO_defn = ChooseText(True, linebuffer, "WAT", "GAS")
             ' Injection tables may omit the water and gas fractions. Empty definitions then
