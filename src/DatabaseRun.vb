@@ -232,8 +232,11 @@ Public Class DatabaseRun
         Dim RS As FutureRecordSet
         Dim SQL As String = "SELECT * FROM  Runs WHERE Run = '" & m_ID & "'"
         RS = Database.OpenReadOnlyRecordSet(SQL)
-        ReadPropertiesFromRecordSet(RS)
-        RS.Close()
+        Try
+            ReadPropertiesFromRecordSet(RS)
+        Finally
+            RS.Close()
+        End Try
 
     End Sub
 
@@ -1442,7 +1445,9 @@ Public Class DatabaseRun
 
             Me.Database.Execute(SQL, True)
 
+            m_ParentRunID = value
             m_ParentRun = Nothing
+            m_ParentRunAlreadySearchedFor = False
         End Set
     End Property
 
@@ -1647,6 +1652,7 @@ Public Class DatabaseRun
                                 IDsOfRunsAndSubRuns = IDsOfRunsAndSubRuns & ", " & "'" & DbRun.ID & "'"
                             End If
                         Next
+                        If Not AlreadyFoundAtLeastOneSubRun Then IDsOfRunsAndSubRuns = "('" & ID & "'"
                     Else
                         IDofTopRunToFindProperties = "'" & ParentRunID & "'"
                         IDsOfRunsAndSubRuns = "('" & ID & "'"
@@ -1875,6 +1881,7 @@ Public Class DatabaseRun
                 RS.MoveNext()
 
             Loop
+            RS.Close()
         End If
 
     End Function
