@@ -139,12 +139,13 @@ Public Class DatabaseSpreadsheet
     End Sub
     Friend ReadOnly Property LocationOfTemporaryFile As String
         Get
-            ' Only the first read creates and fills the temporary file. Later reads return the
+            ' Only the first successful read creates and fills the temporary file. Later reads return the
             ' same path without rewriting it, so bytes set afterwards through SetExcelBytes are
             ' not in that file.
             If m_LocationOfTemporaryFile = "" Then
-                m_LocationOfTemporaryFile = My.Computer.FileSystem.GetTempFileName()
-                WriteSpreadsheetToFile(m_LocationOfTemporaryFile)
+                Dim TempFile As String = My.Computer.FileSystem.GetTempFileName()
+                WriteSpreadsheetToFile(TempFile)
+                m_LocationOfTemporaryFile = TempFile
             End If
             Return m_LocationOfTemporaryFile
         End Get
