@@ -327,7 +327,7 @@ Public Class DeclineModel_Gas
         ' the recorded cumulative oil at prediction start.
         Dim DCumulative As Double = CumulativeOil - CumOilAtPlateauEnd 'SHOULD ALWAYS = "Dt_GE_Plateau"
 
-        Dim Dt As Double, M As Double = Cgr_m, C As Double = Cgr_c, Sign As Double
+        Dim Dt As Double, M As Double = Cgr_m, C As Double = Cgr_Initial, Sign As Double
 
         ' At or before the plateau end the ratio is held at Cgr_Initial, so gas follows from oil
         ' by a plain division. A zero slope also lands here, where the same constant ratio
@@ -339,8 +339,8 @@ Public Class DeclineModel_Gas
             If C > 0 Then Sign = 1 Else Sign = -1
             ' Inverts CumOilSincePlateauEnd by solving 0.5*M*Dt² + C*Dt = DCumulative for the gas
             ' produced since the plateau end. The sign of the root follows the sign of C. Example:
-            ' C = 60, M = -0.5 and DCumulative = 575 give Sqrt(3600 - 575) = 55, so Dt = (-60 +
-            ' 55) / -0.5 = 10. If C*C + 2*M*DCumulative is negative, Math.Sqrt returns NaN and the
+            ' C = 50, M = -0.5 and DCumulative = 475 give Sqrt(2500 - 475) = 45, so Dt = (-50 +
+            ' 45) / -0.5 = 10. If C*C + 2*M*DCumulative is negative, Math.Sqrt returns NaN and the
             ' move target becomes NaN.
             Dt = (-C + Sign * Math.Sqrt(C * C + 2 * M * DCumulative)) / M
         End If
@@ -350,8 +350,8 @@ Public Class DeclineModel_Gas
     End Sub
     Private Function CumWaterSincePlateauEnd(ByVal CumGasSincePlateauEnd As Double) As Double
         If CumGasSincePlateauEnd >= 0 Then
-            ' Same form as CumOilSincePlateauEnd, using the WGR slope and intercept.
-            Return CumGasSincePlateauEnd * (0.5 * Wgr_m * CumGasSincePlateauEnd + Wgr_c)
+            ' Same form as CumOilSincePlateauEnd, using the WGR slope and initial ratio.
+            Return CumGasSincePlateauEnd * (0.5 * Wgr_m * CumGasSincePlateauEnd + Wgr_Initial)
         Else
             Return Wgr_Initial * CumGasSincePlateauEnd
         End If
@@ -359,10 +359,10 @@ Public Class DeclineModel_Gas
     Private Function CumOilSincePlateauEnd(ByVal CumGasSincePlateauEnd As Double) As Double
         If CumGasSincePlateauEnd >= 0 Then
             ' Past the plateau end the result is quadratic in x, the gas produced since the
-            ' plateau end: x*(0.5*m*x + c). Example: x = 10, m = -0.5 and c = 60 give 10*(-2.5 +
-            ' 60) = 575. Before the plateau end the ratio is constant, so a negative x gives a
-            ' negative amount.
-            Return CumGasSincePlateauEnd * (0.5 * Cgr_m * CumGasSincePlateauEnd + Cgr_c)
+            ' plateau end: x*(0.5*m*x + c), where c is Cgr_Initial. Example: x = 10, m = -0.5 and
+            ' c = 50 give 10*(-2.5 + 50) = 475. Before the plateau end the ratio is constant, so a
+            ' negative x gives a negative amount.
+            Return CumGasSincePlateauEnd * (0.5 * Cgr_m * CumGasSincePlateauEnd + Cgr_Initial)
         Else
             Return Cgr_Initial * CumGasSincePlateauEnd
         End If
