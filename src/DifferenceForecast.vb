@@ -127,7 +127,7 @@ Public Class DifferenceForecast
             With ParentModel.DifferenceForecasts
                 ' The item is removed and then reinserted, so the value is the position in the
                 ' list after removal.
-                If value >= 0 And value <= .Count Then
+                If value >= 0 And value < .Count Then
                     .Remove(Me)
                     .Insert(value, Me)
                 End If
