@@ -222,9 +222,11 @@ Partial Friend Class EditNodeForm
         ' A head node has no parent, so a placeholder name is shown. The step-parent stays blank.
         If node.IsHeadNode Then
 
+            ParentNodeComboBox.Items.Clear()
             ParentNodeComboBox.Items.Add("<HEAD NODE>")
             ParentNodeComboBox.Text = "<HEAD NODE>"
 
+            StepParentComboBox.Items.Clear()
             StepParentComboBox.Items.Add("")
             StepParentComboBox.Text = ""
 
