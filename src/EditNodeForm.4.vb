@@ -259,6 +259,7 @@ Partial Friend Class EditNodeForm
             plannedChangeForm.DGVEditTable.Columns("EntityForModificationName").ReadOnly = True
             plannedChangeForm.ShowDialog(fMainForm)
             plannedChangeForm.Close()
+            plannedChangeForm.Dispose()
         Catch ex As Exception
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         End Try
