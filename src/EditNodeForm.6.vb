@@ -124,6 +124,7 @@ Partial Class EditNodeForm
             ' user dismisses it.
             f.ShowDialog(Module1.fMainForm)
             f.Close()
+            f.Dispose()
 
         Catch ex As Exception
             ErrorsFromGUI(True, ex)
