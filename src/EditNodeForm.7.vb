@@ -98,6 +98,8 @@ Partial Friend Class EditNodeForm
       Handles ReversibleParentFlowCheckBox.CheckedChanged,
               ReversibleStepParentFlowCheckBox.CheckedChanged
         Try
+            If m_Initialising Or m_ReadingFormDataFromEntity Then Exit Sub
+
             Dim cb = CType(sender, CheckBox)
 
             ' Note that validation cannot be done until both parent and step-parent have been linked to nodes
@@ -157,6 +159,7 @@ Partial Friend Class EditNodeForm
             Else
                 DataNode.TwoParentUptimeOption = NodeProperties.TwoParentUptimeOptions.MaximumOfParentAndStepParent
             End If
+            MyModelEntity.RaiseUserActionCompletionEvents(Me)
         Catch ex As Exception
             ErrorsFromGUI(True, ex)
         End Try
