@@ -425,7 +425,7 @@ Friend Class EditRunEntityForm
     ''' <summary>
     ''' Runs for every close path. A DialogResult of OK means the close is already settled, so the
     ''' method returns at once. It then sets OK itself before doing anything else, so a later pass
-    ''' through this handler also returns at once.
+    ''' through this handler also returns at once, unless the user keeps the form open.
     ''' </summary>
     Private Sub EditRunEntityForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
@@ -467,8 +467,10 @@ Friend Class EditRunEntityForm
 
                     Select Case EvvezoTaskDialog.ShowConfirmEditDialog(Me, "Do you want to save the current edits on " & MyModelEntity.Name & "?")
                         Case EvvezoTaskDialog.TaskDialogResult.Cancel
-                            ' Keeps the form open. DialogResult has already been set to OK above.
+                            ' Keeps the form open. DialogResult goes back to None so a later close
+                            ' prompts again.
                             e.Cancel = True
+                            Me.DialogResult = Windows.Forms.DialogResult.None
 
                         Case EvvezoTaskDialog.TaskDialogResult.DoNotSave
                             ' Set before undoing so that CommitGUIEntityChanges does not write the
@@ -731,7 +733,9 @@ Friend Class EditRunEntityForm
             Select Case CancelCombo.SelectedIndex
                 Case 1
                     Call UndoCurrentUserEdit()
+                    m_CancelOrCancelComboClicked = True
                     Call SetModelEntity(MyModelEntity)
+                    m_CancelOrCancelComboClicked = False
                 Case 0, 2, 3 'The code must set m_CancelOrCancelComboClicked otherwise, when 'restore from backup' is selected, the data are read from the form on closure.
                     m_CancelOrCancelComboClicked = True
                     Me.DialogResult = DialogResult.Cancel
