@@ -200,6 +200,7 @@ Friend Class EditSpreadsheetCalculationForm
                 input.ValueForConstant = 0
               End If
             End If
+            input.Remarks.Length = 0
             input.Remarks.Append(.Cells("Remarks").EditedFormattedValue)
           End With
         End If
@@ -237,6 +238,7 @@ Friend Class EditSpreadsheetCalculationForm
             End If
             output.ExcelRange = CStr(.Cells("RangeOfOutput").EditedFormattedValue)
             output.OutputType = CType([Enum].Parse(GetType(SpreadsheetOutput.OutputTypes), CStr(.Cells("TypeOfOutput").EditedFormattedValue)), SpreadsheetOutput.OutputTypes)
+            output.Remarks.Length = 0
             output.Remarks.Append(.Cells("RemarksForOutput").EditedFormattedValue)
           End With
         End If
