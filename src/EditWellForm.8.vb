@@ -398,6 +398,7 @@ Partial Friend Class EditWellForm
             ChartForm = Nothing
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
+            If ChartForm IsNot Nothing Then ChartForm.Dispose()
         End Try
 
     End Sub
@@ -461,6 +462,7 @@ Partial Friend Class EditWellForm
             Form.DGVEditTable.Columns("EntityForModificationName").ReadOnly = True
             Form.ShowDialog(fMainForm)
             Form.Close()
+            Form.Dispose()
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
