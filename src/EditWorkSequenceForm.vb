@@ -315,7 +315,9 @@ Friend Class EditWorkSequenceForm
                         Box.Items.Add(abp.Name)
                     Next abp
                     ' The item's own activity is added so its current choice is always offered.
-                    Box.Items.Add(item.ActivityBaseProps.Name)
+                    If item.ActivityBaseProps IsNot Nothing Then
+                        Box.Items.Add(item.ActivityBaseProps.Name)
+                    End If
                     Box.DroppedDown = True
                     Box.SelectedItem = item.Name
                 End If
@@ -438,9 +440,11 @@ Friend Class EditWorkSequenceForm
                     Dim CurbProps = WorkItemProperty.ParentSequenceProperties.ParentScenario.CurbPropsFoundFromName(CStr(.Item(clmName.Name, RowIndex).Value))
                     ' A curb's duration is its active span in days. For example, implemented 1 Mar
                     ' and terminated 31 Mar gives 30.
-                    Dim Duration = (CurbProps.TerminationDate - CurbProps.ImplementationDate).TotalDays
-                    WorkItemProperty.ActivityBaseProps = CurbProps
-                    WorkItemProperty.Duration = Duration
+                    If CurbProps IsNot Nothing Then
+                        Dim Duration = (CurbProps.TerminationDate - CurbProps.ImplementationDate).TotalDays
+                        WorkItemProperty.ActivityBaseProps = CurbProps
+                        WorkItemProperty.Duration = Duration
+                    End If
                 ' For "Other" and any unmatched type, only the name is stored.
                 Case Else  ' in this case the name is everything.
                     WorkItemProperty.Name = CStr(.Item(clmName.Name, RowIndex).Value)
@@ -523,7 +527,7 @@ Friend Class EditWorkSequenceForm
                 WorkSeqProps.ClearWorkItems()
             Else
                 If WorkSeqProps.Count > 0 Then
-                    CurrentDate = WorkSeqProps.Item(WorkSeqProps.Count).FinishDate
+                    CurrentDate = WorkSeqProps.Item(WorkSeqProps.Count - 1).FinishDate
                 Else
                     CurrentDate = StartDateBox.Value
                 End If
