@@ -202,6 +202,7 @@ Public MustInherit Class Entity
     ''' </summary>
     Friend Overridable Sub ReadPropertiesFromRecordSet(ByVal RS As FutureRecordSet, ByVal RunID As String, ByVal DatabaseToRead As FUTUREDatabase)
         m_IsReadingFromDatabaseQuery = True
+        Try
         Dim ThisClassProperties As Reflection.PropertyInfo() = Me.GetType().GetProperties
         For Each DColumn As System.Data.DataColumn In RS.InternalDataTable.Columns
             For Each PI As Reflection.PropertyInfo In ThisClassProperties
@@ -228,14 +229,16 @@ Public MustInherit Class Entity
                     ElseIf Pt Is GetType(Boolean) Then
                         PI.SetValue(Me, Utilities.RemoveDBNullsFromBoolean(VR, False), Nothing)
                     ElseIf Pt Is GetType(Integer) Or Pt Is GetType(Short) Or Pt Is GetType(Long) Then
-                        PI.SetValue(Me, CType(VR, Integer), Nothing)
+                        PI.SetValue(Me, Convert.ChangeType(VR, Pt), Nothing)
                     End If
                     ' Only the first property matching this column is set.
                     Exit For
                 End If
             Next
         Next
-        m_IsReadingFromDatabaseQuery = False
+        Finally
+            m_IsReadingFromDatabaseQuery = False
+        End Try
     End Sub
 
     Friend ReadOnly Property IsReadingFromDatabaseQuery() As Boolean
@@ -280,6 +283,7 @@ Public MustInherit Class Entity
         'Create a sql for current entity
         Dim SqlQuery As String = "SELECT * FROM " & DatabaseTableName() & " WHERE Run = '" & Replace(DBrun.ID, "'", "''") & "' AND " & DatabaseFieldHoldingName() & " = '" & Replace(Me.Name, "'", "''") & "'"
         Dim RS As FutureRecordSet = DBrun.Database.OpenReadOnlyRecordSet(SqlQuery)
+        Try
         If Not RS.EOF Then
             ' Only the current row is read; any further rows with the same run and name are
             ' ignored.
@@ -288,8 +292,10 @@ Public MustInherit Class Entity
         Else
             RestorePropertiesFromDatabaseRun = False
         End If
-        RS.Close()
-        RS = Nothing
+        Finally
+            RS.Close()
+            RS = Nothing
+        End Try
     End Function
 
     ''' <summary>
