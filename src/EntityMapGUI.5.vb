@@ -76,6 +76,7 @@ Partial Public Class EntityMapGUI
         AddHandler newNode.Click, AddressOf SelectNodeMenuItem_Click
         AddHandler newNode.DropDownOpening, CascadeNodeMenu_DropDownOpening
         AddHandler newNode.DropDownClosed, AddressOf CascadeNodeMenu_DropDownClosed
+        newNode.DropDownItems.Add(New ToolStripSeparator())
 
         currentMenuItem.DropDownItems.Add(newNode)
     End Sub
@@ -108,6 +109,7 @@ Partial Public Class EntityMapGUI
             Dim ParentCascadeNodeMenuItem = CType(sender, ToolStripMenuItem)
 
             ParentCascadeNodeMenuItem.DropDownItems.Clear()
+            ParentCascadeNodeMenuItem.DropDownItems.Add(New ToolStripSeparator())
         Catch ex As Exception
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         End Try
