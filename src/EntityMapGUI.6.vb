@@ -530,8 +530,8 @@ Partial Public Class EntityMapGUI
 
     Private Sub LockHighlightCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles LockHighlightCheckBox.CheckedChanged
         Try
-            ' The level can be adjusted only while highlighting is locked.
-            HighlightLevelTrackBar.Enabled = LockHighlightCheckBox.Checked
+            ' The level can be adjusted only while highlighting is unlocked.
+            HighlightLevelTrackBar.Enabled = Not LockHighlightCheckBox.Checked
         Catch ex As Exception
             Utilities.ErrorsFromGUI(True, ex)
         End Try
@@ -595,11 +595,14 @@ Partial Public Class EntityMapGUI
                     Else
                         diagramImage = MainMap.CreateImage()
                     End If
-                    diagramImage.Save(xSaveFileDialog.FileName)
-                    EvvezoTaskDialog.ShowInformationMessage(fMainForm,
-                                                             String.Format("'{0}' map successfully exported to '{1}'", EntityRepresented.Name, xSaveFileDialog.FileName))
-                    ' The image is released only after the success message has been shown.
-                    diagramImage.Dispose()
+                    Try
+                        diagramImage.Save(xSaveFileDialog.FileName)
+                        EvvezoTaskDialog.ShowInformationMessage(fMainForm,
+                                                                 String.Format("'{0}' map successfully exported to '{1}'", EntityRepresented.Name, xSaveFileDialog.FileName))
+                    Finally
+                        ' The image is released after the success message has been shown, or when saving fails.
+                        diagramImage.Dispose()
+                    End Try
                 End If
             End Using
         Catch ex As Exception
