@@ -394,6 +394,8 @@ Partial Public Class EvvezoBrowser
 
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
+        Finally
+            SetMicePointers(Cursors.Default)
         End Try
 
     End Sub
@@ -464,21 +466,25 @@ Partial Public Class EvvezoBrowser
                 ' Find the Previous version item to open
                 Dim VersionSelectionForm As New OpenPreviousVersionForm(Run)
 
-                ' Open that version
-                If VersionSelectionForm.ShowDialog(fMainForm) = DialogResult.OK Then
+                Try
+                    ' Open that version
+                    If VersionSelectionForm.ShowDialog(fMainForm) = DialogResult.OK Then
 
-                    ' Get it from the database and open it!
-                    VersionSelectionForm.DBRunToRestore?.Open()
+                        ' Get it from the database and open it!
+                        VersionSelectionForm.DBRunToRestore?.Open()
 
-                    ' Refresh the browser
-                    Database.RequireFoldersAndRunsRefresh()
-                    ' The refresh flag is set first so the restored version shows in the reloaded
-                    ' list.
-                    ReloadData()
+                        ' Refresh the browser
+                        Database.RequireFoldersAndRunsRefresh()
+                        ' The refresh flag is set first so the restored version shows in the reloaded
+                        ' list.
+                        ReloadData()
 
-                End If
-                VersionSelectionForm.Close()
-                VersionSelectionForm = Nothing
+                    End If
+                Finally
+                    VersionSelectionForm.Close()
+                    VersionSelectionForm.Dispose()
+                    VersionSelectionForm = Nothing
+                End Try
             Else
                 ' selected item is not of DatabaseRun type, therefore error message
                 EvvezoTaskDialog.EvvezoMessageBox.Show("Please select a single Model to open.", "Open Previous Versions", MessageBoxButtons.OK, MessageBoxIcon.Information)
