@@ -193,8 +193,8 @@ Partial Public Class EvvezoBrowser ' A UserControl
         End Get
         Set(ByVal value As String)
             ' The address is stored before the open, so it stays set even when the open fails and
-            ' Database is Nothing. Assigning the same address again then does nothing.
-            If m_DatabaseAddress <> value Then
+            ' Database is Nothing. Assigning the same address again then retries the open.
+            If m_DatabaseAddress <> value OrElse m_Database Is Nothing Then
                 m_DatabaseAddress = value
                 m_Database = Module1.FutureApp.FutureDatabaseFromAddress(m_DatabaseAddress)
                 If m_Database Is Nothing Then
