@@ -26,14 +26,17 @@ Partial Public Class EvvezoCollapsibleSplitContainer
     Private m_splitterRatio As Double = 0
 
     ''' <summary>
-    ''' Turning collapsing off clears the collapsed flag. No layout change is made here.
+    ''' Turning collapsing off expands a collapsed panel and clears the collapsed flag.
     ''' </summary>
     Public Property IsCollapsingEnabled As Boolean
         Get
             IsCollapsingEnabled = m_IsCollapsingEnabled
         End Get
         Set(AValue As Boolean)
-            If Not AValue Then m_IsCollapsed = False
+            If Not AValue Then
+                Me.Expand()
+                m_IsCollapsed = False
+            End If
             m_IsCollapsingEnabled = AValue
         End Set
 
