@@ -240,7 +240,7 @@ L0:
                 m_CsvStringBuilder.Append(",FutureRunID=" & RunForExport.ID)
 
                 ' This order matches the value order of each [P] record after the name and date.
-                m_CsvStringBuilder.Append("DataOrder=Oil;TotalGas;ProdGas;InjGas;InjWater;ProdWater;LiftGas;OpDays")
+                m_CsvStringBuilder.Append(",DataOrder=Oil;TotalGas;ProdGas;InjGas;InjWater;ProdWater;LiftGas;OpDays")
 
             ElseIf SimpleCsvRadioButton.Checked Then
 
