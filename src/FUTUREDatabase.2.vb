@@ -693,6 +693,7 @@ Partial Public Class FUTUREDatabase
         Else
             Dim NewEntry As SqlInsertion
             NewEntry = New SqlInsertion(Me)
+            NewEntry.TableName = "TempStringLists"
             Dim ListId As String = System.Guid.NewGuid.ToString
             NewEntry.AddField("ListId", ListId, FutureDataType.ftString)
             NewEntry.AddField("DateCreated", Now(), FutureDataType.ftDate)
