@@ -427,9 +427,10 @@ Partial Public Class FUTUREDatabase
             'Remove old flow-pressure data
             RemoveOldFlowPressureData()
             RemoveWellMembershipFromBackupModels()
-            CloseMainConnectionIfNotMainThread()
         Catch ex As Exception
             Utilities.ErrorsFromGUI(False, ex, "", Nothing)
+        Finally
+            CloseMainConnectionIfNotMainThread()
         End Try
     End Sub
 
@@ -563,7 +564,7 @@ Partial Public Class FUTUREDatabase
                 While Not tmpRS.EOF
                     Dim ID = RemoveDBNullsFromString(tmpRS.Fields("Run").Value, "")
                     Dim aRun = DatabaseRunFromId(ID)
-                    If Not (aRun.IsBackupCopy Or aRun.Frozen) Then
+                    If aRun IsNot Nothing AndAlso Not (aRun.IsBackupCopy Or aRun.Frozen) Then
                         For Each subRun As DatabaseRun In aRun.GetSubRuns
                             If subRun.RunType = DatabaseRun.RunTypes.Forecast Then
                                 subRun.DeleteFlowPressureData()
