@@ -370,6 +370,7 @@ Partial Public Class FUTUREDatabase
     ''' <remarks>normally quick: only if many runs changed / path changed manually (update of registry) other computers do a full read of runs</remarks>
     Private Sub ReadItems()
         SyncLock m_LockOnFoldersUpdate 'To ensure no other thread is already in the process of updating this is completed
+            Dim RS As FutureRecordSet = Nothing ' ADODB.Recordset
             Try
                 ' The reread is skipped only when the last refresh is newer than the latest
                 ' request and still inside the interval. Threads that waited on the lock while
@@ -406,7 +407,6 @@ Partial Public Class FUTUREDatabase
                             DatabaseImagesOnDatabase = New ConcurrentDictionary(Of String, DatabaseImage)
                             Dim ThisRunFolder As Folder
                             ThisItemFolder = Nothing
-                            Dim RS As FutureRecordSet ' ADODB.Recordset
                             Dim ThisRun As DatabaseRun
                             Dim ThisPipeline As DatabasePipeline
                             Dim ThisSpreadsheet As DatabaseSpreadsheet
@@ -432,7 +432,7 @@ Partial Public Class FUTUREDatabase
                                 If Not FoldersOnDatabase.TryAdd(ThisFolder.ID, ThisFolder) Then Utilities.WriteToLog("Duplicate database entries for folder '" & ThisFolder.Name & "'. Please contact Evvezo - tel +44 20 7946 0000 or email support@vendor.example. ", m_IsFirstTimeDuplicatesEncountered, Nothing, Utilities.LogEntry.EntryTypes.Bug) : m_IsFirstTimeDuplicatesEncountered = False
                                 RS.MoveNext()
                             Loop
-                            RS.Close()
+                            RS.Close() : RS = Nothing
                             ' The exception is caught below. The published collections, the head
                             ' folder and the time of last refresh stay as they were, so the next
                             ' check tries again.
@@ -474,7 +474,7 @@ Partial Public Class FUTUREDatabase
                                     ThisRunFolder.DbRuns.Add(ThisRun)
                                     RS.MoveNext()
                                 Loop
-                                RS.Close()
+                                RS.Close() : RS = Nothing
 
                                 ' This instance is only used to supply the field list and table
                                 ' name for the query. Each row then gets its own new object.
@@ -497,7 +497,7 @@ Partial Public Class FUTUREDatabase
                                     ThisRunFolder.DbPipelines.Add(ThisPipeline)
                                     RS.MoveNext()
                                 Loop
-                                RS.Close()
+                                RS.Close() : RS = Nothing
 
                                 ThisSpreadsheet = New DatabaseSpreadsheet(Me)
                                 RS = OpenReadOnlyRecordSet("SELECT " & ThisSpreadsheet.SqlFieldsForReadPropertiesFromDatabase & " FROM " & ThisSpreadsheet.MainTableSpecification.Name & " ORDER BY FolderID")
@@ -518,7 +518,7 @@ Partial Public Class FUTUREDatabase
                                     ThisRunFolder.DbSpreadsheets.Add(ThisSpreadsheet)
                                     RS.MoveNext()
                                 Loop
-                                RS.Close()
+                                RS.Close() : RS = Nothing
 
                                 ThisImage = New DatabaseImage(Me)
                                 RS = OpenReadOnlyRecordSet("SELECT " & ThisImage.SqlFieldsForReadPropertiesFromDatabase & " FROM " & ThisImage.MainTableSpecification.Name & " ORDER BY FolderID")
@@ -537,7 +537,7 @@ Partial Public Class FUTUREDatabase
                                     ThisRunFolder.DbImages.Add(ThisImage)
                                     RS.MoveNext()
                                 Loop
-                                RS.Close()
+                                RS.Close() : RS = Nothing
 
                                 ' Sorting runs once, after every item type has been added, rather
                                 ' than on each insertion.
@@ -573,6 +573,8 @@ Partial Public Class FUTUREDatabase
                 ' reporting a recursive call. The refresh time is not updated, so the next check
                 ' also sees the refresh as due.
                 m_UpdateOfFoldersAlreadyInProgress = False
+                If RS IsNot Nothing Then RS.Close() : RS = Nothing
+                CloseMainConnectionIfNotMainThread()
                 Utilities.ErrorsFromGUI(True, ex, "", Nothing)
             End Try
         End SyncLock
@@ -736,7 +738,7 @@ Partial Public Class FUTUREDatabase
             Dim FolderToReturn As Folder
             ' Only the tree from the last refresh is searched, so a folder created since then is
             ' not found until the next ReadItems.
-            Folders.TryGetValue(ID, FolderToReturn)
+            If Folders IsNot Nothing Then Folders.TryGetValue(ID, FolderToReturn)
             Return FolderToReturn
         End If
     End Function
