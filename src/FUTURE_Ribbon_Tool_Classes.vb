@@ -27,7 +27,7 @@ Partial Public MustInherit Class EvvezoDropDownBrowseButtonControl
     ''' <summary>Set and get the "Text" property, which determines the 
     ''' text displayed by the dropdown Combobox control itself.</summary>
     <System.ComponentModel.DesignerSerializationVisibility( _
-        System.ComponentModel.DesignerSerializationVisibility.Content)> _
+        System.ComponentModel.DesignerSerializationVisibility.Visible)> _
     <System.ComponentModel.Description( _
         "The text associated with the Combobox dropdown control.")> _
     <System.ComponentModel.Browsable(True)> _
@@ -43,7 +43,7 @@ Partial Public MustInherit Class EvvezoDropDownBrowseButtonControl
     ''' <summary>Set and get the "ButtonText" property, which determines the 
     ''' text displayed by the associated button control.</summary>
     <System.ComponentModel.DesignerSerializationVisibility( _
-        System.ComponentModel.DesignerSerializationVisibility.Content)> _
+        System.ComponentModel.DesignerSerializationVisibility.Visible)> _
     <System.ComponentModel.Description( _
         "The text associated with the Button control.")> _
     <System.ComponentModel.Browsable(True)> _
@@ -59,7 +59,7 @@ Partial Public MustInherit Class EvvezoDropDownBrowseButtonControl
     ''' <summary>Set and get the "SeparatorWidth" property, which determines the space
     ''' between the Combobox control and the Button control.</summary>
     <System.ComponentModel.DesignerSerializationVisibility( _
-        System.ComponentModel.DesignerSerializationVisibility.Content)> _
+        System.ComponentModel.DesignerSerializationVisibility.Visible)> _
     <System.ComponentModel.Description( _
         "Width of space between the dropdown and the button.")> _
     <System.ComponentModel.Browsable(True)> _
@@ -80,7 +80,7 @@ Partial Public MustInherit Class EvvezoDropDownBrowseButtonControl
     ''' <summary>Set and get the "ButtonWidth" property, which controls
     ''' the width of the Button control</summary>
     <System.ComponentModel.DesignerSerializationVisibility( _
-        System.ComponentModel.DesignerSerializationVisibility.Content)> _
+        System.ComponentModel.DesignerSerializationVisibility.Visible)> _
     <System.ComponentModel.Description("The width of the Button control.")> _
     <System.ComponentModel.Browsable(True)> _
     Public Property ButtonWidth() As Integer
@@ -457,7 +457,7 @@ Public Class EvvezoDropdownBrowseMRU
                                                 StringComparison.OrdinalIgnoreCase) Then
                 PushNewEntryToGUI(String.Empty)
             Else
-                PushNewEntryToGUI(m_SelectedLongName)
+                PushNewEntryToGUI(m_SelectedLongName, m_selectedDBItem)
             End If
         End If
     End Sub
@@ -473,10 +473,10 @@ Public Class EvvezoDropdownBrowseMRU
             End With
         Else
             m_MRU?.AddMostRecentItem(validatedEntry)
-            m_bindingList.ResetBindings()
+            m_bindingList?.ResetBindings()
             With Me.ComboBoxControl
                 ' Index 0 relies on AddMostRecentItem placing the new entry first.
-                .SelectedIndex = 0
+                If m_bindingList IsNot Nothing Then .SelectedIndex = 0 Else .Text = validatedEntry
                 Extensions.ResizeDropDownWidthToFitItems(Me.ComboBoxControl)
                 m_SelectedLongName = validatedEntry
                 m_selectedDBItem = newDBItem
