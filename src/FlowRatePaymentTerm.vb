@@ -139,7 +139,9 @@ Public Class FlowRatePaymentTerm
       'Find out from which recurrent payment this is referring
       ' and use the corresponding properties:
       Dim lParent As RecurrentPayment = ParentPaymentProps.RecurrentPayment.ParentModel.RecurrentPaymentFoundFromName(ParentPayName, True)
+      ParentPaymentProps.FlowRatePaymentTerms.Remove(Me)
       m_ParentPaymentProps = lParent(ParentPaymentProps.ParentScenario)
+      m_ParentPaymentProps.FlowRatePaymentTerms.Add(Me)
     End If
 
     IndexNumber = RS.Fields("IndexNumber").Value
