@@ -300,6 +300,7 @@ Public Class Folder
             NewDbItem = New DatabaseSpreadsheet(Database)
 
         End While
+        RS.Close()
 
     End Sub
 
@@ -354,6 +355,7 @@ Public Class Folder
             NewDbItem = New DatabasePipeline(Database)
 
         End While
+        RS.Close()
 
     End Sub
 
@@ -389,6 +391,7 @@ Public Class Folder
             RS.MoveNext()
 
         End While
+        RS.Close()
 
     End Sub
 
@@ -411,6 +414,7 @@ Public Class Folder
             NewDbItem = New DatabaseImage(Database)
 
         End While
+        RS.Close()
 
     End Sub
 
@@ -572,7 +576,7 @@ Public Class Folder
         m_Name = NewName
         UpdatePropertiesInDatabase()
 
-        ParentFolder.Folders?.Sort()
+        ParentFolder?.Folders.Sort()
 
     End Sub
 
@@ -634,6 +638,10 @@ Public Class Folder
             Return Me
 
         Else    'Copy folder contents (can only be one level deep at any time)
+
+            If DestinationFolder Is Me OrElse DestinationFolder.IsDescendantOf(Me) = True Then
+                Throw New ApplicationException("Cannot paste folder '" & Name & "' into folder '" & DestinationFolder.Name & "', since the latter is contained within the former.")
+            End If
 
             'Copy the folder itself and all components
             NewFolder = New Folder(DestinationFolder, Name)
