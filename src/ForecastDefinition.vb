@@ -699,7 +699,7 @@ Public Class ForecastDefinition : Inherits EntityInModel : Implements IForecastC
                             'the group is not included in the specific Run - not needed then
                         End If
                     Else
-                        If aWell.Project Is Nothing Or UngroupedProjects.ContainsKey(aWell.Project) Then
+                        If aWell.Project Is Nothing OrElse UngroupedProjects.ContainsKey(aWell.Project) Then
                             ProjAndGroupIncludedInCase = True
                         Else
                             'the Project is not included in the specific Run - not needed then
@@ -733,7 +733,7 @@ Public Class ForecastDefinition : Inherits EntityInModel : Implements IForecastC
                         'the group is not included in the specific Run - not needed then
                     End If
                 Else
-                    If PC.Project Is Nothing Or UngroupedProjects.ContainsKey(PC.Project) Then
+                    If PC.Project Is Nothing OrElse UngroupedProjects.ContainsKey(PC.Project) Then
                         ProjAndGroupIncludedInCase = True
                     Else
                         'the Project is not included in the specific Run - not needed then
@@ -765,7 +765,7 @@ Public Class ForecastDefinition : Inherits EntityInModel : Implements IForecastC
                         'the group is not included in the specific Run - not needed then
                     End If
                 Else
-                    If aCurb.Project Is Nothing Or UngroupedProjects.ContainsKey(aCurb.Project) Then
+                    If aCurb.Project Is Nothing OrElse UngroupedProjects.ContainsKey(aCurb.Project) Then
                         ProjAndGroupIncludedInCase = True
                     Else
                         'the Project is not included in the specific Run - not needed then
@@ -978,15 +978,17 @@ Public Class ForecastDefinition : Inherits EntityInModel : Implements IForecastC
         Dim SQL As String = "SELECT * FROM CaseMembers WHERE  Run = '" & Replace(RunID, "'", "''") & "' AND CalculationCase = '" & Replace(Name, "'", "''") & "'"
         Dim RSCaseMembers As FutureRecordSet = DatabaseToRead.OpenReadOnlyRecordSet(SQL)
         ' An empty result skips the loop, but the record set is still closed below.
-        If Not RSCaseMembers.EOF Then
-            RSCaseMembers.MoveFirst()
-            While Not RSCaseMembers.EOF
-                ReadCaseMemberFromRecordSet(RSCaseMembers)   ' Read the individual record members
-                RSCaseMembers.MoveNext()
-            End While
-        End If
-
-        RSCaseMembers.Close()
+        Try
+            If Not RSCaseMembers.EOF Then
+                RSCaseMembers.MoveFirst()
+                While Not RSCaseMembers.EOF
+                    ReadCaseMemberFromRecordSet(RSCaseMembers)   ' Read the individual record members
+                    RSCaseMembers.MoveNext()
+                End While
+            End If
+        Finally
+            RSCaseMembers.Close()
+        End Try
 
     End Sub
     Private Sub ReadCaseMemberFromRecordSet(ByVal RS As FutureRecordSet)
@@ -1032,8 +1034,8 @@ Public Class ForecastDefinition : Inherits EntityInModel : Implements IForecastC
             Dim ForecastDefinitions As List(Of ForecastDefinition) = Me.ParentModel.ForecastDefinitions
             ' The index counts positions after this forecast is removed. For example, with [A,
             ' B, C], setting B.Index = 2 removes B to give [A, C], then inserts it to give [A,
-            ' C, B]. Values below 0 or above Count are ignored without error.
-            If value >= 0 AndAlso value <= ForecastDefinitions.Count Then
+            ' C, B]. Values below 0 or at or above Count are ignored without error.
+            If value >= 0 AndAlso value < ForecastDefinitions.Count Then
                 ForecastDefinitions.Remove(Me)
                 ForecastDefinitions.Insert(value, Me)
             End If
