@@ -2441,7 +2441,7 @@ Public Class ForecastRun
                         ' Later ones at the same node are marked overwritten and are not written
                         ' with the impacts.
                         If ListOfNodesImpactFromBaseCalculated.Contains(PlannedChange.NodeForModification) Then
-                            PlannedChange.NodeForModification.IsOverwrittenPlannedChange = True
+                            PlannedChange.IsOverwrittenPlannedChange = True
                         Else
                             ListOfNodesImpactFromBaseCalculated.Add(PlannedChange.NodeForModification)
                             ' Included changes are reversed for the reference solve and re-applied
