@@ -21,7 +21,7 @@ Friend Class GaussianElimination
             Case 0
                 ' An equality without variables is only checked against 1e-6 and then dropped. It
                 ' is not kept for solving.
-                If Not Utilities.IsWithinTolerance(ValueOfExp, 0, 0.000001) Then
+                If Not Utilities.IsWithinTolerance(NormalisedExp.Constant, 0, 0.000001) Then
                     Throw New FUTUREException("No variables in " & NormalisedExp.Name & " . Please contact support - tel +00 00 0000 0000 or email support@vendor.example. ")
                 End If
             Case 1
@@ -53,8 +53,8 @@ Friend Class GaussianElimination
         Dim VC As Variable, CoefficientMultiplier As NeumaierDouble
         If FromExpression.VariableCoefficients.Count = 0 Then
             ' Substitution can leave an equation with no variables. Its constant must then be
-            ' within 1 of zero, otherwise the equations contradict.
-            If Not (Utilities.IsWithinTolerance(0, FromExpression.Constant, 1)) Then
+            ' within 1e-6 of zero, otherwise the equations contradict.
+            If Not (Utilities.IsWithinTolerance(0, FromExpression.Constant, 0.000001)) Then
                 Throw New FUTUREException("Contradiction in equations submitted to Gaussian elimination. Please contact support - tel +00 00 0000 0000 or email support@vendor.example. ")
 
             End If
