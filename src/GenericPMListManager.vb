@@ -37,7 +37,14 @@ Public Class GenericPMListManager(Of T As {New, ScenarioEntityPresentationModel}
     End Sub
 
     Public Sub UpdateListOfScenarioEntities(scenarioEntities As IEnumerable(Of EntityInScenario)) Implements IDataList.UpdateListOfScenarioEntities
-        m_bindSortListOfPM = CreateNewListOfPM(scenarioEntities)
+        If m_bindSortListOfPM Is Nothing Then
+            m_bindSortListOfPM = CreateNewListOfPM(scenarioEntities)
+        Else
+            m_bindSortListOfPM.Clear()
+            For Each newPM In CreateNewListOfPM(scenarioEntities)
+                m_bindSortListOfPM.Add(newPM)
+            Next
+        End If
         m_bindSortListOfPM.ResetBindings()
     End Sub
 
