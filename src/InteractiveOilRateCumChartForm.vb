@@ -513,7 +513,7 @@ Friend Class InteractiveOilRateCumChartForm
                             If .Table.IndexVariable = TableIndexVariables.ftOil Then
                                 AdjLine.Xminimum = .ModelCumOilLowerBound
                             Else
-                                AdjLine.Xminimum = .ModelCumOilUpperBound
+                                AdjLine.Xminimum = .ModelCumOilLowerBound
                             End If
                             AdjLine.Xmaximum = .ModelCumOilUpperBound
                         ElseIf NetworkType = Network.NetworkTypeList.ftWaterInjection Then
