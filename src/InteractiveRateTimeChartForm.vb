@@ -710,7 +710,11 @@ Friend Class InteractiveRateTimeChartForm
                 ' refresh walks.
                 MainPhaseAdjustableLines.Add(MyNewAdjustableLine)
                 If UseMetricUnits Then
-                    .FunctionYtoPlotMultiplier = 0.158987 'stb in m3
+                    If Me.NetworkType = FUTURE.Network.NetworkTypeList.ftWaterInjection Then
+                        .FunctionYtoPlotMultiplier = 0.158987 'stb in m3
+                    Else
+                        .FunctionYtoPlotMultiplier = 0.02831657936 'scf in m3
+                    End If
                 End If
                 .Title = Prefix & "Injection_" & EditableScenario.ParentScenario.ScenarioName
                 .FastLine.Color = ProfileColor
@@ -787,7 +791,7 @@ Friend Class InteractiveRateTimeChartForm
         If Me.NetworkType = FUTURE.Network.NetworkTypeList.ftWaterInjection Then
             ProfileColor = MyFutureUserSettings.ColorForWaterInjection
         Else
-            ProfileColor = FUTUREApplication.ChartColorForProductionGas
+            ProfileColor = FUTUREApplication.ChartColorForInjectionGas
         End If
         For Each MyAdjustableLine In MainPhaseAdjustableLines
             Dim MyEntityInScenario As EntityInScenario = MyAdjustableLine.ParentEntity
@@ -1202,10 +1206,9 @@ Friend Class InteractiveRateTimeChartForm
 
             If Not MyEntityInScenario.ParentScenario.IsActiveScenario Then
                 If FutureApp.SwapDeclineCurvesWithScenarioChange Then
-                    If Not MyAdjustableLine.FastLine.Visible Then
-                        Me.HiddenAdjustableLinesSetToNotVisible.Add(MyAdjustableLine)
-                    Else
+                    If MyAdjustableLine.FastLine.Visible Then
                         MyAdjustableLine.FastLine.Visible = False
+                        Me.HiddenAdjustableLinesSetToNotVisible.Add(MyAdjustableLine)
                     End If
                 End If
 
@@ -1214,7 +1217,6 @@ Friend Class InteractiveRateTimeChartForm
                 If FutureApp.SwapDeclineCurvesWithScenarioChange Then
                     If Me.HiddenAdjustableLinesSetToNotVisible.Contains(MyAdjustableLine) Then
                         Me.HiddenAdjustableLinesSetToNotVisible.Remove(MyAdjustableLine)
-                    Else
                         MyAdjustableLine.FastLine.Visible = True
                     End If
                 End If
