@@ -30,8 +30,9 @@ Partial Friend Class JPEGDeclinePlots
         Dim FolderBrowser1 As FolderBrowserDialog = New FolderBrowserDialog
         FolderBrowser1.Description = "Create JPEG/PDF chart files in folder"
         FolderBrowser1.ShowNewFolderButton = True
-        FolderBrowser1.ShowDialog(fMainForm)
-        FolderNameTextBox.Text = FolderBrowser1.SelectedPath
+        If FolderBrowser1.ShowDialog(fMainForm) = System.Windows.Forms.DialogResult.OK Then
+            FolderNameTextBox.Text = FolderBrowser1.SelectedPath
+        End If
     End Sub
 
     Private Sub JPEGDeclinePlots_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -52,10 +53,14 @@ L0:
         If Me.LogRatesVsTimeCheck.CheckState = System.Windows.Forms.CheckState.Checked Then
             ChartToExport = New InteractiveRateTimeChartForm
             Call ExportChart(ChartToExport, ForWellSegment, "LogRatesTime")
+            ChartToExport.Close()
+            ChartToExport.Dispose()
         End If
         If Me.LinearRatesVsTimeCheck.CheckState = System.Windows.Forms.CheckState.Checked Then
             ChartToExport = New InteractiveRateTimeChartForm
             Call ExportChart(ChartToExport, ForWellSegment, "LinearRatesTime", True)
+            ChartToExport.Close()
+            ChartToExport.Dispose()
         End If
         If Me.OilRateVsCumCheck.CheckState = System.Windows.Forms.CheckState.Checked Then
             ChartToExport = New InteractiveOilRateCumChartForm
