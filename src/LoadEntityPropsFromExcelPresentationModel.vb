@@ -305,6 +305,7 @@ Public Class LoadEntityPropsFromExcelPresentationModel
                 groupEditForEntitiesCreated = Nothing
             End If
         End If
+        groupEditForEntitiesCreated = Nothing
 
         If dataTableForImport IsNot Nothing Then
             dataTableForImport.Dispose()
@@ -1181,7 +1182,8 @@ Public Class LoadEntityPropsFromExcelPresentationModel
         Else
             ' The code below is to go through the datagridview properties of the selected form (subject to change with changes to the GUI) in order to sequentially retrieve the 
             ' datagridview column names for display purposes and so that they can be used to derive the property values in the model.
-            Dim dgvEditTable As EvvezoDataGridView = GetTableEditForm(SelectedEntityType).DGVEditTable
+            Dim columnsSourceForm As ITableEditForm = GetTableEditForm(SelectedEntityType)
+            Dim dgvEditTable As EvvezoDataGridView = columnsSourceForm.DGVEditTable
 
             ' Property order follows the grid's column groups, with a separator before each group.
             For Each dgcg As DataGridViewColumnGroup In dgvEditTable.ColumnGroups
@@ -1198,6 +1200,7 @@ Public Class LoadEntityPropsFromExcelPresentationModel
                     EntityPropertiesList.Add(New EntityPropertyInformation(propertyName, displayname, propertyUnit))
                 Next
             Next
+            columnsSourceForm.Dispose()
         End If
 
         ' Notify changes to the bindings on the combobox
