@@ -6,6 +6,7 @@ Partial Friend Class LoadImage
 	Inherits FutureBaseModalForm
 
     Private DbImageForSubmission As DatabaseImage
+    Private m_ImageToReplace As DatabaseImage = Nothing
 	Private m_LoadImageDataWasSuccessful As Boolean = False
 
     Private m_IsSingleUseForFixedDatabase As Boolean = False
@@ -84,6 +85,7 @@ Partial Friend Class LoadImage
     Private Function GetDbImage(db As FUTUREDatabase, dbImageLongName As String) As DatabaseImage
         ' Len returns 0 for Nothing as well as "", so both are rejected. A name made only of
         ' spaces is not.
+        m_ImageToReplace = Nothing
         If Len(dbImageLongName) = 0 Then
             Throw New FUTUREException("Please specify a valid database location/name for the imported image.")
         End If
@@ -100,14 +102,14 @@ Partial Friend Class LoadImage
             'Overwrite existing image with this name (delete the existing image)
             If EvvezoTaskDialog.EvvezoMessageBox.Show("Are you sure you want to overwrite the existing image?",
                                                         "Confirm Overwrite", MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
-                ' The existing image is deleted only after the user answers Yes. Declining throws,
-                ' so nothing is written.
-                dbimage.DeleteFromDatabase() 'Deletes from database
+                ' The existing image is marked for deletion only after the user answers Yes, and
+                ' is deleted once the new image has been read. Declining throws, so nothing is written.
+                m_ImageToReplace = dbimage
             Else
                 Throw New FUTUREException("Please specify, for the image, a different location/name in the database.")
             End If
-            ' After the delete, a fresh image object is created under the same name rather than
-            ' reusing the deleted one.
+            ' A fresh image object is created under the same name rather than reusing the
+            ' existing one.
             dbimage = New DatabaseImage(db, dbImageLongName)
         End If
         If dbimage Is Nothing Then Throw New FUTUREException($"Error encountered while creating '{dbImageLongName}'.")
@@ -173,6 +175,10 @@ Partial Friend Class LoadImage
 
             'Read image from file; write properties to database
             DbImageForSubmission.ReadImageFromFile(imageFileName)
+            If m_ImageToReplace IsNot Nothing Then
+                m_ImageToReplace.DeleteFromDatabase() 'Deletes from database
+                m_ImageToReplace = Nothing
+            End If
             DbImageForSubmission.WritePropertiesToDatabase()
 
 			If m_fixedDatabase IsNot Nothing Then
