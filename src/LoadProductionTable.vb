@@ -676,31 +676,33 @@ Friend Class LoadProductionTable
                             Throw New ApplicationException(("For '" & EntityNameAsPassed & "', the date '" & Value.ToString & "' is not valid . Please enter it as a valid date (in Excel, this is a number, usually formatted to display as e.g. 01/01/2020)"))
                         End If
                     End If
-                    singleEntityArrays(0, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.Oil), 0)
-                    singleEntityArrays(1, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.Gas), 0)
-                    singleEntityArrays(2, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.Water), 0)
-                    singleEntityArrays(3, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.LiftGas), 0)
-                    singleEntityArrays(4, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.InjectionGas), 0)
-                    singleEntityArrays(5, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.InjectionWater), 0)
+                    singleEntityArrays(0, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.Oil), If(productionDataType = ProductionDataTypes.Cumulative AndAlso i > 0, singleEntityArrays(0, i - 1), 0))
+                    singleEntityArrays(1, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.Gas), If(productionDataType = ProductionDataTypes.Cumulative AndAlso i > 0, singleEntityArrays(1, i - 1), 0))
+                    singleEntityArrays(2, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.Water), If(productionDataType = ProductionDataTypes.Cumulative AndAlso i > 0, singleEntityArrays(2, i - 1), 0))
+                    singleEntityArrays(3, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.LiftGas), If(productionDataType = ProductionDataTypes.Cumulative AndAlso i > 0, singleEntityArrays(3, i - 1), 0))
+                    singleEntityArrays(4, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.InjectionGas), If(productionDataType = ProductionDataTypes.Cumulative AndAlso i > 0, singleEntityArrays(4, i - 1), 0))
+                    singleEntityArrays(5, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.InjectionWater), If(productionDataType = ProductionDataTypes.Cumulative AndAlso i > 0, singleEntityArrays(5, i - 1), 0))
 
                     If loadingPressures Then singleEntityArrays(6, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.ReservoirOrInPressure), 0)
 
                     If loadingOutPressure Then singleEntityArrays(7, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.OutPressure), 0)
 
-                    If loadingOperatingDays Then singleEntityArrays(8, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.OperatingDays), 0)
+                    If loadingOperatingDays Then singleEntityArrays(8, i) = RemoveNonNumericFromDouble(rowv.Item(profileColumnNames.OperatingDays), If(productionDataType = ProductionDataTypes.Cumulative AndAlso i > 0, singleEntityArrays(8, i - 1), 0))
                 Else
                     returnWarningOfWellNameConfusionFromCapitalisationOfEndOneVsAnother = True
                 End If
             End If
         Next
         ' Flushes the last entity, which the loop itself never reaches.
-        ReDim Preserve Dates(i)
-        ReDim Preserve singleEntityArrays(8, i)
-        Dim lastDBProfile As DatabaseProductionProfile = FindOrCreateDBProfile(EntityNameAsPassed)
-        Call TransferSingleEntityArraysToDBProfile(Dates, singleEntityArrays, lastDBProfile, productionDataType)  ' transfer the current items - the final one in the table!
-        If returnWarningOfWellNameConfusionFromCapitalisationOfEndOneVsAnother Then
-            warningCount += 1
-            WriteToLog("WARNING - In loading from '" & Me.sourceFileName & "', the well name '" & EntityNameAsPassed & "' has variants differing only in the use of upper/lower case. The data will be loaded for the first variant encountered i.e data using other variants is ignored.", False, Nothing, LogEntry.EntryTypes.Calculation_Warning)
+        If EntityNameAsPassed <> "" Then
+            ReDim Preserve Dates(i)
+            ReDim Preserve singleEntityArrays(8, i)
+            Dim lastDBProfile As DatabaseProductionProfile = FindOrCreateDBProfile(EntityNameAsPassed)
+            Call TransferSingleEntityArraysToDBProfile(Dates, singleEntityArrays, lastDBProfile, productionDataType)  ' transfer the current items - the final one in the table!
+            If returnWarningOfWellNameConfusionFromCapitalisationOfEndOneVsAnother Then
+                warningCount += 1
+                WriteToLog("WARNING - In loading from '" & Me.sourceFileName & "', the well name '" & EntityNameAsPassed & "' has variants differing only in the use of upper/lower case. The data will be loaded for the first variant encountered i.e data using other variants is ignored.", False, Nothing, LogEntry.EntryTypes.Calculation_Warning)
+            End If
         End If
 
         If warningCount > 0 And FutureApp.UseGUI Then ' we only display the problem message if UseGUI is true - this is done to avoid a problem in the Simulator interaction at the moment.
