@@ -119,7 +119,7 @@ Friend Class LoadProductionTableFromExcel
                 EvvezoTaskDialog.EvvezoMessageBox.Show("Please specify an Excel File.")
             End If
         Catch ex As Exception
-            ErrorsFromGUI(True, Nothing, "", Nothing)
+            ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
 
