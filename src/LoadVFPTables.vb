@@ -43,6 +43,8 @@ Friend Class LoadVFPTables
                     VFPFileNameTextBox.Text = VFPOpenFileDialog.FileName
                     TryToSupplyDefaultForPipelineName()
                 End If
+            Else
+                Exit Sub
             End If
             ' More than one file switches to multi-file mode. One file resets to single-file mode.
             iCount = VFPOpenFileDialog.FileNames.Count
