@@ -246,6 +246,15 @@ Public Class LoadWellTestFromExcelForm
             Return False
         End If
 
+        ' Every row with a well name must hold a DateTime before anything is deleted or written.
+        ' Rows without a name are never loaded.
+        For Each checkRow As DataRow In dt.Rows
+            If Not IsDBNull(checkRow.Item(WellTestColumnIndices.WellName)) AndAlso Not TypeOf checkRow.Item(WellTestColumnIndices.DatePoint) Is DateTime Then
+                errorMessage = "Welltest data contains a row with a missing or invalid date."
+                Return False
+            End If
+        Next
+
         UpdateStatusLabel($"Opening database {DatabaseBrowseControl.Text}...")
         Dim theFUTUREdb As FUTUREDatabase = FutureApp.FutureDatabaseFromAddress(DatabaseBrowseControl.Text)
         If theFUTUREdb Is Nothing Then
@@ -331,7 +340,7 @@ Public Class LoadWellTestFromExcelForm
             Dim lastTestDate As DateTime = DateTime.MinValue
             For Each row As DataRowView In view
                 ' DirectCast needs the date column to already hold DateTime values, as converted
-                ' at read time. A blank or text cell throws here, and OkButton_Click catches it.
+                ' at read time. Data with a blank or text cell was rejected before any delete.
                 currentTestDate = DirectCast(row.Item(WellTestColumnIndices.DatePoint), DateTime)
                 Oil = Utilities.RemoveNonNumericFromDouble(row.Item(WellTestColumnIndices.OilRate), 0.0)
                 Water = Utilities.RemoveNonNumericFromDouble(row.Item(WellTestColumnIndices.WaterRate), 0.0)
