@@ -37,7 +37,7 @@ Friend Class LogOfCurrentSession
         dv = New DataView(xDataTable)
 
         LogDataGridView.DataSource = dv
-        LogDataGridView.Columns("DateTimeOfEntry").DefaultCellStyle.Format = FutureApp.StoredDateFormat & " HH: mm:ss.ff"
+        LogDataGridView.Columns("DateTimeOfEntry").DefaultCellStyle.Format = FutureApp.StoredDateFormat & " HH:mm:ss.ff"
         LogDataGridView.Columns("TimeStepStart").DefaultCellStyle.Format = FutureApp.StoredDateFormat
     End Sub
     ''' <summary>
@@ -127,9 +127,9 @@ Friend Class LogOfCurrentSession
 
     Private Sub ByCurrentRunIDToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ByCurrentRunIDToolStripMenuItem.Click
         Try
-            ' With no current row there is no run name to filter on, so the check mark is left
+            ' With no current row there is no run name to filter on, so an unchecked mark is left
             ' unchanged.
-            If LogDataGridView.CurrentRow Is Nothing Then
+            If LogDataGridView.CurrentRow Is Nothing AndAlso Not ByCurrentRunIDToolStripMenuItem.Checked Then
                 Exit Sub
             End If
 
@@ -161,8 +161,8 @@ Friend Class LogOfCurrentSession
                 Else
                     ' Doubled quotes keep user text inside the LIKE literal; the match is a
                     ' substring search over three columns.
-                    Dim searchText As String = ToolStripTextBox1.Text.Replace("'", "''")
-                    textFilter = "([TextOfEntry] LIKE '%" & searchText & "%') OR ([Level] LIKE '%" & searchText & "%') OR ([EntityName] LIKE '%" & searchText & "%')"
+                    Dim searchText As String = EscapeLikeText(ToolStripTextBox1.Text).Replace("'", "''")
+                    textFilter = "(([TextOfEntry] LIKE '%" & searchText & "%') OR ([Level] LIKE '%" & searchText & "%') OR ([EntityName] LIKE '%" & searchText & "%'))"
                     TextToolStripMenuItem.Checked = True
                 End If
                 dv.RowFilter = CombinedFilterString
@@ -182,6 +182,19 @@ Friend Class LogOfCurrentSession
 
         End Try
     End Sub
+
+    Private Function EscapeLikeText(value As String) As String
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In value
+            Select Case c
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(c).Append("]")
+                Case Else
+                    sb.Append(c)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
 
     Private Sub ResetFilters()
         runFilter = String.Empty
