@@ -12,6 +12,7 @@ Partial Friend Class MACTableForm
     ''' This is set while the background reserves-and-cums pass runs.
     ''' </summary>
     Private m_RefreshOfReservesAndCumsInProgress As Boolean
+    Private ReadOnly m_RefreshOfReservesAndCumsLock As New Object
     Private m_FieldClm As DataGridViewColumn
     Private m_ReservoirClm As DataGridViewColumn
     Private m_W_NodeClm As DataGridViewColumn
@@ -225,9 +226,11 @@ Partial Friend Class MACTableForm
         Try
 
             ' A call made while a run is active returns at once instead of starting a second pass.
-            If m_RefreshOfReservesAndCumsInProgress Then Exit Sub
+            SyncLock m_RefreshOfReservesAndCumsLock
+                If m_RefreshOfReservesAndCumsInProgress Then Exit Sub
 
-            m_RefreshOfReservesAndCumsInProgress = True
+                m_RefreshOfReservesAndCumsInProgress = True
+            End SyncLock
 
             Dim lastRow As Integer = WellsDGV.Rows.Count - 1
             ' The rows are copied into an array so the loop works on a fixed set even if the grid
