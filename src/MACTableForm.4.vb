@@ -413,9 +413,9 @@ Partial Friend Class MACTableForm
 
     Private Sub dgv_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles WellsDGV.CellDoubleClick, NodesDGV.CellDoubleClick, ModificationsDGV.CellDoubleClick
         Try
-            ' -1 is the column header row. A click on the row header (column -1) makes the indexer
-            ' throw, and the Catch below reports it.
-            If e.RowIndex = -1 Then Return
+            ' -1 is the column header row or the row header column. Clicks on either header are
+            ' ignored.
+            If e.RowIndex = -1 OrElse e.ColumnIndex = -1 Then Return
             Dim DgvToWorkWith As EvvezoDataGridView = CType(sender, EvvezoDataGridView)
             Dim CellToEdit As DataGridViewCell = DgvToWorkWith(e.ColumnIndex, e.RowIndex)
             SingleEntityEdit(CellToEdit)
