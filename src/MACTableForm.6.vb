@@ -252,7 +252,7 @@ Partial Friend Class MACTableForm
            New Point(e.CellBounds.Left + w, e.CellBounds.Top + b), _
            New Point(e.CellBounds.Left, e.CellBounds.Top + b)}
         e.Graphics.DrawPolygon(Pens.Blue, pnts)
-        e.Graphics.FillPolygon(New SolidBrush(Color.Blue), pnts)
+        e.Graphics.FillPolygon(Brushes.Blue, pnts)
     End Sub
 
     Private Sub DrawTopRightRedTriangle(ByVal e As DataGridViewCellPaintingEventArgs)
@@ -264,7 +264,7 @@ Partial Friend Class MACTableForm
            New Point(e.CellBounds.Right, e.CellBounds.Top), _
            New Point(e.CellBounds.Right, e.CellBounds.Top + b)}
         e.Graphics.DrawPolygon(Pens.Red, pnts)
-        e.Graphics.FillPolygon(New SolidBrush(Color.Red), pnts)
+        e.Graphics.FillPolygon(Brushes.Red, pnts)
     End Sub
 
     ''' <summary>
