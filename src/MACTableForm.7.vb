@@ -314,10 +314,10 @@ Partial Friend Class MACTableForm
                 ' The directory is remembered before the extension is added. Only the parent path
                 ' is stored.
                 MyFutureUserSettings.SelectionXmlDirectory = My.Computer.FileSystem.GetParentPath(.FileName)
-                ' FileName is a full path, so a dot anywhere in it blocks the extension. For
-                ' example, "C:\data.v2\wells" is kept without ".xml", while "C:\data\wells"
-                ' becomes "C:\data\wells.xml".
-                If Not .FileName.Contains(".") Then .FileName = Trim(.FileName) & ".xml"
+                ' Only the file name part of the full path is checked for an extension. For
+                ' example, "C:\data.v2\wells" becomes "C:\data.v2\wells.xml", while
+                ' "C:\data\wells.txt" is kept.
+                If Not System.IO.Path.HasExtension(.FileName) Then .FileName = Trim(.FileName) & ".xml"
             End With 'fDialog
 
             Dim fName As String = fDialog.FileName
@@ -347,15 +347,18 @@ Partial Friend Class MACTableForm
         Try
             GetActiveDGV() 'This dgv must be active when selection is restored to column.
             Dim ofd As New FutureOpenFileDialog("SelectionXmlDirectory")
-            With ofd.OFD
-                .FileName = ""
-                .Title = "Select XML File Containing Saved Selection"
-                If .ShowDialog(fMainForm) = DialogResult.OK Then
-                    Dim restoredSelection As SerializableSelectionOfNames = SerializableSelectionOfNames.GetFromFile(.FileName)
-                    SelectCellsFromSerializableSelection(restoredSelection)
-                End If
-            End With
-            ofd.Dispose()
+            Try
+                With ofd.OFD
+                    .FileName = ""
+                    .Title = "Select XML File Containing Saved Selection"
+                    If .ShowDialog(fMainForm) = DialogResult.OK Then
+                        Dim restoredSelection As SerializableSelectionOfNames = SerializableSelectionOfNames.GetFromFile(.FileName)
+                        SelectCellsFromSerializableSelection(restoredSelection)
+                    End If
+                End With
+            Finally
+                ofd.Dispose()
+            End Try
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
@@ -511,6 +514,7 @@ Partial Friend Class MACTableForm
             SetMicePointers(Cursors.Default)
             theDatabasePeek.ShowDialog(fMainForm)
             theDatabasePeek.Close()
+            theDatabasePeek.Dispose()
 
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
