@@ -17,7 +17,7 @@ Partial Friend Class MACTableForm
                 SetRefreshRequired()
             End If
         Catch ex As Exception
-            ErrorsFromGUI(True)
+            ErrorsFromGUI(True, ex)
         End Try
     End Sub
     Private Sub ReadSettingsFromSavedScenarioToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReadSettingsFromSavedScenarioToolStripMenuItem.Click
