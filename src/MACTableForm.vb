@@ -121,6 +121,7 @@ Partial Class MACTableForm
         Dim SelectedTab = TabControl1.SelectedTab
         If SelectedTab Is Nothing Then
             TabControl1.SelectedTab = WellsTabPage
+            SelectedTab = WellsTabPage
         End If
 
         ' Return the active approval table such that we can perform actions on it
@@ -249,6 +250,7 @@ Partial Class MACTableForm
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub FullTableRefresh(DGVToRefresh As EvvezoDataGridView)
+        Dim LayoutSuspended As Boolean = False
         Try
             ' ParentModel must be set here; otherwise the exception is caught below and nothing is
             ' rebuilt.
@@ -260,6 +262,7 @@ Partial Class MACTableForm
             m_initializing = True
 
             SuspendLayout()      'Stop listening to GUI layout changes
+            LayoutSuspended = True
             Dim SafeCursor = Cursors.WaitCursor
             Utilities.SetMicePointers(SafeCursor)
 
@@ -330,6 +333,7 @@ Partial Class MACTableForm
             ' Layout resumes before widths are set, so the width changes below are laid out
             ' straight away.
             ResumeLayout()       'Resume listening to GUI layout changes
+            LayoutSuspended = False
 
             For Each col As DataGridViewColumn In DGVToRefresh.Columns
                 ' Only columns without an autosize mode are reset to the default width; autosized
@@ -349,6 +353,9 @@ Partial Class MACTableForm
         Catch ex As Exception
             Utilities.ErrorsFromGUI(True, ex, "", Nothing)
         Finally
+            If LayoutSuspended Then
+                ResumeLayout()
+            End If
             m_initializing = False
         End Try
     End Sub
