@@ -93,7 +93,9 @@ Public Class MapLabel
         ' m_Font and m_stringFormat.
         Dim CastedEntity As MapLabel = CType(AnotherEntityInRun, MapLabel)
         With CastedEntity
-            .textFont = Me.textFont
+            Dim copiedFont As Font = CType(Me.textFont.Clone(), Font)
+            .textFont = copiedFont
+            If .textFont IsNot copiedFont Then copiedFont.Dispose()
             .textHorizontalAlignment = Me.textHorizontalAlignment
             .textVerticalAlignment = Me.textVerticalAlignment
             ' An invalid ShapeID is ignored by the setter, so the target keeps its own shape.
@@ -180,7 +182,9 @@ Public Class MapLabel
             ' The setter needs m_Font to be set already. It stays Nothing when only the
             ' parameterless constructor ran.
             If Not Me.m_Font.Equals(Value) Then
+                Dim oldFont As Font = Me.m_Font
                 Me.m_Font = Value
+                oldFont.Dispose()
                 Me.NotifyPropertyChanged("textFont")
             End If
         End Set
@@ -468,7 +472,9 @@ Public Class MapLabel
         If textFontIsItalic Then textFontStyle = textFontStyle Or FontStyle.Italic
         ' Bold and italic are the only style flags stored, so underline and strikeout are not
         ' restored.
-        Me.textFont = New Font(textFontFamilyName, textFontSize, textFontStyle)
+        Dim loadedFont As New Font(textFontFamilyName, textFontSize, textFontStyle)
+        Me.textFont = loadedFont
+        If Me.textFont IsNot loadedFont Then loadedFont.Dispose()
 
         Dim formatAlignment As StringAlignment
         Dim tmp As String = RemoveDBNullsFromString(RS.Fields("TextAlignment").Value, "Center")
