@@ -444,7 +444,7 @@ Friend Class MapContainerPictogram
 
     ''' <summary>
     ''' Overloads hides the base property, so setting Folded through a ContainerNode reference skips
-    ''' this resize. Unfolding keeps the current size.
+    ''' this resize. Unfolding restores the unfolded size.
     ''' </summary>
     Public Overloads Property Folded As Boolean
         Get
@@ -454,6 +454,9 @@ Friend Class MapContainerPictogram
             MyBase.Folded = foldedValue
             If foldedValue Then 'If folded, there is a smaller size that is saved as a property of the FUTURE map label
                 Dim newSize As SizeF = Me.MapContainerLabelRepresented.FoldedSize
+                MyBase.Resize(newSize.Width, newSize.Height)
+            ElseIf m_MapContainerLabel IsNot Nothing Then
+                Dim newSize As SizeF = Me.MapContainerLabelRepresented.UnfoldedSize
                 MyBase.Resize(newSize.Width, newSize.Height)
             End If
         End Set
