@@ -74,16 +74,17 @@ Partial Public Class Model
                     ' Only the trailing characters of the address are searched for the extension.
                     ' An ".ftrl" address gets a login specification instead of a new file.
                     If (InStr(Len(SaveDatabaseAddress) - 6, SaveDatabaseAddress.ToLower(), ".ftrl") > 0) Then
-                        Dim DbLoginWindow As New DbLoginSpecificationForm(SaveDatabaseAddress)
-                        DbLoginWindow.ShowDialog()
-                        If DbLoginWindow.DialogResult = DialogResult.Cancel Then
-                            SetMicePointers(Cursors.Default)
-                            Return False
-                        End If
+                        Using DbLoginWindow As New DbLoginSpecificationForm(SaveDatabaseAddress)
+                            DbLoginWindow.ShowDialog()
+                            If DbLoginWindow.DialogResult = DialogResult.Cancel Then
+                                SetMicePointers(Cursors.Default)
+                                Return False
+                            End If
+                        End Using
                     Else
                         ' Any other address is treated as a file database: ".ftrs" is appended
                         ' when missing, and the file is created before connecting.
-                        If InStr(Len(SaveDatabaseAddress) - 6, SaveDatabaseAddress, ".ftrs") <= 0 Then SaveDatabaseAddress = SaveDatabaseAddress + ".ftrs"
+                        If InStr(Len(SaveDatabaseAddress) - 6, SaveDatabaseAddress.ToLower(), ".ftrs") <= 0 Then SaveDatabaseAddress = SaveDatabaseAddress + ".ftrs"
                         FutureApp.CreateFtrsDatabase(SaveDatabaseAddress)
                     End If
 
@@ -127,6 +128,7 @@ Partial Public Class Model
             Do
                 RunAlreadyHasResults = False
                 DatabaseRunBeingReplacedIsLocked = False
+                DatabaseRunInDatabaseHasBeenModifiedSinceItWasFirstOpened = False
                 Dim TargetFolder As Folder = SaveDatabase.Folders(FolderID.ToString)
                 ' The folder's runs are re-read on each pass, because the user may have typed a
                 ' name that was created since the last check.
@@ -557,6 +559,7 @@ Partial Public Class Model
 
         Catch ex As Exception
             If Not fMainForm.IsClosing Then Call WriteToLog("Error in background thread reading historical data. ", True, Me, LogEntry.EntryTypes.Calculation_Error)
+            Database.CloseMainConnectionIfNotMainThread()
         Finally
             ' Cleared even after an error, so that a later Join is not attempted on a finished
             ' thread.
@@ -580,7 +583,8 @@ Partial Public Class Model
             Dim ErrorLocationDescription As String = "Unknown"
 
             ' Tables are set up only after the well history thread has finished.
-            If Not m_ThreadForReadingWellHistoricals Is Nothing Then m_ThreadForReadingWellHistoricals.Join()
+            Dim HistoricalsThread As Threading.Thread = m_ThreadForReadingWellHistoricals
+            If Not HistoricalsThread Is Nothing Then HistoricalsThread.Join()
 
             Dim ErrorOccurred As Boolean = False
 
@@ -724,6 +728,7 @@ Partial Public Class Model
             If IsClosing = False Then
                 ErrorsFromGUI(False, ex, "Error occurred in background thread setting up tables and pipelines. ", Nothing)
             End If
+            Database.CloseMainConnectionIfNotMainThread()
 
         End Try
 
