@@ -23,6 +23,7 @@ Partial Public Class Model
         SetDatabase(DbRunToOpen.Database)
         If Not DbRunToOpen.ReadPermission Then
             m_IsReadingFromDatabase = False
+            OmitChecks = False
             Err.Raise(7001, "FUTURE.Application.CreateRunFromFile", "The run '" & DbRunToOpen.Name & "' cannot be opened, because you do not have read permission. See user '" & DbRunToOpen.LastModifiedBy & "' or a FUTURES administrator to get permission")
         End If
         Dim CursorStore As Windows.Forms.Cursor
@@ -272,6 +273,7 @@ Partial Public Class Model
                 SQLRecordSet.MoveNext()
             Loop
         End If
+        SQLRecordSet.Close()
 
         ' The member table is built just before the Categories read and released straight after
         ' it, so it exists only for that loop.
@@ -294,6 +296,7 @@ Partial Public Class Model
                 SQLRecordSet.MoveNext()
             Loop
         End If
+        SQLRecordSet.Close()
 
         DisposeOfDataTableOfAllCategoryMembers()
 
@@ -319,6 +322,7 @@ Partial Public Class Model
                 SQLRecordSet.MoveNext()
             Loop
         End If
+        SQLRecordSet.Close()
 
         If UseGUIs Then fMainForm.UpdateStatusBarText("Loading '" & DbRunToOpen.Name & "' (Connectors)...")
         CommandString = "SELECT * FROM Connectors WHERE  Run = '" & RunIDForSql & "'  ORDER BY Name"
@@ -337,6 +341,7 @@ Partial Public Class Model
                 SQLRecordSet.MoveNext()
             Loop
         End If
+        SQLRecordSet.Close()
 
 
         If UseGUIs Then fMainForm.UpdateStatusBarText("Loading '" & DbRunToOpen.Name & "' (Planned Changes)...")
