@@ -134,6 +134,7 @@ Partial Public Class Model
                             Nd.ParentNode = Parent
                         Else
                             Parent = Net.HeadNode
+                            Nd.ParentNode = Parent
                         End If
                     End If
 
