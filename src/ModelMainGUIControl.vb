@@ -94,11 +94,13 @@ Public Class ModelMainGUIControl : Inherits FutureGUIDockableControl
 
         ' Removals queued while refresh was suspended are carried out here, after the current maps
         ' are added or refreshed. The queue is then emptied so each entity is removed once.
-        For Each entityMapToRemove As IEntityWithMapGUI In m_EntityMapsForRemoval
-            RemoveModelViewControl(entityMapToRemove)
-        Next
+        If Not m_IsGUIRefreshSuspended Then
+            For Each entityMapToRemove As IEntityWithMapGUI In m_EntityMapsForRemoval
+                RemoveModelViewControl(entityMapToRemove)
+            Next
 
-        m_EntityMapsForRemoval.Clear()
+            m_EntityMapsForRemoval.Clear()
+        End If
     End Sub
 
     ''' <summary>
