@@ -225,6 +225,7 @@ Friend Class ModelSettingsForm
             Me.Close()
 
         Catch ex As Exception
+            SetMicePointers(System.Windows.Forms.Cursors.Default)
             ErrorsFromGUI(True, ex, "", Nothing)
         End Try
     End Sub
