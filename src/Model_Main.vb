@@ -252,7 +252,7 @@ Partial Public Class Model : Inherits FUTURE.Run : Implements IComparable
             ' only one of them.
             Do Until NextIFC Is Nothing
 
-                If m_CalculationCancelledByUser Then Exit Sub
+                If m_CalculationCancelledByUser Then Exit Do
 
                 NextIFC.ExecuteCalculationQueueAction()
 
