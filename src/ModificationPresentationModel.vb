@@ -26,6 +26,7 @@ Public MustInherit Class ModificationPresentationModel
 
     Public Property EntityForModificationName As String
         Get
+            If MyModification.EntityForModification Is Nothing Then Return ""
             Return MyModification.EntityForModification.Name
         End Get
         Set(value As String)
@@ -52,7 +53,7 @@ Public MustInherit Class ModificationPresentationModel
     End Property
     Protected ReadOnly Property IsEntityForModificationWellBased As Boolean
         Get
-            Return MyModification.EntityForModification.IsWellBased
+            Return MyModification.EntityForModification IsNot Nothing AndAlso MyModification.EntityForModification.IsWellBased
         End Get
     End Property
     Protected ReadOnly Property IsEntityForModificationAHeadNode As Boolean
