@@ -32,9 +32,14 @@ Structure NeumaierDouble
         NNewNumaier.MainTerm = ND1.MainTerm + ND2.MainTerm
         NNewNumaier.LowerTerm = ND1.LowerTerm + ND2.LowerTerm
 
-        ' c recovers the part of ND2.MainTerm lost when the sum was rounded. For example, 1e17 + 1
+        ' c recovers the part of the smaller main term lost when the sum was rounded. For example, 1e17 + 1
         ' rounds to 1e17, so c = 1 - (1e17 - 1e17) = 1, and that 1 is kept in LowerTerm.
-        Dim c As Double = ND2.MainTerm - (NNewNumaier.MainTerm - ND1.MainTerm)
+        Dim c As Double
+        If System.Math.Abs(ND1.MainTerm) >= System.Math.Abs(ND2.MainTerm) Then
+            c = ND2.MainTerm - (NNewNumaier.MainTerm - ND1.MainTerm)
+        Else
+            c = ND1.MainTerm - (NNewNumaier.MainTerm - ND2.MainTerm)
+        End If
         NNewNumaier.LowerTerm += c
 
         ' ND1's value is the reference for cancellation, so a sum below 1e-10 of ND1's value
@@ -51,7 +56,12 @@ Structure NeumaierDouble
         Dim NNewNeumaier As NeumaierDouble
         NNewNeumaier.MainTerm = ND1.MainTerm + D2
         NNewNeumaier.LowerTerm = ND1.LowerTerm
-        Dim c As Double = D2 - (NNewNeumaier.MainTerm - ND1.MainTerm)
+        Dim c As Double
+        If System.Math.Abs(ND1.MainTerm) >= System.Math.Abs(D2) Then
+            c = D2 - (NNewNeumaier.MainTerm - ND1.MainTerm)
+        Else
+            c = ND1.MainTerm - (NNewNeumaier.MainTerm - D2)
+        End If
         NNewNeumaier.LowerTerm += c
         NNewNeumaier.ValidateTerms(ND1.Value)
         Return NNewNeumaier
