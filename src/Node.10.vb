@@ -278,7 +278,7 @@ Partial Public Class Node
             For i = 0 To NumberOfCalcs
                 ' Point i carries i/40 of the maximum. With a maximum of 5000 and a multiplier of
                 ' 1, point 1 is 125 and point 40 is 5000. Point 0 always has no lift gas.
-                Dim LiftGasFlowRate As Double = LiftGasScaleFactor * MaxLiftGas * i / NumberOfCalcs
+                Dim LiftGasFlowRate As Double = MaxLiftGas * i / NumberOfCalcs
                 LiftGasFlowrates(i) = LiftGasFlowRate * LiftGasScaleFactor
                 OilRates(i) = Oil * LiftGasScaleFactor
                 TotalGasRates(i) = Gas * LiftGasScaleFactor
@@ -405,7 +405,7 @@ Partial Public Class Node
         If ForecastProperties.IsMultiCompletionWell Then
             NumberOfCalcs = 20
         Else
-            NumberOfCalcs = 2
+            NumberOfCalcs = 1
         End If
 
         ReDim BHPSearchArr(NumberOfCalcs), JunctionPressures(NumberOfCalcs), BoundaryPressures(NumberOfCalcs), InflowOnirRatePerOpDayArr(NumberOfCalcs), InflowTgRatePerOpDayArr(NumberOfCalcs), InflowWaterRatePerOpDayArr(NumberOfCalcs), ChildNodeOnirRatePerOpDayArr(NumberOfCalcs), ChildNodeTgRatePerOpDayArr(NumberOfCalcs), ChildNodeWaterRatePerOpDayArr(NumberOfCalcs), InflowOnirRatePerOpDayArr_Zero_BHP(NumberOfCalcs), InflowTgRatePerOpDayArr_Zero_BHP(NumberOfCalcs), InflowWaterRatePerOpDayArr_Zero_BHP(NumberOfCalcs)
