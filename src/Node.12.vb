@@ -222,7 +222,7 @@ Partial Public Class Node
                 If Not AllZeroRatesToParentFromSimplex Then
                     Return Me.Node.RatesCD.LiftGas * Me.Node.FactorToConvertRatesFromCalDayWithMultiplierToOpDayWithoutMultiplier
                 Else
-                    Return 1.01 * m_ALQ_lm
+                    Return 1.01 * LiftGas_lm
                 End If
             End Get
         End Property
