@@ -358,6 +358,7 @@ Partial Public Class Node
                 WaterExpression.AddLinearExpression(.WaterToWaterTransFactor, RateExpressions.Water)
                 WaterExpression.AddLinearExpression(.GasToWaterTransFactor, RateExpressions.TotalGas)
                 WaterExpression.AddLinearExpression(.OilToWaterTransFactor, RateExpressions.Oil)
+                WaterExpression.AddLinearExpression(.UdfToWaterTransFactor, RateExpressions.UserDefinedFluid)
             End If
 
             'UserDefinedFluid
