@@ -239,6 +239,7 @@ Partial Public Class Node
                     Me.m_StepParent.StepChildNodes.Remove(Me)
                     Me.m_StepParent.RequireRefreshOfHistoricalProfileAndWeightedNodesList(True)
                     Me.m_StepParent.ResetNodesCollectionsBecauseDescendentChanged()
+                    Me.ResetUpperNodesCollectionsBecauseAncestorChanged()
                     Me.m_StepParent.NotifyPropertyChanged("StepParentNode")
                 End If
 
