@@ -110,6 +110,8 @@ Partial Public Class Node
                 .AbandonedWells(TimeIndex - 1) = 0
                 .FlowingWells(TimeIndex - 1) = 0
                 .ShutInWells(TimeIndex - 1) = 0
+                .ProducingWells(TimeIndex - 1) = 0
+                .InjectingWells(TimeIndex - 1) = 0
             End With
 
             ' A Well counts only its own contribution. Other nodes sum over their base lower
