@@ -279,7 +279,10 @@ Friend Class NodePictogram
             Else
                 ' With no active step parent, the line, its extension and both connectors are
                 ' all removed.
-                If Not m_LineToStepParent Is Nothing Then DiagramUtilities.RemoveLink(m_LineToStepParent)
+                If Not m_LineToStepParent Is Nothing Then
+                    DiagramUtilities.RemoveLink(m_LineToStepParent)
+                    m_LineToStepParent = Nothing
+                End If
                 If Not m_lineToStepParentExtension Is Nothing Then DiagramUtilities.RemoveLink(m_lineToStepParentExtension)
                 If Not m_StepParentConnectorAtSource Is Nothing Then
                     m_StepParentConnectorAtSource.Delete()
