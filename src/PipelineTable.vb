@@ -145,7 +145,7 @@ Public Class PipelineTable
             m_ManifoldPressureFn.Delete()
             m_ManifoldPressureFn = Nothing
         End If
-        SetOfValuesArrays = Nothing
+        SetOfValuesArrays = New Double(4)() {}
         iParentNodeProps = Nothing
     End Sub
 
