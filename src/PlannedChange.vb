@@ -126,7 +126,8 @@ Public Class PlannedChange
             If ForecastProperties.NewThp <> -999.25 Then .NewThp = NPX.ThpLimit
 
             If ForecastProperties.NewTransformationFactors = True Then
-                .UseTransformationFactors = True
+                .NewTransformationFactors = True
+                .UseTransformationFactors = NPX.UseTransformationFactors
                 .OilToOilTransFactor = NPX.OilToOilTransFactor
                 .OilToGasTransFactor = NPX.OilToGasTransFactor
                 .OilToWaterTransFactor = NPX.OilToWaterTransFactor
