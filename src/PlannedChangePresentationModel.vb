@@ -222,9 +222,12 @@ Public Class PlannedChangePresentationModel
         End Get
         Set(ByVal Value As String)
             If (IsEntityForModificationAWell) Then
-                ' The property is passed ByRef, so VB copies it into a temporary and assigns the
-                ' TryParse result back after the call returns.
-                Double.TryParse(Value, MyPlannedChangeProperties.ReservesMultiplier)
+                ' TryParse writes into a local, and the stored multiplier is assigned only when
+                ' the text parses.
+                Dim parsed As Double
+                If Double.TryParse(Value, parsed) Then
+                    MyPlannedChangeProperties.ReservesMultiplier = parsed
+                End If
             End If
         End Set
     End Property
@@ -241,7 +244,8 @@ Public Class PlannedChangePresentationModel
         End Get
         Set(ByVal Value As String)
             If (IsEntityForModificationAWell) Then
-                Double.TryParse(Value, MyPlannedChangeProperties.ValueMultiplier)
+                Dim parsed As Double
+                If Double.TryParse(Value, parsed) Then MyPlannedChangeProperties.ValueMultiplier = parsed
             End If
         End Set
     End Property
@@ -256,7 +260,8 @@ Public Class PlannedChangePresentationModel
         Set(ByVal Value As String)
             ' This setter has no well or node check, unlike the other multipliers, so it always
             ' writes.
-            Double.TryParse(Value, MyPlannedChangeProperties.PowerUsedMultiplier)
+            Dim parsed As Double
+            If Double.TryParse(Value, parsed) Then MyPlannedChangeProperties.PowerUsedMultiplier = parsed
         End Set
     End Property
 
@@ -275,7 +280,8 @@ Public Class PlannedChangePresentationModel
         End Get
         Set(ByVal Value As String)
             If (Not IsEntityForModificationAWell) Then
-                Double.TryParse(Value, MyPlannedChangeProperties.GhgMultiplier)
+                Dim parsed As Double
+                If Double.TryParse(Value, parsed) Then MyPlannedChangeProperties.GhgMultiplier = parsed
             End If
         End Set
     End Property
@@ -293,7 +299,8 @@ Public Class PlannedChangePresentationModel
         End Get
         Set(ByVal Value As String)
             If (Not IsEntityForModificationAWell) Then
-                Double.TryParse(Value, MyPlannedChangeProperties.FuelConsumptionMultiplier)
+                Dim parsed As Double
+                If Double.TryParse(Value, parsed) Then MyPlannedChangeProperties.FuelConsumptionMultiplier = parsed
             End If
         End Set
     End Property
