@@ -706,7 +706,7 @@ Public Class PlannedChangeProperties
         Me.GasToWaterTransFactor = Utilities.RemoveDBNulls(RS.Fields("GasToWaterTransFactor").Value, 0.0#)
         Me.WaterToOilTransFactor = Utilities.RemoveDBNulls(RS.Fields("WaterToOilTransFactor").Value, 0.0#)
         Me.WaterToGasTransFactor = Utilities.RemoveDBNulls(RS.Fields("WaterToGasTransFactor").Value, 0.0#)
-        Me.WaterToWaterTransFactor = Utilities.RemoveDBNulls(RS.Fields("WaterToWaterTransFactor").Value, 0.0#)
+        Me.WaterToWaterTransFactor = Utilities.RemoveDBNulls(RS.Fields("WaterToWaterTransFactor").Value, 1.0#)
 
         ' A record gives either a number of time steps or an interval with a unit. The time-step
         ' column takes priority whenever it is not null.
