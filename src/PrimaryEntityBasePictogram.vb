@@ -25,6 +25,8 @@ Friend MustInherit Class PrimaryEntityBasePictogram
     Private m_textColor As Drawing.Color
     Private m_alphaValue As Integer = 255
     Private m_lineThicknessMultiplier As Single = Single.NaN
+    Private m_decorationBrushColors As New Dictionary(Of ShapeDecoration, Drawing.Color)
+    Private m_decorationPenColors As New Dictionary(Of ShapeDecoration, Drawing.Color)
 
     ''' <summary>
     ''' This only sets default geometry and brushes. Initialize must run before anything that
@@ -354,21 +356,25 @@ Friend MustInherit Class PrimaryEntityBasePictogram
             End If
         End If
 
-        ' Each decoration's brush and pen are replaced with transparency applied. A decoration
-        ' without its own pen takes the node's pen colour.
+        ' Each decoration's brush and pen are replaced with transparency applied to the colour first
+        ' seen for that decoration. A decoration without its own pen takes the node's pen colour.
         If Me.Shape.ShapeDecorations IsNot Nothing Then
             For Each sd As ShapeDecoration In Me.Shape.ShapeDecorations
                 Dim sdBrush As MindFusion.Drawing.SolidBrush = TryCast(sd.Brush, MindFusion.Drawing.SolidBrush)
                 If sdBrush IsNot Nothing Then
-                    Dim sdNewBrush As New MindFusion.Drawing.SolidBrush(Me.GetDynamicColor(sdBrush.Color))
+                    If Not Me.m_decorationBrushColors.ContainsKey(sd) Then Me.m_decorationBrushColors(sd) = sdBrush.Color
+                    Dim sdNewBrush As New MindFusion.Drawing.SolidBrush(Me.GetDynamicColor(Me.m_decorationBrushColors(sd)))
                     sd.Brush = sdNewBrush
                 End If
 
                 Dim sdPenBaseColor As Drawing.Color
-                If sd.Pen Is Nothing Then
-                    sdPenBaseColor = Me.Pen.Color
-                Else
-                    sdPenBaseColor = sd.Pen.Color
+                If Not Me.m_decorationPenColors.TryGetValue(sd, sdPenBaseColor) Then
+                    If sd.Pen Is Nothing Then
+                        sdPenBaseColor = Me.Pen.Color
+                    Else
+                        sdPenBaseColor = sd.Pen.Color
+                    End If
+                    Me.m_decorationPenColors(sd) = sdPenBaseColor
                 End If
                 sd.Pen = New MindFusion.Drawing.Pen(Me.GetDynamicColor(sdPenBaseColor))
             Next
@@ -434,7 +440,9 @@ Friend MustInherit Class PrimaryEntityBasePictogram
         ' its own copy rather than holding on to that instance.
         Using newFont As Drawing.Font = props.GetEffectiveTextFont()
             If Not newFont.Equals(Me.m_CaptionNode.Font) Then
+                Dim oldFont As Drawing.Font = Me.m_CaptionNode.Font
                 Me.m_CaptionNode.Font = New Drawing.Font(newFont, newFont.Style)
+                If oldFont IsNot Nothing Then oldFont.Dispose()
             End If
         End Using
 
