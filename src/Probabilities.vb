@@ -175,7 +175,7 @@ Public Class RandomVariable
 
         ' The first point is forced positive, e.g. -5 becomes 0.000001.
         If dblaChanges(0) <= 0 Then dblaChanges(0) = 0.000001
-        For i = 1 To NumVals - 1
+        For i = 1 To UBound(dblaChanges)
             ' Example: previous x 200 gives 0.02; x=199.97 falls below 199.98 and fails, while
             ' x=200.01 is raised to 200.02.
             dblTinyAmount = 0.0001 * Math.Abs(dblaChanges(i - 1))
@@ -466,7 +466,8 @@ Public Class RandomVariable
 
     ''' <summary>
     ''' Returns {x, cdf, pdf}; probabilities step from 1 down to 0, so with 11 points they are 1.0,
-    ''' 0.9 … 0.0. Fewer than 2 points would divide by zero, so 11 is used instead.
+    ''' 0.9 … 0.0; Normal and LogNormal use the midpoints of those steps instead. Fewer than 2
+    ''' points would divide by zero, so 11 is used instead.
     ''' </summary>
     Friend Function GetValuesForPlot(Optional ByVal numPoints As Integer = 11) As Double()()
         'It should be OK to hardcode this to 11 as a default, since if the user wants the easy chance model, then they just get the triangle.
@@ -477,6 +478,8 @@ Public Class RandomVariable
         Dim ProbVal, xVal As Double
         For i = 0 To numPoints - 1
             ProbVal = 1 - i / (numPoints - 1)
+            ' Normal and LogNormal are unbounded, so probabilities 1 and 0 are avoided.
+            If DistributionType = DistributionTypes.Normal Or DistributionType = DistributionTypes.LogNormal Then ProbVal = 1 - (i + 0.5) / numPoints
             ProbArray(i) = ProbVal
             xArray(i) = InvCDF(ProbVal)
         Next
