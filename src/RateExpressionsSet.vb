@@ -37,6 +37,7 @@ Friend Class RateExpressionsSet
         GHG.Clear()
         PowerSupplied.Clear()
         PowerUsed.Clear()
+        PowerGenerated.Clear()
         LiftGasUsed.Clear()
         Condensate.Clear()
         SolutionGas.Clear()
@@ -60,6 +61,7 @@ Friend Class RateExpressionsSet
         GHG.Delete()
         PowerSupplied.Delete()
         PowerUsed.Delete()
+        PowerGenerated.Delete()
         LiftGasUsed.Delete()
         Condensate.Delete()
         SolutionGas.Delete()
@@ -79,6 +81,7 @@ Friend Class RateExpressionsSet
         GHG = Nothing
         PowerSupplied = Nothing
         PowerUsed = Nothing
+        PowerGenerated = Nothing
         LiftGasUsed = Nothing
         Condensate = Nothing
         SolutionGas = Nothing
@@ -103,6 +106,7 @@ Friend Class RateExpressionsSet
         GHG.AddLinearExpression(Coefficient, AnotherSet.GHG)
         PowerSupplied.AddLinearExpression(Coefficient, AnotherSet.PowerSupplied)
         PowerUsed.AddLinearExpression(Coefficient, AnotherSet.PowerUsed)
+        PowerGenerated.AddLinearExpression(Coefficient, AnotherSet.PowerGenerated)
         LiftGasUsed.AddLinearExpression(Coefficient, AnotherSet.LiftGasUsed)
         Condensate.AddLinearExpression(Coefficient, AnotherSet.Condensate)
         SolutionGas.AddLinearExpression(Coefficient, AnotherSet.SolutionGas)
