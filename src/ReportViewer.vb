@@ -675,7 +675,7 @@ Public Class ReportViewer
 
             Me.Text = "Difference in Reserves: Δ = (Head - Base) where " &
                         "Head = " & DatabaseRunBeingViewed.Name & ", " &
-                        "Base = "
+                        "Base = " & If(BaseRunBeingViewed IsNot Nothing, BaseRunBeingViewed.Name, "")
         End If
 
         Dim Newcolumn As DataColumn = New DataColumn()
@@ -2141,7 +2141,7 @@ Public Class ReportViewer
             ExcelFile.Filter = "Excel Workbook (*.xlsx)|*.xlsx|" &
                 "Excel Macro-Enabled Workbook (*.xlsm)|*.xlsm|" &
                 "Excel 97-2003 Workbook (*.xls)|*.xls|" &
-                "CSV (Comma delimited) (*.csv)|*.xls|" &
+                "CSV (Comma delimited) (*.csv)|*.csv|" &
                 "Unicode Text (*.txt)|*.txt"
             ExcelFile.AddExtension = True
             ' There is no overwrite prompt. The chosen file goes through
