@@ -345,7 +345,7 @@ Partial Public Class ResampleDataAndResultsForm
                         AreaFromComponent = (Me.m_waterConvFactor * lengthOfHistoricPart * ThisProfile.InjectionWater.AverageCalDayRateInDateRange(LastDateAfterHistoricalEndDate, ThisDate))
                         resampledProfileData.Numbers(8, i - 1) = (IncreaseInCumulative + AreaFromComponent) / lengthOfProjectedPart ' r2691 moving to calendar day basis.
 
-                        IncreaseInCumulative = 0
+                        IncreaseInCumulative = Me.m_UdfConvFactor * ThisHistoricalProfile.CumulativesAsXYfnsOfTime.UserDefinedFluid.f_Linear(DateForSampleData, True, True, Double.NaN) - resampledProfileData.Numbers(51, i - 1)
                         AreaFromComponent = (Me.m_UdfConvFactor * lengthOfHistoricPart * ThisProfile.UserDefinedFluid.AverageCalDayRateInDateRange(LastDateAfterHistoricalEndDate, ThisDate))
                         resampledProfileData.Numbers(50, i - 1) = (IncreaseInCumulative + AreaFromComponent) / lengthOfProjectedPart
 
