@@ -212,7 +212,7 @@ Partial Public Class ResampleDataAndResultsForm
             ' Data occupies rows 8 to 7 + numDataRows, so a single profile must fit within
             ' MaxRowCount on a fresh sheet; for example 1,048,576 rows allows at most 1,048,569
             ' data rows.
-            If 7 + numDataRows > xMaxrow + 1 Then
+            If 7 + numDataRows > xMaxrow Then
                 'Then the dates in rows option has been chosen for a table that is too long for a worksheet, so throw exception
                 If xMaxrow < 66000 Then
                     Throw New FUTUREException("Single profile is too big to fit into a .xls (Excel 97) WorkSheet. Try using a .xlsx or .xlsb Workbook")
