@@ -8,6 +8,8 @@ Imports Syncfusion.XlsIO
 Partial Public Class ResampleDataAndResultsForm
     Inherits FutureBaseModalForm
 
+    Private ReadOnly m_ProfilesCollectionLock As New Object
+
 
     ''' <summary>
     '''     Generates an array of strings, containing names of available quantities.
@@ -434,8 +436,8 @@ Partial Public Class ResampleDataAndResultsForm
 
     Private Sub UpdateProfilesCollection_Async()
         ' Thread.Interrupt only raises ThreadInterruptedException in the old thread when it
-        ' blocks, waits or sleeps, so a load that never blocks runs to the end alongside the new
-        ' one.
+        ' blocks, waits or sleeps, so a load that never blocks runs to the end before the new
+        ' one starts filling the collection.
         If Not m_UpdatingProfilesCollectionThread Is Nothing Then
             m_UpdatingProfilesCollectionThread.Interrupt()
         End If
@@ -447,6 +449,7 @@ Partial Public Class ResampleDataAndResultsForm
 
     Friend Sub UpdateProfilesCollection()
         Try
+            SyncLock m_ProfilesCollectionLock
             m_ProfilesCollection.Clear()
             m_NumNoDataProfiles = 0
 
@@ -456,13 +459,22 @@ Partial Public Class ResampleDataAndResultsForm
                 AddProfilesToCollection(dbrun)
 
             Next
+            End SyncLock
 
-            ' The empty Catch below swallows everything, including ThreadInterruptedException, so
-            ' an interrupted or failing load ends silently and leaves whatever part of
-            ' m_ProfilesCollection it had filled.
+            ' An interrupted load ends silently and leaves whatever part of m_ProfilesCollection
+            ' it had filled; a failing load empties the collection and reports the error.
             m_UpdatingProfilesCollectionThread = Nothing
-        Catch ex As Exception
+        Catch ex As Threading.ThreadInterruptedException
 
+        Catch ex As Exception
+            SyncLock m_ProfilesCollectionLock
+                m_ProfilesCollection.Clear()
+            End SyncLock
+            If InvokeRequired Then
+                BeginInvoke(New Action(Sub() Utilities.ErrorsFromGUI(True, ex, "", Nothing)))
+            Else
+                Utilities.ErrorsFromGUI(True, ex, "", Nothing)
+            End If
         End Try
     End Sub
 
