@@ -14,6 +14,7 @@ Public MustInherit Class Run
     Private m_ID As String
     Friend m_DatabaseRunOpenedFrom As DatabaseRun
     Private m_IsGettingDatabaseRunOpenedFrom As Boolean = False
+    Private ReadOnly m_GettingDatabaseRunOpenedFromLock As New Object
     Private m_DatabaseRunOpenedFromID As String
     Protected m_ShortName As String
     Private m_Description As String = String.Empty
@@ -101,8 +102,10 @@ Public MustInherit Class Run
     ''' </summary>
     Private Sub GetDatabaseRunOpenedFrom()
         Try
-            If m_IsGettingDatabaseRunOpenedFrom Then Return
-            m_IsGettingDatabaseRunOpenedFrom = True
+            SyncLock m_GettingDatabaseRunOpenedFromLock
+                If m_IsGettingDatabaseRunOpenedFrom Then Return
+                m_IsGettingDatabaseRunOpenedFrom = True
+            End SyncLock
             If IsNothing(Database) Then
                 m_DatabaseRunOpenedFrom = Nothing
             Else
