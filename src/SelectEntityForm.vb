@@ -81,7 +81,9 @@ Friend Class SelectEntityForm
             Else
                 If EntitiesListBox.SelectedItems.Count = 0 Then
                     If EvvezoTaskDialog.EvvezoMessageBox.Show("You have not selected any items. Do you want to select some items for editing?", "No items selected", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = DialogResult.No Then
+                        Me.DialogResult = DialogResult.Cancel
                         Me.Close()
+                        Exit Sub
                     Else
                         ' Resets the OK result the Edit button applied, so the modal dialog stays
                         ' open for a new selection.
