@@ -54,6 +54,7 @@ Friend Class SetOfCumulativesOrRatesAsXYFns
         TotalGas.Delete()
         Water.Delete()
         LiftGas.Delete()
+        LiftGasUsed.Delete()
         ProducedGas.Delete()
         InjectionGas.Delete()
         InjectionWater.Delete()
@@ -414,6 +415,16 @@ Friend Class SetOfCumulativesOrRatesAsXYFns
                 Liquid.LoadData(XYvalues)
 
                 For i = 0 To .UpperBound
+                    XYvalues(i, 1) = .Condensate.RateCapacity(i)
+                Next
+                Condensate.LoadData(XYvalues)
+
+                For i = 0 To .UpperBound
+                    XYvalues(i, 1) = .SolutionGas.RateCapacity(i)
+                Next
+                SolutionGas.LoadData(XYvalues)
+
+                For i = 0 To .UpperBound
                     XYvalues(i, 1) = .UserDefinedFluid.RateCapacity(i)
                 Next
                 UserDefinedFluid.LoadData(XYvalues)
@@ -525,6 +536,12 @@ Friend Class SetOfCumulativesOrRatesAsXYFns
             Condensate = New xyFunction
             SolutionGas = New xyFunction
             UserDefinedFluid = New xyFunction
+            PowerSupplied = New xyFunction
+            PowerUsed = New xyFunction
+            PowerGenerated = New xyFunction
+            GHG = New xyFunction
+            Voidage = New xyFunction
+            Replacement = New xyFunction
             ' The index kind is taken from the source so both sets give x the same meaning.
             IndexVariable = .IndexVariable
             ' The second argument goes with the index: a date or operating-days index passes 1.0,
@@ -546,6 +563,12 @@ Friend Class SetOfCumulativesOrRatesAsXYFns
             UserDefinedFluid.LoadFromOtherXYfn(.UserDefinedFluid, NewFraction, FractionOfAnotherSet)
             Condensate.LoadFromOtherXYfn(.Condensate, NewFraction, FractionOfAnotherSet)
             SolutionGas.LoadFromOtherXYfn(.SolutionGas, NewFraction, FractionOfAnotherSet)
+            PowerSupplied.LoadFromOtherXYfn(.PowerSupplied, NewFraction, FractionOfAnotherSet)
+            PowerUsed.LoadFromOtherXYfn(.PowerUsed, NewFraction, FractionOfAnotherSet)
+            PowerGenerated.LoadFromOtherXYfn(.PowerGenerated, NewFraction, FractionOfAnotherSet)
+            GHG.LoadFromOtherXYfn(.GHG, NewFraction, FractionOfAnotherSet)
+            Voidage.LoadFromOtherXYfn(.Voidage, NewFraction, FractionOfAnotherSet)
+            Replacement.LoadFromOtherXYfn(.Replacement, NewFraction, FractionOfAnotherSet)
             ActiveWells.LoadFromOtherXYfn(.ActiveWells, NewFraction, FractionOfAnotherSet)
             AbandonedWells.LoadFromOtherXYfn(.AbandonedWells, NewFraction, FractionOfAnotherSet)
             FlowingWells.LoadFromOtherXYfn(.FlowingWells, NewFraction, FractionOfAnotherSet)
