@@ -455,7 +455,7 @@ Public Class SimplexMethodLinearOptimizationProblem
                     ' still being enumerated.
                     If TheExpression.Constant = 0.0# And Math.Abs(val) < PIVOT_MINIMUM_COEFF_ABSVAL Then
                         'If there only very small negative coefficients and zero constants then delete the coefficient
-                        MaxLimitFromConstraint = Double.MaxValue
+                        MaxLimitFromConstraint = Double.PositiveInfinity
                         ZeroedExpressionsWithZeroConstant.Add(TheExpression)
                     Else
                         Dim MinLimitFromConstraint As Double
@@ -512,7 +512,7 @@ Public Class SimplexMethodLinearOptimizationProblem
                 If ConstraintCoefficient > 0.0# Or RHS.MaximumValue < Double.PositiveInfinity Then
                     Dim LimitVariableIsSwitched As Boolean = False
                     If Math.Abs(ConstraintCoefficient) < PIVOT_MINIMUM_COEFF_ABSVAL And TheExpression.Constant = 0.0# Then
-                        MaxLimitFromConstraint = Double.MaxValue
+                        MaxLimitFromConstraint = Double.MinValue
 
                     Else
                         Dim MinLimitFromConstraint As Double
