@@ -111,6 +111,9 @@ Public Class SpectreViewer
                 LockLabel.Text = RemoveDBNullsFromString(rs.Fields("NameOfUserLockingRun").Value, "")
             End If
 
+            rs.Close()
+            rs = Nothing
+
 
         End If
 
