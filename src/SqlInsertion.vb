@@ -191,11 +191,17 @@ Public Class SqlInsertion
         ' The insert runs in its own transaction on the main connection and is committed right
         ' after the single insert.
         Dim Transaction As IDbTransaction = SingleRecordCommand.Connection.BeginTransaction
-        SingleRecordCommand.Transaction = Transaction
-        SingleRecordCommand.ExecuteNonQuery()
-        SingleRecordCommand.Dispose()
-        Transaction.Commit()
-        Transaction.Dispose()
+        Try
+            SingleRecordCommand.Transaction = Transaction
+            SingleRecordCommand.ExecuteNonQuery()
+            Transaction.Commit()
+        Catch
+            Transaction.Rollback()
+            Throw
+        Finally
+            SingleRecordCommand.Dispose()
+            Transaction.Dispose()
+        End Try
 
     End Sub
 
