@@ -162,6 +162,7 @@ Public Class TableEditFormDataBound
                 ScenariosCollection.Add(ParentModel.ScenarioFoundFromName(CType(ScenarioListForm.ScenariosListBox.SelectedItems(i), String)))
             Next
             ScenarioListForm.Close()
+            ScenarioListForm.Dispose()
         End If
         ' If the picker was skipped or nothing was picked, every editable scenario is used.
         If ScenariosCollection.Count = 0 Then ScenariosCollection.AddRange(EditableScenariosInModel)
@@ -625,7 +626,7 @@ Public Class TableEditFormDataBound
                 End If
             Case ColumnTypes.Number, ColumnTypes.Fraction
                 'ignore values that contain "unchanged" for the text of "No Change in Mass or Pressure"
-                If Len(ValueToCheck) = 0 Or ValueToCheck.ToLower.Contains("unchanged") Then
+                If Len(ValueToCheck) = 0 OrElse ValueToCheck.ToLower.Contains("unchanged") Then
                     Return True
                 End If
                 If Not IsNumeric(ValueToCheck) Then
