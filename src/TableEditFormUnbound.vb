@@ -689,7 +689,7 @@ Public Class TableEditFormUnbound
             ' letter case are accepted. Otherwise the text must be numeric.
             Case ColumnTypes.Fraction, ColumnTypes.Number
                 '// Check validation rules
-                If Len(ValueToCheck) = 0 Or ValueToCheck.ToLower.Contains("unchanged") Then
+                If Len(ValueToCheck) = 0 OrElse ValueToCheck.ToLower.Contains("unchanged") Then
                     Return True
                 ElseIf Not IsNumeric(ValueToCheck) Then
                     Return False
@@ -865,6 +865,7 @@ Public Class TableEditFormUnbound
                 Me.ScenariosCollection.Add(Me.ParentModel.ScenarioFoundFromName(CStr(xPickScenariosForm.ScenariosListBox.SelectedItems(xIndex))))
             Next
             xPickScenariosForm.Close()
+            xPickScenariosForm.Dispose()
         End If
 
         ' If nothing was picked, or no picker was shown, all editable scenarios are used.
