@@ -421,8 +421,11 @@ Public Class UserEdit
             returnEntity.Delete(Me)
         Else
             Dim UndoRecSet As FutureRecordSet = FutureApp.DBForUndoChanges.OpenReadOnlyRecordSet(SQLstring)
-            returnEntity.ReadPropertiesFromRecordSet(UndoRecSet, Me.GUID, FutureApp.DBForUndoChanges)
-            UndoRecSet.Close()
+            Try
+                returnEntity.ReadPropertiesFromRecordSet(UndoRecSet, Me.GUID, FutureApp.DBForUndoChanges)
+            Finally
+                UndoRecSet.Close()
+            End Try
             ' Scenario edits are undone in the order they were recorded, against the restored
             ' entity; with none recorded this loop does nothing.
             For i As Integer = 1 To Me.ScenarioEdits.Count
