@@ -213,8 +213,8 @@ Friend Module Utilities
                     Return Double.NaN
                 End If
 
-                ClosestUpperX = EstimateOfX
-                UpperFX = fx
+                ClosestLowerX = EstimateOfX
+                LowerFX = fx
                 EstimateOfX *= FactorForNewUpperBoundX
                 fx = ForFunction(EstimateOfX)
             Loop
