@@ -177,13 +177,13 @@ Public Class WorkItem
         Catch ex As Exception
             ' A failure is logged as a calculation warning and reported by returning False. It
             ' is not rethrown.
-            Dim LE As New LogEntry With {.AboutEntity = Me.ActivityBaseProps.ModelEntity, .EntryType = LogEntry.EntryTypes.Calculation_Warning, .TextOfEntry = "Error in WorkItem duration distribution. Details = " & ex.Message}
+            Dim LE As New LogEntry With {.AboutEntity = If(Me.ActivityBaseProps IsNot Nothing, Me.ActivityBaseProps.ModelEntity, Nothing), .EntryType = LogEntry.EntryTypes.Calculation_Warning, .TextOfEntry = "Error in WorkItem duration distribution. Details = " & ex.Message}
             LE.WriteAndClear()
             Return False
         End Try
         ' A distribution with a NaN mean or SD is rejected in the same way as a thrown error.
         If Double.IsNaN(RV.Mean) Or Double.IsNaN(RV.SD) Then
-            Dim LE As New LogEntry With {.AboutEntity = Me.ActivityBaseProps.ModelEntity, .EntryType = LogEntry.EntryTypes.Calculation_Warning, .TextOfEntry = "Error in WorkItem duration distribution."}
+            Dim LE As New LogEntry With {.AboutEntity = If(Me.ActivityBaseProps IsNot Nothing, Me.ActivityBaseProps.ModelEntity, Nothing), .EntryType = LogEntry.EntryTypes.Calculation_Warning, .TextOfEntry = "Error in WorkItem duration distribution."}
             LE.WriteAndClear()
             Return False
         End If
@@ -418,6 +418,7 @@ Public Class WorkItem
 
         Dim WL As List(Of WorkItem) = Me.m_ParentSequenceProperties.WorkItems
         Dim OldIndex As Integer = Me.CurrentPlaceInSequence
+        If NewIndex < 0 Then NewIndex = 0
         If NewIndex <> OldIndex Then
             WL.Remove(Me) 'remove the instance where it currently is
             'and add the instance remembered above in the correct spot
