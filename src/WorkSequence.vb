@@ -110,9 +110,9 @@ Public Class WorkSequence
 
     Public Sub New(ParentRun As Model, NameOfWorkSequence As String, CreateDefaultWorkItem As Boolean)
         MyBase.New(ParentRun, NameOfWorkSequence)
-        ' This sets the field directly, so the model's currency string is not mapped from "$"
-        ' to "USD" here, as it would be through the CurrencyUnit setter.
-        Me.m_CurrencyUnit = ParentRun.CurrencyString
+        ' This goes through the CurrencyUnit setter, so the model's currency string is mapped
+        ' from "$" to "USD" here as well.
+        Me.CurrencyUnit = ParentRun.CurrencyString
     End Sub
 
 
