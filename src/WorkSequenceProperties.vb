@@ -25,7 +25,7 @@ Public Class WorkSequenceProperties
         Dim aWorkItem As WorkItem
 
         aWorkItem = Me(WorkItemToAdd.CurrentPlaceInSequence)
-        aWorkItem = WorkItems.Last
+        aWorkItem = WorkItems.LastOrDefault
         WorkItemToAdd.Delete(True)
         ' The item is appended, so after recalculation it starts at the old last item's finish.
         WorkItems.Add(WorkItemToAdd)
@@ -150,11 +150,14 @@ Public Class WorkSequenceProperties
             .StartDate = Me.StartDate
             .CostsPerDay = Me.CostsPerDay
             .ClearWorkItems()
+            Dim ActiveCopy As WorkItem = Nothing
             For Each aWorkItem As WorkItem In Me.WorkItems
                 CopyOfEntity = New WorkItem(aWorkSequenceProperties, aWorkItem.Name)
                 aWorkItem.CopySettingsTo(CopyOfEntity)
+                If aWorkItem Is Me.ActiveItem Then ActiveCopy = CopyOfEntity
             Next aWorkItem
-            .ActiveItem = Me.ActiveItem
+            ' Each new WorkItem makes itself active, so the copy of the active item is set last.
+            .ActiveItem = ActiveCopy
             ' Dates are re-derived once all copies exist.
             .CalculateDates()
         End With
