@@ -126,7 +126,7 @@ ErrHandler:
 		ofd.Title = "Save results as"
 		' There is no overwrite prompt, so an existing file is accepted without a question.
 		ofd.OverwritePrompt = False
-		ofd.Filter = "Excel Workbook (*.xlsx)|*.xlsx|Excel Macro-Enabled Workbook (*.xlsm)|*.xlsm|Excel 97-2003 Workbook (*.xls)|*.xls|CSV (Comma delimited) (*.csv)|*.xls|Unicode Text (*.txt)|*.txt"
+		ofd.Filter = "Excel Workbook (*.xlsx)|*.xlsx|Excel Macro-Enabled Workbook (*.xlsm)|*.xlsm|Excel 97-2003 Workbook (*.xls)|*.xls|CSV (Comma delimited) (*.csv)|*.csv|Unicode Text (*.txt)|*.txt"
 		ofd.AddExtension = True
 
 		ofd.ShowDialog(fMainForm)
@@ -661,7 +661,7 @@ ErrHandler:
             If m_PlotOptions.UseMetric Then
                 If m_PlotOptions.UseProducedNotTotalGas Then
                     rangeArray = New String(,) {{"Date", "Oil cum (sm3)", "Gas cum (ksm3)", "Water cum (sm3)", "Oil rate (sm3/day)", _
-                        "Gas rate (ksm3/day)", "Water rate (sm3/day)", "GOR (sm3/sm3)", "Watercut", "Liquid rate (sm3/day)", _
+                        "Gas rate (ksm3/day)", "Water rate (sm3/day)", "GOR (ksm3/sm3)", "Watercut", "Liquid rate (sm3/day)", _
                         "Active wells", "Operating days cum", "Lift gas cum (ksm3)", "Water inj cum (sm3)", "Gas inj cum (ksm3)", _
                         "Lift gas rate (ksm3/day)", "Water inj rate (sm3/day)", "Gas inj rate (ksm3/day)", "ReservoirOrInPressure (bars)", "OutPressure (bars)", _
                                                     "Gas C1 (mole fraction)", "Gas C2 (mole fraction)", "Gas C3 (mole fraction)", "Gas C4 (mole fraction)", "Gas C5 (mole fraction)", "Gas C6 (mole fraction)", "Gas C7+ (mole fraction)", _
@@ -675,7 +675,7 @@ ErrHandler:
 
 
                     rangeArray = New String(,) {{"Date", "Oil cum (sm3)", "Gas cum (ksm3)", "Water cum (sm3)", "Oil rate (sm3/day)", _
-                                "Gas rate (ksm3/day)", "Water rate (sm3/day)", "GOR (sm3/sm3)", "Watercut", "Liquid rate (sm3/day)", _
+                                "Gas rate (ksm3/day)", "Water rate (sm3/day)", "GOR (ksm3/sm3)", "Watercut", "Liquid rate (sm3/day)", _
                                 "Active wells", "Operating days cum", "Lift gas cum (ksm3)", "Water inj cum (sm3)", "Gas inj cum (ksm3)", _
                                 "Lift gas rate (ksm3/day)", "Water inj rate (sm3/day)", "Gas inj rate (ksm3/day)", "ReservoirOrInPressure (bars)", "OutPressure (bars)", _
                                                             "Gas C1 (mole fraction)", "Gas C2 (mole fraction)", "Gas C3 (mole fraction)", "Gas C4 (mole fraction)", "Gas C5 (mole fraction)", "Gas C6 (mole fraction)", "Gas C7+ (mole fraction)", _
@@ -713,7 +713,7 @@ ErrHandler:
                 .Cells(7, 0).Value = "Liquid Rates: sm3/day"
                 .Cells(8, 0).Value = "Gas Cumulatives: ksm3"
                 .Cells(9, 0).Value = "Gas Rates: ksm3/day"
-                .Cells(10, 0).Value = "GOR : sm3/sm3"
+                .Cells(10, 0).Value = "GOR : ksm3/sm3"
                 .Cells(11, 0).Value = "Pressure: Bars"
             Else
                 .Cells(5, 0).Value = "UNITS: FIELD"
@@ -754,7 +754,7 @@ ErrHandler:
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 9, lastDataRow, 9), True, profileToAdd.Water.GetArray_RatePerCalendarDay_Metric(False))
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 10, lastDataRow, 10), True, profileToAdd.PGOR.GetArray(True, 1.0, Double.NaN))
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 11, lastDataRow, 11), True, profileToAdd.BSW.GetArray(True, 1.0, Double.NaN))
-                Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 12, lastDataRow, 12), True, profileToAdd.Liquid.GetArray_Cumulative_Metric)
+                Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 12, lastDataRow, 12), True, profileToAdd.Liquid.GetArray_RatePerCalendarDay_Metric(False))
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 13, lastDataRow, 13), True, profileToAdd.ActiveWells)
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 14, lastDataRow, 14), True, profileToAdd.CumulativeOperatingDays)
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 15, lastDataRow, 15), True, profileToAdd.LiftGas.GetArray_Cumulative_Metric)
@@ -787,7 +787,7 @@ ErrHandler:
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 9, lastDataRow, 9), True, profileToAdd.Water.GetArray_RatePerCalendarDay(False))
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 10, lastDataRow, 10), True, profileToAdd.PGOR.GetArray(False, 1.0, Double.NaN))
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 11, lastDataRow, 11), True, profileToAdd.BSW.GetArray(False, 1.0, Double.NaN))
-                Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 12, lastDataRow, 12), True, profileToAdd.Liquid.GetCumArray(False))
+                Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 12, lastDataRow, 12), True, profileToAdd.Liquid.GetArray_RatePerCalendarDay(False))
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 13, lastDataRow, 13), True, profileToAdd.ActiveWells)
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 14, lastDataRow, 14), True, profileToAdd.CumulativeOperatingDays)
                 Utilities.FillRangeWithArray_1_DimDouble(.Range(5, 15, lastDataRow, 15), True, profileToAdd.LiftGas.GetCumArray(False))
@@ -1095,7 +1095,7 @@ ErrHandler:
         sourceRange = ADONETUtilities.GetRangeSSG(sourceSheet, firstRowIndex, y_ColumnIndex, lastRowIndex, y_ColumnIndex)
         newSeries.Values = sourceRange
 
-        newSeries.Format.Line.Weight = 1
+        newSeries.Format.Line.Weight = lineThickness
         newSeries.Format.Line.ForeColor.RGB = SpreadsheetGear.Drawing.Color.GetSpreadsheetGearColor(colorIndex)
         newSeries.MarkerStyle = MarkerStyle.None
     End Sub
@@ -1140,7 +1140,7 @@ ErrHandler:
         If m_PlotOptions.UseMetric Then
             unitSystem = "METRIC"
             liquidUnits = "sm³"
-            gasUnits = "sm³"
+            gasUnits = "ksm³"
         Else
             unitSystem = "FIELD"
             liquidUnits = "stb"
@@ -1411,7 +1411,7 @@ ErrHandler:
                             xlSeries.Name = DatarangeXLS(0, 0).Value.ToString
                             ' X_COLUMN_OFFSET + 6 is row 7, the first data row, and dataEndRow is
                             ' the last.
-                            DatarangeXLS = ADONETUtilities.GetRangeSSG(XLDataSheet, X_COLUMN_OFFSET + 6, firstDataColumn + 0 - 1, dataEndRow, firstDataColumn + 0 - 1)
+                            DatarangeXLS = ADONETUtilities.GetRangeSSG(XLDataSheet, X_COLUMN_OFFSET + 6, 4, dataEndRow, 4)
                             xlSeries.XValues = DatarangeXLS
                             ' firstDataColumn + chartIndex selects the same quantity in each
                             ' entity's block, so the area chart holds one series per entity.
