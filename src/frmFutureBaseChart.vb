@@ -31,6 +31,7 @@ Friend Class frmFutureBaseChart
         tpNew.Controls.Add(chartNew)
         chartNew.Dock = DockStyle.Fill
         SSTab1.TabPages.Add(tpNew)
+        m_ChartsInForm = Nothing
         ' Selecting the new tab raises SelectedIndexChanged, so the legend is turned on for this
         ' chart.
         SSTab1.SelectedTab = tpNew
