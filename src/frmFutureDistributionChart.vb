@@ -75,7 +75,7 @@ Friend Class frmFutureDistributionChart
         DurationsProbDensityTChart.Axes.Bottom.Title.Text = "Durations"
 
         ' Must match the titles set in SetTypeOfCumulativeProbability.
-        Dim CumAxisText As String = If(m_plotAsExceedance, "Exceedance Probability", "Non-exceedance Probability")
+        Dim CumAxisText As String = If(Me.plotAsExceedanceCheckBox.Checked, "Exceedance Probability", "Non-exceedance Probability")
         ReservesCumProbTChart.Axes.Left.Title.Text = CumAxisText
         RatesCumProbTChart.Axes.Left.Title.Text = CumAxisText
         DurationsCumProbTChart.Axes.Left.Title.Text = CumAxisText
@@ -193,7 +193,7 @@ Friend Class frmFutureDistributionChart
 
         ' Only the cumulative curve is put into the current mode here. The mean lines just added
         ' are not passed through this step.
-        InvertProbability(RVSeriesUsed, m_plotAsExceedance)
+        InvertProbability(RVSeriesUsed, Me.plotAsExceedanceCheckBox.Checked)
 
         Return True
     End Function
