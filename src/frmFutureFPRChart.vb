@@ -561,7 +561,7 @@ Partial Friend Class frmFutureFPRChart
                 Dim seriesTitle = fprDataArray.ChartSubString + "_" + parentEntityName
                 Dim junctionPressures = fprDataArray.JunctionPressures(IsMetricUnits)
                 UpdateFPRCurve(OilFPRTChart, seriesTitle, fprDataArray.OilPerOpDays(IsMetricUnits), junctionPressures, fprDataArray.ParentDatabaseFPR)
-                UpdateFPRCurve(TotalGasFPRTChart, seriesTitle, fprDataArray.TotalGasPerOpDays(IsMetricUnits), junctionPressures, fprDataArray.ParentDatabaseFPR)
+                UpdateFPRCurve(TotalGasFPRTChart, seriesTitle, fprDataArray.TotalGasLessLiftGasPerOpDays(IsMetricUnits), junctionPressures, fprDataArray.ParentDatabaseFPR)
                 UpdateFPRCurve(WaterFPRTChart, seriesTitle, fprDataArray.WaterPerOpDays(IsMetricUnits), junctionPressures, fprDataArray.ParentDatabaseFPR)
                 UpdateFPRCurve(LiftGasFPRTChart, seriesTitle, fprDataArray.LiftGasPerOpDays(IsMetricUnits), junctionPressures, fprDataArray.ParentDatabaseFPR)
 
@@ -569,7 +569,7 @@ Partial Friend Class frmFutureFPRChart
                     seriesTitle = fprDataArray.ChartSubString + fprDataArray.BoundarySubString + parentEntityName
                     Dim boundaryPressures = fprDataArray.BoundaryPressures(IsMetricUnits)
                     UpdateFPRCurve(OilFPRTChart, seriesTitle, fprDataArray.OilPerOpDays(IsMetricUnits), boundaryPressures, fprDataArray.ParentDatabaseFPR)
-                    UpdateFPRCurve(TotalGasFPRTChart, seriesTitle, fprDataArray.TotalGasPerOpDays(IsMetricUnits), boundaryPressures, fprDataArray.ParentDatabaseFPR)
+                    UpdateFPRCurve(TotalGasFPRTChart, seriesTitle, fprDataArray.TotalGasLessLiftGasPerOpDays(IsMetricUnits), boundaryPressures, fprDataArray.ParentDatabaseFPR)
                     UpdateFPRCurve(WaterFPRTChart, seriesTitle, fprDataArray.WaterPerOpDays(IsMetricUnits), boundaryPressures, fprDataArray.ParentDatabaseFPR)
                     UpdateFPRCurve(LiftGasFPRTChart, seriesTitle, fprDataArray.LiftGasPerOpDays(IsMetricUnits), boundaryPressures, fprDataArray.ParentDatabaseFPR)
                 End If
