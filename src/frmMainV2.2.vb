@@ -82,9 +82,12 @@ Partial Public Class frmMainV2
                 End If
             Catch ex As AbandonedMutexException
                 ' WaitOne throws this when a previous owner ended without releasing. This thread
-                ' still gains ownership, so startup continues, but the pause and Dispose are
-                ' skipped and the mutex stays open.
+                ' still gains ownership, so startup continues. The pause is skipped, and the
+                ' mutex is released and closed here.
                 abandonedMutexException = ex
+                mutex.ReleaseMutex()
+                mutex.Dispose()
+                mutex = Nothing
             End Try
 
             InitializeComponent()
