@@ -366,6 +366,7 @@ Partial Public Class frmMainV2
         ' A new form is created whenever names are preselected. Without names, the kept form is
         ' shown again with its previous state.
         If m_FrmProfileOnScreen Is Nothing Or preselectedNames IsNot Nothing Then
+            If m_FrmProfileOnScreen IsNot Nothing Then m_FrmProfileOnScreen.Dispose()
             m_FrmProfileOnScreen = New frmProfileOnScreen
         End If
 
@@ -485,11 +486,9 @@ Partial Public Class frmMainV2
     ''' </summary>
     Private Sub InvokeOnWorkerThread(ByVal method As [Delegate], ByVal ParamArray args() As Object)
         If Me.IsDisposed = True Or Me.Disposing = True Then Exit Sub
-        ' This code will be executed by any thread when called. It populates the module level variables for the call back procedure and calls .QueueUserWorkItem()
-        m_DelegateForInvokeOnWorkerThread = method
-        m_ArgsForInvokeOnWorkerThread = args
+        ' This code will be executed by any thread when called. It passes the delegate and its arguments to .QueueUserWorkItem() as the call back state
         System.Threading.ThreadPool.QueueUserWorkItem(New System.Threading.WaitCallback _
-           (AddressOf InvokeUsingModuleVariables))
+           (AddressOf InvokeUsingModuleVariables), New Object() {method, args})
     End Sub
 
     Private Sub InvokeUsingModuleVariables(ByVal state As Object)
@@ -501,7 +500,8 @@ Partial Public Class frmMainV2
             ' Invoke runs the delegate on the UI thread and blocks this pool thread until it
             ' finishes. Any exception, including one from a form disposed in between, is discarded
             ' below.
-            Me.Invoke(m_DelegateForInvokeOnWorkerThread, m_ArgsForInvokeOnWorkerThread)
+            Dim callState As Object() = state
+            Me.Invoke(CType(callState(0), [Delegate]), CType(callState(1), Object()))
         Catch ex As Exception
             'forget about error
         End Try
