@@ -99,6 +99,7 @@ Partial Public Class frmMainV2
             UpdateStatusBarText("Ready")
 
         Catch ex As Exception
+            UpdateStatusBarText("Ready")
             ErrorsFromGUI(True, ex)
         End Try
     End Sub
@@ -480,7 +481,7 @@ Partial Public Class frmMainV2
             Else
                 xNode = xModel.ActiveNetwork.HeadNode
             End If
-            NewName = "NewWell_" & (FutureApp.ActiveModel.WellElements().Count + 1).ToString
+            NewName = "NewWell_" & (xModel.WellElements().Count + 1).ToString
 
             xModel.NameCheck(NewName)
             Dim NewWell As New Well(xNode, xReservoir, NewName)
@@ -489,7 +490,7 @@ Partial Public Class frmMainV2
             If _EditWellForm IsNot Nothing AndAlso Not _EditWellForm.IsDisposed Then _EditWellForm.SSTab1.SelectedTab.Hide() : _EditWellForm.SSTab1.SelectedIndex = 0 : _EditWellForm.SSTab1.SelectedTab.Show()
             xEntity = NewWell
         ElseIf EntityType Is GetType(PlannedChange) Then
-            NewName = "Facilities mod " & (FutureApp.ActiveModel.PlannedChanges.Count + 1).ToString
+            NewName = "Facilities mod " & (xModel.PlannedChanges.Count + 1).ToString
 
             xModel.NameCheck(NewName)
             Dim NewPlannedChange As New PlannedChange(xModel, NewName)
@@ -498,14 +499,14 @@ Partial Public Class frmMainV2
             NewPlannedChange.EntityForModification = xModel.ActiveNetwork.ActiveNodeOrWellElement
             xEntity = NewPlannedChange
         ElseIf EntityType Is GetType(RecurrentPayment) Then
-            NewName = "OpexElement_" & (FutureApp.ActiveModel.RecurrentPayments.Count + 1).ToString
+            NewName = "OpexElement_" & (xModel.RecurrentPayments.Count + 1).ToString
 
             xModel.NameCheck(NewName)
             Dim NewRecurrentPayment As New RecurrentPayment(xModel, NewName)
             NewRecurrentPayment.ParentNode = xModel.ActiveNetwork.ActiveNode
             xEntity = NewRecurrentPayment
         ElseIf EntityType Is GetType(Curb) Then
-            NewName = "Curb_" & (FutureApp.ActiveModel.Curbs.Count + 1).ToString
+            NewName = "Curb_" & (xModel.Curbs.Count + 1).ToString
 
             xModel.NameCheck(NewName)
             Dim NewDCAP As New Curb(xModel, NewName)
