@@ -623,9 +623,10 @@ Partial Public Class frmMainV2
             ' Explorer is opened.
             Select Case fileTypeExtension
                 Case ".ftrl"
-                    Dim dlg As New DbLoginSpecificationForm(DBaddress)
-                    dlg.ShowDialog()
-                    If dlg.DialogResult = System.Windows.Forms.DialogResult.Cancel Then Exit Sub
+                    Using dlg As New DbLoginSpecificationForm(DBaddress)
+                        dlg.ShowDialog()
+                        If dlg.DialogResult = System.Windows.Forms.DialogResult.Cancel Then Exit Sub
+                    End Using
 
                     Dim ReplyYN As MsgBoxResult = EvvezoTaskDialog.EvvezoMsgBox("Is this a FUTURES database?" & vbCr & vbCr & "Click 'Yes' if the database is to hold FUTURES models and you want to see the Database Explorer window. " & vbCr & vbCr & "Click 'No' if you are creating a link to an external non-FUTURE database, e.g. a database of historical production data.", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Display FUTURES Database Explorer Window?")
                     If ReplyYN = MsgBoxResult.No Then Exit Sub
