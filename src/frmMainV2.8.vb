@@ -69,11 +69,13 @@ Partial Public Class frmMainV2
                 Call .ShowDialog(fMainForm)
                 If .DialogResult <> DialogResult.OK Then
                     frmSaveAs.Close()
+                    frmSaveAs.Dispose()
                     frmSaveAs = Nothing
                     Return
                 End If
                 Dim newNameLong As String = .NewItemLongName
                 Call frmSaveAs.Close()
+                frmSaveAs.Dispose()
                 frmSaveAs = Nothing
 
                 ' An existing name is reused only when it is already a spectre or a historical
