@@ -300,6 +300,7 @@ L0:
 				End If
 				places.MoveNext()
 			Loop 
+			places.Close()
 			
 			' Called explicitly because when both rules are public the radio buttons keep their
 			' designer defaults, and no CheckedChanged event fires.
