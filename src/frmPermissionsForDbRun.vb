@@ -156,7 +156,7 @@ ErrHand:
                                                         runNameBox.Text + "'. Without write permission, you cannot change " + _
                                                         "the run's permission settings. " + _
                                                         "Do you want to use your administrator privileges to grant yourself write permission?", _
-                      MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.Critical, _
+                      MsgBoxStyle.YesNo Or MsgBoxStyle.Question, _
                       "Problems with write permission") Then GoTo CntinueAdministrator
                     lastCursor = Cursors.Default
                     SetMicePointers(lastCursor)
@@ -603,10 +603,12 @@ ErrHand:
             End If
 
         End If
+        Exit Sub
 
-' Any error while loading ends here with no message, and the lists keep whatever was added before
-' it.
+' Any error while loading ends here with no message, and the run is cleared so that OK cannot
+' save the partly loaded lists.
 ErrHand:
+        m_Run = Nothing
     End Sub
 
     Private Sub writePublicOption_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles writePublicOption.CheckedChanged
