@@ -23,7 +23,7 @@ Public Class frmProfileOnScreen
         DatabaseBrowseControl.Initialize("Databases", ftrBrowserMode.Open, "")
         ModelBrowseControl.Initialize(ftrBrowserMode.Open, "", FUTUREDatabase.RecentFolderTypes.OpenPlot, EvvezoBrowser.TypesToOpen.All, False)
         DB2BrowseControl.Initialize("Databases", ftrBrowserMode.Open, "")
-        ModelBrowseControl.Initialize(ftrBrowserMode.Open, "", FUTUREDatabase.RecentFolderTypes.OpenPlot, EvvezoBrowser.TypesToOpen.All, False)
+        Model2BrowseControl.Initialize(ftrBrowserMode.Open, "", FUTUREDatabase.RecentFolderTypes.OpenPlot, EvvezoBrowser.TypesToOpen.All, False)
     End Sub
 
     Private Sub okButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OKbutton.Click
