@@ -641,7 +641,8 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
-    ''' Moves the entity in xCell to the row whose name matches GetEntityName, leaving xCell empty.
+    ''' Moves the entity in xCell to the row whose name matches GetEntityName, leaving xCell empty
+    ''' unless that row is xCell's own row, in which case the entity stays where it is.
     ''' If no row has that name, a new row is inserted just below xCell's row, so xCell's own row
     ''' index does not change.
     ''' </summary>
@@ -661,8 +662,10 @@ ErrorHandler:
                 End If
 
                 '>Move entity
-                .Item(xCell.ColumnIndex, RowIndex).Tag = xCell.Tag
-                xCell.Tag = Nothing
+                If RowIndex <> xCell.RowIndex Then
+                    .Item(xCell.ColumnIndex, RowIndex).Tag = xCell.Tag
+                    xCell.Tag = Nothing
+                End If
 
             End If
         End With
