@@ -86,9 +86,8 @@ Public Class frmStandardProjects
         On Error GoTo L0
 
         TheDatabase = FutureApp.FutureDatabaseFromAddress(DatabaseAddressString)
-        ' DISTINCT also covers CalculationType, so a name stored with two calculation types
-        ' becomes two sets, each filled with every row of that name.
-        QueryString = "SELECT DISTINCT StandardProjectName,CalculationType FROM StandardProjects"
+        ' DISTINCT covers only the name, so each name becomes one set holding every row of that name.
+        QueryString = "SELECT DISTINCT StandardProjectName FROM StandardProjects"
         DocumentationRecordSet = TheDatabase.OpenReadOnlyRecordSet(QueryString)
         If Not DocumentationRecordSet.EOF Then
             DocumentationRecordSet.MoveFirst()
@@ -101,6 +100,7 @@ Public Class frmStandardProjects
             Loop
         End If
         DocumentationRecordSet.Close()
+        DocumentationRecordSet = Nothing
 
         For RSIndex = 0 To SetsOfProjects.Count - 1
             ' Doubling quotes keeps a name like A'B inside the literal as 'A''B'.
@@ -116,12 +116,14 @@ Public Class frmStandardProjects
                     DocumentationRecordSet.MoveNext()
                 Loop
             End If
+            DocumentationRecordSet.Close()
+            DocumentationRecordSet = Nothing
         Next RSIndex
-        DocumentationRecordSet.Close()
 
         Exit Sub
 
 L0:
+        If DocumentationRecordSet IsNot Nothing Then DocumentationRecordSet.Close()
         Utilities.ErrorsFromGUI(True, Nothing, "", Nothing)
     End Sub
 
