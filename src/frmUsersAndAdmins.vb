@@ -159,7 +159,7 @@ Friend Class frmUsersAndAdmins
 
                 FillUsersTable()
             Else
-                ' Do nothing
+                m_FutureDB = Nothing
 
             End If
 
