@@ -52,7 +52,7 @@ Partial Public Class Node
                     ' A ratio of 4 stores 0.25, so Bhp = 0.25 x Thp at that gas rate.
                     BhpThpRatio(i) = 1.0# / .PressureCalcCompressionRatios.Item(i)
 
-                    If BhpThpRatio(i) <= 0.0# Then
+                    If BhpThpRatio(i) <= 0.0# OrElse Double.IsInfinity(BhpThpRatio(i)) Then
                         Dim Entry As New Utilities.LogEntry With {.EntryType = Utilities.LogEntry.EntryTypes.Calculation_Error, .AboutEntity = ForNode, .TextOfEntry = "In the compressor table, the compression ratio needs to be a positive number. The table has not been set up."}
                         Entry.WriteAndClear()
                         Exit Sub
