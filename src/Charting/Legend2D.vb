@@ -262,6 +262,7 @@ Namespace Charting
                 g.DrawString(m_ColumnLabels(c - 1), Font, If(shown, Brushes.Black, Brushes.Gray), New RectangleF(24, y, textWidth, LineHeight), format)
                 y += LineHeight
             Next
+            format.Dispose()
         End Sub
 
         Private Sub BeginEditing()
