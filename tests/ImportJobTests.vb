@@ -391,6 +391,39 @@ Public Class ImportJobTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' A second row with its lag cell left empty: that well ends with its group, not with the lag
+    ''' of the row before.
+    ''' </summary>
+    <Fact>
+    Public Sub ActivityGroupRowWithoutLagEndsWithItsGroup()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Import"))
+                CreateFromExcel(fMainForm.CreateFromExcelActivityGroupsToolStripMenuItem, Folder, {"1 entities created or updated."}, {"Rig A", "NewWell_1", 30}, {"Rig A", "NewWell_2", Nothing})
+                Dim Well As Well = M.NodeFoundFromName("NewWell_2", True)
+                Assert.Same(M.ActivityGroupFoundFromName("Rig A"), Well.ActivityGroup)
+                Assert.All(Well.ScenarioEntities.Cast(Of ActivityProperties),
+                           Sub(p) Assert.Equal((ActivityProperties.LinkageToGroup.ToGroupEnd, 0.0), (p.CompletionLinkage, p.CompletionLag)))
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A planned change listed with no TGLR, calculated past its date: the well keeps the TGLR
+    ''' target it had.
+    ''' </summary>
+    <Fact>
+    Public Sub PlannedChangeListedInExcelLeavesTheTglrTarget()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = TwoWellModel(fMainForm.CreateNewModel("Import"))
+                CType(M.NodeFoundFromName("NewWell_1", True)(M.ActiveScenario), WellProperties).TGLRConstraint = 500
+                CreateFromExcel(fMainForm.CreateFromExcelPlannedChangesToolStripMenuItem, Folder, {"1 entities created or updated."}, {"Workover", "NewWell_1", Feb, "Pump change"})
+                Dim Run As ForecastRun = Calculate(M, 1, Path.Combine(Folder, "Tglr.ftrs"))
+                Assert.Equal(500.0, Run.NodeFoundFromName("NewWell_1", True).ForecastProperties.TGLRConstraint)
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub CategoryMembershipListedInExcelIsSet()
         TestProgram.Run(
