@@ -207,6 +207,36 @@ Public Class WellDeclineTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' A gas well on a 5000 kscf/d plateau until 2 Bscf, then declining to a UR of 10 Bscf, with a
+    ''' CGR trend typed as 20 and 10 stb/MMscf: the condensate the well's charts mark at the
+    ''' prediction end is the forecast's, the CGR falling from its plateau value with no step at
+    ''' the plateau end.
+    ''' </summary>
+    <Fact>
+    Public Sub GasWellCondensateAtPredictionEndIsTheForecasts()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("CgrPlateau")
+                M.TimeSteps.StartDate = New Date(2030, 1, 1)
+                M.TimeSteps.EndDate = New Date(2035, 1, 1)
+                Dim Props As WellProperties = AddWellThroughForm(M,
+                    Sub(F)
+                        F.wf2_opt_gas.PerformClick()
+                        TypeIn(F.GasRateAtDeclineStartTextBox, "5000")
+                        TypeIn(F.urOrDeclineGasRateTextBox, "10")
+                        TypeIn(F.cumGasAtRateStartTextBox, "0")
+                        TypeIn(F.plateauEnd_GasRateTextBox, "2")
+                        TypeIn(F.CgrAtStartTextBox, "20")
+                        TypeIn(F.CgrAtEndTextBox, "10")
+                    End Sub)
+                Dim P As DatabaseProductionProfile = Calculate(M, 5, Path.Combine(Folder, "Wells.ftrs")).NodeFoundFromName(Props.Name, True, True).ReportingProfile
+                ' Within 1%: the forecast takes each month's CGR at its start.
+                Assert.Equal(New Date(2035, 1, 1), P.DatesArray(60))
+                Assert.InRange(Props.ProductionModel.CumulativeOilAtPredictionEnd(), 0.99 * P.Oil.Cumulative(60), 1.01 * P.Oil.Cumulative(60))
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub NewWellsFormAfterACancelledAdjustableTableShowsOnlyItsFirstPage()
         TestProgram.Run(
