@@ -54,4 +54,38 @@ Public Class WorkSequenceTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' A second import of the schedule into the same sequence, with Append chosen in its dialog,
+    ''' puts its items after those already there.
+    ''' </summary>
+    <Fact>
+    Public Sub ScheduleImportedAgainWithAppendFollowsTheItemsThere()
+        TestProgram.Run(
+            Sub()
+                Dim model = fMainForm.CreateNewModel("Appended")
+                Dim file = NewWorkbook(m_Folder, "schedule", {}, {"Drill", Nothing, 10}, {"Complete", Nothing, 5})
+                Dim importCount As Integer = 0
+                Dim added As WorkSequence = Nothing
+                AsUser(Sub() added = fMainForm.GUIAddNewEntity(GetType(WorkSequence), model, True),
+                    Sub(f)
+                        If TypeOf f Is EditWorkSequenceForm Then
+                            DirectCast(f, EditWorkSequenceForm).ImportButton.PerformClick()
+                            DirectCast(f, EditWorkSequenceForm).ImportButton.PerformClick()
+                            DirectCast(f, EditWorkSequenceForm).OK_Button.PerformClick()
+                            Return
+                        End If
+                        With DirectCast(f, LoadWorkSequenceFromExcel)
+                            .WorkbookTextBox.Text = file
+                            importCount += 1
+                            If importCount = 2 Then .optionAppend.Checked = True
+                            .OKButton.PerformClick()
+                            Assert.Equal(DialogResult.OK, .DialogResult)
+                        End With
+                    End Sub)
+                Dim items = DirectCast(added.EntityInActiveScenario, WorkSequenceProperties).WorkItems
+                Assert.Equal({"Drill", "Complete", "Drill_Copy-1", "Complete_Copy-1"}, items.Select(Function(i) i.Name))
+                Assert.Equal({10.0, 5.0, 10.0, 5.0}, items.Select(Function(i) i.Duration))
+            End Sub)
+    End Sub
+
 End Class
