@@ -130,4 +130,20 @@ Public Class MapTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub HighlightLevelCanBeSetOnlyWhileTheFilterIsUnlocked()
+        RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("MapHighlight")
+                Dim Map As EntityMapGUI = MapOf(M)
+                ' Lock Current Filter ticked: the level slider is locked with it; unticked: it moves again.
+                ClickOn(Map.LockHighlightCheckBox)
+                Assert.True(Map.LockHighlightCheckBox.Checked)
+                Assert.False(Map.HighlightLevelTrackBar.Enabled)
+                ClickOn(Map.LockHighlightCheckBox)
+                Assert.False(Map.LockHighlightCheckBox.Checked)
+                Assert.True(Map.HighlightLevelTrackBar.Enabled)
+            End Sub)
+    End Sub
+
 End Class
