@@ -84,6 +84,7 @@ Public Class ExportJobTests
                 Dim First As String() = Rows(0)
                 If Extension = ".fut" Then
                     Assert.StartsWith("[A], FUTUREVersion=", Lines(0))
+                    Assert.EndsWith(",FutureRunID=" & Forecast.ID & ",DataOrder=Oil;TotalGas;ProdGas;InjGas;InjWater;ProdWater;LiftGas;OpDays", Lines(0))
                     Assert.Equal("[H],NewWell_1_" & Forecast.CaseName & ",NewWell_1", Lines(1))
                     Assert.Equal({"[P]", "NewWell_1_" & Forecast.CaseName, "2030-01-01"}, First.Take(3))
                     Assert.Equal(500 * 31, CDbl(First(3)), 6)
