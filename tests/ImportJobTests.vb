@@ -267,6 +267,22 @@ Public Class ImportJobTests
                         End With
                     End Sub, Expected:={"Well 'W3' has test data, but no loaded historical data. ", "WellTest data successfully loaded."})
                 AssertWellTestsStored(Db)
+
+                ' A test of W1 without its date is refused before W1's stored tests are deleted.
+                Dim Undated As String = NewWorkbook(Folder, "Undated", New Object() {"W1", Nothing, 80.0, 8.0, 800.0, 0.0, 1400.0, 280.0, 32.0})
+                AsUser(AddressOf fMainForm.WelltestFromExcelToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, LoadWellTestFromExcelForm)
+                            .ExcelBrowseControl.Text = Undated
+                            .ExcelRangeTextBox.Text = "Sheet1!A1:I1"
+                            .DatabaseBrowseControl.Text = Db.Address
+                            .WelltestBrowseControl.Text = "DB:\Tests"
+                            .HistoricalSpectreBrowseControl.Text = "DB:\Production"
+                            .OK_Button.PerformClick()
+                            .Cancel_Button.PerformClick()
+                        End With
+                    End Sub, Expected:={"Welltest data contains a row with a missing or invalid date."})
+                AssertWellTestsStored(Db)
             End Sub)
     End Sub
 
