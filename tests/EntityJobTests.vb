@@ -76,6 +76,28 @@ Public Class EntityJobTests
     End Sub
 
     ''' <summary>
+    ''' Edit > Reservoir: Edit pressed with no reservoir chosen, and No to choosing some: the
+    ''' Select form closes and no edit form opens.
+    ''' </summary>
+    <Fact>
+    Public Sub EditWithNothingChosenAndNoToChoosingOpensNoEditForm()
+        RunInProgram(
+            Sub(Folder)
+                fMainForm.CreateNewModel("Entities")
+                Dim Shown As New List(Of String)
+                AsUser(AddressOf fMainForm.EditReservoirToolStripMenuItem.PerformClick,
+                    Sub(f)
+                        Shown.Add(f.GetType.Name)
+                        With DirectCast(f, SelectEntityForm)
+                            .EntitiesListBox.ClearSelected()
+                            .OKButton.PerformClick()
+                        End With
+                    End Sub, Expected:={"You have not selected any items. Do you want to select some items for editing?"})
+                Assert.Equal({NameOf(SelectReservoirForm)}, Shown)
+            End Sub)
+    End Sub
+
+    ''' <summary>
     ''' In a new node's edit form an empty name and then the name of the model's well are typed:
     ''' each is refused with its message and the node keeps its name, the well its own.
     ''' </summary>
