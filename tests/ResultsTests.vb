@@ -125,6 +125,7 @@ Public Class ResultsTests
                         End With
                     End Sub)
                 Dim Viewer = Docked(Of ReportViewer)()
+                Assert.EndsWith(", Base = " & Base.ForecastDefinitions(0).ForecastRun.Name, Viewer.Text)
                 Dim Table = CType(Viewer.ReportDataGridView.DataSource, DataTable)
                 Assert.Equal({"NewWell_1", "NewWell_2"}, Table.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
                 For Each Row As DataRow In Table.Rows
