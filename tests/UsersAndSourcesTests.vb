@@ -76,6 +76,32 @@ Public Class UsersAndSourcesTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Tools > Users and Admins, a database's address typed and a user added, then the address
+    ''' changed to a file that isn't there and OK pressed: the missing database is named, and the
+    ''' first one keeps its users.
+    ''' </summary>
+    <Fact>
+    Public Sub OkAfterAddressOfMissingFileLeavesTheFirstDatabase()
+        TestProgram.Run(
+            Sub()
+                Dim Address = NewDatabase(Folder, "Users").Address
+                Dim Missing = Path.Combine(Folder, "Missing.ftrs")
+                AsUser(AddressOf fMainForm.UsersAndAdminsToolStripButton.PerformClick,
+                       Sub(f)
+                           With CType(f, frmUsersAndAdmins)
+                               TypeIn(.dbBox, Address)
+                               .dgvUsers.Item("clmUserName", .dgvUsers.Rows.Add()).Value = "carol"
+                               TypeIn(.dbBox, Missing)
+                               .okButton.PerformClick()
+                               .cancelButton_Renamed.PerformClick()
+                           End With
+                       End Sub, Expected:={$"Unable to find database '{Missing}'"})
+                Dim Db = FutureApp.FutureDatabaseFromAddress(Address)
+                Assert.DoesNotContain("carol", Db.OpenDataTable("SELECT FutureUser FROM UserWindowsIDs", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+            End Sub)
+    End Sub
+
     <Theory>
     <InlineData("Server.ftrl", "SQL Server databases are not available on this machine")>
     <InlineData("Production.mdb", ".udl databases are not available on this machine")>
