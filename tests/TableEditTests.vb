@@ -73,4 +73,28 @@ Public Class TableEditTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub AMultiplierTypedAsAWordInThePlannedChangesTableKeepsItsValue()
+        TestProgram.Run(
+            Sub()
+                Dim M = fMainForm.CreateNewModel("Planned changes table")
+                Dim Well1 As Well = M.NodeFoundFromName("NewWell_1", True, True)
+                Dim Change As New PlannedChange(M, "Workover") With {.EntityForModification = Well1}
+                Dim ChangeProps = CType(Change(M.ActiveScenario), PlannedChangeProperties)
+                ChangeProps.ReservesMultiplier = 2
+                ChangeProps.ValueMultiplier = 3
+                Dim Result = EditInTable(Of TableEditPlannedChangeForm)(New List(Of EntityInModel) From {Change},
+                    Sub(Table)
+                        Dim Row = Table.DGVEditTable.Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) CStr(r.Cells("Name").Value) = Change.Name)
+                        TypeIn(Row.Cells("ReservesMultiplier"), "none")
+                        TypeIn(Row.Cells("ValueMultiplier"), "none")
+                        Table.btnOK.PerformClick()
+                    End Sub)
+
+                Assert.Equal(Windows.Forms.DialogResult.OK, Result)
+                Assert.Equal(2.0, ChangeProps.ReservesMultiplier)
+                Assert.Equal(3.0, ChangeProps.ValueMultiplier)
+            End Sub)
+    End Sub
+
 End Class
