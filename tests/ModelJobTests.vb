@@ -50,6 +50,29 @@ Public Class ModelJobTests
     End Sub
 
     <Fact>
+    Public Sub SavedAsIntoANewDatabaseNamedWithACapitalExtensionTheFileIsThatName()
+        TestProgram.Run(
+            Sub()
+                Dim First As FUTUREDatabase = NewDatabase(m_Folder, "First")
+                Dim M As Model = fMainForm.CreateNewModel("Plan", First, "1")
+                Assert.True(M.FileSaveFromGUI(False, False))
+                Dim Typed As String = Path.Combine(m_Folder, "Second.FTRS")
+
+                ' Save As > Browse: a new file typed with its extension in capitals, Save; then OK
+                ' in the Save As window.
+                AsUser(AddressOf fMainForm.SaveAsBrowseToolStripMenuItem.PerformClick,
+                       Sub(f)
+                           If NameFile(f, Typed) Then Return
+                           CType(f, frmSaveAsExplorer).OK_Button.PerformClick()
+                       End Sub)
+
+                Assert.Equal(Typed, M.Database.Address)
+                Assert.True(File.Exists(Typed))
+                Assert.False(File.Exists(Typed & ".ftrs"))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub UndoTakesBackTheLastRenameAndTheUndoListTheTwoBefore()
         TestProgram.Run(
             Sub()
