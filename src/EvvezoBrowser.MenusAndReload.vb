@@ -9,7 +9,6 @@ Partial Public Class EvvezoBrowser
     ''' <summary>
     ''' Reloads the data in the Evvezo Browser. Used when browser is running in debugging thread
     ''' </summary>
-    ''' <remarks>See GitLab Issue #262</remarks>
     Public Sub ReloadData_PossiblyFromAnotherThread()
         ' Invoke needs a window handle, so calls made before the handle exists are dropped rather
         ' than throwing. Invoke is synchronous: the calling thread waits until ReloadData has
@@ -22,13 +21,11 @@ Partial Public Class EvvezoBrowser
     ''' <summary>
     ''' Used to enable calling ReloadData_PossiblyFromAnotherThread from another debugging thread.
     ''' </summary>
-    ''' <remarks>See GitLab Issue #262</remarks>
     Public Delegate Sub SubWithNoParams()
 
     ''' <summary>
     ''' Stores the refrence of the SubWithNoParams(actually reloading data) which is required for the implementation of ReloadData_PossiblyFromAnotherThread.  
     ''' </summary>
-    ''' <remarks>See GitLab Issue #262</remarks>
     Private DelegatetoReloadData As SubWithNoParams =
         Sub()
             ' Calls ReloadData with its defaults, so selection and scroll position are not kept.
@@ -194,7 +191,7 @@ Partial Public Class EvvezoBrowser
     ''' Copies the selected database items to the clipboard with the cut/copy specifed
     ''' </summary>
     ''' <param name="CutCopyStatus">CutCopyStatus to be applied to the items copied</param>
-    ''' <remarks>Used in line with Spectre objects moved between databases - Issue #258</remarks>
+    ''' <remarks>Used in line with Spectre objects moved between databases</remarks>
     Friend Sub SendSelectedDBItemsToClipboard(ByVal CutCopyStatus As DatabaseItem.CutCopyStates)
 
         ' clear explorer text item copied
@@ -249,7 +246,7 @@ Partial Public Class EvvezoBrowser
     ''' Pastes the database items currently in the application clipboard
     ''' </summary>
     ''' <param name="ShouldSpectresBeIncluded">True if any spectres below models should be pasted, False if not</param>
-    ''' <remarks>Used in line with Spectre objects moved between databases - Issue #258</remarks>
+    ''' <remarks>Used in line with Spectre objects moved between databases</remarks>
     Friend Sub PasteFromClipboard(ShouldSpectresBeIncluded As Boolean)
 
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -330,7 +327,7 @@ Partial Public Class EvvezoBrowser
                 ' Paste the Things in the Clipboard into the selected Folder
                 For Each copiedItem As DatabaseItem In FutureApp.ExplorerItemsCopied
 
-                    ' Issue #258 - Need to paste Spectres now!
+                    ' Need to paste Spectres now!
                     If IsMainRunTypeAModel And TypeOf copiedItem Is DatabaseRun AndAlso
                         (CType(copiedItem, DatabaseRun).RunType = DatabaseRun.RunTypes.Forecast) Then
                         ' Paste the spectre into the selected Folder

@@ -62,7 +62,7 @@ Public Class WellDeclineTests
                             Assert.Equal(Curve(b, 1000000.0), F.DataWellSegment.ProductionModel.ChartOilRateFromCumulative(1000000.0), 6)
                         Next
                     End Sub, "WC")
-                ' Saved, closed and opened again (issue 71), the model's forecast follows the curves the form
+                ' Saved, closed and opened again, the model's forecast follows the curves the form
                 ' showed: the oil rate's until 3 MM stb are produced (day 1628), then the well stops.
                 Dim P As DatabaseProductionProfile = Calculate(CloseSavingAndReopen(M), 5).NodeFoundFromName("WC", True, True).ReportingProfile
                 For i = 0 To 59
@@ -77,7 +77,7 @@ Public Class WellDeclineTests
     ''' Wells with a typed b (C-curve 5 and 1, hyperbolic 0.3; each box emptied first, and left with
     ''' "abc" after it, with no message) opened one after the other through Dialog Edit, before and
     ''' after the model is saved, closed and reopened: each shows its own b, which leaving the box
-    ''' keeps (issues 60 and 71).
+    ''' keeps.
     ''' </summary>
     <Fact>
     Public Sub TypedBIsShownForEachWellWhenOpenedAgain()
@@ -136,7 +136,7 @@ Public Class WellDeclineTests
     ''' A water-cut decline with a liquid-rate trend (WL), independent rate and cut declines past
     ''' 100% water at 1 MM stb (WG) and a gas decline with CGR and WGR trends (WGS): the oil, water
     ''' and liquid lines of the well form's rate-time chart give the forecast's rates at the start
-    ''' and later on (issue 51).
+    ''' and later on.
     ''' </summary>
     <Fact>
     Public Sub RateTimeChartGivesTheForecastRates()
