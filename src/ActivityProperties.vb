@@ -184,7 +184,6 @@ Public MustInherit Class ActivityProperties
     ''' </summary>
     Private Function QcConstraintSetValue(value As Double, PreviousValue As Double) As Double
         'valid values are -999.25 or >=0.0.  
-        Const VALUEFORUNCHANGED As Double = -999.25
 
         If (value >= 0.0# Or Double.IsNaN(value) Or (ConstraintsCanBeUnchanged And value = VALUEFORUNCHANGED)) Then
             Return value
