@@ -18,7 +18,7 @@ Friend Class LoadVFPTables
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
-        FormTools.ApplyOSFont(CType(Me, Windows.Forms.Form))
+        FormTools.ApplyOSFont(Me)
         fMainForm.SetHelpTopicID(Me, 1028)
 
         'Add any initialization after the InitializeComponent() call.

@@ -443,7 +443,7 @@ Public Class UserEdit
     ''' </summary>
     Public Sub AddIndividualEdit(ByVal EntityToBeEdited As EntityInModel)
         If Me.IsTopLevelEdit Then
-            Dim SubEdit As New UserEdit(EntityToBeEdited, CType(Me, UserEdit))
+            Dim SubEdit As New UserEdit(EntityToBeEdited, Me)
         End If
     End Sub
 

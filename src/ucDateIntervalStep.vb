@@ -131,7 +131,7 @@ Public Class ucDateIntervalStep
     End Sub
 
     Private Sub dgvTimeStepCollection_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgvTimeStepCollection.DataError
-        EvvezoTaskDialog.EvvezoMessageBox.Show("'" & CStr(dgvTimeStepCollection.EditingControl?.Text) & "' is not a valid " &
+        EvvezoTaskDialog.EvvezoMessageBox.Show("'" & dgvTimeStepCollection.EditingControl?.Text & "' is not a valid " &
                                                dgvTimeStepCollection.Columns(e.ColumnIndex).HeaderText.ToLower & ".",
                                                "Time Steps", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         e.Cancel = True
