@@ -263,11 +263,11 @@ Partial Module Module1
         If PhysicalQuantity = PhysicalQuantityList.ftTemperature Then
             If OldUnits = UnitsSystem.ftMetric And NewUnits = UnitsSystem.ftField Then
                 'Convert from metric to ft
-                Value = CDbl(9) * Value / 5 + 32
+                Value = 9 * Value / 5 + 32
             End If
             If OldUnits = UnitsSystem.ftField And NewUnits = UnitsSystem.ftMetric Then
                 'Convert from ft to metric
-                Value = CDbl(5) * (Value - 32) / 9
+                Value = 5 * (Value - 32) / 9
             End If
         End If
 
