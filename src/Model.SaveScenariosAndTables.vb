@@ -31,7 +31,7 @@ Partial Public Class Model
             Dim SaveDatabaseAddress As String
             Dim SaveDatabase As FUTUREDatabase
             Dim DatabaseRunInDestinationDatabaseFolder As DatabaseRun
-            Dim rename_Dialog As rename_Renamed
+            Dim rename_Dialog As ReplaceOrRenameModelForm
             Dim RunAlreadyHasResults As Boolean
             Dim DatabaseRunInDatabaseHasBeenModifiedSinceItWasFirstOpened As Boolean
             Dim DatabaseRunModificationUser As String
@@ -154,7 +154,7 @@ Partial Public Class Model
                     ' them is simply replaced, without asking.
                     If (RunAlreadyHasResults Or Not DatabaseRunInDestinationDatabaseFolder.WritePermission Or DatabaseRunInDatabaseHasBeenModifiedSinceItWasFirstOpened Or DatabaseRunBeingReplacedIsLocked) Then
 
-                        rename_Dialog = New rename_Renamed
+                        rename_Dialog = New ReplaceOrRenameModelForm
                         With rename_Dialog
 
                             .Label1.Text = .Label1.Text & Name & ". "

@@ -2,7 +2,7 @@
 ''' Asked when saving a model over a run of the same name: replace the run, or save under the new
 ''' name in newNameBox. Cancelled is True when the user gives up the save.
 ''' </summary>
-Public Class rename_Renamed
+Public Class ReplaceOrRenameModelForm
 
     Public Sub New()
         InitializeComponent()
@@ -10,7 +10,7 @@ Public Class rename_Renamed
 
     Friend Cancelled As Boolean
 
-    Private Sub rename_Renamed_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub ReplaceOrRenameModelForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         SetMicePointers(Cursors.Default)
     End Sub
 
@@ -26,7 +26,7 @@ Public Class rename_Renamed
         Me.DialogResult = DialogResult.OK
     End Sub
 
-    Private Sub rename_Renamed_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ReplaceOrRenameModelForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If Me.DialogResult <> DialogResult.OK Then Cancelled = True
     End Sub
 

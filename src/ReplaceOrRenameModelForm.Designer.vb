@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
-Partial Class rename_Renamed
+Partial Class ReplaceOrRenameModelForm
     Inherits FutureBaseModalForm
 
     <System.Diagnostics.DebuggerStepThrough()>
@@ -33,7 +33,7 @@ Partial Class rename_Renamed
         Me.Controls.AddRange(New Control() {Me.Label1, Me.Label2, Me.ReplaceOption, Me.RenameOption, Me.newNameBox, Me.OK_Button, Me.Cancel_Button})
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
-        Me.Name = "rename_Renamed"
+        Me.Name = "ReplaceOrRenameModelForm"
         Me.Text = "Save Model"
         Me.ResumeLayout(False)
     End Sub
