@@ -488,10 +488,10 @@ Partial Public Class frmMainV2
         If Me.IsDisposed = True Or Me.Disposing = True Then Exit Sub
         ' This code will be executed by any thread when called. It passes the delegate and its arguments to .QueueUserWorkItem() as the call back state
         System.Threading.ThreadPool.QueueUserWorkItem(New System.Threading.WaitCallback _
-           (AddressOf InvokeUsingModuleVariables), New Object() {method, args})
+           (AddressOf InvokeUsingCallState), New Object() {method, args})
     End Sub
 
-    Private Sub InvokeUsingModuleVariables(ByVal state As Object)
+    Private Sub InvokeUsingCallState(ByVal state As Object)
         ' This code will be executed from a thread obtained from the thread pool
         Try
             ' This is checked again on the pool thread, because the form may have started closing

@@ -386,19 +386,6 @@ Partial Public Class frmMainV2
 
 #Region "Class private functions called by invoke on worskheet thread"
   ''' <summary>
-  ''' This array is Nothing until it is assigned. Its element count and types have to match the
-  ''' parameters of the delegate below, because that match is only checked when the delegate is
-  ''' invoked.
-  ''' </summary>
-  Private m_ArgsForInvokeOnWorkerThread() As Object
-  ''' <summary>
-  ''' Delegate is bracketed because it is a Visual Basic keyword. A field typed as the base Delegate
-  ''' can hold any delegate, so calling it takes DynamicInvoke or a cast, and wrong argument types
-  ''' fail only at run time.
-  ''' </summary>
-  Private m_DelegateForInvokeOnWorkerThread As [Delegate]
-
-  ''' <summary>
   ''' This delegate is Nothing until assigned, and invoking a Nothing delegate throws
   ''' NullReferenceException.
   ''' </summary>
