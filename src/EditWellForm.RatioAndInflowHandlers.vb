@@ -299,6 +299,7 @@ Partial Friend Class EditWellForm
 
             f.ShowDialog(fMainForm)
             f.Close()
+            f.Dispose()
 
         Catch ex As Exception
             ErrorsFromGUI(True, ex, "", Nothing)
