@@ -270,10 +270,11 @@ Partial Public Class GenericWriteableDatabase
   End Sub
 
   Private Sub SubmitQueuedTransactionToWritingQueue(MyQueueTrans As QueuedTransaction, UseBackground As Boolean)
-    ' The synchronous path uses MainConnection. A failure is rolled back inside Execute and not
-    ' retried command by command.
+    ' The synchronous path uses MainConnection. A failure is rolled back inside Execute and, as on
+    ' the background path, retried command by command.
     If Not UseBackground Then
       MyQueueTrans.Execute(MainConnection)
+      If MyQueueTrans.Completed = False Then MyQueueTrans.ExecuteCommandsInIndividualTransactions(MainConnection)
       Exit Sub
     End If
     ' Enqueue happens before a worker can start, so a new worker always finds at least this item.

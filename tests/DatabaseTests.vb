@@ -2,7 +2,7 @@ Imports System.IO
 Imports FUTURE
 
 ''' <summary>
-''' The .ftrl login file, and a made-up PIN at start-up.
+''' The .ftrl login file, a made-up PIN at start-up, and a group of rows written with batch writing off.
 ''' </summary>
 Public Class DatabaseTests
     Implements IDisposable
@@ -56,6 +56,34 @@ Public Class DatabaseTests
         Dim ReadMoved As New FtrlContent With {.FileAddress = Moved, .FilePassword = GenericDatabase.FtrlFilePassword}
         Assert.Throws(Of ApplicationException)(Function() ReadMoved.ReadFromFile())
         Assert.Equal("", ReadMoved.DatabasePassword)
+    End Sub
+
+    <Fact>
+    Public Sub GroupWrittenWithBatchWritingOffKeepsTheRowsThatDoNotFail()
+        ' With batch writing off, as low memory turns it off, a group of two folder rows, the second
+        ' taking the head folder's FolderID, is written at once: the first row stays and the failure is shown.
+        TestProgram.Run(
+            Sub()
+                Dim Db As FUTUREDatabase = NewDatabase(Folder, "Fields")
+                Dim Insert As New SqlInsertion(Db) With {.TableName = "FutureFolders"}
+                Insert.AddField("FolderID", , FutureDataType.ftInteger)
+                Insert.AddField("FolderName", , FutureDataType.ftString)
+                Insert.AddField("FolderParent", , FutureDataType.ftdouble)
+                FutureApp.DisableBatchWritingToAllDatabases = True
+                Try
+                    For Each Row In {(50, "Archive"), (CInt(Db.HeadFolder.ID), "Head again")}
+                        Insert.ChangeValue("FolderID", Row.Item1)
+                        Insert.ChangeValue("FolderName", Row.Item2)
+                        Insert.ChangeValue("FolderParent", CDbl(Db.HeadFolder.ID))
+                        Insert.SubmitCurrentValuesToGroup()
+                    Next
+                    AsUser(AddressOf Insert.SubmitGroup, Expected:={"Final failure of database commands"})
+                Finally
+                    FutureApp.DisableBatchWritingToAllDatabases = False
+                    FutureApp.ErrorEncounteredAndReportedOnlyToLog = False
+                End Try
+                Assert.Equal({"Archive"}, Db.OpenDataTable("SELECT FolderName FROM FutureFolders WHERE FolderID = 50", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+            End Sub)
     End Sub
 
     <Fact>
