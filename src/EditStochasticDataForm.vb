@@ -261,12 +261,9 @@ Friend Class EditStochasticDataForm
                     ' A blank cell is accepted as it stands. Only non-blank text is range-checked.
                     If Not String.IsNullOrWhiteSpace(CStr(e.FormattedValue)) Then
 
-                        ' Val reads the leading number with "." as the decimal separator and
-                        ' ignores the rest. "0.3abc" gives 0.3, and text with no leading number
-                        ' gives 0, which then passes the range test.
-                        X = Val(e.FormattedValue)
-
-                        If X > 1 Or X < 0 Then
+                        ' TryParse uses the current culture, as for the correlation boxes. Text that
+                        ' is not a number fails here, as do values below 0 or above 1.
+                        If Not Double.TryParse(CStr(e.FormattedValue), X) OrElse X > 1 OrElse X < 0 Then
 
                             EvvezoTaskDialog.EvvezoMessageBox.Show("Please enter a value less than or equal to 1, or press <Esc> to cancel.", "Edit Stochastic Calculations", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             ' Cancelling keeps the cell in edit mode. Esc restores the previous
@@ -291,8 +288,8 @@ Friend Class EditStochasticDataForm
     End Sub
 
     ''' <summary>
-    ''' Replaces a committed probability cell's text with the Double that Val reads from it, so
-    ''' "0.90" becomes 0.9.
+    ''' Replaces a committed probability cell's text with the Double it holds in the current
+    ''' culture, so "0.90" becomes 0.9.
     ''' </summary>
     Private Sub dgv_CellValueChanged(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ScenariosDGV.CellValueChanged,
                                                                                                                       ForecastsDGV.CellValueChanged
@@ -311,7 +308,7 @@ Friend Class EditStochasticDataForm
                     ' Blank cells stay blank and are not turned into 0.
                     If String.IsNullOrWhiteSpace(CStr(sdgv.Item(e.ColumnIndex, e.RowIndex).Value)) Then Exit Sub
                     ' Setting the value raises this event again: a Double already set is left alone.
-                    If TypeOf sdgv.Item(e.ColumnIndex, e.RowIndex).Value IsNot Double Then sdgv.Item(e.ColumnIndex, e.RowIndex).Value = Val(sdgv.Item(e.ColumnIndex, e.RowIndex).Value)
+                    If TypeOf sdgv.Item(e.ColumnIndex, e.RowIndex).Value IsNot Double Then sdgv.Item(e.ColumnIndex, e.RowIndex).Value = CDbl(sdgv.Item(e.ColumnIndex, e.RowIndex).Value)
 
                 Case Else
                     ' Do nothing 

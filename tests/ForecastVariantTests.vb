@@ -152,18 +152,30 @@ Public Class ForecastVariantTests
         TestProgram.Run(
             Sub()
                 Dim M As Model = fMainForm.CreateNewModel("Stochastic")
-                Dim Typed As Object = Nothing
+                Dim Typed As Object = Nothing, Refused As Boolean
                 AsUser(AddressOf fMainForm.StochasticToolStripButton.PerformClick,
                     Sub(f)
                         Dim Grid = CType(f, EditStochasticDataForm).ScenariosDGV
                         ' Typed as a user does in the Base scenario's Reserves cell.
                         TypeIn(Grid(1, 0), "0.5")
                         Typed = Grid(1, 0).Value
+                        ' Text that is not a number is refused in the Well Rates cell, as a value above 1 is.
+                        Refused = Not TypeIn(Grid(2, 0), "abc")
+                        ' Where the decimal separator is a comma, 0,25 in the Schedules cell is a quarter.
+                        Dim Culture = Threading.Thread.CurrentThread.CurrentCulture
+                        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                        Try
+                            TypeIn(Grid(3, 0), "0,25")
+                        Finally
+                            Threading.Thread.CurrentThread.CurrentCulture = Culture
+                        End Try
                         CType(f, EditStochasticDataForm).OKButton.PerformClick()
-                    End Sub)
+                    End Sub, Expected:={"Please enter a value less than or equal to 1"})
                 Assert.Equal(0.5, Typed)
+                Assert.True(Refused)
                 Assert.Equal(0.5, M.Scenarios(0).ReservesProbability)
                 Assert.True(Double.IsNaN(M.Scenarios(0).RatesProbability))
+                Assert.Equal(0.25, M.Scenarios(0).DurationsProbability)
             End Sub)
     End Sub
 
