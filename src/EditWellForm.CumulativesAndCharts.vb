@@ -24,7 +24,7 @@ Partial Friend Class EditWellForm
                 If IsNumeric(oilCumAtStartTextBox.Text) Then
                     ' The converted oil value is multiplied by 10^6 before it is stored, so an
                     ' entry converting to 2.5 is stored as 2,500,000. The gas value below is
-                    ' stored without that factor.
+                    ' scaled by the same multipliers the box is shown with (Bscf to Mscf).
                     GUIWellSegment.CumulativeOil(0) = 10 ^ 6 * ftCDbl(ConvertFromGuiStringToFieldUnits(oilCumAtStartTextBox.Text, PhysicalQuantityList.ftOil))
                 Else
                     GUIWellSegment.CumulativeOil(0) = 0 ' so that it's greater than past cum at start.
@@ -37,11 +37,11 @@ Partial Friend Class EditWellForm
                     ' injection is cleared. On any other network it is an injection cumulative and
                     ' production is cleared, so at most one of the two is nonzero afterwards.
                     If GUIWellSegment.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
-                        GUIWellSegment.CumulativeProducedGas(0) = ftCDbl(ConvertFromGuiStringToFieldUnits(gasCumAtStartTextBox.Text, PhysicalQuantityList.ftGas))
+                        GUIWellSegment.CumulativeProducedGas(0) = ftCDbl(ConvertFromGuiStringToFieldUnits(gasCumAtStartTextBox.Text, PhysicalQuantityList.ftGas, 1000000000.0, 1000000.0))
                         GUIWellSegment.CumulativeGasInj(0) = 0
                     Else
                         GUIWellSegment.CumulativeProducedGas(0) = 0
-                        GUIWellSegment.CumulativeGasInj(0) = ftCDbl(ConvertFromGuiStringToFieldUnits(gasCumAtStartTextBox.Text, PhysicalQuantityList.ftGas))
+                        GUIWellSegment.CumulativeGasInj(0) = ftCDbl(ConvertFromGuiStringToFieldUnits(gasCumAtStartTextBox.Text, PhysicalQuantityList.ftGas, 1000000000.0, 1000000.0))
                     End If
                 Else
                     GUIWellSegment.CumulativeProducedGas(0) = 0

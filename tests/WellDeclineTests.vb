@@ -39,6 +39,26 @@ Public Class WellDeclineTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Cumulatives at prediction start typed with Read from historical data cleared: 3 MM stb of
+    ''' oil and 2 Bscf of gas are the well's 3,000,000 stb and 2,000,000 Mscf.
+    ''' </summary>
+    <Fact>
+    Public Sub TypedCumulativesAtStartAreTheWells()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = fMainForm.CreateNewModel("Cums")
+                Dim Props As WellProperties = AddWellThroughForm(M,
+                    Sub(F)
+                        ClickOn(F.readCumsFromHistCheck)
+                        TypeIn(F.oilCumAtStartTextBox, "3")
+                        TypeIn(F.gasCumAtStartTextBox, "2")
+                    End Sub)
+                Assert.Equal(3000000.0, Props.Well.CumOilAtPredStart, 6)
+                Assert.Equal(2000000.0, Props.Well.CumProdGasAtPredStart, 6)
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub CcurveFollowsTheTypedBAndTheWellStopsAtItsUR()
         TestProgram.Run(
