@@ -109,6 +109,9 @@ Public Class Connector : Inherits EntityInModelWithForecastProfile
             ' Assigning the current node again does nothing, so no duplicate entry is added to the
             ' node's Connectors list.
             If Node IsNot m_SourceNode Then
+                If Node IsNot Nothing AndAlso Node.ParentNetwork.NetworkType <> Network.NetworkTypeList.ftProduction Then
+                    Throw New ApplicationException(Node.Name & " - a Source Node must be in a Production Network. ")
+                End If
                 'remove the old site
                 If m_SourceNode IsNot Nothing Then
                     m_SourceNode.Connectors.Remove(Me)
@@ -117,9 +120,6 @@ Public Class Connector : Inherits EntityInModelWithForecastProfile
 
                 'assign the new
                 If Node IsNot Nothing Then
-                    If Node.ParentNetwork.NetworkType <> Network.NetworkTypeList.ftProduction Then
-                        Throw New ApplicationException(Node.Name & " - a Source Node must be in a Production Network. ")
-                    End If
                     Node.Connectors.Add(Me)
                 End If
 
@@ -154,6 +154,9 @@ Public Class Connector : Inherits EntityInModelWithForecastProfile
         End Get
         Set(ByVal Node As Node)
             If Node IsNot m_EndNode Then
+                If Node IsNot Nothing AndAlso Node.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
+                    Throw New ApplicationException(Node.Name & " - an End Node must be in an injection Network. ")
+                End If
                 'remove the old node
                 If m_EndNode IsNot Nothing Then
                     m_EndNode.Connectors.Remove(Me)
@@ -162,9 +165,6 @@ Public Class Connector : Inherits EntityInModelWithForecastProfile
 
                 'assign the new
                 If Node IsNot Nothing Then
-                    If Node.ParentNetwork.NetworkType = Network.NetworkTypeList.ftProduction Then
-                        Throw New ApplicationException(Node.Name & " - an End Node must be in an injection Network. ")
-                    End If
                     Node.Connectors.Add(Me)
                 End If
 

@@ -123,6 +123,30 @@ Public Class EntityJobTests
     End Sub
 
     ''' <summary>
+    ''' A production-injection link given a source node in the injection network, an end node in the
+    ''' production network, or its two ends swapped: each is refused and the link keeps both its
+    ''' nodes, and each node the link.
+    ''' </summary>
+    <Fact>
+    Public Sub RefusedLinkNodesLeaveTheLinkWithItsNodes()
+        RunInProgram(
+            Sub(Folder)
+                Dim M As Model = fMainForm.CreateNewModel("Entities")
+                Dim Production As Network = M.ActiveNetwork
+                Dim Injection = CType(fMainForm.GUIAddNewEntity(GetType(Network), M, False), Network)
+                Injection.NetworkType = Network.NetworkTypeList.ftWaterInjection
+                Dim Link = CType(fMainForm.GUIAddNewEntity(GetType(Connector), M, False), Connector)
+                For Each Refused As Action In {Sub() Link.SourceNodeName = Injection.HeadNode.Name, Sub() Link.EndNodeName = Production.HeadNode.Name, AddressOf Link.SwopSourceAndEndNodes}
+                    Assert.Throws(Of ApplicationException)(Refused)
+                    Assert.Same(Production.HeadNode, Link.SourceNode)
+                    Assert.Same(Injection.HeadNode, Link.EndNode)
+                    Assert.Equal({Link}, Production.HeadNode.Connectors)
+                    Assert.Equal({Link}, Injection.HeadNode.Connectors)
+                Next
+            End Sub)
+    End Sub
+
+    ''' <summary>
     ''' With 25 wells, Add New > Well Element under the Community licence is refused with the
     ''' licence's message: no edit form opens and the model keeps 25 wells.
     ''' </summary>
