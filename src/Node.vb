@@ -887,14 +887,14 @@ Partial Public Class Node
 
     Private Function HasParentOrStepParentCapableOfFlow(ForFluidIndex As Integer) As Boolean
         Dim isCapable As Boolean
-        ' A head node always counts as having a capable guardian.
+        ' A head node counts as having a capable guardian, except for lift gas, which it has
+        ' only as a lift-gas provider.
         If IsHeadNode Then
             If ForFluidIndex = 2 Then
                 isCapable = ForecastProperties.IsLiftGasProvider
             Else
                 isCapable = True
             End If
-            isCapable = True
         ElseIf ParentNode.IsCapableOfReceivingFlow(ForFluidIndex) Then
             isCapable = True
         ElseIf StepParentNode IsNot Nothing AndAlso StepParentNode.IsCapableOfReceivingFlow(ForFluidIndex) Then

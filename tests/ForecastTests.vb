@@ -55,6 +55,28 @@ Public Class ForecastTests
     End Sub
 
     ''' <summary>
+    ''' The forecast run with its "Ignore normal node constraints" ticked, as the Forecasts form
+    ''' stores it, and the head node no lift-gas supply: the head node and the wells below it can
+    ''' take no lift gas.
+    ''' </summary>
+    <Fact>
+    Public Sub IgnoringNodeConstraintsGivesNoLiftGasWithoutAProvider()
+        TestProgram.Run(
+            Sub()
+                Dim M As Model = TwoWellModel()
+                ' Its Lift Gas Supply box cleared, as EditNodeForm stores it.
+                CType(M.NodeFoundFromName("Head Node", False, True)(M.ActiveScenario), NodeProperties).IsLiftGasSupply = False
+                M.ForecastDefinitions(0).IgnoreNodeConstraints = True
+                Dim Run As ForecastRun = Calculate(M, 1, Path.Combine(Folder, "Forecasts.ftrs"))
+                For Each Name In {"Head Node", "NewWell_1", "NewWell_2"}
+                    Dim N As Node = Run.NodeFoundFromName(Name, True, True)
+                    Assert.True(N.IsProducible, Name)
+                    Assert.False(N.IsCapableOfReceivingFlow.LiftGas, Name)
+                Next
+            End Sub)
+    End Sub
+
+    ''' <summary>
     ''' The Arps declines as a well's production model gives them to the charts and the reserves:
     ''' rate two years on, cumulative to the model's end, and the UR at an abandonment rate.
     ''' </summary>
