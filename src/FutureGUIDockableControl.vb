@@ -121,9 +121,9 @@ Partial Public Class FutureGUIDockableControl
 
 
     ''' <summary>
-    ''' This flag is set only by DisplayDockedFormAsModalFloat and is cleared on the next
-    ''' closing. While it is set, closing the window sends the form back to its dock instead of
-    ''' closing it.
+    ''' This flag is set only by DisplayDockedFormAsModalFloat and is cleared there once the
+    ''' dialog has returned. While it is set, closing the window only hides the form, which then
+    ''' goes back to its dock instead of closing.
     ''' </summary>
     Private m_IsFormDisplayedAsModalFloat As Boolean = False
 
@@ -135,12 +135,10 @@ Partial Public Class FutureGUIDockableControl
     ''' <remarks></remarks>
     Protected Overrides Sub OnFormClosing(ByVal e As System.Windows.Forms.FormClosingEventArgs)
 
-        ' This is the close of a modal float. The form is hidden and re-docked into the same
-        ' dock. e.Cancel stays False, so the modal loop ends.
+        ' This is the close of a modal float. The form is hidden; DisplayDockedFormAsModalFloat
+        ' re-docks it once it is a child again. e.Cancel stays False, so the modal loop ends.
         If m_IsFormDisplayedAsModalFloat Then
-            m_IsFormDisplayedAsModalFloat = False
             MyBase.Hide()
-            Me.ShowOnMainForm(m_parentDock)
         ElseIf Me.ParentDock IsNot Nothing AndAlso Me.ParentDock.DockingManager1.IsFloating(Me) Then
             Me.ParentDock.DockingManager1.DockControl(Me, Me.ParentDock, Syncfusion.Windows.Forms.Tools.DockingStyle.Top, 200)
             e.Cancel = True
@@ -230,8 +228,10 @@ Partial Public Class FutureGUIDockableControl
 
         m_parentDock.RemoveDockedControl(Me)
         Me.Hide()
-        ' This call blocks until the modal dialog closes.
+        ' This call blocks until the modal dialog closes, and gives back the child style.
         Me.ShowAsModalDialog(fMainForm)
+        m_IsFormDisplayedAsModalFloat = False
+        Me.ShowOnMainForm(m_parentDock)
 
     End Sub
 

@@ -78,6 +78,9 @@ Public Class ProjectsApprovalsClipboardTests
                         Assert.Equal({EntityInModel.ApprovalColors.Submitted, EntityInModel.ApprovalColors.Working}, {Grid.Rows(0).DefaultCellStyle.BackColor, Grid.Rows(1).DefaultCellStyle.BackColor})
                         GUI.DialogResult = DialogResult.OK
                     End Sub)
+                ' Closed, the float goes back to the models' dock as a child, and the model stays open.
+                Assert.Equal("False|False|True", $"{GUI.IsDisposed}|{GUI.TopLevel}|{fMainForm.ModelsDockPage.GetDockedControls.Contains(GUI)}")
+                Assert.Contains(M, FutureApp.Models)
             End Sub)
     End Sub
 
