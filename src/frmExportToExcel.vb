@@ -663,12 +663,12 @@ ErrHandler:
                     rangeArray = New String(,) {{"Date", "Oil cum (sm3)", "Gas cum (ksm3)", "Water cum (sm3)", "Oil rate (sm3/day)", _
                         "Gas rate (ksm3/day)", "Water rate (sm3/day)", "GOR (ksm3/sm3)", "Watercut", "Liquid rate (sm3/day)", _
                         "Active wells", "Operating days cum", "Lift gas cum (ksm3)", "Water inj cum (sm3)", "Gas inj cum (ksm3)", _
-                        "Lift gas rate (ksm3/day)", "Water inj rate (sm3/day)", "Gas inj rate (ksm3/day)", "ReservoirOrInPressure (bars)", "OutPressure (bars)", _
+                        "Lift gas rate (ksm3/day)", "Water inj rate (sm3/day)", "Gas inj rate (ksm3/day)", "ReservoirOrInPressure (bars)", "OutPressure (bars)", "Flowing wells", "Producing wells", "Injecting wells", "Shut-in wells", "Abandoned wells", _
                                                     "Gas C1 (mole fraction)", "Gas C2 (mole fraction)", "Gas C3 (mole fraction)", "Gas C4 (mole fraction)", "Gas C5 (mole fraction)", "Gas C6 (mole fraction)", "Gas C7+ (mole fraction)", _
                                                     "Gas CO2 (mole fraction)", "Gas N2 (mole fraction)", "Gas H2S (ppm)", "Gas Specific gravity (relative to air)", "Oil surface density (kg/m3)", "Gas Other (mole fraction)"}}
                     ' Titles go in zero-based row 4 starting at column 3 (D), directly above the
-                    ' data. The 1×33 array has Length 33, so the title row runs from column 3 to
-                    ' column 35.
+                    ' data. The 1×38 array has Length 38, so the title row runs from column 3 to
+                    ' column 40.
                     Utilities.FillRangeWithArray(.Range(4, 3, 4, 3 + rangeArray.Length - 1), False, CType(rangeArray, String(,)), 0, 0)
 
                 Else
@@ -677,7 +677,7 @@ ErrHandler:
                     rangeArray = New String(,) {{"Date", "Oil cum (sm3)", "Gas cum (ksm3)", "Water cum (sm3)", "Oil rate (sm3/day)", _
                                 "Gas rate (ksm3/day)", "Water rate (sm3/day)", "GOR (ksm3/sm3)", "Watercut", "Liquid rate (sm3/day)", _
                                 "Active wells", "Operating days cum", "Lift gas cum (ksm3)", "Water inj cum (sm3)", "Gas inj cum (ksm3)", _
-                                "Lift gas rate (ksm3/day)", "Water inj rate (sm3/day)", "Gas inj rate (ksm3/day)", "ReservoirOrInPressure (bars)", "OutPressure (bars)", _
+                                "Lift gas rate (ksm3/day)", "Water inj rate (sm3/day)", "Gas inj rate (ksm3/day)", "ReservoirOrInPressure (bars)", "OutPressure (bars)", "Flowing wells", "Producing wells", "Injecting wells", "Shut-in wells", "Abandoned wells", _
                                                             "Gas C1 (mole fraction)", "Gas C2 (mole fraction)", "Gas C3 (mole fraction)", "Gas C4 (mole fraction)", "Gas C5 (mole fraction)", "Gas C6 (mole fraction)", "Gas C7+ (mole fraction)", _
                                                             "Gas CO2 (mole fraction)", "Gas N2 (mole fraction)", "Gas H2S (ppm)", "Gas Specific gravity (relative to air)", "Oil surface density (kg/m3)", "Gas Other (mole fraction)"}}
                     Utilities.FillRangeWithArray(.Range(4, 3, 4, 3 + rangeArray.Length - 1), False, CType(rangeArray, String(,)), 0, 0)
@@ -689,7 +689,7 @@ ErrHandler:
                     rangeArray = New String(,) {{"Date", "Oil cum (stb)", "Produced Gas cum (kscf)", "Water cum (stb)", "Oil rate (stb/day)", _
                                 "Produced Gas rate (kscf/day)", "Water rate (stb/day)", "GOR (kscf/stb)", "Watercut", "Liquid rate (stb/day)", _
                                 "Active wells", "Operating days cum", "Lift gas cum (kscf)", "Water inj cum (stb)", "Gas inj cum (kscf)", _
-                                "Lift gas rate (kscf/day)", "Water inj rate (stb/day)", "Gas inj rate (kscf/day)", "ReservoirOrInPressure (psi)", "OutPressure (psi)", _
+                                "Lift gas rate (kscf/day)", "Water inj rate (stb/day)", "Gas inj rate (kscf/day)", "ReservoirOrInPressure (psi)", "OutPressure (psi)", "Flowing wells", "Producing wells", "Injecting wells", "Shut-in wells", "Abandoned wells", _
                                                             "Gas C1 (mole fraction)", "Gas C2 (mole fraction)", "Gas C3 (mole fraction)", "Gas C4 (mole fraction)", "Gas C5 (mole fraction)", "Gas C6 (mole fraction)", "Gas C7+ (mole fraction)", _
                                                             "Gas CO2 (mole fraction)", "Gas N2 (mole fraction)", "Gas H2S (ppm)", "Gas Specific gravity (relative to air)", "Oil surface density (deg API)", "Gas Other (mole fraction)"}}
                     Utilities.FillRangeWithArray(.Range(4, 3, 4, 3 + rangeArray.Length - 1), False, CType(rangeArray, String(,)), 0, 0)
@@ -698,7 +698,7 @@ ErrHandler:
                     rangeArray = New String(,) {{"Date", "Oil cum (stb)", "Total Gas cum (kscf)", "Water cum (stb)", "Oil rate (stb/day)", _
                                 "Total Gas rate (kscf/day)", "Water rate (stb/day)", "GOR (kscf/stb)", "Watercut", "Liquid rate (stb/day)", _
                                 "Active wells", "Operating days cum", "Lift gas cum (kscf)", "Water inj cum (stb)", "Gas inj cum (kscf)", _
-                                "Lift gas rate (kscf/day)", "Water inj rate (stb/day)", "Gas inj rate (kscf/day)", "ReservoirOrInPressure (psi)", "OutPressure (psi)", _
+                                "Lift gas rate (kscf/day)", "Water inj rate (stb/day)", "Gas inj rate (kscf/day)", "ReservoirOrInPressure (psi)", "OutPressure (psi)", "Flowing wells", "Producing wells", "Injecting wells", "Shut-in wells", "Abandoned wells", _
                                                             "Gas C1 (mole fraction)", "Gas C2 (mole fraction)", "Gas C3 (mole fraction)", "Gas C4 (mole fraction)", "Gas C5 (mole fraction)", "Gas C6 (mole fraction)", "Gas C7+ (mole fraction)", _
                                                             "Gas CO2 (mole fraction)", "Gas N2 (mole fraction)", "Gas H2S (ppm)", "Gas Specific gravity (relative to air)", "Oil surface density (deg API)", "Gas Other (mole fraction)"}}
                     Utilities.FillRangeWithArray(.Range(4, 3, 4, 3 + rangeArray.Length - 1), False, CType(rangeArray, String(,)), 0, 0)

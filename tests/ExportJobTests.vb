@@ -4,7 +4,8 @@ Imports FUTURE
 
 ''' <summary>
 ''' The export jobs of the ribbon: payment profiles to Excel, a forecast for PHDWin (.fut and
-''' .csv), decline charts as JPEG and PDF files, and the network map and its view as PNG.
+''' .csv), decline charts as JPEG and PDF files, and the network map and its view as PNG; and the
+''' line-plot export of profiles to Excel.
 ''' </summary>
 Public Class ExportJobTests
     Implements IDisposable
@@ -51,6 +52,34 @@ Public Class ExportJobTests
                 Assert.All(Rows, Sub(r) Assert.Equal({Forecast.CaseName, "Head Node", "OPEX", "USD"}, r.ItemArray.Take(4).Select(Function(v) CStr(v))))
                 Assert.Equal(310.0, CDbl(Rows(0)("Payment")), 6)
                 Assert.Equal(3650.0, CDbl(Rows(11)("Cumulative payment")), 6)
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The line-plot export to Excel of the forecast's first well, rates only: the data sheet's
+    ''' well-count columns are titled as the counts they hold.
+    ''' </summary>
+    <Fact>
+    Public Sub LinePlotDataSheetTitlesTheWellCounts()
+        TestProgram.Run(
+            Sub()
+                Dim Forecast As DatabaseRun = CalculatedForecast()
+                Dim File As String = Path.Combine(Folder, "plots.xlsx")
+                Using Dialog As New frmExportToExcel
+                    ' The workbook named, the forecast's run chosen and its first well, OK.
+                    AsUser(Sub() Dialog.ShowDialog(fMainForm),
+                           Sub(f)
+                               Dialog.WorkbookTextBox.Text = File
+                               Dialog.DBBox.Text = Forecast.Database.Address
+                               Dialog.RunSelectedTextBox.Text = Forecast.LongName
+                               Dialog.EvvezoListTable1.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "NewWell_1").Selected = True
+                               Dialog.CommandButtonOK.PerformClick()
+                           End Sub, Expected:={"Data successfully written to"})
+                End Using
+                Dim Sheet = GetSpreadsheetGearWorkbook(File).Worksheets("FUTUREData")
+                ' The titles in row 5 of the columns from X, which hold the well counts.
+                Assert.Equal({"Flowing wells", "Producing wells", "Injecting wells", "Shut-in wells", "Abandoned wells"},
+                             Enumerable.Range(23, 5).Select(Function(c) CStr(Sheet.Cells(4, c).Value)))
             End Sub)
     End Sub
 
