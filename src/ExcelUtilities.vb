@@ -197,8 +197,8 @@ Module ExcelUtilities
     ''' </summary>
     ''' <param name="targetSheet">The worksheet into which the array is written</param>
     ''' <param name="arrDouble">The array to be imported</param>
-    ''' <param name="firstRow">Zero-based Index of the row from which the array is loaded</param>
-    ''' <param name="firstColumn">Zero-based Index of the first Column from which the array is loaded</param>
+    ''' <param name="firstRow">One-based Index of the row from which the array is loaded</param>
+    ''' <param name="firstColumn">One-based Index of the first Column from which the array is loaded</param>
     ''' <param name="Transpose">
     ''' True: The dimension 1 is loaded as rows and dimension 2 is loaded as columns.
     ''' False: The dimension 1 is loaded as columns and dimension 2 is loaded as rows.
