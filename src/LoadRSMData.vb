@@ -191,11 +191,13 @@ Friend Class LoadRSMData
             ' ParseLine never uses it for that layout.
             Case 13, 10  'carriage return or line feed
                 m_RSMformatType = RSMformatTypes.Excel
+                reader.Close()
                 Exit Sub
             Case 32 'space
                 m_RSMformatType = RSMformatTypes.Lotus
                 ' Exit Sub here and above keeps the format from being reset to Standard below.
                 ColumnWidth = 1 + 12
+                reader.Close()
                 Exit Sub
             Case Else
                 For columnCounter = 1 To 10
@@ -268,6 +270,7 @@ Friend Class LoadRSMData
                         End If
                     Next charCounter
                 Next columnCounter
+                reader.Close()
                 ' The field-start spacing is used first, then the whitespace spacing. Failing
                 ' both, a width of 10, 13 or 15 must account for more than half of all measured
                 ' gaps.
