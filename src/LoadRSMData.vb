@@ -831,6 +831,7 @@ Friend Class LoadRSMData
                 Next columnCounter
             End If
         Loop
+        reader.Close()
 
         Return resultNames
     End Function
