@@ -406,6 +406,7 @@ Friend Class LoadRSMData
             End If
         Next
         If (foundDateColumn Or foundTimeColumn Or foundYearsColumn) = False Then
+            RSMReader.Close()
             Throw New ApplicationException("FUTURES did not find a DATE, TIME or YEARS column in the RSM file.")
         End If
 
@@ -421,6 +422,7 @@ Friend Class LoadRSMData
             End If
         Loop
         If RSMReader.Peek < 0 Then
+            RSMReader.Close()
             Throw New ApplicationException("FUTURES failed to find valid data in the RSM file.")
         End If
         ' At most 32000 dates are kept. maxRecordPlus1 drops to the index of the first short,
@@ -499,6 +501,7 @@ Friend Class LoadRSMData
                 maxRecordPlus1 = dataPoint
             End If
         Loop While dataPoint < maxRecordPlus1
+        RSMReader.Close()
         ReDim Preserve resultDates(maxRecordPlus1 - 1)
         Return resultDates
     End Function
