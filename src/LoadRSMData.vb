@@ -551,12 +551,14 @@ Friend Class LoadRSMData
             ' The file is read again from the start. Each line naming a known variable begins a
             ' block, which ReadRSMDataBlock reads.
             RSMReader = New StreamReader(fileNameAndPath)
-            Do While RSMReader.Peek >= 0
-                lineFromRSM = RSMReader.ReadLine
-                If VarNameExists(lineFromRSM, False) Then
-                    ReadRSMDataBlock(lineFromRSM, RSMReader, resultDates)
-                End If
-            Loop
+            Using RSMReader
+                Do While RSMReader.Peek >= 0
+                    lineFromRSM = RSMReader.ReadLine
+                    If VarNameExists(lineFromRSM, False) Then
+                        ReadRSMDataBlock(lineFromRSM, RSMReader, resultDates)
+                    End If
+                Loop
+            End Using
             For Each dbProfile In DBProfiles
                 Dim monthsVariable As Double, monthsCumulative As Double, tempDaysVariable As Double, liftGasVariable As Double
                 ' Operating days per period come from the WOPR rate held in the UserDefinedFluid
