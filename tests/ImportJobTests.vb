@@ -174,10 +174,12 @@ Public Class ImportJobTests
                     If r < 4 Then Both(r, 0) = Oil(r, 0) : Both(r, 1) = Oil(r, 1) : Both(r, 2) = Water(r, 0)
                 Next
                 Dim File As String = Path.Combine(Folder, "Base.RSM")
-                IO.File.WriteAllLines(File, If(OnePage, RsmPage({"WOPT", "WOPT", "WWPT", "WWPT"}, {"W1", "W2", "W1", "W2"}, Both),
-                    RsmPage({"WOPT", "WOPT"}, {"W1", "W2"}, Oil).Concat(RsmPage({"WWPT", "WWPT"}, {"W1", "W2"}, Water))))
+                Dim Lines As String() = If(OnePage, RsmPage({"WOPT", "WOPT", "WWPT", "WWPT"}, {"W1", "W2", "W1", "W2"}, Both),
+                    RsmPage({"WOPT", "WOPT"}, {"W1", "W2"}, Oil).Concat(RsmPage({"WWPT", "WWPT"}, {"W1", "W2"}, Water))).ToArray
+                IO.File.WriteAllLines(File, Lines)
 
                 ' The file given and left, which lists its wells and names the spectre; Select All, Import.
+                ' The simulator can write the file again once the form has checked it.
                 AsUser(AddressOf fMainForm.ProdDataFromRSMToolStripButton.PerformClick,
                     Sub(f)
                         With CType(f, LoadRSMData)
@@ -187,6 +189,7 @@ Public Class ImportJobTests
                             .ValidateChildren()
                             Assert.Equal({"W1", "W2"}, .EntitiesListBox.Items.Cast(Of String))
                             Assert.Equal("DB:\Base", .RunNameTextBox.Text)
+                            IO.File.WriteAllLines(File, Lines)
                             .SelectAllButton.PerformClick()
                             .ImportButton.PerformClick()
                         End With
