@@ -279,10 +279,11 @@ Friend Class LoadWellTestData
 
             WellTestHistoricalSpectre = Nothing
 
-            ' If no test was accepted, the start date stays Date.MaxValue and the end date stays
-            ' Date.MinValue.
-            welltestSpectre.SetStartDate(earliestDataEnteredDate)
-            welltestSpectre.SetEndDate(latestDataEnteredDate)
+            ' If no test was accepted, the spectre keeps the start and end dates it had.
+            If recordcount > 0 Then
+                welltestSpectre.SetStartDate(earliestDataEnteredDate)
+                welltestSpectre.SetEndDate(latestDataEnteredDate)
+            End If
             welltestSpectre.WriteSpectrePropertiesToDB("Loaded from external database " & Me.OFMDatabaseBrowseControl.Text & vbCr & "on " & ToFUTUREStoredDateAndTimeFormat(Today), Me.OFMDatabaseBrowseControl.Text)
             welltestSpectre.SubmitProfilesWriteCompleteCommand()
             ' recordcount counts only rows inserted in this run. Rows kept from earlier loads are

@@ -247,6 +247,23 @@ Public Class ImportJobTests
                         End With
                     End Sub, Expected:={"Well 'W3' has test data, but no loaded historical data. "})
                 AssertWellTestsStored(Db)
+
+                ' Loaded again with Keep, no test is later than the stored ones: none is added, and
+                ' the spectre keeps its period.
+                AsUser(AddressOf fMainForm.WellTestFromDatabaseToolStripButton.PerformClick,
+                    Sub(f)
+                        With CType(f, LoadWellTestData)
+                            .OFMDatabaseBrowseControl.Text = Source
+                            .FuturesDBBrowseControl.Text = Db.Address
+                            .WelltestSpectreBrowseControl.Text = "DB:\Tests"
+                            .HistoricalSpectreBrowseControl.Text = "DB:\Production"
+                            .OptionKeep.Checked = True
+                            .CommandButtonOK.PerformClick()
+                        End With
+                    End Sub, Expected:={"Well 'W3' has test data, but no loaded historical data. "})
+                AssertWellTestsStored(Db)
+                Dim Period As DataRow = Db.OpenDataTable("SELECT StartDate, EndDate FROM Runs WHERE Run = '" & Db.DatabaseRunFromLongName("DB:\Tests").ID & "'", Nothing).Rows(0)
+                Assert.Equal((Jan.AddDays(14), Feb.AddDays(14)), (CDate(Period("StartDate")), CDate(Period("EndDate"))))
             End Sub)
     End Sub
 
